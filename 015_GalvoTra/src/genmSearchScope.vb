@@ -1,0 +1,7 @@
+Public Enum genmSearchScope
+   ''' <summary>
+   ''' AllCols is 0 and so the default when the field is unset.
+   ''' </summary>
+   AllCols
+   SpecificCol
+End Enum

@@ -1,0 +1,9 @@
+Public Enum genmSearchScreenStartFrom
+   ''' <summary>
+   ''' Unknown is 0, so an unset start point names no screen position.
+   ''' </summary>
+   Unknown
+   TopLeftCornerOfScreen
+   BottomRightCornerOfScreen
+   CursorPosition
+End Enum

@@ -1,0 +1,7 @@
+Public Enum genmStayOnTopPreference
+   ''' <summary>
+   ''' Off is 1 and On is 2; zero names neither preference.
+   ''' </summary>
+   Off = 1
+   [On]
+End Enum

@@ -1,0 +1,7 @@
+Public Enum genmStopTaskMsgType '9.9.5
+   ''' <summary>
+   ''' Default is bracketed because it is a Visual Basic keyword; it is 0.
+   ''' </summary>
+   [Default]
+   None
+End Enum

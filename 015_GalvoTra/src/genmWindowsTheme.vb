@@ -1,0 +1,9 @@
+''' <summary>
+''' Themes start at 1, so a zero value names no theme.
+''' </summary>
+Public Enum genmWindowsTheme
+    WindowsClassic = 1
+    XPBlue = 2
+    XPGreen = 3
+    XPSilver = 4
+End Enum

@@ -1,0 +1,14 @@
+''' <summary>
+''' Success is zero, so an unset result reads as Success. UnknownError is -1.
+''' </summary>
+Public Enum genmZipUnzipErrorCode
+    UnknownError = -1
+    Success = 0
+    DirectoryNotFound = 1
+    FileNotFound = 2
+    ImproperZipName = 3
+    FailedCreatingDirectory = 4
+    DuplicatesFail = 5
+    UnsupportedCompression = 6
+    CorruptedData = 7
+End Enum
