@@ -17,4 +17,8 @@ Public Enum genmRowVerticalAlignment
     Unknown = 0
     Top = 1
     Center = 2
+    ' Meanings the parts name that the members above did not hold.
+    genmRowVerticalAlignment_Bottom = 3
+    genmRowVerticalAlignment_Middle = 4
+    genmRowVerticalAlignment_Null = 5
 End Enum

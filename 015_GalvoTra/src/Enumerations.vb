@@ -1,6 +1,11 @@
 Public Enum genmFunctionCategory
     MSScriptEngine
     ValreLix
+    ' Meanings the parts name that the members above did not hold.
+    Common = 2
+    Custom = 3
+    Expression = 4
+    Special = 5
 End Enum
 
 Public Enum genmFunctionGroups
@@ -11,6 +16,13 @@ Public Enum genmFunctionGroups
     Math
     Text
     Translation
+    ' Meanings the parts name that the members above did not hold.
+    ConversionFunctions = 7
+    DateTimeFunctions = 8
+    LogicalFunctions = 9
+    MathFunctions = 10
+    StateFunctions = 11
+    TextFunctions = 12
 End Enum
 
 Public Enum genmFunctionParamType
@@ -18,6 +30,11 @@ Public Enum genmFunctionParamType
     CString
     CFormula
     CFunction
+    ' Meanings the parts name that the members above did not hold.
+    fptConstant = 4
+    fptNativeFunction = 5
+    fptPropertyFunction = 6
+    fptUndefined = 7
 End Enum
 
 Public Enum genmFlipImageType
@@ -28,6 +45,18 @@ Public Enum genmFlipImageType
     ''' 3 equals FlipHorizontally Or FlipVertically (1 Or 2).
     ''' </summary>
     FlipHorizontallyAndVertically = 3
+    ' Meanings the parts name that the members above did not hold.
+    fitVertical = 4
+    genmFlipImageType_BOTH = 5
+    genmFlipImageType_HORIZONTAL = 6
+    HorizontalFlip = 7
+    RotateImage = 8
+    VerticalFlip = 9
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmFlipImageType_VERTICAL = fitVertical
+    enmFlipImageType_Horizontally = FlipHorizontally
+    enmFlipImageType_HorizontallyAndVertically = FlipHorizontallyAndVertically
+    enmFlipImageType_Vertically = FlipVertically
 End Enum
 
 ''' <summary>
@@ -139,6 +168,18 @@ Public Enum genmHLLAPIReturnCode
     WHLLSYSNOTREADY = &HF003
     WHLLVERNOTSUPPORTED = &HF004
 
+    ' Meanings the parts name that the members above did not hold.
+    genmHllapiReturnCodeInvalidLink = 61445
+    genmHllapiReturnCodeSessionBusy = 61446
+    genmHllapiReturnCodeSessionLocked = 61447
+    genmHllapiReturnCodeSuccessful = 61448
+    genmHllapiReturnCodeSystemBusy = 61449
+    genmHllapiReturnCodeSystemError = 61450
+    gintRETURN_CODE_OIA_NOT_AVAILABLE = 61451
+    gintRETURN_CODE_SUCCESS = 61452
+    InputInhibited = 61453
+    InvalidAnnounceMode = 61454
+    ReturnCode_STATUS_SUCCESSFUL = 61455
 End Enum
 
 Public Enum genmHostType
@@ -149,6 +190,27 @@ Public Enum genmHostType
     UnisysA
     Unisys1100
     Unix
+    ' Meanings the parts name that the members above did not hold.
+    genmHost3270 = 7
+    genmHostD200 = 8
+    genmHostDecVT = 9
+    genmHostHP = 10
+    genmHostOS400 = 11
+    genmHostVIP = 12
+    gintHostTypeAS400 = 13
+    gintHostTypeMainframe = 14
+    gintHostTypeNull = 15
+    Manual = 16
+    NONE = 17
+    tn3270 = 18
+    tn5250 = 19
+    Visionware = 20
+    vt3270 = 21
+    Zephyr = 22
+    ' Other names the parts use for the members above; each reads back as that member.
+    gintHostTypeTandem = Tandem
+    gintHostTypeUnix = Unix
+    genmHostUnknown = Unknown
 End Enum
 
 Public Enum genmHTMLDocStatus
@@ -172,6 +234,9 @@ Public Enum genmHTMLDocumentClassType
     WithoutOnClick
     WithOnClick
     WithoutClickOrFocus
+    ' Meanings the parts name that the members above did not hold.
+    gintHTMLDocumentClass_ScriptTargeting = 4
+    NULL_TYPE = 5
 End Enum
 
 Public Enum genmHTMLEventType
@@ -186,6 +251,81 @@ Public Enum genmHTMLEventType
     OnMouseMove
     OnMouseOver
     OnMouseUp
+    ' Meanings the parts name that the members above did not hold.
+    eHEClick = 11
+    eHEFocusIn = 12
+    eHEFocusOut = 13
+    eHEKeyDown = 14
+    eHEKeyPress = 15
+    eHEKeyUp = 16
+    eHEMouseDown = 17
+    eHEMouseMove = 18
+    eHEMouseOver = 19
+    eHEMouseUp = 20
+    gevntHTMLEventType_Click = 21
+    gevntHTMLEventType_FocusIn = 22
+    gevntHTMLEventType_FocusOut = 23
+    gevntHTMLEventType_KeyDown = 24
+    gevntHTMLEventType_KeyPress = 25
+    gevntHTMLEventType_KeyUp = 26
+    gevntHTMLEventType_MouseDown = 27
+    gevntHTMLEventType_MouseMove = 28
+    gevntHTMLEventType_MouseOver = 29
+    gevntHTMLEventType_MouseUp = 30
+    heOnClick = 31
+    heOnFocusIn = 32
+    heOnFocusOut = 33
+    heOnKeyDown = 34
+    heOnKeyPress = 35
+    heOnKeyUp = 36
+    heOnMouseDown = 37
+    heOnMouseMove = 38
+    heOnMouseOver = 39
+    heOnMouseUp = 40
+    hetClick = 41
+    hetFocusIn = 42
+    hetFocusOut = 43
+    hetKeyDown = 44
+    hetKeyPress = 45
+    hetKeyUp = 46
+    hetMouseDown = 47
+    hetMouseMove = 48
+    hetMouseOver = 49
+    hetMouseUp = 50
+    htmlIHTMLEventObj = 51
+    htmlOnreadystatechange = 52
+    ' Other names the parts use for the members above; each reads back as that member.
+    Click = hetClick
+    FocusIn = hetFocusIn
+    FocusOut = hetFocusOut
+    KeyDown = hetKeyDown
+    KeyPress = hetKeyPress
+    KeyUp = hetKeyUp
+    MouseDown = hetMouseDown
+    MouseMove = hetMouseMove
+    MouseOver = hetMouseOver
+    MouseUp = hetMouseUp
+    genmHTMLEventType_OnClick = OnClick
+    gHTMLEventType_OnClick = OnClick
+    htmlOnclick = OnClick
+    genmHTMLEventType_OnFocusIn = OnFocusIn
+    gHTMLEventType_OnFocusIn = OnFocusIn
+    genmHTMLEventType_OnFocusOut = OnFocusOut
+    gHTMLEventType_OnFocusOut = OnFocusOut
+    genmHTMLEventType_OnKeyDown = OnKeyDown
+    gHTMLEventType_OnKeyDown = OnKeyDown
+    genmHTMLEventType_OnKeyPress = OnKeyPress
+    gHTMLEventType_OnKeyPress = OnKeyPress
+    genmHTMLEventType_OnKeyUp = OnKeyUp
+    gHTMLEventType_OnKeyUp = OnKeyUp
+    genmHTMLEventType_OnMouseDown = OnMouseDown
+    gHTMLEventType_OnMouseDown = OnMouseDown
+    genmHTMLEventType_OnMouseMove = OnMouseMove
+    gHTMLEventType_OnMouseMove = OnMouseMove
+    genmHTMLEventType_OnMouseOver = OnMouseOver
+    gHTMLEventType_OnMouseOver = OnMouseOver
+    genmHTMLEventType_OnMouseUp = OnMouseUp
+    gHTMLEventType_OnMouseUp = OnMouseUp
 End Enum
 
 ''' <summary>
@@ -213,6 +353,13 @@ Public Enum genmFileFolderItemListType
     ''' nonzero in both cases.
     ''' </summary>
     FilesAndFolders = FilesOnly + FoldersOnly
+    ' Meanings the parts name that the members above did not hold.
+    eAllFilesAndFolders = 4
+    genmFileFolderItemListType_Files = 5
+    genmFileFolderItemListType_Folders = 6
+    ' Other names the parts use for the members above; each reads back as that member.
+    eFilesOnly = FilesOnly
+    eFoldersOnly = FoldersOnly
 End Enum
 
 ''' <summary>
@@ -237,12 +384,37 @@ Public Enum genmFileType
     ZIP
     PowerpointPresentation
     AccessFiles
+    ' Meanings the parts name that the members above did not hold.
+    genmAllPictures = 16
+    genmBMP = 17
+    genmCommaDelimitedFiles = 18
+    genmNone = 19
+    genmPDFFiles = 20
+    genmPowerPointFiles = 21
+    genmWordFiles = 22
+    genmZipFiles = 23
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmAccessFiles = AccessFiles
+    genmAllFiles = AllFiles
+    genmCustom = Custom
+    genmExcelFiles = ExcelFiles
+    genmGIF = GIF
+    genmJPEG = JPEG
+    genmPNG = PNG
+    genmTextFiles = TextFiles
+    genmTIFF = TIFF
 End Enum
 
 Public Enum genmFrameNameMethod
     BasedOnActionVersion
     DocsFirstChildFrameName
     DocsOwnerFrameName
+    ' Meanings the parts name that the members above did not hold.
+    FULL = 3
+    gFNM_Exact = 4
+    gFNM_First = 5
+    gFNM_OnlyIfSingle = 6
+    nmDefault = 7
 End Enum
 
 ''' <summary>
@@ -260,6 +432,8 @@ Public Enum genmHistoryEventType
     [Error]
     Configuration
     Legacy = 99
+    ' Meanings the parts name that the members above did not hold.
+    gintHET_None = 100
 End Enum
 
 Public Enum genmHistoryEventCategory
@@ -273,6 +447,8 @@ Public Enum genmHistoryEventCategory
     Project
     Database
     RunStatus
+    ' Meanings the parts name that the members above did not hold.
+    gintHEC_None = 10
 End Enum
 
 ''' <summary>
@@ -422,6 +598,40 @@ Public Enum genmHistoryEventID
     AdminAccountCorrupt = 9201
     AdminAccountAutoRecovered = 9202
     
+    ' Meanings the parts name that the members above did not hold.
+    DatabaseAdd = 9203
+    eCloseDB = 9204
+    Error_Database_Failed_To_Open = 9205
+    genmHistoryEventCloseScriptProject = 9206
+    gintHID_HistoryItemsPurged = 9207
+    gintHID_HistoryItemsPurgedOlderThan = 9208
+    gintHID_None = 9209
+    hievScriptProjectSave = 9210
+    hstOpenProject = 9211
+    LogIn = 9212
+    LogOutManually = 9213
+    menmEndingSession_5003 = 9214
+    menmSetUserFalse_4002 = 9215
+    menmTerminatingnSession_3002 = 9216
+    Security_Log_On = 9217
+    Security_Log_On_Failure_Account_Corrupt = 9218
+    Security_Log_On_Failure_Account_Disabled = 9219
+    Security_Log_On_Failure_Account_Locked = 9220
+    Security_Log_On_Failure_AD_Account_Disabled = 9221
+    Security_Log_On_Failure_AD_Account_Locked = 9222
+    Security_Log_On_Failure_Incorrect_Password = 9223
+    Security_Log_On_Failure_Insufficient_Privileges = 9224
+    Security_Log_On_Failure_Invalid_Username = 9225
+    Security_Log_On_Failure_Password_Expired = 9226
+    Security_Log_On_Failure_Threshold_Exceeded = 9227
+    Security_Log_On_Failure_Unexpected_Error = 9228
+    SecurityValidationPassed = 9229
+    System_App_Start = 9230
+    System_CommandLine = 9231
+    UserAccountCreated = 9232
+    UserAccountDeleted = 9233
+    UserGroupCreated = 9234
+    UserGroupDeleted = 9235
 End Enum
 
 
@@ -430,6 +640,17 @@ Public Enum genmFTX
     Start_With_Windows
     Script_Project_Path
     Script_Project_Update_Path
+    ' Meanings the parts name that the members above did not hold.
+    fdcfgControlsPath = 4
+    fdcfgCoreMacroPath = 5
+    fdcfgNotifyUpdates = 6
+    FTXIntegrationPackage = 7
+    FTXPreferences = 8
+    ' Other names the parts use for the members above; each reads back as that member.
+    enmFTX_ScriptProjectPath = Script_Project_Path
+    enmFTX_ScriptProjectUpdatePath = Script_Project_Update_Path
+    FTXScriptProjectUpdatePath = Script_Project_Update_Path
+    enmFTX_StartWithWindows = Start_With_Windows
 End Enum
 
 Public Enum genmFormMode
@@ -437,6 +658,9 @@ Public Enum genmFormMode
     EditMode
     DuplicateMode
     ReadOnlyMode
+    ' Meanings the parts name that the members above did not hold.
+    genmFormMode_AddNew = 4
+    ManageWebsites = 5
 End Enum
 
 
@@ -457,6 +681,19 @@ Public Enum genmFTOPrefCategory
     Timing = 10
     Automatic = 11
     All = 999
+    ' Meanings the parts name that the members above did not hold.
+    pfcActionDefaults = 1000
+    pfcAll = 1001
+    pfcEmail = 1002
+    pfcError = 1003
+    pfcFTOLogging = 1004
+    pfcFTOOperational = 1005
+    pfcFTOPaths = 1006
+    pfcFTOSelector = 1007
+    pfcFTOSupport = 1008
+    pfcFTOTiming = 1009
+    pfcFTOView = 1010
+    pfcGeneral = 1011
 End Enum
 
 ''' <summary>
@@ -900,11 +1137,427 @@ Public Enum genmFTO
         
     BorderImageBorderSize = 9251
 
+    ' Meanings the parts name that the members above did not hold.
+    Current_Theme = 9252
+    DiagnosticsShowFutureFeatures = 9253
+    DiagnosticsTestLanguageInline = 9254
+    DiagnosticsTestLanguageNumbered = 9255
+    Divider_Loc = 9256
+    eFTO_Theme = 9257
+    enmFTO_WaitForWebLinkCols = 9258
+    enmFTO_WaitForWebLinkNot = 9259
+    enmFTO_WebLinkWindowState = 9260
+    enumFTO_StartupView = 9261
+    ExperienceLevel = 9262
+    fdcfgAHKScriptPath = 9263
+    fdcfgAnnounceEmailAddress = 9264
+    fdcfgAnnouncePort = 9265
+    fdcfgAnnounceSMTPPassword = 9266
+    fdcfgAnnounceSMTPServer = 9267
+    fdcfgAnnounceSMTPUsername = 9268
+    fdcfgAnnounceUseSMTP = 9269
+    fdcfgAnnounceUseSSL = 9270
+    fdcfgCloseAppSaveChangesOnClose = 9271
+    fdcfgConfirmOnApp = 9272
+    fdcfgConfirmOnDate = 9273
+    fdcfgConfirmOnDelete = 9274
+    fdcfgConfirmOnExit = 9275
+    fdcfgCustomEmailAddress = 9276
+    fdcfgDBFScriptPath = 9277
+    fdcfgDefaultAppActionType = 9278
+    fdcfgDefaultBeginDateValueCopyFiles = 9279
+    fdcfgDefaultBeginDateValueDeleteFiles = 9280
+    fdcfgDefaultBeginDateValueFileExists = 9281
+    fdcfgDefaultBeginDateValueListFiles = 9282
+    fdcfgDefaultBeginDateValueMoveFiles = 9283
+    fdcfgDefaultBeginDateValueReadFiles = 9284
+    fdcfgDefaultBeginDateValueRenameFiles = 9285
+    fdcfgDefaultBeginDateValueZipFiles = 9286
+    fdcfgDefaultClearFieldEndNumber = 9287
+    fdcfgDefaultClearFieldStartNumber = 9288
+    fdcfgDefaultClearVariableClearType = 9289
+    fdcfgDefaultClickHoldButton = 9290
+    fdcfgDefaultClickType = 9291
+    fdcfgDefaultClipboardAppend = 9292
+    fdcfgDefaultClipboardIncludeText = 9293
+    fdcfgDefaultCloseAppCloseAllInstances = 9294
+    fdcfgDefaultCloseAppWaitForExit = 9295
+    fdcfgDefaultCompanionScriptImageType = 9296
+    fdcfgDefaultCompanionScriptMaximized = 9297
+    fdcfgDefaultCompareCaseAdjustment = 9298
+    fdcfgDefaultCompareMatchCase = 9299
+    fdcfgDefaultCompareTrim = 9300
+    fdcfgDefaultCompareWholeWord = 9301
+    fdcfgDefaultCountStartNumber = 9302
+    fdcfgDefaultDateOperatorCopyFiles = 9303
+    fdcfgDefaultDateOperatorDeleteFiles = 9304
+    fdcfgDefaultDateOperatorFileExists = 9305
+    fdcfgDefaultDateOperatorListFiles = 9306
+    fdcfgDefaultDateOperatorMoveFiles = 9307
+    fdcfgDefaultDateOperatorReadFiles = 9308
+    fdcfgDefaultDateOperatorRenameFiles = 9309
+    fdcfgDefaultDateOperatorZipFiles = 9310
+    fdcfgDefaultDelayLength = 9311
+    fdcfgDefaultDelayRandomLength = 9312
+    fdcfgDefaultDelayRandomPercent = 9313
+    fdcfgDefaultDelayUnitsOfTime = 9314
+    fdcfgDefaultEndDateValueCopyFiles = 9315
+    fdcfgDefaultEndDateValueDeleteFiles = 9316
+    fdcfgDefaultEndDateValueFileExists = 9317
+    fdcfgDefaultEndDateValueListFiles = 9318
+    fdcfgDefaultEndDateValueMoveFiles = 9319
+    fdcfgDefaultEndDateValueReadFiles = 9320
+    fdcfgDefaultEndDateValueRenameFiles = 9321
+    fdcfgDefaultEndDateValueZipFiles = 9322
+    fdcfgDefaultFileAgeOperatorCopyFiles = 9323
+    fdcfgDefaultFileAgeOperatorDeleteFiles = 9324
+    fdcfgDefaultFileAgeOperatorFileExists = 9325
+    fdcfgDefaultFileAgeOperatorListFiles = 9326
+    fdcfgDefaultFileAgeOperatorMoveFiles = 9327
+    fdcfgDefaultFileAgeOperatorReadFiles = 9328
+    fdcfgDefaultFileAgeOperatorRenameFiles = 9329
+    fdcfgDefaultFileAgeOperatorZipFiles = 9330
+    fdcfgDefaultFileSizeOperatorCopyFiles = 9331
+    fdcfgDefaultFileSizeOperatorDeleteFiles = 9332
+    fdcfgDefaultFileSizeOperatorFileExists = 9333
+    fdcfgDefaultFileSizeOperatorListFiles = 9334
+    fdcfgDefaultFileSizeOperatorMoveFiles = 9335
+    fdcfgDefaultFileSizeOperatorReadFiles = 9336
+    fdcfgDefaultFileSizeOperatorRenameFiles = 9337
+    fdcfgDefaultFileSizeOperatorZipFiles = 9338
+    fdcfgDefaultFlipImageAfterTargeting = 9339
+    fdcfgDefaultFlipImageType = 9340
+    fdcfgDefaultFormatImages = 9341
+    fdcfgDefaultFormatText = 9342
+    fdcfgDefaultFormatTextFiles = 9343
+    fdcfgDefaultGeneralBCC = 9344
+    fdcfgDefaultGeneralCC = 9345
+    fdcfgDefaultGeneralFormat = 9346
+    fdcfgDefaultGeneralPriority = 9347
+    fdcfgDefaultGeneralRecipient = 9348
+    fdcfgDefaultGeneralSubject = 9349
+    fdcfgDefaultGoToBrowserZoom = 9350
+    fdcfgDefaultGoToBrowserZoomPercentage = 9351
+    fdcfgDefaultGoToRecLastPosition = 9352
+    fdcfgDefaultGoToRecRecord = 9353
+    fdcfgDefaultGoToRecRecPosition = 9354
+    fdcfgDefaultGoToRecSkipRec = 9355
+    fdcfgDefaultGoToRecSpecificRecord = 9356
+    fdcfgDefaultJoinImagesBehaviorType = 9357
+    fdcfgDefaultJoinImagesIsSpecifiedLine = 9358
+    fdcfgDefaultJoinImagesNumLines = 9359
+    fdcfgDefaultJoinImagesSpecifiedLine = 9360
+    fdcfgDefaultJoinImagesToClipboard = 9361
+    fdcfgDefaultJoinImagesToSeparateImages = 9362
+    fdcfgDefaultLaunchMaximized = 9363
+    fdcfgDefaultLoopEndAt = 9364
+    fdcfgDefaultLoopStartAt = 9365
+    fdcfgDefaultLoopType = 9366
+    fdcfgDefaultMoveHighlightHorizontal = 9367
+    fdcfgDefaultMoveHighlightVertical = 9368
+    fdcfgDefaultMoveToWindowHorizontalLocation = 9369
+    fdcfgDefaultMoveToWindowIncludeTitleBar = 9370
+    fdcfgDefaultMoveToWindowMovePartialOffscreen = 9371
+    fdcfgDefaultMoveToWindowRestoreSize = 9372
+    fdcfgDefaultMuteUnmuteSoundType = 9373
+    fdcfgDefaultNavigateWebType = 9374
+    fdcfgDefaultNumberOfDaysValueCopyFiles = 9375
+    fdcfgDefaultNumberOfDaysValueDeleteFiles = 9376
+    fdcfgDefaultNumberOfDaysValueFileExists = 9377
+    fdcfgDefaultNumberOfDaysValueListFiles = 9378
+    fdcfgDefaultNumberOfDaysValueMoveFiles = 9379
+    fdcfgDefaultNumberOfDaysValueReadFiles = 9380
+    fdcfgDefaultNumberOfDaysValueRenameFiles = 9381
+    fdcfgDefaultNumberOfDaysValueZipFiles = 9382
+    fdcfgDefaultPadImageColor = 9383
+    fdcfgDefaultPadImageCustomColorAlpha = 9384
+    fdcfgDefaultPadImageCustomColorBlue = 9385
+    fdcfgDefaultPadImageCustomColorGreen = 9386
+    fdcfgDefaultPadImageCustomColorRed = 9387
+    fdcfgDefaultPadImagePixels = 9388
+    fdcfgDefaultPadImageType = 9389
+    fdcfgDefaultPhoneAreaCode = 9390
+    fdcfgDefaultPhoneCarrier = 9391
+    fdcfgDefaultPhoneExchange = 9392
+    fdcfgDefaultPixelExistsColorPercentageSimilar = 9393
+    fdcfgDefaultPixelExistsColorType = 9394
+    fdcfgDefaultPixelExistsRectangle = 9395
+    fdcfgDefaultReportTypeBehavior = 9396
+    fdcfgDefaultResizeImageBackgroundColor = 9397
+    fdcfgDefaultResizeImageHeightPercentage = 9398
+    fdcfgDefaultResizeImageType = 9399
+    fdcfgDefaultResizeImageWidthPercentage = 9400
+    fdcfgDefaultResizeWindowPixelHeight = 9401
+    fdcfgDefaultResizeWindowPixelWidth = 9402
+    fdcfgDefaultRotateImageDegrees = 9403
+    fdcfgDefaultRotateImageType = 9404
+    fdcfgDefaultSaveImageOverwrite = 9405
+    fdcfgDefaultSaveImageType = 9406
+    fdcfgDefaultSendKeysBehavior = 9407
+    fdcfgDefaultSendKeysFormatKeyboard = 9408
+    fdcfgDefaultSendKeysFormatText = 9409
+    fdcfgDefaultSendKeysKeepClipboard = 9410
+    fdcfgDefaultSendKeysKeyboard = 9411
+    fdcfgDefaultSendKeysTrim = 9412
+    fdcfgDefaultSendResponseSound = 9413
+    fdcfgDefaultSetVariableClearFirst = 9414
+    fdcfgDefaultSoundLoop = 9415
+    fdcfgDefaultSounds = 9416
+    fdcfgDefaultSpeakText = 9417
+    fdcfgDefaultSplitImageColumns = 9418
+    fdcfgDefaultSplitImageRows = 9419
+    fdcfgDefaultSplitImageToClipboard = 9420
+    fdcfgDefaultTargetHoursMinutes = 9421
+    fdcfgDefaultTargetHoursTotal = 9422
+    fdcfgDefaultTargetMouseButton = 9423
+    fdcfgDefaultTargetMouseClickType = 9424
+    fdcfgDefaultTargetMouseHoldTime = 9425
+    fdcfgDefaultTargetMouseSpeed = 9426
+    fdcfgDefaultTargetNumberRepetitions = 9427
+    fdcfgDefaultTargetStartNumber = 9428
+    fdcfgDefaultTaskVersion = 9429
+    fdcfgDefaultTrimImageBasedOn = 9430
+    fdcfgDefaultTrimImageBottom = 9431
+    fdcfgDefaultTrimImageLeft = 9432
+    fdcfgDefaultTrimImageRight = 9433
+    fdcfgDefaultTrimImageTop = 9434
+    fdcfgDefaultUpdateEndNumber = 9435
+    fdcfgDefaultUpdateIncrement = 9436
+    fdcfgDefaultUpdateStartNumber = 9437
+    fdcfgDefaultUpdateTargetRecord = 9438
+    fdcfgDefaultWaitForTargetWaitType = 9439
+    fdcfgDelayWaitTime = 9440
+    fdcfgEmailAddress = 9441
+    fdcfgEnableSessionLogging = 9442
+    fdcfgErrorHandling = 9443
+    fdcfgFTOClickFlipDegrees = 9444
+    fdcfgFTOClickFlipDirection = 9445
+    fdcfgFTOClickNeedsFlip = 9446
+    fdcfgImageFilesPath = 9447
+    fdcfgIncludeCopyFilesAttributes = 9448
+    fdcfgIncludeCopyFilesCreated = 9449
+    fdcfgIncludeCopyFilesDestinationPath = 9450
+    fdcfgIncludeCopyFilesExtension = 9451
+    fdcfgIncludeCopyFilesFilename = 9452
+    fdcfgIncludeCopyFilesFilterAge = 9453
+    fdcfgIncludeCopyFilesFilterCreated = 9454
+    fdcfgIncludeCopyFilesFilterLastModified = 9455
+    fdcfgIncludeCopyFilesFilterName = 9456
+    fdcfgIncludeCopyFilesFilterSize = 9457
+    fdcfgIncludeCopyFilesHiddenFiles = 9458
+    fdcfgIncludeCopyFilesLastModified = 9459
+    fdcfgIncludeCopyFilesSize = 9460
+    fdcfgIncludeCopyFilesSourcePath = 9461
+    fdcfgIncludeCopyFilesSubfolders = 9462
+    fdcfgIncludeCopyFilesSystemFiles = 9463
+    fdcfgIncludeDeleteFilesAttributes = 9464
+    fdcfgIncludeDeleteFilesCreated = 9465
+    fdcfgIncludeDeleteFilesExtension = 9466
+    fdcfgIncludeDeleteFilesFilename = 9467
+    fdcfgIncludeDeleteFilesFilterAge = 9468
+    fdcfgIncludeDeleteFilesFilterCreated = 9469
+    fdcfgIncludeDeleteFilesFilterLastModified = 9470
+    fdcfgIncludeDeleteFilesFilterName = 9471
+    fdcfgIncludeDeleteFilesFilterSize = 9472
+    fdcfgIncludeDeleteFilesHiddenFiles = 9473
+    fdcfgIncludeDeleteFilesLastModified = 9474
+    fdcfgIncludeDeleteFilesSize = 9475
+    fdcfgIncludeDeleteFilesSourcePath = 9476
+    fdcfgIncludeDeleteFilesSubfolders = 9477
+    fdcfgIncludeDeleteFilesSystemFiles = 9478
+    fdcfgIncludeFileExistsAttributes = 9479
+    fdcfgIncludeFileExistsCreated = 9480
+    fdcfgIncludeFileExistsExtension = 9481
+    fdcfgIncludeFileExistsFilename = 9482
+    fdcfgIncludeFileExistsFilterAge = 9483
+    fdcfgIncludeFileExistsFilterCreated = 9484
+    fdcfgIncludeFileExistsFilterLastModified = 9485
+    fdcfgIncludeFileExistsFilterName = 9486
+    fdcfgIncludeFileExistsFilterSize = 9487
+    fdcfgIncludeFileExistsHiddenFiles = 9488
+    fdcfgIncludeFileExistsLastModified = 9489
+    fdcfgIncludeFileExistsSize = 9490
+    fdcfgIncludeFileExistsSourcePath = 9491
+    fdcfgIncludeFileExistsSubfolders = 9492
+    fdcfgIncludeFileExistsSystemFiles = 9493
+    fdcfgIncludeKeyboardInputSendKeysKeepKeyboard = 9494
+    fdcfgIncludeKeyboardInputSendKeysKeepText = 9495
+    fdcfgIncludeListFilesAttributes = 9496
+    fdcfgIncludeListFilesCreated = 9497
+    fdcfgIncludeListFilesExtension = 9498
+    fdcfgIncludeListFilesFilename = 9499
+    fdcfgIncludeListFilesFilterAge = 9500
+    fdcfgIncludeListFilesFilterCreated = 9501
+    fdcfgIncludeListFilesFilterLastModified = 9502
+    fdcfgIncludeListFilesFilterName = 9503
+    fdcfgIncludeListFilesFilterSize = 9504
+    fdcfgIncludeListFilesHiddenFiles = 9505
+    fdcfgIncludeListFilesLastModified = 9506
+    fdcfgIncludeListFilesSize = 9507
+    fdcfgIncludeListFilesSourcePath = 9508
+    fdcfgIncludeListFilesSubfolders = 9509
+    fdcfgIncludeListFilesSystemFiles = 9510
+    fdcfgIncludeMoveFilesAttributes = 9511
+    fdcfgIncludeMoveFilesCreated = 9512
+    fdcfgIncludeMoveFilesDestinationPath = 9513
+    fdcfgIncludeMoveFilesExtension = 9514
+    fdcfgIncludeMoveFilesFilename = 9515
+    fdcfgIncludeMoveFilesFilterAge = 9516
+    fdcfgIncludeMoveFilesFilterCreated = 9517
+    fdcfgIncludeMoveFilesFilterLastModified = 9518
+    fdcfgIncludeMoveFilesFilterName = 9519
+    fdcfgIncludeMoveFilesFilterSize = 9520
+    fdcfgIncludeMoveFilesHiddenFiles = 9521
+    fdcfgIncludeMoveFilesLastModified = 9522
+    fdcfgIncludeMoveFilesSize = 9523
+    fdcfgIncludeMoveFilesSourcePath = 9524
+    fdcfgIncludeMoveFilesSubfolders = 9525
+    fdcfgIncludeMoveFilesSystemFiles = 9526
+    fdcfgIncludeReadFilesAttributes = 9527
+    fdcfgIncludeReadFilesCreated = 9528
+    fdcfgIncludeReadFilesExtension = 9529
+    fdcfgIncludeReadFilesFilename = 9530
+    fdcfgIncludeReadFilesFilterAge = 9531
+    fdcfgIncludeReadFilesFilterCreated = 9532
+    fdcfgIncludeReadFilesFilterLastModified = 9533
+    fdcfgIncludeReadFilesFilterName = 9534
+    fdcfgIncludeReadFilesFilterSize = 9535
+    fdcfgIncludeReadFilesHiddenFiles = 9536
+    fdcfgIncludeReadFilesLastModified = 9537
+    fdcfgIncludeReadFilesSize = 9538
+    fdcfgIncludeReadFilesSourcePath = 9539
+    fdcfgIncludeReadFilesSubfolders = 9540
+    fdcfgIncludeReadFilesSystemFiles = 9541
+    fdcfgIncludeRenameFilesAttributes = 9542
+    fdcfgIncludeRenameFilesCreated = 9543
+    fdcfgIncludeRenameFilesDestinationPath = 9544
+    fdcfgIncludeRenameFilesExtension = 9545
+    fdcfgIncludeRenameFilesFilename = 9546
+    fdcfgIncludeRenameFilesFilterAge = 9547
+    fdcfgIncludeRenameFilesFilterCreated = 9548
+    fdcfgIncludeRenameFilesFilterLastModified = 9549
+    fdcfgIncludeRenameFilesFilterName = 9550
+    fdcfgIncludeRenameFilesFilterSize = 9551
+    fdcfgIncludeRenameFilesHiddenFiles = 9552
+    fdcfgIncludeRenameFilesLastModified = 9553
+    fdcfgIncludeRenameFilesSize = 9554
+    fdcfgIncludeRenameFilesSourcePath = 9555
+    fdcfgIncludeRenameFilesSubfolders = 9556
+    fdcfgIncludeRenameFilesSystemFiles = 9557
+    fdcfgIncludeScreenshotCursorVisible = 9558
+    fdcfgIncludeZipFilesAttributes = 9559
+    fdcfgIncludeZipFilesCreated = 9560
+    fdcfgIncludeZipFilesDestinationPath = 9561
+    fdcfgIncludeZipFilesExtension = 9562
+    fdcfgIncludeZipFilesFilename = 9563
+    fdcfgIncludeZipFilesFilterAge = 9564
+    fdcfgIncludeZipFilesFilterCreated = 9565
+    fdcfgIncludeZipFilesFilterLastModified = 9566
+    fdcfgIncludeZipFilesFilterName = 9567
+    fdcfgIncludeZipFilesFilterSize = 9568
+    fdcfgIncludeZipFilesHiddenFiles = 9569
+    fdcfgIncludeZipFilesLastModified = 9570
+    fdcfgIncludeZipFilesSize = 9571
+    fdcfgIncludeZipFilesSourcePath = 9572
+    fdcfgIncludeZipFilesSubfolders = 9573
+    fdcfgIncludeZipFilesSystemFiles = 9574
+    fdcfgLastSuccessfulExecutionVersion = 9575
+    fdcfgLogDocActions = 9576
+    fdcfgLogESPostTransCheck = 9577
+    fdcfgLogExecutionScan = 9578
+    fdcfgLogMasterActions = 9579
+    fdcfgMaximumRecentDocs = 9580
+    fdcfgRecentDocs = 9581
+    fdcfgReportFilesPath = 9582
+    fdcfgSelectorDelay = 9583
+    fdcfgShowGridLines = 9584
+    fdcfgShowSelector = 9585
+    fdcfgShowStatusBar = 9586
+    fdcfgSMTPPort = 9587
+    fdcfgSMTPServer = 9588
+    fdcfgSMTPServerAddress = 9589
+    fdcfgSoundFilesPath = 9590
+    fdcfgTextFilesPath = 9591
+    fdcfgTiming = 9592
+    fdcfgTimingMultiplier = 9593
+    fdcfgUseSMTP = 9594
+    fdcfgViewCenterView = 9595
+    FTO_DESKTOPPATH = 9596
+    FTO_FOXTROTPATH = 9597
+    FTO_USERACCESSFILEPATH = 9598
+    FTO_USEROVERRIDEPATH = 9599
+    FTO_USERPREFERENCESPATH = 9600
+    ftoDoScriptProjectDir = 9601
+    ftoEmailDisplayName = 9602
+    ftoEmailEnableSsl = 9603
+    ftoEmailPassword = 9604
+    ftoEmailPort = 9605
+    ftoEmailReqAuth = 9606
+    ftoEmailSmtpServer = 9607
+    ftoEmailUserName = 9608
+    ftoGEN_ENCRYPTION_FOLDER = 9609
+    genmFTO_Breakpoints = 9610
+    genmFTO_DisplayMode = 9611
+    genmFTO_FOXTROTAppearanceTheme = 9612
+    genmFTO_FOXTROTSetExperienceLevel = 9613
+    genmFTO_RunSpeed = 9614
+    genmFTOShowSidePanels = 9615
+    MainFormDividerLoc = 9616
+    MainFormHeightDuringLastSave = 9617
+    MainFormIsMaximized = 9618
+    MainFormLocX = 9619
+    MainFormLocY = 9620
+    MainFormWidthDuringLastSave = 9621
+    MainFormWindowHeightAsPercentageOfScreen = 9622
+    MainFormWindowWidthAsPercentageOfScreen = 9623
+    MainFormWorkingScreenLocX = 9624
+    MainFormWorkingScreenLocY = 9625
+    PowerTargetingMode = 9626
+    Preference_Bot_Primary_Height = 9627
+    Preference_Bot_Primary_Width = 9628
+    Preference_Bot_Primary_X_Coordinate = 9629
+    Preference_Bot_Primary_Y_Coordinate = 9630
+    Preference_Min_Application_Height_Percent = 9631
+    Preference_Min_Application_Width_Percent = 9632
+    Preference_Override_Height = 9633
+    Preference_Override_Maximize_On_Start = 9634
+    Preference_Override_Width = 9635
+    ShowFutureFeaturesDiag = 9636
+    ShowSideBars = 9637
+    Startup_View_Mode = 9638
+    Stay_On_Top_Preference = 9639
+    Targeting_PTMode = 9640
+    TestLanguageNumbered = 9641
+    TestLanguageSetup = 9642
+    UserExperienceLevelIDE = 9643
+    ' Other names the parts use for the members above; each reads back as that member.
+    fdcfgDefaultBoxColor = DefaultBoxColor
+    fdcfgDefaultBoxDisplayTime = DefaultBoxDisplayTime
+    fdcfgDefaultBoxDisplayTimeType = DefaultBoxDisplayTimeType
+    fdcfgDefaultBoxThickness = DefaultBoxThickness
+    fdcfgDefaultBoxTransparency = DefaultBoxTransparency
+    fdcfgDefaultClearFieldClearType = DefaultClearFieldClearType
+    fdcfgDefaultClearFieldTargetRecord = DefaultClearFieldTargetRecord
+    ftoDefaultProjectFolder = DefaultProjectFolder
+    fdcfgDefaultResizeWindowSize = DefaultResizeWindowSize
+    fdcfgDefaultStopTaskMsgType = DefaultStopTaskMsgType
+    fdcfgDefaultWaitForCursorWaitType = DefaultWaitForCursorWaitType
+    enumFTO_ExperienceLevel = ExperienceLevel
+    Experience_Level = ExperienceLevel
+    RunSpeed = genmFTO_RunSpeed
+    fdcfgSelectorIcon = SelectorIcon
+    fdcfgStayOnTop = StayOnTop
 End Enum
 
 Public Enum genmGetWindowCaptionMethod
     WM_GETTEXT
     InternalGetWindowText
+    ' Meanings the parts name that the members above did not hold.
+    CaptionMethodDefault = 2
+    ceWindowText = 3
+    FromWindowText = 4
+    gWCap_InternalGetWindowText = 5
+    gWCap_InternalGetWindowTextLength = 6
 End Enum
 
 Public Enum genmGoToRecSkipRecOptions
@@ -913,6 +1566,8 @@ Public Enum genmGoToRecSkipRecOptions
     ''' </summary>
     SkipRecMarked = 1
     SkipRecUnMarked = 2
+    ' Meanings the parts name that the members above did not hold.
+    srtFirst = 3
 End Enum
 
 Public Enum genmGoToRecRecord
@@ -924,11 +1579,20 @@ Public Enum genmGoToRecRecord
     NextRec = 3
     LastRec = 4
     SpecificRec = 5
+    ' Meanings the parts name that the members above did not hold.
+    genmGoToRec_FIRST_RECORD = 6
+    genmGoToRec_LAST_RECORD = 7
+    genmGoToRec_NEXT_RECORD = 8
+    genmGoToRec_PREVIOUS_RECORD = 9
+    genmGoToRec_SPECIFIC_RECORD = 10
+    rrbToBeginning = 11
 End Enum
 
 Public Enum genmGoToStart_StartLocation
     StartupTask
     CurrentTask
+    ' Meanings the parts name that the members above did not hold.
+    genmGoToStart_CURRENT_START = 2
 End Enum
 
 Public Enum genmFtpLoginType
@@ -945,6 +1609,16 @@ Public Enum genmFtpGoToFolderNavType
     SubFolder = 2
     ParentFolder = 3
     RootFolder = 4
+    ' Meanings the parts name that the members above did not hold.
+    genmFtpGoToFolderNavType_FullPath = 5
+    genmFtpGoToFolderNavType_ParentByNumOfLevels = 6
+    genmFtpGoToFolderNavType_Root = 7
+    genmGoTo_Absolute = 8
+    genmGoTo_AbsoluteRoot = 9
+    genmGoTo_Relative = 10
+    genmGoTo_UpLevels = 11
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmFtpGoToFolderNavType_SubFolder = SubFolder
 End Enum
 
 ''' <summary>
@@ -971,6 +1645,8 @@ Public Enum genmFileSizeOperator
     LargerThan = 2
     LargerThanOrEqualTo = 3
     EqualTo = 4
+    ' Meanings the parts name that the members above did not hold.
+    fopEqualTo = 5
 End Enum
 
 ''' <summary>
@@ -1077,4 +1753,19 @@ Public Enum genmHllapiType
     EHLLAPI
     IBMHLLAPI
     Tandem
+    ' Meanings the parts name that the members above did not hold.
+    genmHllapiType_BlueZone = 5
+    genmHllapiType_HostData = 6
+    genmHllapiType_Null = 7
+    genmHllapiType_PComm4 = 8
+    genmHllapiType_Reflection = 9
+    genmHllapiType_ReflectionNT = 10
+    genmHllapiType_Rumba = 11
+    genmHllapiType_Tandem6530 = 12
+    NoType = 13
+    Tandem_IBM2 = 14
+    Zephyr = 15
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmRUMBA = genmHllapiType_Rumba
+    gintFTHLLAPI_TANDEM = Tandem
 End Enum

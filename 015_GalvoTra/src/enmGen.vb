@@ -10,6 +10,11 @@ Public Enum genmReflectionTemplate
     enm5250 = 2
     enmVT = 3
     enmWeb = 4
+    ' Meanings the parts name that the members above did not hold.
+    genmReflectionTemplate_NEW_3270 = 5
+    genmReflectionTemplate_NEW_5250 = 6
+    genmReflectionTemplate_NEW_VT = 7
+    genmReflectionTemplate_NEW_WEB_FORM = 8
 End Enum
 
 Public Enum genmRunState
@@ -31,6 +36,39 @@ Public Enum genmRunState
     GenError = 8
     seAllMarked = 9
     _maxAccessType = 9
+    ' Meanings the parts name that the members above did not hold.
+    genmRunState_Stop = 10
+    genmRunStateErrorSuppressed = 11
+    genmRunStatePausing = 12
+    genmRunStateStep = 13
+    genRunStateCantRunNoCodeLoaded = 14
+    genRunStateCantRunTestStackIsbusy = 15
+    genRunStateFinished = 16
+    genRunStateHaltedErrTestStackIsBusyUserClickedRun = 17
+    genRunStateHaltedErrTryingToAddBreakpointNoCodeLoaded = 18
+    genRunStateHaltedUserAddedBreakpointToRunningCode = 19
+    genRunStateHaltedUserClickedBreakButton = 20
+    genRunStateHaltedUserClickedSingleStep = 21
+    genRunStateReadyToRunNoError = 22
+    genRunStateRunning = 23
+    gintCS_ABORTED = 24
+    gintSTATE_RUNNING = 25
+    InitialSessionStart = 26
+    rsAborted = 27
+    RunEverything = 28
+    RUNSTATE_DEBUGPAUSE = 29
+    RUNSTATE_DEBUGREGULAR = 30
+    RUNSTATE_DEBUGSTART = 31
+    RUNSTATE_PAUSED = 32
+    RUNSTATE_STOPPED = 33
+    ' Other names the parts use for the members above; each reads back as that member.
+    [STOP] = genmRunState_Stop
+    Running = genRunStateRunning
+    RUNSTATE_RUNNING = genRunStateRunning
+    ePause = Pause
+    genmRunState_Pause = Pause
+    enmRunState_Paused = RUNSTATE_PAUSED
+    genmRunStateStopped = RUNSTATE_STOPPED
 End Enum
 
 
@@ -41,6 +79,8 @@ Public Enum genmRefreshConstants
     enmREFRESH_NORMAL = 0
     enmREFRESH_IFEXPIRED = 1
     enmREFRESH_COMPLETELY = 3
+    ' Other names the parts use for the members above; each reads back as that member.
+    REFRESH_COMPLETELY = enmREFRESH_COMPLETELY
 End Enum
 
 Public Enum genmReportType
@@ -48,6 +88,14 @@ Public Enum genmReportType
     ScriptReport = 1
     VariablesReport = 2
     VariableDetailsReport = 3
+    ' Meanings the parts name that the members above did not hold.
+    constREPORT_DATA = 4
+    constREPORT_TASK = 5
+    constREPORT_VARIABLE = 6
+    genmReportType_SCRIPT = 7
+    genmReportType_VARIABLEDETAILS = 8
+    genmReportType_VARIABLES = 9
+    rtySilent = 10
 End Enum
 
 Public Enum genmRPMCalcOpt
@@ -73,6 +121,14 @@ Public Enum genmRunOnce_WhenToRun
     VeryFirstRec = 4
     LastUnmarkedRec = 5
     VeryLastRec = 6
+    ' Meanings the parts name that the members above did not hold.
+    genmRunOnce_FirstRecord = 7
+    genmRunOnce_FirstUnEncountered = 8
+    genmRunOnce_FirstUnmarkedRecord = 9
+    genmRunOnce_LastRecord = 10
+    genmRunOnce_LastUnmarkedRecord = 11
+    genmRunOnce_Repeating = 12
+    genmRunOnce_Specific = 13
 End Enum
 
 ''' <summary>
@@ -391,6 +447,48 @@ Public Enum genmRestorePointType
     Task_Edit
     '// Multiple restore points
     MultipleConnections_Add
+    ' Other names the parts use for the members above; each reads back as that member.
+    geRestorePointType_ActionColor = Action_Color
+    geRestorePointType_ActionConnection = Action_Connection
+    geRestorePointType_ActionCreate = Action_Create
+    geRestorePointType_ActionCut = Action_Cut
+    geRestorePointType_ActionDelete = Action_Delete
+    geRestorePointType_ActionEdit = Action_Edit
+    geRestorePointType_ActionMoveDown = Action_MoveDown
+    geRestorePointType_ActionMoveUp = Action_MoveUp
+    geRestorePointType_ActionPaste = Action_Paste
+    geRestorePointType_ActionToggleBreakpoint = Action_ToggleBreakpoint
+    geRestorePointType_ActionToggleEnabled = Action_ToggleEnabled
+    geRestorePointType_ActionToggleLock = Action_ToggleLock
+    geRestorePointType_DeploymentAdd = Deployment_Add
+    geRestorePointType_DeploymentDelete = Deployment_Delete
+    geRestorePointType_DeploymentEdit = Deployment_Edit
+    geRestorePointType_EmulatorConnectionAdd = EmulatorConnection_Add
+    geRestorePointType_EmulatorConnectionDelete = EmulatorConnection_Delete
+    geRestorePointType_EmulatorConnectionEdit = EmulatorConnection_Edit
+    geRestorePointType_ExcelConnectionAdd = ExcelConnection_Add
+    geRestorePointType_ExcelConnectionDelete = ExcelConnection_Delete
+    geRestorePointType_ExcelConnectionEdit = ExcelConnection_Edit
+    geRestorePointType_FileTemplateAdd = FileTemplate_Add
+    geRestorePointType_FileTemplateDelete = FileTemplate_Delete
+    geRestorePointType_FileTemplateEdit = FileTemplate_Edit
+    geRestorePointType_FTPConnectionAdd = FTPConnection_Add
+    geRestorePointType_FTPConnectionDelete = FTPConnection_Delete
+    geRestorePointType_FTPConnectionEdit = FTPConnection_Edit
+    geRestorePointType_ListAdd = List_Add
+    geRestorePointType_ListDelete = List_Delete
+    geRestorePointType_ListEdit = List_Edit
+    geRestorePointType_PDFConnectionAdd = PDFConnection_Add
+    geRestorePointType_PDFConnectionDelete = PDFConnection_Delete
+    geRestorePointType_PDFConnectionEdit = PDFConnection_Edit
+    geRestorePointType_ProjectPropertiesChange = ProjectProperties_Change
+    geRestorePointType_TaskAdd = Task_Add
+    geRestorePointType_TaskDelete = Task_Delete
+    geRestorePointType_TaskEdit = Task_Edit
+    geRestorePointType_VariableAdd = Variable_Add
+    geRestorePointType_VariableDelete = Variable_Delete
+    geRestorePointType_VariableDuplicate = Variable_Duplicate
+    geRestorePointType_VariableEdit = Variable_Edit
 End Enum
 
 ''' <summary>
@@ -412,6 +510,18 @@ Public Enum genmRestorePointClass
     ProjectProperties = 10
     Task = 11
     MultipleConnections = 12
+    ' Meanings the parts name that the members above did not hold.
+    geRestorePointType_ActionClass = 13
+    geRestorePointType_DeploymentClass = 14
+    geRestorePointType_EmulatorConnectionClass = 15
+    geRestorePointType_ExcelConnectionClass = 16
+    geRestorePointType_FileTemplateClass = 17
+    geRestorePointType_FTPConnectionClass = 18
+    geRestorePointType_ListClass = 19
+    geRestorePointType_PDFConnectionClass = 20
+    geRestorePointType_ProjectPropertiesClass = 21
+    geRestorePointType_TaskClass = 22
+    geRestorePointType_VariableClass = 23
 End Enum
 
 Public Enum genmRestorePointModifier
@@ -420,6 +530,11 @@ Public Enum genmRestorePointModifier
     Action_MouseSequence = 2
     Action_Loop = 3
     Action_MouseButton = 4
+    ' Meanings the parts name that the members above did not hold.
+    geRestorePointModifier_If = 5
+    geRestorePointModifier_Loop = 6
+    geRestorePointModifier_MouseButton = 7
+    geRestorePointModifier_MouseSequence = 8
 End Enum
 
 ''' <summary>
@@ -434,6 +549,12 @@ Public Enum genmResponseCodes
     Success = -1
     FailPassword = 0
     FailLockedOut = 1
+    ' Meanings the parts name that the members above did not hold.
+    rcBlank = 1001
+    rcError = 1002
+    rcQuery = 1003
+    rcRequiresReboot = 1004
+    rcSucceed = 1005
 End Enum
 
 ''' <summary>
@@ -443,6 +564,9 @@ Public Enum genmRunRepeatOpt
     Unlimited = 0
     Limit = 1
     PerDatabaseRec = 2
+    ' Meanings the parts name that the members above did not hold.
+    genmRunRepeatOpt_Infinite = 3
+    menmRunRepeatOpt_Repeat1 = 4
 End Enum
 
 
@@ -523,6 +647,10 @@ Public Enum genmRandomNameGender
     MaleAndFemale = 0
     MaleOnly = 1
     FemaleOnly = 2
+    ' Meanings the parts name that the members above did not hold.
+    genmGender_All = 3
+    genmGender_Female = 4
+    genmGender_Male = 5
 End Enum
 
 Public Enum genmRandomLetterCase
@@ -552,6 +680,26 @@ Public Enum genmResizeWindowSize
     Size80Percent = 14
     Size100Percent = 15
     SpecificSize = 16
+    ' Meanings the parts name that the members above did not hold.
+    genmResizeWindowSize_CENTER100PERCENT = 17
+    genmResizeWindowSize_CENTER40PERCENT = 18
+    genmResizeWindowSize_CENTER60PERCENT = 19
+    genmResizeWindowSize_CENTER80PERCENT = 20
+    rswRestoreCurrentSize = 21
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmResizeWindowSize_BOTTOMHALF = BottomHalf
+    genmResizeWindowSize_BOTTOMLEFTQUARTER = BottomLeftQuarter
+    genmResizeWindowSize_BOTTOMRIGHTQUARTER = BottomRightQuarter
+    genmResizeWindowSize_LEFT40PERCENT = Left40Percent
+    genmResizeWindowSize_LEFT50PERCENT = Left50Percent
+    genmResizeWindowSize_LEFT60PERCENT = Left60Percent
+    genmResizeWindowSize_RIGHT40PERCENT = Right40Percent
+    genmResizeWindowSize_RIGHT50PERCENT = Right50Percent
+    genmResizeWindowSize_RIGHT60PERCENT = Right60Percent
+    genmResizeWindowSize_SPECIFIC_SIZE = SpecificSize
+    genmResizeWindowSize_TOPHALF = TopHalf
+    genmResizeWindowSize_TOPLEFTQUARTER = TopLeftQuarter
+    genmResizeWindowSize_TOPRIGHTQUARTER = TopRightQuarter
 End Enum
 
 ''' <summary>
@@ -566,6 +714,20 @@ Public Enum genmResizeImageType
     MaintainAspectPixelPadToFit = 103
     DoNotMaintainAspectPercentage = 104
     DoNotMaintainAspectPixel = 105
+    ' Meanings the parts name that the members above did not hold.
+    ExactSize = 106
+    FitToSize = 107
+    genmResizeImageType_CUSTOMDONTPRESERVE = 108
+    genmResizeImageType_CUSTOMPRESERVE = 109
+    genmResizeImageType_DONT_PRESERVE = 110
+    genmResizeImageType_HEIGHT = 111
+    genmResizeImageType_PERCENTAGE = 112
+    genmResizeImageType_WIDTH = 113
+    HeightPixels = 114
+    PercentSize = 115
+    PercentWidthHeight = 116
+    rsiPercentage = 117
+    WidthPixels = 118
 End Enum
 
 ''' <summary>
@@ -582,6 +744,31 @@ Public Enum genmRotateImageType
     Left270Degrees = 202
     RightCustom = 300
     LeftCustom = 301
+    ' Meanings the parts name that the members above did not hold.
+    CustomLeft = 302
+    CustomRight = 303
+    enmCustomAngle = 304
+    enmRotateImageType_Rotate180 = 305
+    enmRotateImageType_Rotate270Cw = 306
+    enmRotateImageType_Rotate90Cw = 307
+    enmRotateImageType_RotateCcw180 = 308
+    enmRotateImageType_RotateCcw270 = 309
+    genmRotateImageType_Left180 = 310
+    genmRotateImageType_Left270 = 311
+    genmRotateImageType_Left90 = 312
+    genmRotateImageType_Right180 = 313
+    genmRotateImageType_Right270 = 314
+    genmRotateImageType_Right90 = 315
+    ria90Degrees = 316
+    Rotate180Left = 317
+    Rotate180Right = 318
+    Rotate270Left = 319
+    Rotate270Right = 320
+    Rotate90Left = 321
+    Rotate90Right = 322
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmRotateImageType_CustomLeft = CustomLeft
+    genmRotateImageType_CustomRight = CustomRight
 End Enum
 
 Public Enum genmRemoveBrowserBy
@@ -598,6 +785,16 @@ Public Enum genmRemoveBrowserBy
     'Closes the top-most parent browser window based on Hwnd
 
     HwndTopParentWindow = 3
+    ' Meanings the parts name that the members above did not hold.
+    entRemoveBrowserBy_Hwnd = 4
+    entRemoveBrowserBy_Key = 5
+    gdmRemBrByHwnd = 6
+    gdmRemBrByKey = 7
+    hwndWebBrowser = 8
+    Kookie = 9
+    None = 10
+    ' Other names the parts use for the members above; each reads back as that member.
+    entRemoveBrowserBy_hWndTopParentWindow = HwndTopParentWindow
 End Enum
 
 
@@ -605,4 +802,10 @@ Public Enum genmScreenShotImageTarget
     Unknown = 0
     ImageFile = 1
     ImageViewer = 2
+    ' Meanings the parts name that the members above did not hold.
+    DefaultImageViewer = 3
+    genmImageTargetWindowFull = 4
+    genmScreenShotImageTarget_File = 5
+    genmScreenShotImageTarget_FoxtrotImageViewer = 6
+    ImageViewer_FTLite = 7
 End Enum

@@ -350,4 +350,13 @@ Public Enum genmPropertyType
     JoinImagesJoinImageType = 332
     JoinImagesSpaceSize = 333
     BorderImageBorderSize = 334
+    ' Meanings the parts name that the members above did not hold.
+    ENGINE = 335
+    gencPropGeneral = 336
+    genmPropClickTargetBeforeSend = 337
+    genmPropTabOutAfterSend = 338
+    genmPropTypeExternal = 339
+    giPropertyType_Target = 340
+    ptpNormal = 341
+    typProperty = 342
 End Enum

@@ -8,4 +8,6 @@ Public Enum genmScreenshotWatermarkFontColor
    Blue
    Green
    Orange
+   ' Other names the parts use for the members above; each reads back as that member.
+   cRed = Red
 End Enum

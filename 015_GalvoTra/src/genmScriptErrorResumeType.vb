@@ -10,4 +10,11 @@ Public Enum genmScriptErrorResumeType
    GoToStart
    GoToLabel
    JumpToLabel
+   ' Meanings the parts name that the members above did not hold.
+   genmScriptErrGoToLabel = 8
+   genmScriptErrGoToStart = 9
+   genmScriptErrJumpLabel = 10
+   genmScriptErrResumeNext = 11
+   genmScriptErrResumeRetry = 12
+   genmScriptErrResumeSkipToEnd = 13
 End Enum

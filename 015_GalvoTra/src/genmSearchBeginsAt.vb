@@ -4,4 +4,8 @@ Public Enum genmSearchBeginsAt
    ''' </summary>
    FirstItem
    SelectedItem
+   ' Meanings the parts name that the members above did not hold.
+   Current = 2
+   First = 3
+   genmSearchBeginsAtTop = 4
 End Enum

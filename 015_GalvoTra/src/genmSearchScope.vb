@@ -4,4 +4,6 @@ Public Enum genmSearchScope
    ''' </summary>
    AllCols
    SpecificCol
+   ' Meanings the parts name that the members above did not hold.
+   CurrentColumn = 2
 End Enum

@@ -6,4 +6,7 @@ Public Enum genmSearchScreenStartFrom
    TopLeftCornerOfScreen
    BottomRightCornerOfScreen
    CursorPosition
+   ' Meanings the parts name that the members above did not hold.
+   [End] = 4
+   Home = 5
 End Enum

@@ -5,4 +5,13 @@ Public Enum genmSendKeyboardOverride
    None
    Auto
    Slowest
+   ' Meanings the parts name that the members above did not hold.
+   ByPassKeyboard_No_SetFocus = 3
+   ByPassKeyboard_Set_VK_UP = 4
+   genmSendKeyboardOverrideDefault = 5
+   SendKeyboardOverride_Send = 6
+   UseFormat = 7
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmSendKeyboardOverrideAuto = Auto
+   genmSendKeyboardOverrideSlowest = Slowest
 End Enum

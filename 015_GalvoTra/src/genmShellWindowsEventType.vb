@@ -5,4 +5,10 @@ Public Enum genmShellWindowsEventType
    Unknown
    WindowRegistered
    WindowRevoked
+   ' Meanings the parts name that the members above did not hold.
+   mcenmWINDOW_REGISTERED = 3
+   mcenmWINDOW_REVOKED = 4
+   ' Other names the parts use for the members above; each reads back as that member.
+   cWINDOWREGISTERED = WindowRegistered
+   cWINDOWREVOKED = WindowRevoked
 End Enum

@@ -4,4 +4,7 @@ Public Enum genmShowPromptFormat
    ''' </summary>
    Text
    Number
+   ' Meanings the parts name that the members above did not hold.
+   Numeric = 2
+   TextNumber = 3
 End Enum

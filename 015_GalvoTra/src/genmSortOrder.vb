@@ -7,4 +7,9 @@ Public Enum genmSortOrder
    AlphaAscending
    AlphaDescending
    [_maxAccessType] = 2
+   ' Meanings the parts name that the members above did not hold.
+   genmSortOrder_Ascending = 3
+   genmSortOrder_Descending = 4
+   genmSortOrder_None = 5
+   menmRowColSort = 6
 End Enum

@@ -25,4 +25,27 @@ Public Enum genmSounds
    Upbeat
    Warp
    [_maxValue] = 20
+   ' Meanings the parts name that the members above did not hold.
+   SndConnected = 21
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmSounds_Alarm = Alarm
+   genmSounds_Beep = Beep
+   genmSounds_Benchmark = Benchmark
+   genmSounds_Bow = Bow
+   genmSounds_Complete = Complete
+   genmSounds_Error = [Error]
+   genmSounds_Finale = Finale
+   genmSounds_Flute = Flute
+   genmSounds_Info = Info
+   genmSounds_Keys = Keys
+   genmSounds_Problem = Problem
+   genmSounds_Rapid = Rapid
+   genmSounds_Smooth = Smooth
+   genmSounds_Steps = Steps
+   genmSounds_Success = Success
+   genmSounds_Tap = Tap
+   genmSounds_Tick = Tick
+   genmSounds_Tinker = Tinker
+   genmSounds_Upbeat = Upbeat
+   genmSounds_Warp = Warp
 End Enum

@@ -28,4 +28,18 @@ Public Enum genmSpecialFolderPath
    Startup 'The directory that corresponds to the user's Startup program group.
    System 'The system directory.
    Templates 'The directory that serves as a common repository for document templates.
+   ' Meanings the parts name that the members above did not hold.
+   CommonPrograms = 24
+   CommonStartMenu = 25
+   CommonStartup = 26
+   genmSpecialFolderPath_ApplicationTemplates = 27
+   genmSpecialFolderPath_ProgramFilesCommon = 28
+   genmSpecialFolderPath_ProgramFilesCommonX86 = 29
+   gSFP_ProgramFiles_X86 = 30
+   gSFP_UserProfile = 31
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmSpecialFolderPath_Desktop = Desktop
+   genmSpecialFolderPath_InternetCache = InternetCache
+   genmSpecialFolderPath_MyDocuments = MyDocuments
+   genmSpecialFolderPath_Recent = Recent
 End Enum

@@ -4,4 +4,7 @@ Public Enum genmStayOnTopPreference
    ''' </summary>
    Off = 1
    [On]
+   ' Meanings the parts name that the members above did not hold.
+   sotAlways = 3
+   Yes = 4
 End Enum

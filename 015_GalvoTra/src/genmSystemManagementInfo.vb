@@ -7,4 +7,13 @@ Public Enum genmSystemManagementInfo
    NumberOfPhysicalProcessors
    NumberOfLogicalCores
    NumberOfPhysicalCores
+   ' Meanings the parts name that the members above did not hold.
+   cNUM_CORES = 4
+   cNUM_LOGICIAL_PROCESSORS = 5
+   cNUM_PROCESSORS = 6
+   genmSystemManagementInfo_OS_Major_Version = 7
+   genmSystemManagementInfo_SerialNumber = 8
+   NoOfCores = 9
+   noOfProcessors = 10
+   NumberOfProcessors = 11
 End Enum

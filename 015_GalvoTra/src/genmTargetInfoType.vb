@@ -42,4 +42,51 @@ Public Enum genmTargetInfoType
    Table_IsHighlighted
    Table_RowCount
    Table_ColumnCount
+   ' Meanings the parts name that the members above did not hold.
+   ActiveSheetName = 3005
+   ActiveSheetNumber = 3006
+   Address = 3007
+   Author = 3008
+   Category = 3009
+   ColumnCount = 3010
+   ColumnCountExcel = 3011
+   ColumnCountTable = 3012
+   ColumnLetter = 3013
+   ColumnNumber = 3014
+   Comments = 3015
+   Company = 3016
+   ConnectionLetter = 3017
+   CurrentColumn = 3018
+   CurrentColumnTable = 3019
+   CurrentRow = 3020
+   CurrentRowTable = 3021
+   FirstColumnLetter = 3022
+   FirstColumnNumber = 3023
+   FirstRowNumber = 3024
+   ftmCurrentColumn = 3025
+   ftmCurrentRow = 3026
+   ftmIsHighLighted = 3027
+   ftmNoInfo = 3028
+   ftmTotalColumns = 3029
+   ftmTotalRows = 3030
+   gintNONE = 3031
+   HighlightExists = 3032
+   HllapiShortName = 3033
+   HyperlinkBase = 3034
+   IsHidden = 3035
+   IsProtected = 3036
+   Keywords = 3037
+   LastColumnLetter = 3038
+   LastColumnNumber = 3039
+   LastRowNumber = 3040
+   Manager = 3041
+   RowCount = 3042
+   RowCountExcel = 3043
+   RowCountTable = 3044
+   RowNumber = 3045
+   SheetCount = 3046
+   Subject = 3047
+   Title = 3048
+   WorkbookName = 3049
+   ZoomExcel = 3050
 End Enum

@@ -9,4 +9,13 @@ Public Enum genmTargetRecord
    AllRecords
    SpecificRecord
    RecordRange
+   ' Meanings the parts name that the members above did not hold.
+   First = 7
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmTargetRecord_ALL_RECORDS = AllRecords
+   genmTargetRecord_CURRENT_RECORD = CurrentRecord
+   genmTargetRecord_NEXT_RECORD = NextRecord
+   genmTargetRecord_PREVIOUS_RECORD = PreviousRecord
+   genmTargetRecord_RECORD_RANGE = RecordRange
+   genmTargetRecord_SPECIFIC_RECORD = SpecificRecord
 End Enum

@@ -5,4 +5,8 @@ Public Enum genmTipType
    Beginner
    Intermediate
    Advanced
+   ' Meanings the parts name that the members above did not hold.
+   enm_GeneraImportant = 3
+   enm_GeneraImportant2 = 4
+   enm_General = 5
 End Enum

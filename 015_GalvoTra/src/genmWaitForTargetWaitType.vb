@@ -5,4 +5,8 @@ Public Enum genmWaitForTargetWaitType
     [DEFAULT] = 1
     ToAppear = 1
     ToDisappear = 2
+    ' Meanings the parts name that the members above did not hold.
+    genmWaitForTarget_WAIT_FOR_TARGET_TO_APPEAR = 3
+    genmWaitForTarget_WAIT_FOR_TARGET_TO_DISAPPEAR = 4
+    WaitForDisabled = 5
 End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' Values of the declare form mode setting, as the parts name them.
+''' </summary>
+Public Enum genmDeclareFormMode
+    BotFlow = 1
+    BotFlow_ItemLimitReached = 2
+    LimitReached = 3
+    Normal = 4
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' Values of the excel fill cells type setting, as the parts name them.
+''' </summary>
+Public Enum genmExcelFillCellsType
+    genmExcelFillCellsType_DOWN = 1
+    genmExcelFillCellsType_LEFT = 2
+    genmExcelFillCellsType_RIGHT = 3
+    genmExcelFillCellsType_UP = 4
+End Enum

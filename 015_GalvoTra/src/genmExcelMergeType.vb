@@ -1,0 +1,8 @@
+''' <summary>
+''' Values of the excel merge type setting, as the parts name them.
+''' </summary>
+Public Enum genmExcelMergeType
+    genmExcelMergeType_MergeAcross = 1
+    genmExcelMergeType_MergeAndCenter = 2
+    genmExcelMergeType_MergeCells = 3
+End Enum

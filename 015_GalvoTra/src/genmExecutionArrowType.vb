@@ -1,0 +1,9 @@
+''' <summary>
+''' Values of the execution arrow type setting, as the parts name them.
+''' </summary>
+Public Enum genmExecutionArrowType
+    Blank = 1
+    ErrorLine = 2
+    ExecutionLine = 3
+    InsertLine = 4
+End Enum

@@ -1,0 +1,6 @@
+''' <summary>
+''' Values of the FTAC setting, as the parts name them.
+''' </summary>
+Public Enum genmFTAC
+    Unknown = 0
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' Values of the language setting, as the parts name them.
+''' </summary>
+Public Enum genmLanguage
+    Current = 1
+    First = 2
+End Enum

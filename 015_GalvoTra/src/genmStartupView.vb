@@ -1,0 +1,10 @@
+''' <summary>
+''' Values of the startup view setting, as the parts name them.
+''' </summary>
+Public Enum genmStartupView
+    enumOpenMostRecentBotflow = 1
+    enumOpenNewBotflow = 2
+    LastDoc = 3
+    OpenWindow = 4
+    Options = 5
+End Enum
