@@ -19,6 +19,7 @@ Public Enum genmRowVerticalAlignment
     Center = 2
     ' Meanings the parts name that the members above did not hold.
     genmRowVerticalAlignment_Bottom = 3
-    genmRowVerticalAlignment_Middle = 4
-    genmRowVerticalAlignment_Null = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmRowVerticalAlignment_Middle = Center
+    genmRowVerticalAlignment_Null = Unknown
 End Enum

@@ -125,187 +125,188 @@ Public Enum genmHtmlElemType
   ELEMTYPE_ITIDynamicCombobox_ComboBoxSelectFld = 114
   ELEMTYPE_ITIDynamicCombobox_ComboBoxSelectFldHidden = 115
   ELEMTYPE_ITIDynamicCombobox_TextAreaNonEditable = 116
-  ELEMTYPE_TEXTNODE = 117
-  enmHTMLCheckBoxElem = 118
-  FormatElem_DivElem = 119
-  genmHTMLE_A = 120
-  genmHTMLE_ACRONYM = 121
-  genmHTMLE_ADDRESS = 122
-  genmHTMLE_APPLET = 123
-  genmHTMLE_AREA = 124
-  genmHTMLE_B = 125
-  genmHTMLE_BASE = 126
-  genmHTMLE_BASEFONT = 127
-  genmHTMLE_BDO = 128
-  genmHTMLE_BGSOUND = 129
-  genmHTMLE_BIG = 130
-  genmHTMLE_BLOCKQUOTE = 131
-  genmHTMLE_BODY = 132
-  genmHTMLE_BR = 133
-  genmHTMLE_ButtonButton = 134
-  genmHTMLE_ButtonReset = 135
-  genmHTMLE_ButtonSubmit = 136
-  genmHTMLE_CAPTION = 137
-  genmHTMLE_CENTER = 138
-  genmHTMLE_CITE = 139
-  genmHTMLE_CODE = 140
-  genmHTMLE_COL = 141
-  genmHTMLE_COLGROUP = 142
-  genmHTMLE_COMMENT = 143
-  genmHTMLE_CUSTOM = 144
-  genmHTMLE_DD = 145
-  genmHTMLE_DEL = 146
-  genmHTMLE_DFN = 147
-  genmHTMLE_DIR = 148
-  genmHTMLE_DIV = 149
-  genmHTMLE_DL = 150
-  genmHTMLE_DT = 151
-  genmHTMLE_EM = 152
-  genmHTMLE_EMBED = 153
-  genmHTMLE_FIELDSET = 154
-  genmHTMLE_FONT = 155
-  genmHTMLE_FORM = 156
-  genmHTMLE_FRAME = 157
-  genmHTMLE_FRAMESET = 158
-  genmHTMLE_HEAD = 159
-  genmHTMLE_HEADING = 160
-  genmHTMLE_HR = 161
-  genmHTMLE_HTML = 162
-  genmHTMLE_I = 163
-  genmHTMLE_IFRAME = 164
-  genmHTMLE_IMG = 165
-  genmHTMLE_InputButton = 166
-  genmHTMLE_InputCheckbox = 167
-  genmHTMLE_InputFile = 168
-  genmHTMLE_InputHidden = 169
-  genmHTMLE_InputImage = 170
-  genmHTMLE_InputPassword = 171
-  genmHTMLE_InputRadio = 172
-  genmHTMLE_InputReset = 173
-  genmHTMLE_InputSubmit = 174
-  genmHTMLE_InputText = 175
-  genmHTMLE_INS = 176
-  genmHTMLE_ISINDEX = 177
-  genmHTMLE_KBD = 178
-  genmHTMLE_LABEL = 179
-  genmHTMLE_LEGEND = 180
-  genmHTMLE_LI = 181
-  genmHTMLE_LINK = 182
-  genmHTMLE_LISTING = 183
-  genmHTMLE_MAP = 184
-  genmHTMLE_MARQUEE = 185
-  genmHTMLE_MENU = 186
-  genmHTMLE_META = 187
-  genmHTMLE_NOBR = 188
-  genmHTMLE_NOFRAMES = 189
-  genmHTMLE_NOSCRIPT = 190
-  genmHTMLE_OBJECT = 191
-  genmHTMLE_OL = 192
-  genmHTMLE_OPTGROUP = 193
-  genmHTMLE_Option = 194
-  genmHTMLE_P = 195
-  genmHTMLE_PARAM = 196
-  genmHTMLE_PLAINTEXT = 197
-  genmHTMLE_PRE = 198
-  genmHTMLE_Q = 199
-  genmHTMLE_RT = 200
-  genmHTMLE_RUBY = 201
-  genmHTMLE_S = 202
-  genmHTMLE_SAMP = 203
-  genmHTMLE_SCRIPT = 204
-  genmHTMLE_Select = 205
-  genmHTMLE_SMALL = 206
-  genmHTMLE_SPACER = 207
-  genmHTMLE_SPAN = 208
-  genmHTMLE_STRIKE = 209
-  genmHTMLE_STRONG = 210
-  genmHTMLE_STYLE = 211
-  genmHTMLE_SUB = 212
-  genmHTMLE_SUP = 213
-  genmHTMLE_TABLE = 214
-  genmHTMLE_TBODY = 215
-  genmHTMLE_TD = 216
-  genmHTMLE_TEXTAREA = 217
-  genmHTMLE_TFOOT = 218
-  genmHTMLE_TH = 219
-  genmHTMLE_THEAD = 220
-  genmHTMLE_TITLE = 221
-  genmHTMLE_TR = 222
-  genmHTMLE_TT = 223
-  genmHTMLE_U = 224
-  genmHTMLE_UL = 225
-  genmHTMLE_VAR = 226
-  genmHTMLE_WBR = 227
-  genmHTMLE_XML = 228
-  genmHTMLE_XMP = 229
-  GridViewLinkCell = 230
-  heBUTTON = 231
-  heCOLUMN = 232
-  heCOMBOBOX = 233
-  heEXACTTEXT = 234
-  heFONT = 235
-  heNOTEBOOK = 236
-  hetBLANKIMAGE = 237
-  hetCHECKBOX = 238
-  hetCOLORIZED = 239
-  hetHEADING = 240
-  hetHTMLDOCREF = 241
-  hetNonBreakingSpace = 242
-  hetPARMTEXT = 243
-  hetRectangle = 244
-  hetSAPTextImageBefore = 245
-  hetSAPTextImageNext = 246
-  hetSTRIKEOUT = 247
-  hetTABLECELL = 248
-  hobUNKNOWN = 249
-  hplUNDERLINE = 250
-  hplWORDHYPERLINK = 251
-  htBUTTON = 252
-  htFANCYTILE = 253
-  HTMLDiv = 254
-  HTMLInput = 255
-  HTMLINPUTELEM_SUBMIT = 256
-  HTMLOption = 257
-  HTMLRadio = 258
-  HTMLSelect = 259
-  htMULTILINEEDIT = 260
-  htSUBMITBUTTON = 261
-  htTEXTFIELD = 262
-  Image = 263
-  ImageElement_IncludingClickHotSpots = 264
-  InputElement_Image = 265
-  LabelElement = 266
-  LabelOnly = 267
-  Link = 268
-  netOPTIONBUTTON = 269
-  None = 270
-  NotSet = 271
-  ParagraphElement = 272
-  PDHTE_ANCHOR = 273
-  PDHTE_TABLE = 274
-  PDHTE_TEXT = 275
-  RadioButton = 276
-  SelectElement = 277
-  SelectOption_OptionElem = 278
-  SpanElement_As_TableCellInnerSection = 279
-  SpanElement_IncludingSpanElem_AsInnerSection = 280
-  TextBox_Email = 281
-  TextBox_MultiLine = 282
-  TextBox_Number = 283
-  TextBox_Password = 284
-  TextBox_Search = 285
-  TextBox_SingleLine = 286
-  TextList_ListItemsAndTermNameDesc = 287
-  Unknown = 288
+  GridViewLinkCell = 117
+  heEXACTTEXT = 118
+  heNOTEBOOK = 119
+  hetBLANKIMAGE = 120
+  hetCOLORIZED = 121
+  hetHTMLDOCREF = 122
+  hetNonBreakingSpace = 123
+  hetPARMTEXT = 124
+  hetRectangle = 125
+  hetSAPTextImageBefore = 126
+  hetSAPTextImageNext = 127
+  hplWORDHYPERLINK = 128
+  htFANCYTILE = 129
+  HTMLInput = 130
+  LabelOnly = 131
+  SpanElement_As_TableCellInnerSection = 132
+  SpanElement_IncludingSpanElem_AsInnerSection = 133
+  TextBox_Email = 134
+  TextBox_Number = 135
+  TextBox_Search = 136
+  TextList_ListItemsAndTermNameDesc = 137
+  TextNode = 138
   ' Other names the parts use for the members above; each reads back as that member.
+  genmHTMLE_ACRONYM = Acronym
+  genmHTMLE_ADDRESS = Address
+  genmHTMLE_A = Anchor
   HTMLAnchor = Anchor
+  Link = Anchor
+  PDHTE_ANCHOR = Anchor
+  genmHTMLE_APPLET = Applet
+  genmHTMLE_AREA = Area
+  genmHTMLE_BASEFONT = BaseFont
+  genmHTMLE_BASE = BaseUrl
+  genmHTMLE_BGSOUND = BgSound
+  genmHTMLE_BDO = BidirAlgorithm
+  genmHTMLE_BIG = BigFont
+  genmHTMLE_BLOCKQUOTE = BlockQuote
+  genmHTMLE_BODY = Body
+  genmHTMLE_B = BoldFont
+  genmHTMLE_UL = BulletList
+  heBUTTON = Button
+  htBUTTON = Button
   HTMLButton = Button
-  HTMLCheckbox = hetCHECKBOX
-  HTMLImage = Image
+  genmHTMLE_ButtonButton = ButtonButton
+  genmHTMLE_ButtonReset = ButtonReset
+  genmHTMLE_ButtonSubmit = ButtonSubmit
+  genmHTMLE_CENTER = Center
+  genmHTMLE_CITE = Citation
+  genmHTMLE_CODE = Code
+  genmHTMLE_COMMENT = Comment
+  genmHTMLE_CUSTOM = Custom
+  genmHTMLE_DL = DefList
+  genmHTMLE_DD = DefListDef
+  genmHTMLE_DT = DefListDefTerm
+  genmHTMLE_DEL = DeletedText
+  genmHTMLE_DFN = Dfn
+  genmHTMLE_DIR = DirList
+  FormatElem_DivElem = DivContainer
+  genmHTMLE_DIV = DivContainer
+  HTMLDiv = DivContainer
+  genmHTMLE_EMBED = Embed
+  genmHTMLE_EM = Emphasize
+  genmHTMLE_XMP = Example
+  genmHTMLE_FIELDSET = FieldSet
+  genmHTMLE_KBD = FixedWidth_Kbd
+  genmHTMLE_LISTING = FixedWidth_Listing
+  genmHTMLE_PRE = FixedWidth_Pre
+  genmHTMLE_TT = FixedWidth_Tt
+  genmHTMLE_FONT = Font
+  heFONT = Font
+  genmHTMLE_FORM = Form
+  genmHTMLE_FRAME = Frame
+  genmHTMLE_FRAMESET = FrameSet
+  genmHTMLE_HEAD = Head
+  genmHTMLE_HEADING = HeadingStyle
+  hetHEADING = HeadingStyle
+  genmHTMLE_HR = HorizRule
+  genmHTMLE_HTML = HTML
+  genmHTMLE_IMG = Img
+  HTMLImage = Img
+  Image = Img
+  ImageElement_IncludingClickHotSpots = Img
+  genmHTMLE_IFRAME = InlineFrame
+  genmHTMLE_InputButton = InputButton
+  enmHTMLCheckBoxElem = InputCheckbox
+  genmHTMLE_InputCheckbox = InputCheckbox
+  hetCHECKBOX = InputCheckbox
+  HTMLCheckbox = InputCheckbox
+  genmHTMLE_InputFile = InputFile
+  genmHTMLE_InputHidden = InputHidden
+  genmHTMLE_InputImage = InputImage
+  InputElement_Image = InputImage
+  genmHTMLE_InputPassword = InputPassword
+  TextBox_Password = InputPassword
+  genmHTMLE_ISINDEX = InputPrompt
+  genmHTMLE_InputRadio = InputRadio
+  HTMLRadio = InputRadio
+  netOPTIONBUTTON = InputRadio
+  RadioButton = InputRadio
+  genmHTMLE_InputReset = InputReset
+  genmHTMLE_InputSubmit = InputSubmit
+  HTMLINPUTELEM_SUBMIT = InputSubmit
+  htSUBMITBUTTON = InputSubmit
+  genmHTMLE_InputText = InputText
+  htTEXTFIELD = InputText
+  TextBox_SingleLine = InputText
+  genmHTMLE_INS = InsertText
+  genmHTMLE_I = Italic
+  genmHTMLE_LABEL = Label
   HTMLLabel = Label
+  LabelElement = Label
+  genmHTMLE_LEGEND = Legend
+  genmHTMLE_BR = LineBreak
+  genmHTMLE_LINK = LinkToExtDoc
+  genmHTMLE_LI = ListItem
+  genmHTMLE_MAP = Map
+  genmHTMLE_MARQUEE = Marquee
+  genmHTMLE_MENU = Menu
+  genmHTMLE_META = Meta
+  genmHTMLE_NOFRAMES = NoFrames
+  genmHTMLE_NOBR = NoLineBreak
+  genmHTMLE_NOSCRIPT = NoScript
+  genmHTMLE_OL = NumberedList
+  genmHTMLE_OBJECT = ObjectElem
+  genmHTMLE_OPTGROUP = OptGroup
+  genmHTMLE_Option = OptionElem
+  HTMLOption = OptionElem
+  SelectOption_OptionElem = OptionElem
+  genmHTMLE_P = Paragraph
+  ParagraphElement = Paragraph
+  genmHTMLE_PARAM = Param
+  genmHTMLE_PLAINTEXT = PlainText
+  genmHTMLE_Q = Quotation
+  genmHTMLE_RUBY = Ruby
+  genmHTMLE_RT = RubyText
+  genmHTMLE_SAMP = SampleCode
+  genmHTMLE_SCRIPT = Script
+  genmHTMLE_Select = SelectElem
+  heCOMBOBOX = SelectElem
+  HTMLSelect = SelectElem
+  SelectElement = SelectElem
+  genmHTMLE_SMALL = SmallFont
+  genmHTMLE_WBR = SoftLineBreak
+  genmHTMLE_SPACER = Spacer
+  genmHTMLE_SPAN = Span
   HTMLSpan = Span
+  genmHTMLE_STRIKE = StrikeThrough
+  hetSTRIKEOUT = StrikeThrough
+  genmHTMLE_S = StrikeThrough_S
+  genmHTMLE_STRONG = StrongFont
+  genmHTMLE_STYLE = StyleSheet
+  genmHTMLE_SUB = Subscript
   hetSUBSCRIPT = Subscript
+  genmHTMLE_SUP = Superscript
+  genmHTMLE_TABLE = Table
+  PDHTE_TABLE = Table
+  genmHTMLE_TBODY = TableBody
+  genmHTMLE_CAPTION = TableCaption
+  genmHTMLE_COL = TableColDefs
+  heCOLUMN = TableColDefs
+  genmHTMLE_COLGROUP = TableColGrpDefs
+  genmHTMLE_TD = TableDataCell
+  hetTABLECELL = TableDataCell
+  genmHTMLE_TFOOT = TableFooter
+  genmHTMLE_TH = TableHeaderCell
+  genmHTMLE_THEAD = TableHeaderRow
+  genmHTMLE_TR = TableRow
+  genmHTMLE_TEXTAREA = TextArea
   HTMLTextarea = TextArea
+  htMULTILINEEDIT = TextArea
+  TextBox_MultiLine = TextArea
+  ELEMTYPE_TEXTNODE = TextNode
+  PDHTE_TEXT = TextNode
+  genmHTMLE_TITLE = Title
+  genmHTMLE_U = Underline
+  hplUNDERLINE = Underline
+  hobUNKNOWN = UnknownElemType
+  None = UnknownElemType
+  NotSet = UnknownElemType
+  Unknown = UnknownElemType
+  genmHTMLE_VAR = Variable
+  genmHTMLE_XML = XML
 End Enum
 
 Public Enum genmIETab
@@ -332,9 +333,10 @@ Public Enum genmIPAddressTypes
   IPv4 = 0
   IPv6 = 1
   ' Meanings the parts name that the members above did not hold.
-  ceIPv4 = 2
-  gintIPAddressType_Local = 3
-  gintIPAT_Private = 4
+  gintIPAddressType_Local = 2
+  gintIPAT_Private = 3
+  ' Other names the parts use for the members above; each reads back as that member.
+  ceIPv4 = IPv4
 End Enum
 
 Public Enum genmITIDynamicComboBoxElemType
@@ -349,12 +351,12 @@ Public Enum genmITIDynamicComboBoxElemType
   ''' </summary>
   EllipsisButton = 3   'MUST MATCH AnchorLabel
   SelectComboBox = 4
-  ' Meanings the parts name that the members above did not hold.
-  CMBXELEMTYPE_ButtonEllipsis = 5
-  CMBXELEMTYPE_ComboBoxSelectFldHidden = 6
-  CMBXELEMTYPE_NonEditableTextBox = 7
-  CMBXELEMTYPE_UNDEFINED = 8
-  gintITI_DYNAMIC_CB_ELEMTYPE_NONEDITABLE_TEXTBOX = 9
+  ' Other names the parts use for the members above; each reads back as that member.
+  CMBXELEMTYPE_ButtonEllipsis = EllipsisButton
+  CMBXELEMTYPE_NonEditableTextBox = NonEditableTextbox
+  gintITI_DYNAMIC_CB_ELEMTYPE_NONEDITABLE_TEXTBOX = NonEditableTextbox
+  CMBXELEMTYPE_ComboBoxSelectFldHidden = SelectComboBox
+  CMBXELEMTYPE_UNDEFINED = Unknown
 End Enum
 
 Public Enum genmITIDynamicTextboxElemType
@@ -363,12 +365,12 @@ Public Enum genmITIDynamicTextboxElemType
   EditableTextbox = 2
   EllipsisButton = 3
   SelectComboBox = 4
-  ' Meanings the parts name that the members above did not hold.
-  TXTBOXELEMTYPE_ButtonEllipsis = 5
-  TXTBOXELEMTYPE_ComboBoxSelectFldHidden = 6
-  TXTBOXELEMTYPE_EditableTextBox = 7
-  TXTBOXELEMTYPE_NonEditableTextBox = 8
-  TXTBOXELEMTYPE_UNDEFINED = 9
+  ' Other names the parts use for the members above; each reads back as that member.
+  TXTBOXELEMTYPE_EditableTextBox = EditableTextbox
+  TXTBOXELEMTYPE_ButtonEllipsis = EllipsisButton
+  TXTBOXELEMTYPE_NonEditableTextBox = NonEditableTextbox
+  TXTBOXELEMTYPE_ComboBoxSelectFldHidden = SelectComboBox
+  TXTBOXELEMTYPE_UNDEFINED = Unknown
 End Enum
 
 Public Enum genmImagePreviewSpeed
@@ -380,18 +382,18 @@ Public Enum genmImagePreviewSpeed
   Slow = 5
   VerySlow = 6
   ' Meanings the parts name that the members above did not hold.
-  enmImagePreviewSpeed_Fastest = 7
-  enmImagePreviewSpeed_NoImagePreview = 8
-  enmImagePreviewSpeed_Slower = 9
-  enmImagePreviewSpeed_Slowest = 10
-  enmImagePreviewSpeedNormal = 11
-  img_ImagePreviewSpeedFast = 12
-  Instant = 13
+  enmImagePreviewSpeed_Slower = 7
+  Instant = 8
   ' Other names the parts use for the members above; each reads back as that member.
-  genmImagePreviewSpeedFastest = enmImagePreviewSpeed_Fastest
-  Normal = enmImagePreviewSpeedNormal
   enmImagePreviewSpeed_Fast = Fast
+  img_ImagePreviewSpeedFast = Fast
+  enmImagePreviewSpeed_Fastest = Instant
+  genmImagePreviewSpeedFastest = Instant
+  enmImagePreviewSpeedNormal = Medium
+  Normal = Medium
+  enmImagePreviewSpeed_NoImagePreview = None
   enmImagePreviewSpeed_Slow = Slow
+  enmImagePreviewSpeed_Slowest = VerySlow
 End Enum
 
 Public Enum genmImportType
@@ -450,42 +452,43 @@ Public Enum genmItemsToSearch
   FTPConnections = 10
   PDFConnections = 11
   ' Meanings the parts name that the members above did not hold.
-  excel = 12
-  FTP = 13
-  genmItemsToSearch_Button = 14
-  genmItemsToSearch_ControlProperties = 15
-  genmItemsToSearch_ControlsMsgBoxesPromptsInputsOutputs = 16
-  genmItemsToSearch_Function = 17
-  genmItemsToSearch_FunctionsAndScripts = 18
-  genmItemsToSearch_ItemDescriptions = 19
-  genmItemsToSearch_ItemNames = 20
-  genmItemsToSearch_Library = 21
-  genmItemsToSearch_ObjectNames = 22
-  genmItemsToSearch_Script = 23
-  gintCURRENT_TASK = 24
-  gintDATA_TABLE_FIELDS = 25
-  gintEMAIL = 26
-  gintFUNCTIONS_FOR_EMAILS = 27
-  gintNONE = 28
-  gintNUNIT_FUNCTIONS = 29
-  gintOBJECTS_WINDOW_PAGES = 30
-  gintPS_LIBRARY_FUNCTIONS = 31
-  gintSAP_CONNECTIONS = 32
-  gintUNITS = 33
-  gintUNKNOWN_ITEM_TO_SEARCH = 34
-  gintUSER_FUNCTIONS = 35
-  Logs = 36
-  menmAllItems = 37
-  NWCs = 38
-  Objects = 39
-  Passwords = 40
-  PDF = 41
-  SearchHandler_ScopeProjectOnly = 42
-  SearchHandler_ScopeTaskOnly = 43
-  Slack = 44
-  Sqls = 45
+  genmItemsToSearch_Button = 12
+  genmItemsToSearch_ControlProperties = 13
+  genmItemsToSearch_ControlsMsgBoxesPromptsInputsOutputs = 14
+  genmItemsToSearch_Function = 15
+  genmItemsToSearch_FunctionsAndScripts = 16
+  genmItemsToSearch_ItemDescriptions = 17
+  genmItemsToSearch_ItemNames = 18
+  genmItemsToSearch_Library = 19
+  genmItemsToSearch_ObjectNames = 20
+  genmItemsToSearch_Script = 21
+  gintCURRENT_TASK = 22
+  gintDATA_TABLE_FIELDS = 23
+  gintEMAIL = 24
+  gintFUNCTIONS_FOR_EMAILS = 25
+  gintNUNIT_FUNCTIONS = 26
+  gintOBJECTS_WINDOW_PAGES = 27
+  gintPS_LIBRARY_FUNCTIONS = 28
+  gintSAP_CONNECTIONS = 29
+  gintUNITS = 30
+  gintUSER_FUNCTIONS = 31
+  Logs = 32
+  None = 33
+  NWCs = 34
+  Objects = 35
+  Passwords = 36
+  SearchHandler_ScopeProjectOnly = 37
+  SearchHandler_ScopeTaskOnly = 38
+  Slack = 39
+  Sqls = 40
   ' Other names the parts use for the members above; each reads back as that member.
+  menmAllItems = AllItems
+  excel = ExcelWorkbooks
+  FTP = FTPConnections
   Email = gintEMAIL
+  gintNONE = None
+  gintUNKNOWN_ITEM_TO_SEARCH = None
+  PDF = PDFConnections
   gintTASKS = Tasks
   genmItemsToSearch_Variables = Variables
   gintVARIABLES = Variables
@@ -500,13 +503,14 @@ Public Enum genmJoinImagesType
   ' Meanings the parts name that the members above did not hold.
   Append = 5
   btyCopy = 6
-  genmJoinImagesType_BELOW = 7
-  genmJoinImagesType_LEFT_SIDE = 8
-  genmJoinImagesType_RIGHT_SIDE = 9
-  genmJoinImagesType_TOP = 10
-  Prepend = 11
-  PrependHorizontal = 12
-  PrependVertical = 13
+  Prepend = 7
+  PrependHorizontal = 8
+  PrependVertical = 9
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmJoinImagesType_BELOW = JoinToBottom
+  genmJoinImagesType_LEFT_SIDE = JoinToLeftSide
+  genmJoinImagesType_RIGHT_SIDE = JoinToRightSide
+  genmJoinImagesType_TOP = JoinToTop
 End Enum
 
 Public Enum genmKeyType
@@ -550,14 +554,14 @@ Public Enum genmKnownFolder
   genmKnownFolder_ApplicationData = 107
   genmKnownFolder_Documents = 108
   genmKnownFolder_Fonts = 109
-  Music = 110
-  Pictures = 111
-  Videos = 112
   ' Other names the parts use for the members above; each reads back as that member.
   genmKnownFolder_LocalAppData = LocalAppData
-  genmKnownFolder_Music = Music
-  genmKnownFolder_Pictures = Pictures
-  genmKnownFolder_Videos = Videos
+  genmKnownFolder_Music = MyMusic
+  Music = MyMusic
+  genmKnownFolder_Pictures = MyPictures
+  Pictures = MyPictures
+  genmKnownFolder_Videos = MyVideos
+  Videos = MyVideos
 End Enum
 
 ''' <summary>
@@ -685,185 +689,186 @@ Public Enum genmLE
   Show_Msgs = 9007
 
   ' Meanings the parts name that the members above did not hold.
-  meADD_CHK_SCREEN = 9008
-  meADD_NEXT_SCRIPT = 9009
-  meADD_POS_CURSOR = 9010
-  meAUTOLOAD_VARS = 9011
-  meBEEP_CTL_KEY_STOP = 9012
-  meBEEP_SCRPT_FIN = 9013
-  meBEEP_SCRPT_WAIT = 9014
-  meCHK_SCREEN_LEN = 9015
-  meCLR_INP_INHIB = 9016
-  meDb_Report_Font_Bold = 9017
-  meDb_Report_Font_Italic = 9018
-  meDb_Report_Font_Name = 9019
-  meDb_Report_Font_Size = 9020
-  meDbase_Path = 9021
-  meDBase_Type = 9022
-  meDEF_DATE_FORMAT = 9023
-  meDEF_DATE_SEP = 9024
-  meDOUBLE_CLICK = 9025
-  meFIELD_EXIT = 9026
-  meFIELDNAMES_IN_FRST_REC = 9027
-  meFields_Used_Font_Bold = 9028
-  meFields_Used_Font_Italic = 9029
-  meFields_Used_Font_Name = 9030
-  meFields_Used_Font_Size = 9031
-  meNEG_FORMAT = 9032
-  meNone = 9033
-  meNUM_VARS = 9034
-  mePAUSE_LEN = 9035
-  mePrint_Script_Font_Bold = 9036
-  mePrint_Script_Font_Italic = 9037
-  mePrint_Script_Font_Name = 9038
-  mePrint_Script_Font_Size = 9039
-  mePrnt_Screen_Font_Bold = 9040
-  mePrnt_Screen_Font_Italic = 9041
-  mePrnt_Screen_Font_Name = 9042
-  mePrnt_Screen_Font_Size = 9043
-  mePROJECT_PATH = 9044
-  meREM_ADD_NEXT_SCRPT = 9045
-  meREM_CALC = 9046
-  meREM_CHK_SCRN = 9047
-  meREM_CLR_LOG_TXT = 9048
-  meREM_DEL_SCRPT = 9049
-  meREM_MARK_UNMARK = 9050
-  meREM_POS_CURSOR = 9051
-  meREM_POS_RELATIVE = 9052
-  meREM_SAVE_BEF_CLOSE = 9053
-  meREM_SEND_NOW = 9054
-  meREM_SEND_WOUT_CLR = 9055
-  meREM_SET_MARK = 9056
-  meREM_STOP_RUN = 9057
-  meREPORT_PATH = 9058
-  meRETRY_CHK_SCREEN = 9059
-  mERETRY_CHK_SCREEN_TIME = 9060
-  mERETRY_CHK_SCREEN_TIME_INTERVAL = 9061
-  mERETRY_CHK_SCREEN_WAIT_FOR_REDRAW = 9062
-  meRETRY_SCRPT_SRCH = 9063
-  meRETRY_SCRPT_SRCH_MAX_TIME = 9064
-  meRETRY_SCRPT_SRCH_TIME_INTERVAL = 9065
-  meRETRY_SCRPT_SRCH_WAIT_FOR_REDRAW = 9066
-  meRPM_CALC_OPT = 9067
-  meRPM_RECS = 9068
-  meRUN_DELAY = 9069
-  meRUN_SPEED = 9070
-  meSAVEVARSWFOLDER = 9071
-  meScript_Path = 9072
-  meSHOW_ALL_KEYS = 9073
-  meSHOW_DAILY_TIP = 9074
-  meSHOW_FIELDNAME_TIPS = 9075
-  meSHOW_GREEN_BAR = 9076
-  meSHOW_ICONS_IN_LIST = 9077
-  meSHOW_SCRIPTITEM_TIPS = 9078
-  meSLI_IMAGE = 9079
-  meSORT_ORDER = 9080
-  meSummary_Report_Font_Bold = 9081
-  meSummary_Report_Font_Italic = 9082
-  meSummary_Report_Font_Name = 9083
-  meSummary_Report_Font_Size = 9084
-  meTemplate_PATH = 9085
-  meTRIM_EXCEL_TXT_FLDS = 9086
-  meUNISYS_ENTER = 9087
-  meUNISYS_ENTER_MAX_TIME = 9088
-  meUSE_VAR_NICKS_FOR_CSV = 9089
-  meVIEW_DB_CENTER = 9090
-  meVIEW_SCRIPT_CENTER = 9091
-  meY2K_PIVOT_DATE = 9092
-  pleAutoCloseEmulator = 9093
-  pleAutoStartEmulator = 9094
-  pleConnectOnStart = 9095
-  pleDatabaseFilter = 9096
-  pleDatabaseFilterFont = 9097
-  pleDatabaseFilterTextBold = 9098
-  pleDatabaseFilterTextItalic = 9099
-  pleDatabaseFilterTextSize = 9100
-  pleDatabaseNameFont = 9101
-  pleDatabaseNameTextBold = 9102
-  pleDatabaseNameTextItalic = 9103
-  pleDatabaseNameTextSize = 9104
-  pleDateFormatIndex = 9105
-  pleDateSeparator = 9106
-  pleDefaultDate = 9107
-  pleDefaultStartsNewToolbarRow = 9108
-  pleDefaultSystemToolbar = 9109
-  pleDefaultToolbarPosition = 9110
-  pleDesktopEnabled = 9111
-  pleDesktopKeyDelay = 9112
-  pleDesktopKeyInterval = 9113
-  pleDesktopShowCursor = 9114
-  pleDockOnClose = 9115
-  pleEmulatorCount = 9116
-  pleEmulatorCountTitle = 9117
-  pleEmulatorEnabled = 9118
-  pleEmulatorKey = 9119
-  pleEmulatorKeyDelay = 9120
-  pleEmulatorName = 9121
-  pleExportPath = 9122
-  pleHandheldBeepOnScan = 9123
-  pleHandheldEnabled = 9124
-  pleHandheldKeyDelay = 9125
-  pleHandheldKeyInterval = 9126
-  pleHandheldShowCursor = 9127
-  pleHandheldTimeout = 9128
-  pleKeyMappingIndex = 9129
-  pleMessageDisplaySeconds = 9130
-  pleMessageFadeSeconds = 9131
-  pleMessagePlaySound = 9132
-  pleMessagePosition = 9133
-  pleMessageRequireClick = 9134
-  pleMessageShowIcon = 9135
-  pleMessageShowTitle = 9136
-  pleMessageStyle = 9137
-  pleMessageTextBold = 9138
-  pleMessageTextFont = 9139
-  pleMessageTextItalic = 9140
-  pleMessageTextSize = 9141
-  pleMessageTopMost = 9142
-  pleMouseWheelEnabled = 9143
-  pleMouseWheelInterval = 9144
-  pleMouseWheelInvert = 9145
-  pleMouseWheelPickup = 9146
-  pleMouseWheelPresent = 9147
-  pleOpenPath = 9148
-  plePrintPath = 9149
-  pleSavePath = 9150
-  pleShowMessageDatabaseAddNew = 9151
-  pleShowMessageDatabaseFilter = 9152
-  pleShowMessageDatabaseFindFirstRecord = 9153
-  pleShowMessageDatabaseGotoNumber = 9154
-  pleShowMessageDatabaseOpen = 9155
-  pleShowMessageDatabaseSearch = 9156
-  pleShowMessageDatabaseSearchInProgress = 9157
-  pleShowMessageDatabaseSearchNextRecord = 9158
-  pleShowMessageEmulatorAutoClose = 9159
-  pleShowMessageEmulatorAutoStart = 9160
-  pleShowMessageEmulatorConnected = 9161
-  pleShowMessageSyncedSwitchBack = 9162
-  pleShowMessageSyncedSwitchTo = 9163
-  pleStartsNewToolbarRow = 9164
-  pleSyncSwitchBack = 9165
-  pleSyncSwitchTo = 9166
-  pleSystemToolbar = 9167
-  pleTextString = 9168
-  pleTextStringFont = 9169
-  pleTextStringTextBold = 9170
-  pleTextStringTextItalic = 9171
-  pleTextStringTextSize = 9172
-  pleToolbar = 9173
-  pleToolbarBtn = 9174
-  pleToolbarBtnPosition = 9175
-  pleToolbarPosition = 9176
-  pleToolbarTextBold = 9177
-  pleToolbarTextFont = 9178
-  pleToolbarTextItalic = 9179
-  pleToolbarTextSize = 9180
-  pleToolbarVisible = 9181
-  pleWindowHeight = 9182
-  pleWindowLeft = 9183
-  pleWindowTop = 9184
-  pleWindowWidth = 9185
-  pleWorkingPath = 9186
+  meADD_NEXT_SCRIPT = 9008
+  meNone = 9009
+  mePrnt_Screen_Font_Bold = 9010
+  mePrnt_Screen_Font_Italic = 9011
+  mePrnt_Screen_Font_Name = 9012
+  mePrnt_Screen_Font_Size = 9013
+  mERETRY_CHK_SCREEN_TIME = 9014
+  mERETRY_CHK_SCREEN_TIME_INTERVAL = 9015
+  mERETRY_CHK_SCREEN_WAIT_FOR_REDRAW = 9016
+  meSAVEVARSWFOLDER = 9017
+  pleAutoCloseEmulator = 9018
+  pleAutoStartEmulator = 9019
+  pleConnectOnStart = 9020
+  pleDatabaseFilterFont = 9021
+  pleDatabaseFilterTextBold = 9022
+  pleDatabaseFilterTextItalic = 9023
+  pleDatabaseFilterTextSize = 9024
+  pleDatabaseNameFont = 9025
+  pleDatabaseNameTextBold = 9026
+  pleDatabaseNameTextItalic = 9027
+  pleDatabaseNameTextSize = 9028
+  pleDateFormatIndex = 9029
+  pleDateSeparator = 9030
+  pleDefaultDate = 9031
+  pleDefaultStartsNewToolbarRow = 9032
+  pleDefaultSystemToolbar = 9033
+  pleDefaultToolbarPosition = 9034
+  pleDesktopEnabled = 9035
+  pleDesktopKeyDelay = 9036
+  pleDesktopKeyInterval = 9037
+  pleDesktopShowCursor = 9038
+  pleDockOnClose = 9039
+  pleEmulatorCount = 9040
+  pleEmulatorCountTitle = 9041
+  pleEmulatorEnabled = 9042
+  pleEmulatorKeyDelay = 9043
+  pleEmulatorName = 9044
+  pleExportPath = 9045
+  pleHandheldBeepOnScan = 9046
+  pleHandheldEnabled = 9047
+  pleHandheldKeyDelay = 9048
+  pleHandheldKeyInterval = 9049
+  pleHandheldShowCursor = 9050
+  pleHandheldTimeout = 9051
+  pleKeyMappingIndex = 9052
+  pleMessageDisplaySeconds = 9053
+  pleMessageFadeSeconds = 9054
+  pleMessagePlaySound = 9055
+  pleMessagePosition = 9056
+  pleMessageRequireClick = 9057
+  pleMessageShowIcon = 9058
+  pleMessageShowTitle = 9059
+  pleMessageStyle = 9060
+  pleMessageTextBold = 9061
+  pleMessageTextFont = 9062
+  pleMessageTextItalic = 9063
+  pleMessageTextSize = 9064
+  pleMessageTopMost = 9065
+  pleMouseWheelEnabled = 9066
+  pleMouseWheelInterval = 9067
+  pleMouseWheelInvert = 9068
+  pleMouseWheelPickup = 9069
+  pleMouseWheelPresent = 9070
+  pleOpenPath = 9071
+  plePrintPath = 9072
+  pleSavePath = 9073
+  pleShowMessageDatabaseAddNew = 9074
+  pleShowMessageDatabaseFilter = 9075
+  pleShowMessageDatabaseFindFirstRecord = 9076
+  pleShowMessageDatabaseGotoNumber = 9077
+  pleShowMessageDatabaseOpen = 9078
+  pleShowMessageDatabaseSearch = 9079
+  pleShowMessageDatabaseSearchInProgress = 9080
+  pleShowMessageDatabaseSearchNextRecord = 9081
+  pleShowMessageEmulatorAutoClose = 9082
+  pleShowMessageEmulatorAutoStart = 9083
+  pleShowMessageEmulatorConnected = 9084
+  pleShowMessageSyncedSwitchBack = 9085
+  pleShowMessageSyncedSwitchTo = 9086
+  pleStartsNewToolbarRow = 9087
+  pleSyncSwitchBack = 9088
+  pleSyncSwitchTo = 9089
+  pleSystemToolbar = 9090
+  pleTextStringFont = 9091
+  pleTextStringTextBold = 9092
+  pleTextStringTextItalic = 9093
+  pleTextStringTextSize = 9094
+  pleToolbar = 9095
+  pleToolbarBtn = 9096
+  pleToolbarBtnPosition = 9097
+  pleToolbarPosition = 9098
+  pleToolbarTextBold = 9099
+  pleToolbarTextFont = 9100
+  pleToolbarTextItalic = 9101
+  pleToolbarTextSize = 9102
+  pleWindowHeight = 9103
+  pleWindowLeft = 9104
+  pleWindowTop = 9105
+  pleWindowWidth = 9106
+  pleWorkingPath = 9107
+  ' Other names the parts use for the members above; each reads back as that member.
+  meADD_CHK_SCREEN = Add_Chk_Screen
+  meADD_POS_CURSOR = Add_Pos_Cursor
+  meAUTOLOAD_VARS = AutoLoad_Vars
+  meBEEP_CTL_KEY_STOP = Beep_Ctl_Key_Stop
+  meBEEP_SCRPT_FIN = Beep_Scrpt_Fin
+  meBEEP_SCRPT_WAIT = Beep_Scrpt_Wait
+  meCHK_SCREEN_LEN = Chk_Screen_Len
+  meCLR_INP_INHIB = Clr_Inp_Inhib
+  pleDatabaseFilter = DatabaseFilter
+  meDb_Report_Font_Bold = Db_Report_Font_Bold
+  meDb_Report_Font_Italic = Db_Report_Font_Italic
+  meDb_Report_Font_Name = Db_Report_Font_Name
+  meDb_Report_Font_Size = Db_Report_Font_Size
+  meDbase_Path = Dbase_Path
+  meDBase_Type = Dbase_Type
+  meDEF_DATE_FORMAT = Def_Date_Format
+  meDEF_DATE_SEP = Def_Date_Sep
+  meDOUBLE_CLICK = Double_Click
+  pleEmulatorKey = EmulatorKey
+  meFIELD_EXIT = Field_Exit
+  meFIELDNAMES_IN_FRST_REC = FieldNames_In_Frst_Rec
+  meFields_Used_Font_Bold = Fields_Used_Font_Bold
+  meFields_Used_Font_Italic = Fields_Used_Font_Italic
+  meFields_Used_Font_Name = Fields_Used_Font_Name
+  meFields_Used_Font_Size = Fields_Used_Font_Size
+  meNEG_FORMAT = Neg_Format
+  meNUM_VARS = Num_Vars
+  mePAUSE_LEN = Pause_Len
+  mePrint_Script_Font_Bold = Print_Script_Font_Bold
+  mePrint_Script_Font_Italic = Print_Script_Font_Italic
+  mePrint_Script_Font_Name = Print_Script_Font_Name
+  mePrint_Script_Font_Size = Print_Script_Font_Size
+  mePROJECT_PATH = Project_Path
+  meREM_ADD_NEXT_SCRPT = Rem_Add_Next_Scrpt
+  meREM_CALC = Rem_Calc
+  meREM_CHK_SCRN = Rem_Chk_Scrn
+  meREM_CLR_LOG_TXT = Rem_Clr_Log_Txt
+  meREM_DEL_SCRPT = Rem_Del_Scrpt
+  meREM_MARK_UNMARK = Rem_Mark_Unmark
+  meREM_POS_CURSOR = Rem_Pos_Cursor
+  meREM_POS_RELATIVE = Rem_Pos_Relative
+  meREM_SAVE_BEF_CLOSE = Rem_Save_Bef_Close
+  meREM_SEND_NOW = Rem_Send_Now
+  meREM_SEND_WOUT_CLR = Rem_Send_Wout_Clr
+  meREM_SET_MARK = Rem_Set_Mark
+  meREM_STOP_RUN = Rem_Stop_Run
+  meREPORT_PATH = Report_Path
+  meRETRY_CHK_SCREEN = Retry_Chk_Screen
+  meRETRY_SCRPT_SRCH = Retry_Scrpt_Srch
+  meRETRY_SCRPT_SRCH_MAX_TIME = Retry_Scrpt_Srch_Max_Time
+  meRETRY_SCRPT_SRCH_TIME_INTERVAL = Retry_Scrpt_Srch_Time_Interval
+  meRETRY_SCRPT_SRCH_WAIT_FOR_REDRAW = Retry_Scrpt_Srch_Wait_For_Redraw
+  meRPM_CALC_OPT = Rpm_Calc_Opt
+  meRPM_RECS = Rpm_Recs
+  meRUN_DELAY = Run_Delay
+  meRUN_SPEED = Run_Speed
+  meScript_Path = Script_Path
+  meSHOW_ALL_KEYS = Show_All_Keys
+  meSHOW_DAILY_TIP = Show_Daily_Tip
+  meSHOW_FIELDNAME_TIPS = Show_FieldName_Tips
+  meSHOW_GREEN_BAR = Show_Green_Bar
+  meSHOW_ICONS_IN_LIST = Show_Icons_In_List
+  meSHOW_SCRIPTITEM_TIPS = Show_ScriptItem_Tips
+  meSLI_IMAGE = SLI_Image
+  meSORT_ORDER = Sort_Order
+  meSummary_Report_Font_Bold = Summary_Report_Font_Bold
+  meSummary_Report_Font_Italic = Summary_Report_Font_Italic
+  meSummary_Report_Font_Name = Summary_Report_Font_Name
+  meSummary_Report_Font_Size = Summary_Report_Font_Size
+  meTemplate_PATH = Template_Path
+  pleTextString = TextString
+  pleToolbarVisible = Toolbar_Visible
+  meTRIM_EXCEL_TXT_FLDS = Trim_Excel_Txt_Flds
+  meUNISYS_ENTER = Unisys_Enter
+  meUNISYS_ENTER_MAX_TIME = Unisys_Enter_Max_Time
+  meUSE_VAR_NICKS_FOR_CSV = Use_Var_Nicks_For_Csv
+  meVIEW_DB_CENTER = View_Db_Center
+  meVIEW_SCRIPT_CENTER = View_Script_Center
+  meY2K_PIVOT_DATE = Y2k_Pivot_Date
 End Enum
 
 Public Enum genmLicenseModel
@@ -890,8 +895,9 @@ Public Enum genmLicenseType
   ' Meanings the parts name that the members above did not hold.
   enmLicenseTypeEnterprise = 5
   enmLicenseTypeLoggedIn = 6
-  enmLicenseTypeNone = 7
-  enmLicenseTypeSingle = 8
+  enmLicenseTypeSingle = 7
+  ' Other names the parts use for the members above; each reads back as that member.
+  enmLicenseTypeNone = NoLicense
 End Enum
 
 Public Enum genmListType
@@ -905,16 +911,17 @@ Public Enum genmListType
   FixedWidthFile = 3
   TextFile = 4
   ' Meanings the parts name that the members above did not hold.
-  CSVFileList = 5
-  FFList = 6
-  FixedWidthFileList = 7
-  genmListType_CSV = 8
-  genmListType_FileFolder = 9
-  genmListType_FixedWidth = 10
-  genmListType_OrderList = 11
-  genmListType_Text = 12
-  gintLIST_STATIC = 13
-  TextFileList = 14
+  genmListType_OrderList = 5
+  ' Other names the parts use for the members above; each reads back as that member.
+  CSVFileList = CSVFile
+  genmListType_CSV = CSVFile
+  gintLIST_STATIC = Custom
+  FFList = FilesFolders
+  genmListType_FileFolder = FilesFolders
+  FixedWidthFileList = FixedWidthFile
+  genmListType_FixedWidth = FixedWidthFile
+  genmListType_Text = TextFile
+  TextFileList = TextFile
 End Enum
 
 Public Enum genmLocalBrowserStatus
@@ -933,9 +940,10 @@ Public Enum genmLockType
   StopScript = 1
   ContinueRunningScript = 2
   ' Meanings the parts name that the members above did not hold.
-  genmLockType_CONTINUE_TASK = 3
-  genmLockType_STOP_TASK = 4
-  genmLockTypeLock = 5
+  genmLockTypeLock = 3
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmLockType_CONTINUE_TASK = ContinueRunningScript
+  genmLockType_STOP_TASK = StopScript
 End Enum
 
 Public Enum genmLogTemplateRequest
@@ -955,9 +963,9 @@ Public Enum genmLoopEndAt
   ''' </summary>
   Ending = 1
   Specified = 2
-  ' Meanings the parts name that the members above did not hold.
-  genmLoopEndAtValue = 3
-  leaLastRecord = 4
+  ' Other names the parts use for the members above; each reads back as that member.
+  leaLastRecord = Ending
+  genmLoopEndAtValue = Specified
 End Enum
 
 Public Enum genmLoopGoToType
@@ -969,22 +977,22 @@ Public Enum genmLoopGoToType
   JumpForward = 5
   JumpBack = 6
   Specific = 7
-  ' Meanings the parts name that the members above did not hold.
-  genmLoopGoToType_GO_AHEAD = 8
-  genmLoopGoToType_GO_BACK = 9
-  genmLoopGoToType_GO_TO_FIRST_LOOP = 10
-  genmLoopGoToType_GO_TO_LAST_LOOP = 11
-  genmLoopGoToType_GO_TO_LOOP = 12
-  genmLoopGoToType_GO_TO_NEXT_LOOP = 13
-  genmLoopGoToType_GO_TO_PREVIOUS_LOOP = 14
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmLoopGoToType_GO_TO_FIRST_LOOP = First
+  genmLoopGoToType_GO_BACK = JumpBack
+  genmLoopGoToType_GO_AHEAD = JumpForward
+  genmLoopGoToType_GO_TO_LAST_LOOP = Last
+  genmLoopGoToType_GO_TO_NEXT_LOOP = [Next]
+  genmLoopGoToType_GO_TO_PREVIOUS_LOOP = Previous
+  genmLoopGoToType_GO_TO_LOOP = Specific
 End Enum
 
 Public Enum genmLoopStartAt
   Beginning = 1
   Specified = 2
-  ' Meanings the parts name that the members above did not hold.
-  genmLoopStartAtValue = 3
-  lsaFirstRecord = 4
+  ' Other names the parts use for the members above; each reads back as that member.
+  lsaFirstRecord = Beginning
+  genmLoopStartAtValue = Specified
 End Enum
 
 Public Enum genmLoopType
@@ -994,17 +1002,17 @@ Public Enum genmLoopType
   Unlimited = 2
   List = 3
   ' Meanings the parts name that the members above did not hold.
-  ftLoopNone = 4
-  genmLoopType_FILEFOLDERLIST = 5
-  genmLoopType_FOREVER = 6
-  genmLoopType_SPECIFICAMOUNT = 7
-  genmLoopTypeAlways = 8
-  genmLoopTypeCounter = 9
-  lptRecords = 10
+  lptRecords = 4
   ' Other names the parts use for the members above; each reads back as that member.
   ftLoopList = List
+  genmLoopType_FILEFOLDERLIST = List
   genmLoopTypeList = List
   gintLOOP_LIST = List
+  genmLoopType_SPECIFICAMOUNT = Specified
+  genmLoopTypeCounter = Specified
+  ftLoopNone = Unknown
+  genmLoopType_FOREVER = Unlimited
+  genmLoopTypeAlways = Unlimited
 End Enum
 
 Public Enum genmMainFormShowState
@@ -1022,18 +1030,20 @@ Public Enum genmMatchComparisonMethod
   BestMatchingFrontChars = 2
   BestMatchingTrailingChars = 3
   ' Meanings the parts name that the members above did not hold.
-  BestMatch_UseLevensteinAlgorithm = 4
-  CONTAINS = 5
-  enmMatchComparisonMethod_Exact = 6
-  enmMatchComparisonMethod_LeadingChars = 7
-  enmMatchComparisonMethod_TrailingChars = 8
-  giMATCHCOMPARISON_BESTMATCH = 9
-  gintMatchBestSubString = 10
-  gMCMDirectComparison = 11
-  gMCMStartsWith = 12
-  MatchingFrontChars = 13
-  MatchingTrailingChars = 14
-  PartialMatch = 15
+  CONTAINS = 4
+  Exact = 5
+  gintMatchBestSubString = 6
+  gMCMStartsWith = 7
+  PartialMatch = 8
+  ' Other names the parts use for the members above; each reads back as that member.
+  enmMatchComparisonMethod_LeadingChars = BestMatchingFrontChars
+  MatchingFrontChars = BestMatchingFrontChars
+  enmMatchComparisonMethod_TrailingChars = BestMatchingTrailingChars
+  MatchingTrailingChars = BestMatchingTrailingChars
+  BestMatch_UseLevensteinAlgorithm = BestStringMatch
+  giMATCHCOMPARISON_BESTMATCH = BestStringMatch
+  enmMatchComparisonMethod_Exact = Exact
+  gMCMDirectComparison = Exact
 End Enum
 
 Public Enum genmMenuType
@@ -1044,9 +1054,10 @@ Public Enum genmMenuType
   MenuBar = 3      '(TOP-LEVEL MENUITEMS, ALL SUBMENUITEMS FOR ANY EXPANDED MENUITEMS)
   PopupMenu = 4
   ' Meanings the parts name that the members above did not hold.
-  genmMenuTypeDefault = 5
-  Paste_ = 6
-  Popup = 7
+  Paste_ = 5
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmMenuTypeDefault = FullMenu
+  Popup = PopupMenu
 End Enum
 
 Public Enum genmMonthTotal
@@ -1076,18 +1087,19 @@ Public Enum genmMonthTotal
   genmMonthTotal_ThursdaysCurrentMonth = 22
   genmMonthTotal_ThursdaysNextMonth = 23
   genmMonthTotal_ThursdaysPreviousMonth = 24
-  genmMonthTotalCurrentWeekDays = 25
-  genmMonthTotalCurrentWeekEndDays = 26
-  genmMonthTotalCurrentWeeks = 27
-  genmMonthTotalCurrentWholeWeeks = 28
-  genmMonthTotalNextWeekDays = 29
-  genmMonthTotalNextWeekEndDays = 30
-  genmMonthTotalNextWeeks = 31
-  genmMonthTotalNextWholeWeeks = 32
-  genmMonthTotalPreviousWeekDays = 33
-  genmMonthTotalPreviousWeekEndDays = 34
-  genmMonthTotalPreviousWeeks = 35
-  genmMonthTotalPreviousWholeWeeks = 36
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmMonthTotalCurrentWholeWeeks = FullWeeks
+  genmMonthTotalNextWholeWeeks = NextMonthFullWeeks
+  genmMonthTotalNextWeekDays = NextMonthWeekDays
+  genmMonthTotalNextWeekEndDays = NextMonthWeekendDays
+  genmMonthTotalNextWeeks = NextMonthWeeks
+  genmMonthTotalPreviousWholeWeeks = PreviousMonthFullWeeks
+  genmMonthTotalPreviousWeekDays = PreviousMonthWeekDays
+  genmMonthTotalPreviousWeekEndDays = PreviousMonthWeekendDays
+  genmMonthTotalPreviousWeeks = PreviousMonthWeeks
+  genmMonthTotalCurrentWeekDays = WeekDays
+  genmMonthTotalCurrentWeekEndDays = WeekendDays
+  genmMonthTotalCurrentWeeks = Weeks
 End Enum
 
 Public Enum genmMouseButton
@@ -1095,13 +1107,12 @@ Public Enum genmMouseButton
   LeftButton = 1
   RightButton = 2
   MiddleButton = 3
-  ' Meanings the parts name that the members above did not hold.
-  genmMouseButton_LEFT = 4
-  genmMouseButton_MIDDLE = 5
-  genmMouseButton_RIGHT = 6
-  mbuLeft = 7
   ' Other names the parts use for the members above; each reads back as that member.
-  MouseButtonLeft = genmMouseButton_LEFT
+  genmMouseButton_LEFT = LeftButton
+  mbuLeft = LeftButton
+  MouseButtonLeft = LeftButton
+  genmMouseButton_MIDDLE = MiddleButton
+  genmMouseButton_RIGHT = RightButton
 End Enum
 
 Public Enum genmMoveCursorHorizontalChange
@@ -1114,26 +1125,25 @@ Public Enum genmMoveCursorHorizontalChange
   MoveLeft = 2
   MoveToFirstCol = 3
   MoveToLastCol = 4
-  ' Meanings the parts name that the members above did not hold.
-  Decrease = 5
-  [End] = 6
-  genmMoveCursorHorizontalChange_FIRST_COLUMN = 7
-  genmMoveCursorHorizontalChange_LAST_COLUMN = 8
-  genmMoveCursorHorizontalChange_NONE = 9
-  Home = 10
-  Increase = 11
   ' Other names the parts use for the members above; each reads back as that member.
+  Decrease = MoveLeft
   genmMoveCursorHorizontalChange_LEFT = MoveLeft
   genmMoveCursorHorizontalChange_RIGHT = MoveRight
+  Increase = MoveRight
+  genmMoveCursorHorizontalChange_FIRST_COLUMN = MoveToFirstCol
+  Home = MoveToFirstCol
+  [End] = MoveToLastCol
+  genmMoveCursorHorizontalChange_LAST_COLUMN = MoveToLastCol
+  genmMoveCursorHorizontalChange_NONE = NoChange
 End Enum
 
 Public Enum genmMoveCursorMoveType
   MoveToTarget = 1
   MoveRelativeToTarget = 2
-  ' Meanings the parts name that the members above did not hold.
-  genmMoveCursorMoveType_EXACT_POS = 3
-  genmMoveCursorMoveType_RELATIVE_POS = 4
-  RelativePosition = 5
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmMoveCursorMoveType_RELATIVE_POS = MoveRelativeToTarget
+  RelativePosition = MoveRelativeToTarget
+  genmMoveCursorMoveType_EXACT_POS = MoveToTarget
 End Enum
 
 Public Enum genmMoveCursorOption
@@ -1151,15 +1161,14 @@ Public Enum genmMoveCursorVerticalChange
   MoveUp = 2
   MoveToFirstRow = 3
   MoveToLastRow = 4
-  ' Meanings the parts name that the members above did not hold.
-  Decrease = 5
-  [End] = 6
-  genmMoveCursorVerticalChange_FIRST_ROW = 7
-  genmMoveCursorVerticalChange_LAST_ROW = 8
-  Home = 9
-  Increase = 10
   ' Other names the parts use for the members above; each reads back as that member.
   genmMoveCursorVerticalChange_DOWN = MoveDown
+  Increase = MoveDown
+  genmMoveCursorVerticalChange_FIRST_ROW = MoveToFirstRow
+  Home = MoveToFirstRow
+  [End] = MoveToLastRow
+  genmMoveCursorVerticalChange_LAST_ROW = MoveToLastRow
+  Decrease = MoveUp
   genmMoveCursorVerticalChange_UP = MoveUp
 End Enum
 
@@ -1171,29 +1180,28 @@ Public Enum genmMoveHighlight
   Down = 4
   Left = 5
   Right = 6
-  ' Meanings the parts name that the members above did not hold.
-  ColNum_MoveLeft = 7
-  ColNum_MoveRight = 8
-  genmMoveHighlightFirstCol = 9
-  genmMoveHighlightFirstRow = 10
-  genmMoveHighlightLastCol = 11
-  genmMoveHighlightLastRow = 12
-  genmMoveHighlightSame = 13
-  mhlDown = 14
-  RowNum_MoveDown = 15
-  RowNum_MoveUp = 16
   ' Other names the parts use for the members above; each reads back as that member.
   genmMoveHighlightDown = Down
   gintMOVEHIGHLIGHT_DOWN = Down
+  mhlDown = Down
+  RowNum_MoveDown = Down
+  genmMoveHighlightFirstCol = First
+  genmMoveHighlightFirstRow = First
   gintMOVEHIGHLIGHT_FIRST = First
+  genmMoveHighlightLastCol = Last
+  genmMoveHighlightLastRow = Last
   gintMOVEHIGHLIGHT_LAST = Last
+  ColNum_MoveLeft = Left
   genmMoveHighlightLeft = Left
   gintMOVEHIGHLIGHT_LEFT = Left
+  genmMoveHighlightSame = NoChange
   gintMOVEHIGHLIGHT_NOCHANGE = NoChange
+  ColNum_MoveRight = Right
   genmMoveHighlightRight = Right
   gintMOVEHIGHLIGHT_RIGHT = Right
   genmMoveHighlightUp = Up
   gintMOVEHIGHLIGHT_UP = Up
+  RowNum_MoveUp = Up
 End Enum
 
 Public Enum genmMoveMouseType
@@ -1202,10 +1210,10 @@ Public Enum genmMoveMouseType
   MoveToTarget = 1
   MoveToScreenPos = 2
   MoveRelativeToCurrentPos = 3
-  ' Meanings the parts name that the members above did not hold.
-  genmMoveMouseType_AT_POS = 4
-  genmMoveMouseType_AT_TARGET = 5
-  genmMoveMouseType_RELATIVE_POS = 6
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmMoveMouseType_RELATIVE_POS = MoveRelativeToCurrentPos
+  genmMoveMouseType_AT_POS = MoveToScreenPos
+  genmMoveMouseType_AT_TARGET = MoveToTarget
 End Enum
 
 Public Enum genmMoveWindowLocation
@@ -1224,22 +1232,22 @@ Public Enum genmMoveWindowLocation
   CenteredBottom = 12
   SpecificLocation = 13
   ' Meanings the parts name that the members above did not hold.
-  genmMoveWindowLocation_BOTTOMLEFTCORNER = 14
-  genmMoveWindowLocation_BOTTOMRIGHTCORNER = 15
-  genmMoveWindowLocation_CENTER = 16
-  genmMoveWindowLocation_CENTER_BOTTOM = 17
-  genmMoveWindowLocation_CENTER_LEFT = 18
-  genmMoveWindowLocation_CENTER_RIGHT = 19
-  genmMoveWindowLocation_CENTER_TOP = 20
-  genmMoveWindowLocation_SPECIFIC_POS = 21
-  genmMoveWindowLocation_TOPLEFTCORNER = 22
-  genmMoveWindowLocation_TOPRIGHTCORNER = 23
-  mwlLeft = 24
+  mwlLeft = 14
   ' Other names the parts use for the members above; each reads back as that member.
+  genmMoveWindowLocation_BOTTOMLEFTCORNER = BottomLeft
   genmMoveWindowLocation_BOTTOMMIDDLE = BottomMiddle
+  genmMoveWindowLocation_BOTTOMRIGHTCORNER = BottomRight
+  genmMoveWindowLocation_CENTER = Centered
+  genmMoveWindowLocation_CENTER_BOTTOM = CenteredBottom
+  genmMoveWindowLocation_CENTER_LEFT = CenteredLeft
+  genmMoveWindowLocation_CENTER_RIGHT = CenteredRight
+  genmMoveWindowLocation_CENTER_TOP = CenteredTop
   genmMoveWindowLocation_LEFTMIDDLE = LeftMiddle
   genmMoveWindowLocation_RIGHTMIDDLE = RightMiddle
+  genmMoveWindowLocation_SPECIFIC_POS = SpecificLocation
+  genmMoveWindowLocation_TOPLEFTCORNER = TopLeft
   genmMoveWindowLocation_TOPMIDDLE = TopMiddle
+  genmMoveWindowLocation_TOPRIGHTCORNER = TopRight
 End Enum
 
 Public Enum genmMsgBoxResult
@@ -1254,10 +1262,9 @@ Public Enum genmMsgBoxResult
   Ignore = 5
   Yes = 6
   No = 7
-  ' Meanings the parts name that the members above did not hold.
-  mmrCancel = 8
-  mmrOK = 9
   ' Other names the parts use for the members above; each reads back as that member.
+  mmrCancel = Cancel
+  mmrOK = OK
   genmMsgBoxResultYes = Yes
 End Enum
 
@@ -1278,27 +1285,26 @@ Public Enum genmMultiSelectAction
   ApplyEmulatorConnection = 13
   ApplyFtpConnection = 14
   ApplyPdfConnection = 15
-  ' Meanings the parts name that the members above did not hold.
-  genmMultiSelectAction_Color = 16
-  genmMultiSelectAction_Disabled = 17
-  genmMultiSelectAction_Locked = 18
-  genmMultiSelectActionMakeInactive = 19
-  genmMultiSelectActionSetEmulatorConnectionID = 20
-  genmMultiSelectActionSetFtpConnectionID = 21
-  genmMultiSelectActionSetPdfConnectionID = 22
-  genmMultiSelectActionSetWorkbookID = 23
   ' Other names the parts use for the members above; each reads back as that member.
+  genmMultiSelectActionSetEmulatorConnectionID = ApplyEmulatorConnection
+  genmMultiSelectActionSetFtpConnectionID = ApplyFtpConnection
+  genmMultiSelectActionSetPdfConnectionID = ApplyPdfConnection
+  genmMultiSelectActionSetWorkbookID = ApplyWorkbookConnection
   genmMultiSelectAction_Breakpoint = Breakpoint
   genmMultiSelectActionBreakpoint = Breakpoint
+  genmMultiSelectAction_Color = ChangeColor
   genmMultiSelectActionChangeColor = ChangeColor
   genmMultiSelectActionCopy = Copy
   genmMultiSelectActionCut = Cut
   genmMultiSelectActionDelete = Delete
   genmMultiSelectActionInsert = Insert
+  genmMultiSelectAction_Locked = Lock
   genmMultiSelectActionLock = Lock
   genmMultiSelectActionMoveDown = MoveDown
   genmMultiSelectActionMoveUp = MoveUp
   genmMultiSelectActionPaste = Paste
+  genmMultiSelectAction_Disabled = Skip
+  genmMultiSelectActionMakeInactive = Skip
 End Enum
 
 Public Enum genmMultiTargetFormView
@@ -1354,11 +1360,10 @@ Public Enum genmMuteUnmuteType
   Unmute = 1
   ToggleMute = 2
   _maxValue = 2
-  ' Meanings the parts name that the members above did not hold.
-  genmMuteUnmuteType_TOGGLE = 3
-  MuteSound = 4
   ' Other names the parts use for the members above; each reads back as that member.
   genmMuteUnmuteType_MUTE = Mute
+  MuteSound = Mute
+  genmMuteUnmuteType_TOGGLE = ToggleMute
   genmMuteUnmuteType_UNMUTE = Unmute
 End Enum
 
@@ -1375,18 +1380,18 @@ Public Enum genmNavigateWebType
   Refresh = 4
   _maxValue = 4
   ' Meanings the parts name that the members above did not hold.
-  genmNavigateWebType_SPECIFIC = 5
-  gintNAVIGATEWEB_ABSOLUTEURL = 6
-  gintNAVIGATEWEB_BACK = 7
-  gintNAVIGATEWEB_FWD = 8
-  gintNAVIGATEWEB_HOMEPAGE = 9
-  NavigateDocExisting = 10
+  NavigateDocExisting = 5
   ' Other names the parts use for the members above; each reads back as that member.
   genmNavigateWebType_HOME = Home
+  gintNAVIGATEWEB_HOMEPAGE = Home
   genmNavigateWebType_NEXT = [Next]
+  gintNAVIGATEWEB_FWD = [Next]
   genmNavigateWebType_PREVIOUS = Previous
+  gintNAVIGATEWEB_BACK = Previous
   genmNavigateWebType_REFRESH = Refresh
   gintNAVIGATEWEB_REFRESH = Refresh
+  genmNavigateWebType_SPECIFIC = SpecificURL
+  gintNAVIGATEWEB_ABSOLUTEURL = SpecificURL
 End Enum
 
 Public Enum genmNegFormat
@@ -1417,10 +1422,10 @@ Public Enum genmNextDay
   genmNextDay_Thursday = 14
   genmNextDay_Tuesday = 15
   genmNextDay_Wednesday = 16
-  NextDayAbbreviation = 17
-  NextDayDate = 18
-  NextDayName = 19
   ' Other names the parts use for the members above; each reads back as that member.
+  NextDayAbbreviation = DayAbbreviation
+  NextDayDate = DayDate
+  NextDayName = DayName
   NextWeekDayAbbreviation = WeekDayAbbreviation
   NextWeekDayDate = WeekDayDate
   NextWeekDayName = WeekDayName
@@ -1442,14 +1447,13 @@ Public Enum genmObjectType
   Pkg_TargetAppInfo = 3
   Pkg_MenuItem = 4
   Pkg_Action = 5
-  ' Meanings the parts name that the members above did not hold.
-  genmObjectTypeApp_Info = 6
-  genmObjectTypeMenuItem = 7
-  genmObjectTypePackageAction = 8
-  genmObjectTypePackageButton = 9
-  IntegrationPkg = 10
   ' Other names the parts use for the members above; each reads back as that member.
   genmObjectTypeIntegrationPackage = IntegrationPackage
+  IntegrationPkg = IntegrationPackage
+  genmObjectTypePackageAction = Pkg_Action
+  genmObjectTypePackageButton = Pkg_Button
+  genmObjectTypeMenuItem = Pkg_MenuItem
+  genmObjectTypeApp_Info = Pkg_TargetAppInfo
 End Enum
 
 Public Enum genmObject_Property_Table
@@ -1460,21 +1464,22 @@ Public Enum genmObject_Property_Table
   [Date] = 5
   Img = 6
   ' Meanings the parts name that the members above did not hold.
-  BOOLEAN_PROPERTY_TABLE = 7
-  DATE_PROPERTY_TABLE = 8
-  DOUBLE_PROPERTY_TABLE = 9
-  gco_Action = 10
-  gco_Task = 11
-  genmCommon_Property_Table = 12
-  genmMain_Property_Table = 13
-  genmMeta_Property_Table = 14
-  genmObject_Property_Table_GenericBooleanProperty = 15
-  genmObject_Property_Table_GenericLongProperty = 16
-  genmObject_Property_Table_GenericStringProperty = 17
-  IMAGE_PROPERTY_TABLE = 18
-  LONG_PROPERTY_TABLE = 19
-  mObjectProperty = 20
-  STRING_PROPERTY_TABLE = 21
+  gco_Action = 7
+  gco_Task = 8
+  genmCommon_Property_Table = 9
+  genmMain_Property_Table = 10
+  genmMeta_Property_Table = 11
+  mObjectProperty = 12
+  ' Other names the parts use for the members above; each reads back as that member.
+  BOOLEAN_PROPERTY_TABLE = Bln
+  genmObject_Property_Table_GenericBooleanProperty = Bln
+  DATE_PROPERTY_TABLE = [Date]
+  DOUBLE_PROPERTY_TABLE = Dbl
+  IMAGE_PROPERTY_TABLE = Img
+  genmObject_Property_Table_GenericLongProperty = Lng
+  LONG_PROPERTY_TABLE = Lng
+  genmObject_Property_Table_GenericStringProperty = Str
+  STRING_PROPERTY_TABLE = Str
 End Enum
 
 Public Enum genmOpMode
@@ -1486,18 +1491,18 @@ Public Enum genmOpMode
   ceExact = 4
   Edit = 5
   enm_Front_Office = 6
-  eOM_Background = 7
-  eOM_Default = 8
-  gintOPMODE_WORKBENCH = 9
-  menmUserMode = 10
-  None = 11
-  NORMAL = 12
-  RunOnly = 13
+  gintOPMODE_WORKBENCH = 7
+  menmUserMode = 8
+  None = 9
+  RunOnly = 10
   ' Other names the parts use for the members above; each reads back as that member.
   eOM_DDE = DDE
+  eOM_Default = Interactive
+  NORMAL = Interactive
+  OpModeNormal = Interactive
   enumNone = None
   genmOpMode_None = None
-  OpModeNormal = NORMAL
+  eOM_Background = Silent
 End Enum
 
 Public Enum genmOpenDataStartAt
@@ -1547,39 +1552,40 @@ Public Enum genmOperatingSystem
   UnknownWin32NT = 18      'Win32NT
   WinCE = 19
   ' Meanings the parts name that the members above did not hold.
-  gOS_VistaX64 = 20
-  gOS_VistaX86 = 21
-  gOS_Win7x64 = 22
-  Mac = 23
-  opsWindows10 = 24
-  opsWindows7 = 25
-  opsWindows8 = 26
-  UNDEFINED = 27
-  Win10 = 28
-  Win2k = 29
-  Win2k3 = 30
-  Win32S = 31
-  Win8_1 = 32
-  Win9x = 33
-  WinNT = 34
-  WinNT4 = 35
-  WinVista = 36
-  WINXP_or_LATER = 37
+  Win10 = 20
+  Win32S = 21
+  Win8_1 = 22
+  Win9x = 23
+  WinNT = 24
+  WINXP_or_LATER = 25
+  ' Other names the parts use for the members above; each reads back as that member.
+  Mac = MacOSX
+  UNDEFINED = Unknown
+  gOS_VistaX64 = Vista
+  gOS_VistaX86 = Vista
+  WinVista = Vista
+  opsWindows10 = Win10
+  Win2k = Win2000
+  Win2k3 = Win2003
+  gOS_Win7x64 = Win7
+  opsWindows7 = Win7
+  opsWindows8 = Win8
+  WinNT4 = WinNT40
 End Enum
 
 Public Enum genmOperatingSystemBitness
   Unknown = 0
   Bit32 = 1
   Bit64 = 2
-  ' Meanings the parts name that the members above did not hold.
-  enum32BIt = 3
-  enum64BIt = 4
-  genmWindowsBitness_32 = 5
-  genmWindowsBitness_64 = 6
-  giSYSBITNESS_32Bit = 7
-  giSYSBITNESS_64Bit = 8
-  m32Bit = 9
-  m64Bit = 10
+  ' Other names the parts use for the members above; each reads back as that member.
+  enum32BIt = Bit32
+  genmWindowsBitness_32 = Bit32
+  giSYSBITNESS_32Bit = Bit32
+  m32Bit = Bit32
+  enum64BIt = Bit64
+  genmWindowsBitness_64 = Bit64
+  giSYSBITNESS_64Bit = Bit64
+  m64Bit = Bit64
 End Enum
 
 Public Enum genmPDFDocState
@@ -1592,8 +1598,8 @@ Public Enum genmPDFDocState
   DocState_Protected = 1
   DocState_Empty = 2
   DocState_Unavailable = 3
-  ' Meanings the parts name that the members above did not hold.
-  Unknown = 4
+  ' Other names the parts use for the members above; each reads back as that member.
+  Unknown = INVALID
 End Enum
 
 Public Enum genmPDFDomNodeType
@@ -1709,18 +1715,18 @@ Public Enum genmPackageActionTypes
   LaunchApplication = 2
   LaunchURL = 3
   ' Meanings the parts name that the members above did not hold.
-  enmNone = 4
-  genmPackageActionType_Submodule = 5
-  PackageActType_LaunchURL = 6
-  PackageActType_RunApp = 7
-  PackageActType_RunTask = 8
-  paLaunchApp = 9
-  paLaunchURL = 10
-  paRunTask = 11
+  genmPackageActionType_Submodule = 4
   ' Other names the parts use for the members above; each reads back as that member.
   enmLaunchApplication = LaunchApplication
+  PackageActType_RunApp = LaunchApplication
+  paLaunchApp = LaunchApplication
   enmLaunchURL = LaunchURL
+  PackageActType_LaunchURL = LaunchURL
+  paLaunchURL = LaunchURL
   enmRunTask = RunTask
+  PackageActType_RunTask = RunTask
+  paRunTask = RunTask
+  enmNone = Unknown
 End Enum
 
 Public Enum genmPackageButtonLocation
@@ -1730,8 +1736,8 @@ Public Enum genmPackageButtonLocation
   ClientArea = 2
   MenuBar = 3
   StatusBar = 4
-  ' Meanings the parts name that the members above did not hold.
-  genmPackageButtonLocation_empty = 5
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmPackageButtonLocation_empty = Unknown
 End Enum
 
 Public Enum genmPackageButtonStyle
@@ -1741,7 +1747,8 @@ Public Enum genmPackageButtonStyle
   Custom = 2
   ' Meanings the parts name that the members above did not hold.
   BtnStyle_IconAndText = 3
-  genmPackageButtonStyle_empty = 4
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmPackageButtonStyle_empty = Unknown
 End Enum 'genmPackageButtonStyle
 
 Public Enum genmPackageButtonType
@@ -1749,12 +1756,12 @@ Public Enum genmPackageButtonType
 
   HotButton = 1
   MenuButton = 2
-  ' Meanings the parts name that the members above did not hold.
-  btButtonAction = 3
-  btMenu = 4
-  BtnType_HotButton = 5
-  BtnType_MenuButton = 6
-  genmPackageButtonType_empty = 7
+  ' Other names the parts use for the members above; each reads back as that member.
+  btButtonAction = HotButton
+  BtnType_HotButton = HotButton
+  btMenu = MenuButton
+  BtnType_MenuButton = MenuButton
+  genmPackageButtonType_empty = Unknown
 End Enum 'genmPackageButtonType
 
 Public Enum genmPackageMenuItemType
@@ -1763,14 +1770,14 @@ Public Enum genmPackageMenuItemType
   Action = 1
   Divider = 2
   Parent = 3
-  ' Meanings the parts name that the members above did not hold.
-  Enum_Empty_Item = 4
-  genmPackageMenuItemType_Empty = 5
-  MenuItemType_MenuItem = 6
-  MenuItemType_Separator = 7
-  MenuItemType_SubMenuItem = 8
-  RegularMenuItem = 9
-  SubMenuItem = 10
+  ' Other names the parts use for the members above; each reads back as that member.
+  MenuItemType_MenuItem = Action
+  RegularMenuItem = Action
+  MenuItemType_Separator = Divider
+  MenuItemType_SubMenuItem = Parent
+  SubMenuItem = Parent
+  Enum_Empty_Item = Unknown
+  genmPackageMenuItemType_Empty = Unknown
 End Enum 'genmPackageMenuItemType
 
 Public Enum genmPackagePresetIcons
@@ -1841,10 +1848,11 @@ Public Enum genmPackagePresetIcons
   Windows = 63
   ' Meanings the parts name that the members above did not hold.
   genmPackagePresetIcon_FTLogo = 64
-  genmPackagePresetIcons_Empty = 65
-  Icon_0 = 66
-  None = 67
-  [Nothing] = 68
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmPackagePresetIcons_Empty = Unknown
+  Icon_0 = Unknown
+  None = Unknown
+  [Nothing] = Unknown
 End Enum 'genmPackagePresetIcons
 
 Public Enum genmPadImageColor
@@ -1873,41 +1881,41 @@ Public Enum genmPadImageType
   PadAllSides = 114
   PadTopBottomLeftRight = 115
   ' Meanings the parts name that the members above did not hold.
-  genmImageType_ALL = 116
-  genmImageType_BOTTOM = 117
-  genmImageType_LEFT = 118
-  genmImageType_LEFT_BOTTOM = 119
-  genmImageType_LEFT_RIGHT = 120
-  genmImageType_LEFT_RIGHT_BOTTOM = 121
-  genmImageType_LEFT_RIGHT_TOP = 122
-  genmImageType_RIGHT = 123
-  genmImageType_RIGHT_BOTTOM = 124
-  genmImageType_RIGHT_TOP = 125
-  genmImageType_TOP = 126
-  genmImageType_TOP_BOTTOM = 127
-  genmImageType_TOP_BOTTOM_LEFT = 128
-  genmImageType_TOP_BOTTOM_LEFT_RIGHT = 129
-  genmImageType_TOP_BOTTOM_RIGHT = 130
-  genmImageType_TOP_LEFT = 131
-  Height = 132
-  HeightLeft = 133
-  HeightTop = 134
-  HeightWidthAnamorphic = 135
-  HeightWidthAspect = 136
-  NinetyDegrees = 137
-  None = 138
-  TopBottom = 139
-  TopLeft = 140
-  TopRight = 141
-  TopTop = 142
-  Width = 143
-  WidthLeft = 144
-  WidthRight = 145
+  Height = 116
+  HeightLeft = 117
+  HeightTop = 118
+  HeightWidthAnamorphic = 119
+  HeightWidthAspect = 120
+  NinetyDegrees = 121
+  TopBottom = 122
+  TopLeft = 123
+  TopRight = 124
+  TopTop = 125
+  Width = 126
+  WidthLeft = 127
+  WidthRight = 128
   ' Other names the parts use for the members above; each reads back as that member.
+  genmImageType_ALL = PadAllSides
   Bottom = PadBottom
+  genmImageType_BOTTOM = PadBottom
+  genmImageType_LEFT_BOTTOM = PadBottomAndLeft
+  genmImageType_RIGHT_BOTTOM = PadBottomAndRight
+  genmImageType_LEFT = PadLeft
   Left = PadLeft
+  genmImageType_LEFT_RIGHT = PadLeftAndRight
+  genmImageType_LEFT_RIGHT_BOTTOM = PadLeftRightBottom
+  genmImageType_LEFT_RIGHT_TOP = PadLeftRightTop
+  genmImageType_RIGHT = PadRight
   Right = PadRight
+  genmImageType_TOP = PadTop
   Top = PadTop
+  genmImageType_TOP_BOTTOM = PadTopAndBottom
+  genmImageType_TOP_LEFT = PadTopAndLeft
+  genmImageType_RIGHT_TOP = PadTopAndRight
+  genmImageType_TOP_BOTTOM_LEFT = PadTopBottomLeft
+  genmImageType_TOP_BOTTOM_LEFT_RIGHT = PadTopBottomLeftRight
+  genmImageType_TOP_BOTTOM_RIGHT = PadTopBottomRight
+  None = Unknown
 End Enum
 
 Public Enum genmParameterType
@@ -1919,30 +1927,29 @@ Public Enum genmParameterType
   ''' Value 4 is unused, so a stored 4 converts to no named member.
   ''' </summary>
   Variable = 5
-  ' Meanings the parts name that the members above did not hold.
-  AnyParameter = 6
-  BooleanParameter = 7
-  CharacterParameter = 8
-  genmParameterTypeBool = 9
-  genmParameterTypeNumeric = 10
-  genmParameterTypeVariant = 11
-  intPARAM_BOOLEAN = 12
-  intPARAM_NUMERIC = 13
-  intPARAM_STRING = 14
-  NumericParameter = 15
-  ptString = 16
   ' Other names the parts use for the members above; each reads back as that member.
-  genmParameterTypeString = ptString
+  BooleanParameter = [Boolean]
+  genmParameterTypeBool = [Boolean]
+  intPARAM_BOOLEAN = [Boolean]
+  genmParameterTypeNumeric = Number
+  intPARAM_NUMERIC = Number
+  NumericParameter = Number
+  CharacterParameter = Text
+  genmParameterTypeString = Text
+  intPARAM_STRING = Text
+  ptString = Text
+  AnyParameter = Variable
+  genmParameterTypeVariant = Variable
 End Enum
 
 Public Enum genmPdfApp
   Unknown = 0
   AdobeAcrobat = 1
   AdobeReader = 2
-  ' Meanings the parts name that the members above did not hold.
-  genmPdfApp_Acrobat = 3
-  genmPdfApp_AcroRead32 = 4
-  genmPdfApp_Reader = 5
+  ' Other names the parts use for the members above; each reads back as that member.
+  genmPdfApp_Acrobat = AdobeAcrobat
+  genmPdfApp_AcroRead32 = AdobeReader
+  genmPdfApp_Reader = AdobeReader
 End Enum
 
 Public Enum genmPhoneCarrier
@@ -1966,8 +1973,6 @@ Public Enum genmPhoneCarrier
   USCellular = 11
   Verizon = 12
   VirginMobile = 13
-  ' Meanings the parts name that the members above did not hold.
-  pcaVerizon = 14
   ' Other names the parts use for the members above; each reads back as that member.
   genmPhoneCarrier_Alltel = Alltel
   genmPhoneCarrier_ATT = ATT
@@ -1982,16 +1987,16 @@ Public Enum genmPhoneCarrier
   genmPhoneCarrier_TracFone = TracFone
   genmPhoneCarrier_USCellular = USCellular
   genmPhoneCarrier_Verizon = Verizon
+  pcaVerizon = Verizon
   genmPhoneCarrier_VirginMobile = VirginMobile
 End Enum
 
 Public Enum genmPhoneCarrierRegion
   Unknown = 0
   USA = 1
-  ' Meanings the parts name that the members above did not hold.
-  genmPhoneCarrierRegion_US = 2
   ' Other names the parts use for the members above; each reads back as that member.
   genmPhoneCarrierRegion_Unknown = Unknown
+  genmPhoneCarrierRegion_US = USA
 End Enum
 
 Public Enum genmPixelExistsAnchor
@@ -2006,8 +2011,8 @@ Public Enum genmPixelExistsAnchor
   BottomLeft = 7
   Bottom = 8
   BottomRight = 9
-  ' Meanings the parts name that the members above did not hold.
-  canTopLeft = 10
+  ' Other names the parts use for the members above; each reads back as that member.
+  canTopLeft = TopLeft
 End Enum
 
 Public Enum genmPixelExistsColorType
@@ -2016,8 +2021,9 @@ Public Enum genmPixelExistsColorType
   Color = 1
   BW = 2
   ' Meanings the parts name that the members above did not hold.
-  BlackandWhite = 3
-  pctSimilar = 4
+  pctSimilar = 3
+  ' Other names the parts use for the members above; each reads back as that member.
+  BlackandWhite = BW
 End Enum
 
 Public Enum genmPrefDataType
@@ -2038,27 +2044,26 @@ Public Enum genmPrefDataType
 
 
   Image = 9
-  ' Meanings the parts name that the members above did not hold.
-  [Boolean] = 10
-  eIntegerPref = 11
-  eptNumber = 12
-  genmPrefDataType_Bool = 13
-  genmPrefDataType_Byte = 14
-  genmPrefDataType_Date = 15
-  genmPrefDataType_Double = 16
-  genmPrefDataType_Short = 17
-  genmPrefDataType_Single = 18
-  genmPrefDataType_String = 19
-  pldtBoolean = 20
-  pldtByte = 21
-  pldtDate = 22
-  pldtDouble = 23
-  pldtInteger = 24
-  pldtShort = 25
-  pldtSingle = 26
-  pldtString = 27
   ' Other names the parts use for the members above; each reads back as that member.
+  [Boolean] = Bln
+  genmPrefDataType_Bool = Bln
+  pldtBoolean = Bln
+  genmPrefDataType_Byte = Byt
+  pldtByte = Byt
+  genmPrefDataType_Date = Dat
+  pldtDate = Dat
+  genmPrefDataType_Double = Dbl
+  pldtDouble = Dbl
+  eIntegerPref = Int
+  eptNumber = Int
   genmPrefDataType_Int = Int
+  pldtInteger = Int
+  genmPrefDataType_Short = Lng
+  pldtShort = Lng
+  genmPrefDataType_Single = Sng
+  pldtSingle = Sng
+  genmPrefDataType_String = Str
+  pldtString = Str
   genmPrefDataType_Unknown = Unknown
 End Enum
 
@@ -2081,10 +2086,10 @@ Public Enum genmPreviousDay
   genmPreviousDay_Thursday = 14
   genmPreviousDay_Tuesday = 15
   genmPreviousDay_Wednesday = 16
-  PreviousDayAbbreviation = 17
-  PreviousDayDate = 18
-  PreviousDayName = 19
   ' Other names the parts use for the members above; each reads back as that member.
+  PreviousDayAbbreviation = DayAbbreviation
+  PreviousDayDate = DayDate
+  PreviousDayName = DayName
   PreviousWeekDayAbbreviation = WeekDayAbbreviation
   PreviousWeekDayDate = WeekDayDate
   PreviousWeekDayName = WeekDayName
@@ -2105,17 +2110,17 @@ Public Enum genmProduct
   CRM = 7
   FOXTROTBOTV = 8
   FOXTROTX = 9
-  FTAT = 10
-  FTBase = 11
-  FTLE = 12
-  Laser = 13
-  ProductFTO = 14
-  ProductFTX = 15
-  ProductLE = 16
-  PTP1828 = 17
+  Laser = 10
+  ProductFTX = 11
+  PTP1828 = 12
   ' Other names the parts use for the members above; each reads back as that member.
+  FTBase = Foxtrot
+  FTO = Foxtrot
+  ProductFTO = Foxtrot
+  FTAT = FoxtrotAT
   enmProduct_FoxtrotExtender = FoxtrotExtender
-  FTO = ProductFTO
+  FTLE = FoxtrotLegacy
+  ProductLE = FoxtrotLegacy
   FTX = ProductFTX
 End Enum
 
@@ -2128,7 +2133,8 @@ Public Enum genmProductVersionUpdate
   UnsupportedVersion = 5
   ' Meanings the parts name that the members above did not hold.
   gintOpenNewerOfficialVersion = 6
-  None = 7
+  ' Other names the parts use for the members above; each reads back as that member.
+  None = Unknown
 End Enum
 
 Public Enum genmProfileType
@@ -2140,14 +2146,14 @@ Public Enum genmProfileType
   StandardProfile = 1
   ActiveDirectoryProfile = 2
   ' Meanings the parts name that the members above did not hold.
-  App_User = 3
-  App_User_AD = 4
-  enmProfileType_Standard = 5
-  GroupProfileType = 6
-  ptSystem = 7
-  ptUser = 8
+  GroupProfileType = 3
   ' Other names the parts use for the members above; each reads back as that member.
-  System = ptSystem
+  App_User_AD = ActiveDirectoryProfile
+  App_User = StandardProfile
+  enmProfileType_Standard = StandardProfile
+  ptUser = StandardProfile
+  ptSystem = SystemAccount
+  System = SystemAccount
 End Enum
 
 Public Enum genmProjectPropertiesView
@@ -2172,46 +2178,46 @@ Public Enum genmPropertyDataType
   Sng = 8
   Byt = 9
   ' Meanings the parts name that the members above did not hold.
-  BOOLEAN_DATA = 10
-  DATE_DATA = 11
-  DOUBLE_DATA = 12
-  dtypBool = 13
-  dtypByte = 14
-  dtypDate = 15
-  dtypDouble = 16
-  dtypInt16 = 17
-  dtypInt32 = 18
-  dtypObject = 19
-  dtypSingle = 20
-  dtypString = 21
-  enmPropertyDataType_IsBoolean = 22
-  enmPropertyDataType_IsDouble = 23
-  enmPropertyDataType_IsImage = 24
-  enmPropertyDataType_IsLong = 25
-  enmPropertyDataType_IsString = 26
-  gencPropIntegerNumber = 27
-  GENM_DATA_TYPE_BOOLEAN = 28
-  GENM_DATA_TYPE_FLOAT = 29
-  GENM_DATA_TYPE_INTEGER = 30
-  GENM_DATA_TYPE_PICTURE = 31
-  genmBoolType = 32
-  genmEnmType = 33
-  genmStrType = 34
-  giDataType_Int = 35
-  LONG_DATA = 36
-  PropDataTypeLong = 37
-  PropDataTypeString = 38
-  ptyDTBoolean = 39
-  ptyDTString = 40
-  STRING_DATA = 41
-  VTYPE_Boolean = 42
-  VTYPE_Byte = 43
-  VTYPE_CHAR = 44
-  VTYPE_Date = 45
-  VTYPE_Integer = 46
-  VTYPE_Long = 47
-  VTYPE_Numeric = 48
-  VTYPE_Single = 49
+  dtypObject = 10
   ' Other names the parts use for the members above; each reads back as that member.
-  GENM_DATA_TYPE_STRING = PropDataTypeString
+  BOOLEAN_DATA = Bln
+  dtypBool = Bln
+  enmPropertyDataType_IsBoolean = Bln
+  GENM_DATA_TYPE_BOOLEAN = Bln
+  genmBoolType = Bln
+  ptyDTBoolean = Bln
+  VTYPE_Boolean = Bln
+  dtypByte = Byt
+  VTYPE_Byte = Byt
+  DATE_DATA = Dat
+  dtypDate = Dat
+  VTYPE_Date = Dat
+  DOUBLE_DATA = Dbl
+  dtypDouble = Dbl
+  enmPropertyDataType_IsDouble = Dbl
+  GENM_DATA_TYPE_FLOAT = Dbl
+  VTYPE_Numeric = Dbl
+  enmPropertyDataType_IsImage = Img
+  GENM_DATA_TYPE_PICTURE = Img
+  dtypInt16 = Int
+  gencPropIntegerNumber = Int
+  giDataType_Int = Int
+  VTYPE_Integer = Int
+  dtypInt32 = Lng
+  enmPropertyDataType_IsLong = Lng
+  GENM_DATA_TYPE_INTEGER = Lng
+  genmEnmType = Lng
+  LONG_DATA = Lng
+  PropDataTypeLong = Lng
+  VTYPE_Long = Lng
+  dtypSingle = Sng
+  VTYPE_Single = Sng
+  dtypString = Str
+  enmPropertyDataType_IsString = Str
+  GENM_DATA_TYPE_STRING = Str
+  genmStrType = Str
+  PropDataTypeString = Str
+  ptyDTString = Str
+  STRING_DATA = Str
+  VTYPE_CHAR = Str
 End Enum

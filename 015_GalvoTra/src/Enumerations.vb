@@ -17,12 +17,13 @@ Public Enum genmFunctionGroups
     Text
     Translation
     ' Meanings the parts name that the members above did not hold.
-    ConversionFunctions = 7
-    DateTimeFunctions = 8
-    LogicalFunctions = 9
-    MathFunctions = 10
-    StateFunctions = 11
-    TextFunctions = 12
+    StateFunctions = 7
+    ' Other names the parts use for the members above; each reads back as that member.
+    ConversionFunctions = Conversion
+    DateTimeFunctions = DataTime
+    LogicalFunctions = Logic
+    MathFunctions = Math
+    TextFunctions = Text
 End Enum
 
 Public Enum genmFunctionParamType
@@ -31,10 +32,11 @@ Public Enum genmFunctionParamType
     CFormula
     CFunction
     ' Meanings the parts name that the members above did not hold.
-    fptConstant = 4
-    fptNativeFunction = 5
-    fptPropertyFunction = 6
-    fptUndefined = 7
+    fptPropertyFunction = 4
+    ' Other names the parts use for the members above; each reads back as that member.
+    fptNativeFunction = CFunction
+    fptConstant = CString
+    fptUndefined = Unknown
 End Enum
 
 Public Enum genmFlipImageType
@@ -46,17 +48,17 @@ Public Enum genmFlipImageType
     ''' </summary>
     FlipHorizontallyAndVertically = 3
     ' Meanings the parts name that the members above did not hold.
-    fitVertical = 4
-    genmFlipImageType_BOTH = 5
-    genmFlipImageType_HORIZONTAL = 6
-    HorizontalFlip = 7
-    RotateImage = 8
-    VerticalFlip = 9
+    RotateImage = 4
     ' Other names the parts use for the members above; each reads back as that member.
-    genmFlipImageType_VERTICAL = fitVertical
     enmFlipImageType_Horizontally = FlipHorizontally
+    genmFlipImageType_HORIZONTAL = FlipHorizontally
+    HorizontalFlip = FlipHorizontally
     enmFlipImageType_HorizontallyAndVertically = FlipHorizontallyAndVertically
+    genmFlipImageType_BOTH = FlipHorizontallyAndVertically
     enmFlipImageType_Vertically = FlipVertically
+    fitVertical = FlipVertically
+    genmFlipImageType_VERTICAL = FlipVertically
+    VerticalFlip = FlipVertically
 End Enum
 
 ''' <summary>
@@ -170,16 +172,17 @@ Public Enum genmHLLAPIReturnCode
 
     ' Meanings the parts name that the members above did not hold.
     genmHllapiReturnCodeInvalidLink = 61445
-    genmHllapiReturnCodeSessionBusy = 61446
-    genmHllapiReturnCodeSessionLocked = 61447
-    genmHllapiReturnCodeSuccessful = 61448
-    genmHllapiReturnCodeSystemBusy = 61449
-    genmHllapiReturnCodeSystemError = 61450
-    gintRETURN_CODE_OIA_NOT_AVAILABLE = 61451
-    gintRETURN_CODE_SUCCESS = 61452
-    InputInhibited = 61453
-    InvalidAnnounceMode = 61454
-    ReturnCode_STATUS_SUCCESSFUL = 61455
+    genmHllapiReturnCodeSessionLocked = 61446
+    genmHllapiReturnCodeSystemBusy = 61447
+    InvalidAnnounceMode = 61448
+    ' Other names the parts use for the members above; each reads back as that member.
+    InputInhibited = WHLLINHIBITED
+    gintRETURN_CODE_OIA_NOT_AVAILABLE = WHLLNOTAVAILABLE
+    genmHllapiReturnCodeSuccessful = WHLLOK
+    gintRETURN_CODE_SUCCESS = WHLLOK
+    ReturnCode_STATUS_SUCCESSFUL = WHLLOK
+    genmHllapiReturnCodeSessionBusy = WHLLPSBUSY
+    genmHllapiReturnCodeSystemError = WHLLSYSERROR
 End Enum
 
 Public Enum genmHostType
@@ -191,26 +194,26 @@ Public Enum genmHostType
     Unisys1100
     Unix
     ' Meanings the parts name that the members above did not hold.
-    genmHost3270 = 7
-    genmHostD200 = 8
-    genmHostDecVT = 9
-    genmHostHP = 10
-    genmHostOS400 = 11
-    genmHostVIP = 12
-    gintHostTypeAS400 = 13
-    gintHostTypeMainframe = 14
-    gintHostTypeNull = 15
-    Manual = 16
-    NONE = 17
-    tn3270 = 18
-    tn5250 = 19
-    Visionware = 20
-    vt3270 = 21
-    Zephyr = 22
+    genmHostD200 = 7
+    genmHostDecVT = 8
+    genmHostHP = 9
+    genmHostVIP = 10
+    Manual = 11
+    Visionware = 12
+    vt3270 = 13
+    Zephyr = 14
     ' Other names the parts use for the members above; each reads back as that member.
+    genmHost3270 = IBM3270
+    gintHostTypeMainframe = IBM3270
+    tn3270 = IBM3270
+    genmHostOS400 = IBM5250
+    gintHostTypeAS400 = IBM5250
+    tn5250 = IBM5250
     gintHostTypeTandem = Tandem
     gintHostTypeUnix = Unix
     genmHostUnknown = Unknown
+    gintHostTypeNull = Unknown
+    NONE = Unknown
 End Enum
 
 Public Enum genmHTMLDocStatus
@@ -236,7 +239,8 @@ Public Enum genmHTMLDocumentClassType
     WithoutClickOrFocus
     ' Meanings the parts name that the members above did not hold.
     gintHTMLDocumentClass_ScriptTargeting = 4
-    NULL_TYPE = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    NULL_TYPE = Unknown
 End Enum
 
 Public Enum genmHTMLEventType
@@ -252,48 +256,18 @@ Public Enum genmHTMLEventType
     OnMouseOver
     OnMouseUp
     ' Meanings the parts name that the members above did not hold.
-    eHEClick = 11
-    eHEFocusIn = 12
-    eHEFocusOut = 13
-    eHEKeyDown = 14
-    eHEKeyPress = 15
-    eHEKeyUp = 16
-    eHEMouseDown = 17
-    eHEMouseMove = 18
-    eHEMouseOver = 19
-    eHEMouseUp = 20
-    gevntHTMLEventType_Click = 21
-    gevntHTMLEventType_FocusIn = 22
-    gevntHTMLEventType_FocusOut = 23
-    gevntHTMLEventType_KeyDown = 24
-    gevntHTMLEventType_KeyPress = 25
-    gevntHTMLEventType_KeyUp = 26
-    gevntHTMLEventType_MouseDown = 27
-    gevntHTMLEventType_MouseMove = 28
-    gevntHTMLEventType_MouseOver = 29
-    gevntHTMLEventType_MouseUp = 30
-    heOnClick = 31
-    heOnFocusIn = 32
-    heOnFocusOut = 33
-    heOnKeyDown = 34
-    heOnKeyPress = 35
-    heOnKeyUp = 36
-    heOnMouseDown = 37
-    heOnMouseMove = 38
-    heOnMouseOver = 39
-    heOnMouseUp = 40
-    hetClick = 41
-    hetFocusIn = 42
-    hetFocusOut = 43
-    hetKeyDown = 44
-    hetKeyPress = 45
-    hetKeyUp = 46
-    hetMouseDown = 47
-    hetMouseMove = 48
-    hetMouseOver = 49
-    hetMouseUp = 50
-    htmlIHTMLEventObj = 51
-    htmlOnreadystatechange = 52
+    hetClick = 11
+    hetFocusIn = 12
+    hetFocusOut = 13
+    hetKeyDown = 14
+    hetKeyPress = 15
+    hetKeyUp = 16
+    hetMouseDown = 17
+    hetMouseMove = 18
+    hetMouseOver = 19
+    hetMouseUp = 20
+    htmlIHTMLEventObj = 21
+    htmlOnreadystatechange = 22
     ' Other names the parts use for the members above; each reads back as that member.
     Click = hetClick
     FocusIn = hetFocusIn
@@ -305,27 +279,57 @@ Public Enum genmHTMLEventType
     MouseMove = hetMouseMove
     MouseOver = hetMouseOver
     MouseUp = hetMouseUp
+    eHEClick = OnClick
     genmHTMLEventType_OnClick = OnClick
+    gevntHTMLEventType_Click = OnClick
     gHTMLEventType_OnClick = OnClick
+    heOnClick = OnClick
     htmlOnclick = OnClick
+    eHEFocusIn = OnFocusIn
     genmHTMLEventType_OnFocusIn = OnFocusIn
+    gevntHTMLEventType_FocusIn = OnFocusIn
     gHTMLEventType_OnFocusIn = OnFocusIn
+    heOnFocusIn = OnFocusIn
+    eHEFocusOut = OnFocusOut
     genmHTMLEventType_OnFocusOut = OnFocusOut
+    gevntHTMLEventType_FocusOut = OnFocusOut
     gHTMLEventType_OnFocusOut = OnFocusOut
+    heOnFocusOut = OnFocusOut
+    eHEKeyDown = OnKeyDown
     genmHTMLEventType_OnKeyDown = OnKeyDown
+    gevntHTMLEventType_KeyDown = OnKeyDown
     gHTMLEventType_OnKeyDown = OnKeyDown
+    heOnKeyDown = OnKeyDown
+    eHEKeyPress = OnKeyPress
     genmHTMLEventType_OnKeyPress = OnKeyPress
+    gevntHTMLEventType_KeyPress = OnKeyPress
     gHTMLEventType_OnKeyPress = OnKeyPress
+    heOnKeyPress = OnKeyPress
+    eHEKeyUp = OnKeyUp
     genmHTMLEventType_OnKeyUp = OnKeyUp
+    gevntHTMLEventType_KeyUp = OnKeyUp
     gHTMLEventType_OnKeyUp = OnKeyUp
+    heOnKeyUp = OnKeyUp
+    eHEMouseDown = OnMouseDown
     genmHTMLEventType_OnMouseDown = OnMouseDown
+    gevntHTMLEventType_MouseDown = OnMouseDown
     gHTMLEventType_OnMouseDown = OnMouseDown
+    heOnMouseDown = OnMouseDown
+    eHEMouseMove = OnMouseMove
     genmHTMLEventType_OnMouseMove = OnMouseMove
+    gevntHTMLEventType_MouseMove = OnMouseMove
     gHTMLEventType_OnMouseMove = OnMouseMove
+    heOnMouseMove = OnMouseMove
+    eHEMouseOver = OnMouseOver
     genmHTMLEventType_OnMouseOver = OnMouseOver
+    gevntHTMLEventType_MouseOver = OnMouseOver
     gHTMLEventType_OnMouseOver = OnMouseOver
+    heOnMouseOver = OnMouseOver
+    eHEMouseUp = OnMouseUp
     genmHTMLEventType_OnMouseUp = OnMouseUp
+    gevntHTMLEventType_MouseUp = OnMouseUp
     gHTMLEventType_OnMouseUp = OnMouseUp
+    heOnMouseUp = OnMouseUp
 End Enum
 
 ''' <summary>
@@ -353,13 +357,12 @@ Public Enum genmFileFolderItemListType
     ''' nonzero in both cases.
     ''' </summary>
     FilesAndFolders = FilesOnly + FoldersOnly
-    ' Meanings the parts name that the members above did not hold.
-    eAllFilesAndFolders = 4
-    genmFileFolderItemListType_Files = 5
-    genmFileFolderItemListType_Folders = 6
     ' Other names the parts use for the members above; each reads back as that member.
+    eAllFilesAndFolders = FilesAndFolders
     eFilesOnly = FilesOnly
+    genmFileFolderItemListType_Files = FilesOnly
     eFoldersOnly = FoldersOnly
+    genmFileFolderItemListType_Folders = FoldersOnly
 End Enum
 
 ''' <summary>
@@ -384,37 +387,36 @@ Public Enum genmFileType
     ZIP
     PowerpointPresentation
     AccessFiles
-    ' Meanings the parts name that the members above did not hold.
-    genmAllPictures = 16
-    genmBMP = 17
-    genmCommaDelimitedFiles = 18
-    genmNone = 19
-    genmPDFFiles = 20
-    genmPowerPointFiles = 21
-    genmWordFiles = 22
-    genmZipFiles = 23
     ' Other names the parts use for the members above; each reads back as that member.
     genmAccessFiles = AccessFiles
     genmAllFiles = AllFiles
+    genmAllPictures = AllPictureFiles
+    genmBMP = BitmapFiles
+    genmCommaDelimitedFiles = CSVFiles
     genmCustom = Custom
     genmExcelFiles = ExcelFiles
     genmGIF = GIF
     genmJPEG = JPEG
+    genmPDFFiles = PDF
     genmPNG = PNG
+    genmPowerPointFiles = PowerpointPresentation
     genmTextFiles = TextFiles
     genmTIFF = TIFF
+    genmNone = Unknown
+    genmWordFiles = WordDocuments
+    genmZipFiles = ZIP
 End Enum
 
 Public Enum genmFrameNameMethod
     BasedOnActionVersion
     DocsFirstChildFrameName
     DocsOwnerFrameName
-    ' Meanings the parts name that the members above did not hold.
-    FULL = 3
-    gFNM_Exact = 4
-    gFNM_First = 5
-    gFNM_OnlyIfSingle = 6
-    nmDefault = 7
+    ' Other names the parts use for the members above; each reads back as that member.
+    FULL = BasedOnActionVersion
+    gFNM_First = BasedOnActionVersion
+    nmDefault = BasedOnActionVersion
+    gFNM_OnlyIfSingle = DocsFirstChildFrameName
+    gFNM_Exact = DocsOwnerFrameName
 End Enum
 
 ''' <summary>
@@ -432,8 +434,8 @@ Public Enum genmHistoryEventType
     [Error]
     Configuration
     Legacy = 99
-    ' Meanings the parts name that the members above did not hold.
-    gintHET_None = 100
+    ' Other names the parts use for the members above; each reads back as that member.
+    gintHET_None = Unknown
 End Enum
 
 Public Enum genmHistoryEventCategory
@@ -447,8 +449,8 @@ Public Enum genmHistoryEventCategory
     Project
     Database
     RunStatus
-    ' Meanings the parts name that the members above did not hold.
-    gintHEC_None = 10
+    ' Other names the parts use for the members above; each reads back as that member.
+    gintHEC_None = Unknown
 End Enum
 
 ''' <summary>
@@ -599,39 +601,40 @@ Public Enum genmHistoryEventID
     AdminAccountAutoRecovered = 9202
     
     ' Meanings the parts name that the members above did not hold.
-    DatabaseAdd = 9203
-    eCloseDB = 9204
-    Error_Database_Failed_To_Open = 9205
-    genmHistoryEventCloseScriptProject = 9206
-    gintHID_HistoryItemsPurged = 9207
-    gintHID_HistoryItemsPurgedOlderThan = 9208
-    gintHID_None = 9209
-    hievScriptProjectSave = 9210
-    hstOpenProject = 9211
-    LogIn = 9212
-    LogOutManually = 9213
-    menmEndingSession_5003 = 9214
-    menmSetUserFalse_4002 = 9215
-    menmTerminatingnSession_3002 = 9216
-    Security_Log_On = 9217
-    Security_Log_On_Failure_Account_Corrupt = 9218
-    Security_Log_On_Failure_Account_Disabled = 9219
-    Security_Log_On_Failure_Account_Locked = 9220
-    Security_Log_On_Failure_AD_Account_Disabled = 9221
-    Security_Log_On_Failure_AD_Account_Locked = 9222
-    Security_Log_On_Failure_Incorrect_Password = 9223
-    Security_Log_On_Failure_Insufficient_Privileges = 9224
-    Security_Log_On_Failure_Invalid_Username = 9225
-    Security_Log_On_Failure_Password_Expired = 9226
-    Security_Log_On_Failure_Threshold_Exceeded = 9227
-    Security_Log_On_Failure_Unexpected_Error = 9228
-    SecurityValidationPassed = 9229
-    System_App_Start = 9230
-    System_CommandLine = 9231
-    UserAccountCreated = 9232
-    UserAccountDeleted = 9233
-    UserGroupCreated = 9234
-    UserGroupDeleted = 9235
+    Error_Database_Failed_To_Open = 9203
+    SecurityValidationPassed = 9204
+    UserGroupCreated = 9205
+    UserGroupDeleted = 9206
+    ' Other names the parts use for the members above; each reads back as that member.
+    menmEndingSession_5003 = ApplicationClosed
+    System_App_Start = ApplicationStarted
+    System_CommandLine = ApplicationStartedWithParams
+    eCloseDB = DataClosed
+    DatabaseAdd = DataOpened
+    menmTerminatingnSession_3002 = LicenseReleased
+    LogOutManually = LoggedOut
+    menmSetUserFalse_4002 = LoggedOut
+    Security_Log_On_Failure_Threshold_Exceeded = LoginAttemptsExceededClosingApp
+    Security_Log_On_Failure_Account_Disabled = LoginFailed_AccountDisabled
+    Security_Log_On_Failure_AD_Account_Disabled = LoginFailed_AccountDisabledOnADServer
+    Security_Log_On_Failure_Account_Locked = LoginFailed_AccountLocked
+    Security_Log_On_Failure_AD_Account_Locked = LoginFailed_AccountLockedOnADServer
+    Security_Log_On_Failure_Password_Expired = LoginFailed_ActiveDirectoryPasswordExpired
+    Security_Log_On_Failure_Insufficient_Privileges = LoginFailed_InsufficientPrivileges
+    Security_Log_On_Failure_Incorrect_Password = LoginFailed_InvalidPassword
+    Security_Log_On_Failure_Invalid_Username = LoginFailed_InvalidUsername
+    Security_Log_On_Failure_Unexpected_Error = LoginFailed_UnexpectedActiveDirectoryError
+    Security_Log_On_Failure_Account_Corrupt = LoginFailed_UserProfileCorrupt
+    LogIn = LoginSuccessful
+    Security_Log_On = LoginSuccessful
+    genmHistoryEventCloseScriptProject = ProjectClosed
+    hstOpenProject = ProjectOpened
+    hievScriptProjectSave = ProjectSaved
+    gintHID_HistoryItemsPurged = PurgedAllHistory
+    gintHID_HistoryItemsPurgedOlderThan = PurgedExpiredHistory
+    UserAccountCreated = Security_AddedStandardUser
+    UserAccountDeleted = Security_DeletedStandardUser
+    gintHID_None = Unknown
 End Enum
 
 
@@ -659,8 +662,9 @@ Public Enum genmFormMode
     DuplicateMode
     ReadOnlyMode
     ' Meanings the parts name that the members above did not hold.
-    genmFormMode_AddNew = 4
-    ManageWebsites = 5
+    ManageWebsites = 4
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmFormMode_AddNew = AddMode
 End Enum
 
 
@@ -682,18 +686,19 @@ Public Enum genmFTOPrefCategory
     Automatic = 11
     All = 999
     ' Meanings the parts name that the members above did not hold.
-    pfcActionDefaults = 1000
-    pfcAll = 1001
-    pfcEmail = 1002
-    pfcError = 1003
-    pfcFTOLogging = 1004
-    pfcFTOOperational = 1005
-    pfcFTOPaths = 1006
-    pfcFTOSelector = 1007
-    pfcFTOSupport = 1008
-    pfcFTOTiming = 1009
-    pfcFTOView = 1010
-    pfcGeneral = 1011
+    pfcFTOLogging = 1000
+    pfcFTOSupport = 1001
+    pfcFTOView = 1002
+    ' Other names the parts use for the members above; each reads back as that member.
+    pfcActionDefaults = Actions
+    pfcAll = All
+    pfcEmail = EmailSettings
+    pfcError = ErrorHandling
+    pfcFTOPaths = Folders
+    pfcGeneral = General
+    pfcFTOOperational = RunSettings
+    pfcFTOSelector = Targeting
+    pfcFTOTiming = Timing
 End Enum
 
 ''' <summary>
@@ -1138,426 +1143,429 @@ Public Enum genmFTO
     BorderImageBorderSize = 9251
 
     ' Meanings the parts name that the members above did not hold.
-    Current_Theme = 9252
-    DiagnosticsShowFutureFeatures = 9253
-    DiagnosticsTestLanguageInline = 9254
-    DiagnosticsTestLanguageNumbered = 9255
-    Divider_Loc = 9256
-    eFTO_Theme = 9257
-    enmFTO_WaitForWebLinkCols = 9258
-    enmFTO_WaitForWebLinkNot = 9259
-    enmFTO_WebLinkWindowState = 9260
-    enumFTO_StartupView = 9261
-    ExperienceLevel = 9262
-    fdcfgAHKScriptPath = 9263
-    fdcfgAnnounceEmailAddress = 9264
-    fdcfgAnnouncePort = 9265
-    fdcfgAnnounceSMTPPassword = 9266
-    fdcfgAnnounceSMTPServer = 9267
-    fdcfgAnnounceSMTPUsername = 9268
-    fdcfgAnnounceUseSMTP = 9269
-    fdcfgAnnounceUseSSL = 9270
-    fdcfgCloseAppSaveChangesOnClose = 9271
-    fdcfgConfirmOnApp = 9272
-    fdcfgConfirmOnDate = 9273
-    fdcfgConfirmOnDelete = 9274
-    fdcfgConfirmOnExit = 9275
-    fdcfgCustomEmailAddress = 9276
-    fdcfgDBFScriptPath = 9277
-    fdcfgDefaultAppActionType = 9278
-    fdcfgDefaultBeginDateValueCopyFiles = 9279
-    fdcfgDefaultBeginDateValueDeleteFiles = 9280
-    fdcfgDefaultBeginDateValueFileExists = 9281
-    fdcfgDefaultBeginDateValueListFiles = 9282
-    fdcfgDefaultBeginDateValueMoveFiles = 9283
-    fdcfgDefaultBeginDateValueReadFiles = 9284
-    fdcfgDefaultBeginDateValueRenameFiles = 9285
-    fdcfgDefaultBeginDateValueZipFiles = 9286
-    fdcfgDefaultClearFieldEndNumber = 9287
-    fdcfgDefaultClearFieldStartNumber = 9288
-    fdcfgDefaultClearVariableClearType = 9289
-    fdcfgDefaultClickHoldButton = 9290
-    fdcfgDefaultClickType = 9291
-    fdcfgDefaultClipboardAppend = 9292
-    fdcfgDefaultClipboardIncludeText = 9293
-    fdcfgDefaultCloseAppCloseAllInstances = 9294
-    fdcfgDefaultCloseAppWaitForExit = 9295
-    fdcfgDefaultCompanionScriptImageType = 9296
-    fdcfgDefaultCompanionScriptMaximized = 9297
-    fdcfgDefaultCompareCaseAdjustment = 9298
-    fdcfgDefaultCompareMatchCase = 9299
-    fdcfgDefaultCompareTrim = 9300
-    fdcfgDefaultCompareWholeWord = 9301
-    fdcfgDefaultCountStartNumber = 9302
-    fdcfgDefaultDateOperatorCopyFiles = 9303
-    fdcfgDefaultDateOperatorDeleteFiles = 9304
-    fdcfgDefaultDateOperatorFileExists = 9305
-    fdcfgDefaultDateOperatorListFiles = 9306
-    fdcfgDefaultDateOperatorMoveFiles = 9307
-    fdcfgDefaultDateOperatorReadFiles = 9308
-    fdcfgDefaultDateOperatorRenameFiles = 9309
-    fdcfgDefaultDateOperatorZipFiles = 9310
-    fdcfgDefaultDelayLength = 9311
-    fdcfgDefaultDelayRandomLength = 9312
-    fdcfgDefaultDelayRandomPercent = 9313
-    fdcfgDefaultDelayUnitsOfTime = 9314
-    fdcfgDefaultEndDateValueCopyFiles = 9315
-    fdcfgDefaultEndDateValueDeleteFiles = 9316
-    fdcfgDefaultEndDateValueFileExists = 9317
-    fdcfgDefaultEndDateValueListFiles = 9318
-    fdcfgDefaultEndDateValueMoveFiles = 9319
-    fdcfgDefaultEndDateValueReadFiles = 9320
-    fdcfgDefaultEndDateValueRenameFiles = 9321
-    fdcfgDefaultEndDateValueZipFiles = 9322
-    fdcfgDefaultFileAgeOperatorCopyFiles = 9323
-    fdcfgDefaultFileAgeOperatorDeleteFiles = 9324
-    fdcfgDefaultFileAgeOperatorFileExists = 9325
-    fdcfgDefaultFileAgeOperatorListFiles = 9326
-    fdcfgDefaultFileAgeOperatorMoveFiles = 9327
-    fdcfgDefaultFileAgeOperatorReadFiles = 9328
-    fdcfgDefaultFileAgeOperatorRenameFiles = 9329
-    fdcfgDefaultFileAgeOperatorZipFiles = 9330
-    fdcfgDefaultFileSizeOperatorCopyFiles = 9331
-    fdcfgDefaultFileSizeOperatorDeleteFiles = 9332
-    fdcfgDefaultFileSizeOperatorFileExists = 9333
-    fdcfgDefaultFileSizeOperatorListFiles = 9334
-    fdcfgDefaultFileSizeOperatorMoveFiles = 9335
-    fdcfgDefaultFileSizeOperatorReadFiles = 9336
-    fdcfgDefaultFileSizeOperatorRenameFiles = 9337
-    fdcfgDefaultFileSizeOperatorZipFiles = 9338
-    fdcfgDefaultFlipImageAfterTargeting = 9339
-    fdcfgDefaultFlipImageType = 9340
-    fdcfgDefaultFormatImages = 9341
-    fdcfgDefaultFormatText = 9342
-    fdcfgDefaultFormatTextFiles = 9343
-    fdcfgDefaultGeneralBCC = 9344
-    fdcfgDefaultGeneralCC = 9345
-    fdcfgDefaultGeneralFormat = 9346
-    fdcfgDefaultGeneralPriority = 9347
-    fdcfgDefaultGeneralRecipient = 9348
-    fdcfgDefaultGeneralSubject = 9349
-    fdcfgDefaultGoToBrowserZoom = 9350
-    fdcfgDefaultGoToBrowserZoomPercentage = 9351
-    fdcfgDefaultGoToRecLastPosition = 9352
-    fdcfgDefaultGoToRecRecord = 9353
-    fdcfgDefaultGoToRecRecPosition = 9354
-    fdcfgDefaultGoToRecSkipRec = 9355
-    fdcfgDefaultGoToRecSpecificRecord = 9356
-    fdcfgDefaultJoinImagesBehaviorType = 9357
-    fdcfgDefaultJoinImagesIsSpecifiedLine = 9358
-    fdcfgDefaultJoinImagesNumLines = 9359
-    fdcfgDefaultJoinImagesSpecifiedLine = 9360
-    fdcfgDefaultJoinImagesToClipboard = 9361
-    fdcfgDefaultJoinImagesToSeparateImages = 9362
-    fdcfgDefaultLaunchMaximized = 9363
-    fdcfgDefaultLoopEndAt = 9364
-    fdcfgDefaultLoopStartAt = 9365
-    fdcfgDefaultLoopType = 9366
-    fdcfgDefaultMoveHighlightHorizontal = 9367
-    fdcfgDefaultMoveHighlightVertical = 9368
-    fdcfgDefaultMoveToWindowHorizontalLocation = 9369
-    fdcfgDefaultMoveToWindowIncludeTitleBar = 9370
-    fdcfgDefaultMoveToWindowMovePartialOffscreen = 9371
-    fdcfgDefaultMoveToWindowRestoreSize = 9372
-    fdcfgDefaultMuteUnmuteSoundType = 9373
-    fdcfgDefaultNavigateWebType = 9374
-    fdcfgDefaultNumberOfDaysValueCopyFiles = 9375
-    fdcfgDefaultNumberOfDaysValueDeleteFiles = 9376
-    fdcfgDefaultNumberOfDaysValueFileExists = 9377
-    fdcfgDefaultNumberOfDaysValueListFiles = 9378
-    fdcfgDefaultNumberOfDaysValueMoveFiles = 9379
-    fdcfgDefaultNumberOfDaysValueReadFiles = 9380
-    fdcfgDefaultNumberOfDaysValueRenameFiles = 9381
-    fdcfgDefaultNumberOfDaysValueZipFiles = 9382
-    fdcfgDefaultPadImageColor = 9383
-    fdcfgDefaultPadImageCustomColorAlpha = 9384
-    fdcfgDefaultPadImageCustomColorBlue = 9385
-    fdcfgDefaultPadImageCustomColorGreen = 9386
-    fdcfgDefaultPadImageCustomColorRed = 9387
-    fdcfgDefaultPadImagePixels = 9388
-    fdcfgDefaultPadImageType = 9389
-    fdcfgDefaultPhoneAreaCode = 9390
-    fdcfgDefaultPhoneCarrier = 9391
-    fdcfgDefaultPhoneExchange = 9392
-    fdcfgDefaultPixelExistsColorPercentageSimilar = 9393
-    fdcfgDefaultPixelExistsColorType = 9394
-    fdcfgDefaultPixelExistsRectangle = 9395
-    fdcfgDefaultReportTypeBehavior = 9396
-    fdcfgDefaultResizeImageBackgroundColor = 9397
-    fdcfgDefaultResizeImageHeightPercentage = 9398
-    fdcfgDefaultResizeImageType = 9399
-    fdcfgDefaultResizeImageWidthPercentage = 9400
-    fdcfgDefaultResizeWindowPixelHeight = 9401
-    fdcfgDefaultResizeWindowPixelWidth = 9402
-    fdcfgDefaultRotateImageDegrees = 9403
-    fdcfgDefaultRotateImageType = 9404
-    fdcfgDefaultSaveImageOverwrite = 9405
-    fdcfgDefaultSaveImageType = 9406
-    fdcfgDefaultSendKeysBehavior = 9407
-    fdcfgDefaultSendKeysFormatKeyboard = 9408
-    fdcfgDefaultSendKeysFormatText = 9409
-    fdcfgDefaultSendKeysKeepClipboard = 9410
-    fdcfgDefaultSendKeysKeyboard = 9411
-    fdcfgDefaultSendKeysTrim = 9412
-    fdcfgDefaultSendResponseSound = 9413
-    fdcfgDefaultSetVariableClearFirst = 9414
-    fdcfgDefaultSoundLoop = 9415
-    fdcfgDefaultSounds = 9416
-    fdcfgDefaultSpeakText = 9417
-    fdcfgDefaultSplitImageColumns = 9418
-    fdcfgDefaultSplitImageRows = 9419
-    fdcfgDefaultSplitImageToClipboard = 9420
-    fdcfgDefaultTargetHoursMinutes = 9421
-    fdcfgDefaultTargetHoursTotal = 9422
-    fdcfgDefaultTargetMouseButton = 9423
-    fdcfgDefaultTargetMouseClickType = 9424
-    fdcfgDefaultTargetMouseHoldTime = 9425
-    fdcfgDefaultTargetMouseSpeed = 9426
-    fdcfgDefaultTargetNumberRepetitions = 9427
-    fdcfgDefaultTargetStartNumber = 9428
-    fdcfgDefaultTaskVersion = 9429
-    fdcfgDefaultTrimImageBasedOn = 9430
-    fdcfgDefaultTrimImageBottom = 9431
-    fdcfgDefaultTrimImageLeft = 9432
-    fdcfgDefaultTrimImageRight = 9433
-    fdcfgDefaultTrimImageTop = 9434
-    fdcfgDefaultUpdateEndNumber = 9435
-    fdcfgDefaultUpdateIncrement = 9436
-    fdcfgDefaultUpdateStartNumber = 9437
-    fdcfgDefaultUpdateTargetRecord = 9438
-    fdcfgDefaultWaitForTargetWaitType = 9439
-    fdcfgDelayWaitTime = 9440
-    fdcfgEmailAddress = 9441
-    fdcfgEnableSessionLogging = 9442
-    fdcfgErrorHandling = 9443
-    fdcfgFTOClickFlipDegrees = 9444
-    fdcfgFTOClickFlipDirection = 9445
-    fdcfgFTOClickNeedsFlip = 9446
-    fdcfgImageFilesPath = 9447
-    fdcfgIncludeCopyFilesAttributes = 9448
-    fdcfgIncludeCopyFilesCreated = 9449
-    fdcfgIncludeCopyFilesDestinationPath = 9450
-    fdcfgIncludeCopyFilesExtension = 9451
-    fdcfgIncludeCopyFilesFilename = 9452
-    fdcfgIncludeCopyFilesFilterAge = 9453
-    fdcfgIncludeCopyFilesFilterCreated = 9454
-    fdcfgIncludeCopyFilesFilterLastModified = 9455
-    fdcfgIncludeCopyFilesFilterName = 9456
-    fdcfgIncludeCopyFilesFilterSize = 9457
-    fdcfgIncludeCopyFilesHiddenFiles = 9458
-    fdcfgIncludeCopyFilesLastModified = 9459
-    fdcfgIncludeCopyFilesSize = 9460
-    fdcfgIncludeCopyFilesSourcePath = 9461
-    fdcfgIncludeCopyFilesSubfolders = 9462
-    fdcfgIncludeCopyFilesSystemFiles = 9463
-    fdcfgIncludeDeleteFilesAttributes = 9464
-    fdcfgIncludeDeleteFilesCreated = 9465
-    fdcfgIncludeDeleteFilesExtension = 9466
-    fdcfgIncludeDeleteFilesFilename = 9467
-    fdcfgIncludeDeleteFilesFilterAge = 9468
-    fdcfgIncludeDeleteFilesFilterCreated = 9469
-    fdcfgIncludeDeleteFilesFilterLastModified = 9470
-    fdcfgIncludeDeleteFilesFilterName = 9471
-    fdcfgIncludeDeleteFilesFilterSize = 9472
-    fdcfgIncludeDeleteFilesHiddenFiles = 9473
-    fdcfgIncludeDeleteFilesLastModified = 9474
-    fdcfgIncludeDeleteFilesSize = 9475
-    fdcfgIncludeDeleteFilesSourcePath = 9476
-    fdcfgIncludeDeleteFilesSubfolders = 9477
-    fdcfgIncludeDeleteFilesSystemFiles = 9478
-    fdcfgIncludeFileExistsAttributes = 9479
-    fdcfgIncludeFileExistsCreated = 9480
-    fdcfgIncludeFileExistsExtension = 9481
-    fdcfgIncludeFileExistsFilename = 9482
-    fdcfgIncludeFileExistsFilterAge = 9483
-    fdcfgIncludeFileExistsFilterCreated = 9484
-    fdcfgIncludeFileExistsFilterLastModified = 9485
-    fdcfgIncludeFileExistsFilterName = 9486
-    fdcfgIncludeFileExistsFilterSize = 9487
-    fdcfgIncludeFileExistsHiddenFiles = 9488
-    fdcfgIncludeFileExistsLastModified = 9489
-    fdcfgIncludeFileExistsSize = 9490
-    fdcfgIncludeFileExistsSourcePath = 9491
-    fdcfgIncludeFileExistsSubfolders = 9492
-    fdcfgIncludeFileExistsSystemFiles = 9493
-    fdcfgIncludeKeyboardInputSendKeysKeepKeyboard = 9494
-    fdcfgIncludeKeyboardInputSendKeysKeepText = 9495
-    fdcfgIncludeListFilesAttributes = 9496
-    fdcfgIncludeListFilesCreated = 9497
-    fdcfgIncludeListFilesExtension = 9498
-    fdcfgIncludeListFilesFilename = 9499
-    fdcfgIncludeListFilesFilterAge = 9500
-    fdcfgIncludeListFilesFilterCreated = 9501
-    fdcfgIncludeListFilesFilterLastModified = 9502
-    fdcfgIncludeListFilesFilterName = 9503
-    fdcfgIncludeListFilesFilterSize = 9504
-    fdcfgIncludeListFilesHiddenFiles = 9505
-    fdcfgIncludeListFilesLastModified = 9506
-    fdcfgIncludeListFilesSize = 9507
-    fdcfgIncludeListFilesSourcePath = 9508
-    fdcfgIncludeListFilesSubfolders = 9509
-    fdcfgIncludeListFilesSystemFiles = 9510
-    fdcfgIncludeMoveFilesAttributes = 9511
-    fdcfgIncludeMoveFilesCreated = 9512
-    fdcfgIncludeMoveFilesDestinationPath = 9513
-    fdcfgIncludeMoveFilesExtension = 9514
-    fdcfgIncludeMoveFilesFilename = 9515
-    fdcfgIncludeMoveFilesFilterAge = 9516
-    fdcfgIncludeMoveFilesFilterCreated = 9517
-    fdcfgIncludeMoveFilesFilterLastModified = 9518
-    fdcfgIncludeMoveFilesFilterName = 9519
-    fdcfgIncludeMoveFilesFilterSize = 9520
-    fdcfgIncludeMoveFilesHiddenFiles = 9521
-    fdcfgIncludeMoveFilesLastModified = 9522
-    fdcfgIncludeMoveFilesSize = 9523
-    fdcfgIncludeMoveFilesSourcePath = 9524
-    fdcfgIncludeMoveFilesSubfolders = 9525
-    fdcfgIncludeMoveFilesSystemFiles = 9526
-    fdcfgIncludeReadFilesAttributes = 9527
-    fdcfgIncludeReadFilesCreated = 9528
-    fdcfgIncludeReadFilesExtension = 9529
-    fdcfgIncludeReadFilesFilename = 9530
-    fdcfgIncludeReadFilesFilterAge = 9531
-    fdcfgIncludeReadFilesFilterCreated = 9532
-    fdcfgIncludeReadFilesFilterLastModified = 9533
-    fdcfgIncludeReadFilesFilterName = 9534
-    fdcfgIncludeReadFilesFilterSize = 9535
-    fdcfgIncludeReadFilesHiddenFiles = 9536
-    fdcfgIncludeReadFilesLastModified = 9537
-    fdcfgIncludeReadFilesSize = 9538
-    fdcfgIncludeReadFilesSourcePath = 9539
-    fdcfgIncludeReadFilesSubfolders = 9540
-    fdcfgIncludeReadFilesSystemFiles = 9541
-    fdcfgIncludeRenameFilesAttributes = 9542
-    fdcfgIncludeRenameFilesCreated = 9543
-    fdcfgIncludeRenameFilesDestinationPath = 9544
-    fdcfgIncludeRenameFilesExtension = 9545
-    fdcfgIncludeRenameFilesFilename = 9546
-    fdcfgIncludeRenameFilesFilterAge = 9547
-    fdcfgIncludeRenameFilesFilterCreated = 9548
-    fdcfgIncludeRenameFilesFilterLastModified = 9549
-    fdcfgIncludeRenameFilesFilterName = 9550
-    fdcfgIncludeRenameFilesFilterSize = 9551
-    fdcfgIncludeRenameFilesHiddenFiles = 9552
-    fdcfgIncludeRenameFilesLastModified = 9553
-    fdcfgIncludeRenameFilesSize = 9554
-    fdcfgIncludeRenameFilesSourcePath = 9555
-    fdcfgIncludeRenameFilesSubfolders = 9556
-    fdcfgIncludeRenameFilesSystemFiles = 9557
-    fdcfgIncludeScreenshotCursorVisible = 9558
-    fdcfgIncludeZipFilesAttributes = 9559
-    fdcfgIncludeZipFilesCreated = 9560
-    fdcfgIncludeZipFilesDestinationPath = 9561
-    fdcfgIncludeZipFilesExtension = 9562
-    fdcfgIncludeZipFilesFilename = 9563
-    fdcfgIncludeZipFilesFilterAge = 9564
-    fdcfgIncludeZipFilesFilterCreated = 9565
-    fdcfgIncludeZipFilesFilterLastModified = 9566
-    fdcfgIncludeZipFilesFilterName = 9567
-    fdcfgIncludeZipFilesFilterSize = 9568
-    fdcfgIncludeZipFilesHiddenFiles = 9569
-    fdcfgIncludeZipFilesLastModified = 9570
-    fdcfgIncludeZipFilesSize = 9571
-    fdcfgIncludeZipFilesSourcePath = 9572
-    fdcfgIncludeZipFilesSubfolders = 9573
-    fdcfgIncludeZipFilesSystemFiles = 9574
-    fdcfgLastSuccessfulExecutionVersion = 9575
-    fdcfgLogDocActions = 9576
-    fdcfgLogESPostTransCheck = 9577
-    fdcfgLogExecutionScan = 9578
-    fdcfgLogMasterActions = 9579
-    fdcfgMaximumRecentDocs = 9580
-    fdcfgRecentDocs = 9581
-    fdcfgReportFilesPath = 9582
-    fdcfgSelectorDelay = 9583
-    fdcfgShowGridLines = 9584
-    fdcfgShowSelector = 9585
-    fdcfgShowStatusBar = 9586
-    fdcfgSMTPPort = 9587
-    fdcfgSMTPServer = 9588
-    fdcfgSMTPServerAddress = 9589
-    fdcfgSoundFilesPath = 9590
-    fdcfgTextFilesPath = 9591
-    fdcfgTiming = 9592
-    fdcfgTimingMultiplier = 9593
-    fdcfgUseSMTP = 9594
-    fdcfgViewCenterView = 9595
-    FTO_DESKTOPPATH = 9596
-    FTO_FOXTROTPATH = 9597
-    FTO_USERACCESSFILEPATH = 9598
-    FTO_USEROVERRIDEPATH = 9599
-    FTO_USERPREFERENCESPATH = 9600
-    ftoDoScriptProjectDir = 9601
-    ftoEmailDisplayName = 9602
-    ftoEmailEnableSsl = 9603
-    ftoEmailPassword = 9604
-    ftoEmailPort = 9605
-    ftoEmailReqAuth = 9606
-    ftoEmailSmtpServer = 9607
-    ftoEmailUserName = 9608
-    ftoGEN_ENCRYPTION_FOLDER = 9609
-    genmFTO_Breakpoints = 9610
-    genmFTO_DisplayMode = 9611
-    genmFTO_FOXTROTAppearanceTheme = 9612
-    genmFTO_FOXTROTSetExperienceLevel = 9613
-    genmFTO_RunSpeed = 9614
-    genmFTOShowSidePanels = 9615
-    MainFormDividerLoc = 9616
-    MainFormHeightDuringLastSave = 9617
-    MainFormIsMaximized = 9618
-    MainFormLocX = 9619
-    MainFormLocY = 9620
-    MainFormWidthDuringLastSave = 9621
-    MainFormWindowHeightAsPercentageOfScreen = 9622
-    MainFormWindowWidthAsPercentageOfScreen = 9623
-    MainFormWorkingScreenLocX = 9624
-    MainFormWorkingScreenLocY = 9625
-    PowerTargetingMode = 9626
-    Preference_Bot_Primary_Height = 9627
-    Preference_Bot_Primary_Width = 9628
-    Preference_Bot_Primary_X_Coordinate = 9629
-    Preference_Bot_Primary_Y_Coordinate = 9630
-    Preference_Min_Application_Height_Percent = 9631
-    Preference_Min_Application_Width_Percent = 9632
-    Preference_Override_Height = 9633
-    Preference_Override_Maximize_On_Start = 9634
-    Preference_Override_Width = 9635
-    ShowFutureFeaturesDiag = 9636
-    ShowSideBars = 9637
-    Startup_View_Mode = 9638
-    Stay_On_Top_Preference = 9639
-    Targeting_PTMode = 9640
-    TestLanguageNumbered = 9641
-    TestLanguageSetup = 9642
-    UserExperienceLevelIDE = 9643
+    DiagnosticsShowFutureFeatures = 9252
+    DiagnosticsTestLanguageInline = 9253
+    DiagnosticsTestLanguageNumbered = 9254
+    enmFTO_WaitForWebLinkCols = 9255
+    enmFTO_WaitForWebLinkNot = 9256
+    enmFTO_WebLinkWindowState = 9257
+    ExperienceLevel = 9258
+    fdcfgAHKScriptPath = 9259
+    fdcfgAnnounceEmailAddress = 9260
+    fdcfgAnnouncePort = 9261
+    fdcfgAnnounceSMTPPassword = 9262
+    fdcfgAnnounceSMTPServer = 9263
+    fdcfgAnnounceSMTPUsername = 9264
+    fdcfgAnnounceUseSMTP = 9265
+    fdcfgAnnounceUseSSL = 9266
+    fdcfgCloseAppSaveChangesOnClose = 9267
+    fdcfgConfirmOnApp = 9268
+    fdcfgConfirmOnDate = 9269
+    fdcfgConfirmOnDelete = 9270
+    fdcfgConfirmOnExit = 9271
+    fdcfgCustomEmailAddress = 9272
+    fdcfgDBFScriptPath = 9273
+    fdcfgDefaultAppActionType = 9274
+    fdcfgDefaultBeginDateValueCopyFiles = 9275
+    fdcfgDefaultBeginDateValueDeleteFiles = 9276
+    fdcfgDefaultBeginDateValueFileExists = 9277
+    fdcfgDefaultBeginDateValueListFiles = 9278
+    fdcfgDefaultBeginDateValueMoveFiles = 9279
+    fdcfgDefaultBeginDateValueReadFiles = 9280
+    fdcfgDefaultBeginDateValueRenameFiles = 9281
+    fdcfgDefaultBeginDateValueZipFiles = 9282
+    fdcfgDefaultClickHoldButton = 9283
+    fdcfgDefaultClickType = 9284
+    fdcfgDefaultClipboardAppend = 9285
+    fdcfgDefaultClipboardIncludeText = 9286
+    fdcfgDefaultCloseAppCloseAllInstances = 9287
+    fdcfgDefaultCloseAppWaitForExit = 9288
+    fdcfgDefaultCompanionScriptImageType = 9289
+    fdcfgDefaultCompanionScriptMaximized = 9290
+    fdcfgDefaultCompareCaseAdjustment = 9291
+    fdcfgDefaultCompareMatchCase = 9292
+    fdcfgDefaultCompareTrim = 9293
+    fdcfgDefaultCompareWholeWord = 9294
+    fdcfgDefaultCountStartNumber = 9295
+    fdcfgDefaultDateOperatorCopyFiles = 9296
+    fdcfgDefaultDateOperatorDeleteFiles = 9297
+    fdcfgDefaultDateOperatorFileExists = 9298
+    fdcfgDefaultDateOperatorListFiles = 9299
+    fdcfgDefaultDateOperatorMoveFiles = 9300
+    fdcfgDefaultDateOperatorReadFiles = 9301
+    fdcfgDefaultDateOperatorRenameFiles = 9302
+    fdcfgDefaultDateOperatorZipFiles = 9303
+    fdcfgDefaultDelayRandomLength = 9304
+    fdcfgDefaultDelayRandomPercent = 9305
+    fdcfgDefaultEndDateValueCopyFiles = 9306
+    fdcfgDefaultEndDateValueDeleteFiles = 9307
+    fdcfgDefaultEndDateValueFileExists = 9308
+    fdcfgDefaultEndDateValueListFiles = 9309
+    fdcfgDefaultEndDateValueMoveFiles = 9310
+    fdcfgDefaultEndDateValueReadFiles = 9311
+    fdcfgDefaultEndDateValueRenameFiles = 9312
+    fdcfgDefaultEndDateValueZipFiles = 9313
+    fdcfgDefaultFileAgeOperatorCopyFiles = 9314
+    fdcfgDefaultFileAgeOperatorDeleteFiles = 9315
+    fdcfgDefaultFileAgeOperatorFileExists = 9316
+    fdcfgDefaultFileAgeOperatorListFiles = 9317
+    fdcfgDefaultFileAgeOperatorMoveFiles = 9318
+    fdcfgDefaultFileAgeOperatorReadFiles = 9319
+    fdcfgDefaultFileAgeOperatorRenameFiles = 9320
+    fdcfgDefaultFileAgeOperatorZipFiles = 9321
+    fdcfgDefaultFileSizeOperatorCopyFiles = 9322
+    fdcfgDefaultFileSizeOperatorDeleteFiles = 9323
+    fdcfgDefaultFileSizeOperatorFileExists = 9324
+    fdcfgDefaultFileSizeOperatorListFiles = 9325
+    fdcfgDefaultFileSizeOperatorMoveFiles = 9326
+    fdcfgDefaultFileSizeOperatorReadFiles = 9327
+    fdcfgDefaultFileSizeOperatorRenameFiles = 9328
+    fdcfgDefaultFileSizeOperatorZipFiles = 9329
+    fdcfgDefaultFlipImageAfterTargeting = 9330
+    fdcfgDefaultFlipImageType = 9331
+    fdcfgDefaultFormatImages = 9332
+    fdcfgDefaultFormatText = 9333
+    fdcfgDefaultFormatTextFiles = 9334
+    fdcfgDefaultGoToBrowserZoom = 9335
+    fdcfgDefaultGoToBrowserZoomPercentage = 9336
+    fdcfgDefaultGoToRecLastPosition = 9337
+    fdcfgDefaultGoToRecRecPosition = 9338
+    fdcfgDefaultGoToRecSpecificRecord = 9339
+    fdcfgDefaultJoinImagesBehaviorType = 9340
+    fdcfgDefaultJoinImagesIsSpecifiedLine = 9341
+    fdcfgDefaultJoinImagesNumLines = 9342
+    fdcfgDefaultJoinImagesSpecifiedLine = 9343
+    fdcfgDefaultJoinImagesToClipboard = 9344
+    fdcfgDefaultJoinImagesToSeparateImages = 9345
+    fdcfgDefaultLaunchMaximized = 9346
+    fdcfgDefaultMoveHighlightHorizontal = 9347
+    fdcfgDefaultMoveHighlightVertical = 9348
+    fdcfgDefaultMoveToWindowHorizontalLocation = 9349
+    fdcfgDefaultMoveToWindowIncludeTitleBar = 9350
+    fdcfgDefaultMoveToWindowMovePartialOffscreen = 9351
+    fdcfgDefaultMoveToWindowRestoreSize = 9352
+    fdcfgDefaultMuteUnmuteSoundType = 9353
+    fdcfgDefaultNumberOfDaysValueCopyFiles = 9354
+    fdcfgDefaultNumberOfDaysValueDeleteFiles = 9355
+    fdcfgDefaultNumberOfDaysValueFileExists = 9356
+    fdcfgDefaultNumberOfDaysValueListFiles = 9357
+    fdcfgDefaultNumberOfDaysValueMoveFiles = 9358
+    fdcfgDefaultNumberOfDaysValueReadFiles = 9359
+    fdcfgDefaultNumberOfDaysValueRenameFiles = 9360
+    fdcfgDefaultNumberOfDaysValueZipFiles = 9361
+    fdcfgDefaultPadImageColor = 9362
+    fdcfgDefaultPadImageCustomColorAlpha = 9363
+    fdcfgDefaultPadImageCustomColorBlue = 9364
+    fdcfgDefaultPadImageCustomColorGreen = 9365
+    fdcfgDefaultPadImageCustomColorRed = 9366
+    fdcfgDefaultPadImagePixels = 9367
+    fdcfgDefaultPadImageType = 9368
+    fdcfgDefaultPhoneAreaCode = 9369
+    fdcfgDefaultPhoneCarrier = 9370
+    fdcfgDefaultPhoneExchange = 9371
+    fdcfgDefaultPixelExistsColorPercentageSimilar = 9372
+    fdcfgDefaultPixelExistsRectangle = 9373
+    fdcfgDefaultReportTypeBehavior = 9374
+    fdcfgDefaultResizeImageBackgroundColor = 9375
+    fdcfgDefaultResizeImageHeightPercentage = 9376
+    fdcfgDefaultResizeImageType = 9377
+    fdcfgDefaultResizeImageWidthPercentage = 9378
+    fdcfgDefaultRotateImageDegrees = 9379
+    fdcfgDefaultRotateImageType = 9380
+    fdcfgDefaultSaveImageOverwrite = 9381
+    fdcfgDefaultSaveImageType = 9382
+    fdcfgDefaultSendKeysBehavior = 9383
+    fdcfgDefaultSendKeysFormatKeyboard = 9384
+    fdcfgDefaultSendKeysFormatText = 9385
+    fdcfgDefaultSendKeysKeepClipboard = 9386
+    fdcfgDefaultSendKeysKeyboard = 9387
+    fdcfgDefaultSendKeysTrim = 9388
+    fdcfgDefaultSendResponseSound = 9389
+    fdcfgDefaultSetVariableClearFirst = 9390
+    fdcfgDefaultSoundLoop = 9391
+    fdcfgDefaultSpeakText = 9392
+    fdcfgDefaultSplitImageColumns = 9393
+    fdcfgDefaultSplitImageRows = 9394
+    fdcfgDefaultSplitImageToClipboard = 9395
+    fdcfgDefaultTargetHoursMinutes = 9396
+    fdcfgDefaultTargetHoursTotal = 9397
+    fdcfgDefaultTargetMouseButton = 9398
+    fdcfgDefaultTargetMouseClickType = 9399
+    fdcfgDefaultTargetMouseHoldTime = 9400
+    fdcfgDefaultTargetMouseSpeed = 9401
+    fdcfgDefaultTargetNumberRepetitions = 9402
+    fdcfgDefaultTargetStartNumber = 9403
+    fdcfgDefaultTaskVersion = 9404
+    fdcfgDefaultTrimImageBasedOn = 9405
+    fdcfgDefaultTrimImageBottom = 9406
+    fdcfgDefaultTrimImageLeft = 9407
+    fdcfgDefaultTrimImageRight = 9408
+    fdcfgDefaultTrimImageTop = 9409
+    fdcfgDefaultUpdateEndNumber = 9410
+    fdcfgDefaultUpdateIncrement = 9411
+    fdcfgDefaultUpdateStartNumber = 9412
+    fdcfgDefaultUpdateTargetRecord = 9413
+    fdcfgDelayWaitTime = 9414
+    fdcfgEmailAddress = 9415
+    fdcfgEnableSessionLogging = 9416
+    fdcfgFTOClickFlipDegrees = 9417
+    fdcfgFTOClickFlipDirection = 9418
+    fdcfgFTOClickNeedsFlip = 9419
+    fdcfgImageFilesPath = 9420
+    fdcfgIncludeCopyFilesCreated = 9421
+    fdcfgIncludeCopyFilesDestinationPath = 9422
+    fdcfgIncludeCopyFilesExtension = 9423
+    fdcfgIncludeCopyFilesFilename = 9424
+    fdcfgIncludeCopyFilesFilterAge = 9425
+    fdcfgIncludeCopyFilesFilterCreated = 9426
+    fdcfgIncludeCopyFilesFilterLastModified = 9427
+    fdcfgIncludeCopyFilesFilterName = 9428
+    fdcfgIncludeCopyFilesFilterSize = 9429
+    fdcfgIncludeCopyFilesHiddenFiles = 9430
+    fdcfgIncludeCopyFilesLastModified = 9431
+    fdcfgIncludeCopyFilesSize = 9432
+    fdcfgIncludeCopyFilesSourcePath = 9433
+    fdcfgIncludeCopyFilesSystemFiles = 9434
+    fdcfgIncludeDeleteFilesCreated = 9435
+    fdcfgIncludeDeleteFilesExtension = 9436
+    fdcfgIncludeDeleteFilesFilename = 9437
+    fdcfgIncludeDeleteFilesFilterAge = 9438
+    fdcfgIncludeDeleteFilesFilterCreated = 9439
+    fdcfgIncludeDeleteFilesFilterLastModified = 9440
+    fdcfgIncludeDeleteFilesFilterName = 9441
+    fdcfgIncludeDeleteFilesFilterSize = 9442
+    fdcfgIncludeDeleteFilesHiddenFiles = 9443
+    fdcfgIncludeDeleteFilesLastModified = 9444
+    fdcfgIncludeDeleteFilesSize = 9445
+    fdcfgIncludeDeleteFilesSourcePath = 9446
+    fdcfgIncludeDeleteFilesSystemFiles = 9447
+    fdcfgIncludeFileExistsAttributes = 9448
+    fdcfgIncludeFileExistsCreated = 9449
+    fdcfgIncludeFileExistsExtension = 9450
+    fdcfgIncludeFileExistsFilename = 9451
+    fdcfgIncludeFileExistsFilterAge = 9452
+    fdcfgIncludeFileExistsFilterCreated = 9453
+    fdcfgIncludeFileExistsFilterLastModified = 9454
+    fdcfgIncludeFileExistsFilterName = 9455
+    fdcfgIncludeFileExistsFilterSize = 9456
+    fdcfgIncludeFileExistsHiddenFiles = 9457
+    fdcfgIncludeFileExistsLastModified = 9458
+    fdcfgIncludeFileExistsSize = 9459
+    fdcfgIncludeFileExistsSourcePath = 9460
+    fdcfgIncludeFileExistsSubfolders = 9461
+    fdcfgIncludeFileExistsSystemFiles = 9462
+    fdcfgIncludeKeyboardInputSendKeysKeepKeyboard = 9463
+    fdcfgIncludeKeyboardInputSendKeysKeepText = 9464
+    fdcfgIncludeListFilesAttributes = 9465
+    fdcfgIncludeListFilesCreated = 9466
+    fdcfgIncludeListFilesExtension = 9467
+    fdcfgIncludeListFilesFilename = 9468
+    fdcfgIncludeListFilesFilterAge = 9469
+    fdcfgIncludeListFilesFilterCreated = 9470
+    fdcfgIncludeListFilesFilterLastModified = 9471
+    fdcfgIncludeListFilesFilterName = 9472
+    fdcfgIncludeListFilesFilterSize = 9473
+    fdcfgIncludeListFilesHiddenFiles = 9474
+    fdcfgIncludeListFilesLastModified = 9475
+    fdcfgIncludeListFilesSize = 9476
+    fdcfgIncludeListFilesSourcePath = 9477
+    fdcfgIncludeListFilesSubfolders = 9478
+    fdcfgIncludeListFilesSystemFiles = 9479
+    fdcfgIncludeMoveFilesCreated = 9480
+    fdcfgIncludeMoveFilesDestinationPath = 9481
+    fdcfgIncludeMoveFilesExtension = 9482
+    fdcfgIncludeMoveFilesFilename = 9483
+    fdcfgIncludeMoveFilesFilterAge = 9484
+    fdcfgIncludeMoveFilesFilterCreated = 9485
+    fdcfgIncludeMoveFilesFilterLastModified = 9486
+    fdcfgIncludeMoveFilesFilterName = 9487
+    fdcfgIncludeMoveFilesFilterSize = 9488
+    fdcfgIncludeMoveFilesHiddenFiles = 9489
+    fdcfgIncludeMoveFilesLastModified = 9490
+    fdcfgIncludeMoveFilesSize = 9491
+    fdcfgIncludeMoveFilesSourcePath = 9492
+    fdcfgIncludeMoveFilesSystemFiles = 9493
+    fdcfgIncludeReadFilesAttributes = 9494
+    fdcfgIncludeReadFilesCreated = 9495
+    fdcfgIncludeReadFilesExtension = 9496
+    fdcfgIncludeReadFilesFilename = 9497
+    fdcfgIncludeReadFilesFilterAge = 9498
+    fdcfgIncludeReadFilesFilterCreated = 9499
+    fdcfgIncludeReadFilesFilterLastModified = 9500
+    fdcfgIncludeReadFilesFilterName = 9501
+    fdcfgIncludeReadFilesFilterSize = 9502
+    fdcfgIncludeReadFilesHiddenFiles = 9503
+    fdcfgIncludeReadFilesLastModified = 9504
+    fdcfgIncludeReadFilesSize = 9505
+    fdcfgIncludeReadFilesSourcePath = 9506
+    fdcfgIncludeReadFilesSubfolders = 9507
+    fdcfgIncludeReadFilesSystemFiles = 9508
+    fdcfgIncludeRenameFilesCreated = 9509
+    fdcfgIncludeRenameFilesDestinationPath = 9510
+    fdcfgIncludeRenameFilesExtension = 9511
+    fdcfgIncludeRenameFilesFilename = 9512
+    fdcfgIncludeRenameFilesFilterAge = 9513
+    fdcfgIncludeRenameFilesFilterCreated = 9514
+    fdcfgIncludeRenameFilesFilterLastModified = 9515
+    fdcfgIncludeRenameFilesFilterName = 9516
+    fdcfgIncludeRenameFilesFilterSize = 9517
+    fdcfgIncludeRenameFilesHiddenFiles = 9518
+    fdcfgIncludeRenameFilesLastModified = 9519
+    fdcfgIncludeRenameFilesSize = 9520
+    fdcfgIncludeRenameFilesSourcePath = 9521
+    fdcfgIncludeRenameFilesSystemFiles = 9522
+    fdcfgIncludeScreenshotCursorVisible = 9523
+    fdcfgIncludeZipFilesAttributes = 9524
+    fdcfgIncludeZipFilesCreated = 9525
+    fdcfgIncludeZipFilesDestinationPath = 9526
+    fdcfgIncludeZipFilesExtension = 9527
+    fdcfgIncludeZipFilesFilename = 9528
+    fdcfgIncludeZipFilesFilterAge = 9529
+    fdcfgIncludeZipFilesFilterCreated = 9530
+    fdcfgIncludeZipFilesFilterLastModified = 9531
+    fdcfgIncludeZipFilesFilterName = 9532
+    fdcfgIncludeZipFilesFilterSize = 9533
+    fdcfgIncludeZipFilesHiddenFiles = 9534
+    fdcfgIncludeZipFilesLastModified = 9535
+    fdcfgIncludeZipFilesSize = 9536
+    fdcfgIncludeZipFilesSourcePath = 9537
+    fdcfgIncludeZipFilesSubfolders = 9538
+    fdcfgIncludeZipFilesSystemFiles = 9539
+    fdcfgLastSuccessfulExecutionVersion = 9540
+    fdcfgLogDocActions = 9541
+    fdcfgLogESPostTransCheck = 9542
+    fdcfgLogExecutionScan = 9543
+    fdcfgLogMasterActions = 9544
+    fdcfgReportFilesPath = 9545
+    fdcfgSelectorDelay = 9546
+    fdcfgShowGridLines = 9547
+    fdcfgShowSelector = 9548
+    fdcfgShowStatusBar = 9549
+    fdcfgSoundFilesPath = 9550
+    fdcfgTextFilesPath = 9551
+    fdcfgTimingMultiplier = 9552
+    fdcfgUseSMTP = 9553
+    FTO_DESKTOPPATH = 9554
+    FTO_FOXTROTPATH = 9555
+    FTO_USERACCESSFILEPATH = 9556
+    FTO_USEROVERRIDEPATH = 9557
+    FTO_USERPREFERENCESPATH = 9558
+    ftoGEN_ENCRYPTION_FOLDER = 9559
+    genmFTO_Breakpoints = 9560
+    genmFTO_DisplayMode = 9561
+    MainFormDividerLoc = 9562
+    MainFormHeightDuringLastSave = 9563
+    MainFormIsMaximized = 9564
+    MainFormLocX = 9565
+    MainFormLocY = 9566
+    MainFormWidthDuringLastSave = 9567
+    MainFormWindowHeightAsPercentageOfScreen = 9568
+    MainFormWindowWidthAsPercentageOfScreen = 9569
+    MainFormWorkingScreenLocX = 9570
+    MainFormWorkingScreenLocY = 9571
+    PowerTargetingMode = 9572
+    Preference_Bot_Primary_Height = 9573
+    Preference_Bot_Primary_Width = 9574
+    Preference_Bot_Primary_X_Coordinate = 9575
+    Preference_Bot_Primary_Y_Coordinate = 9576
+    Preference_Min_Application_Height_Percent = 9577
+    Preference_Min_Application_Width_Percent = 9578
+    Preference_Override_Height = 9579
+    Preference_Override_Maximize_On_Start = 9580
+    Preference_Override_Width = 9581
+    RunSpeed = 9582
+    ShowSideBars = 9583
+    StartupView = 9584
+    TestLanguageSetup = 9585
+    Theme = 9586
+    UserExperienceLevelIDE = 9587
     ' Other names the parts use for the members above; each reads back as that member.
+    fdcfgDefaultClearVariableClearType = ClearVariableClearType
+    fdcfgIncludeCopyFilesAttributes = CopyFileAttributes
+    fdcfgIncludeCopyFilesSubfolders = CopyFileSubfolders
     fdcfgDefaultBoxColor = DefaultBoxColor
     fdcfgDefaultBoxDisplayTime = DefaultBoxDisplayTime
     fdcfgDefaultBoxDisplayTimeType = DefaultBoxDisplayTimeType
     fdcfgDefaultBoxThickness = DefaultBoxThickness
     fdcfgDefaultBoxTransparency = DefaultBoxTransparency
     fdcfgDefaultClearFieldClearType = DefaultClearFieldClearType
+    fdcfgDefaultClearFieldEndNumber = DefaultClearFieldEndRecord
+    fdcfgDefaultClearFieldStartNumber = DefaultClearFieldStartRecord
     fdcfgDefaultClearFieldTargetRecord = DefaultClearFieldTargetRecord
+    fdcfgDefaultDelayLength = DefaultDelaySeconds
+    fdcfgDefaultDelayUnitsOfTime = DefaultDelayUnit
+    fdcfgDefaultGeneralBCC = DefaultEmailBcc
+    fdcfgDefaultGeneralCC = DefaultEmailCc
+    fdcfgDefaultGeneralFormat = DefaultEmailFormat
+    fdcfgDefaultGeneralPriority = DefaultEmailPriority
+    fdcfgDefaultGeneralSubject = DefaultEmailSubject
+    fdcfgDefaultGeneralRecipient = DefaultEmailTo
+    fdcfgErrorHandling = DefaultErrorHandling
+    fdcfgDefaultGoToRecRecord = DefaultGoToRecNav
+    fdcfgDefaultNavigateWebType = DefaultNavigateWeb
+    fdcfgDefaultPixelExistsColorType = DefaultPixelExistsColorMode
+    fdcfgDefaultSounds = DefaultPlaySoundSound
     ftoDefaultProjectFolder = DefaultProjectFolder
+    ftoDoScriptProjectDir = DefaultProjectFolder
+    fdcfgDefaultResizeWindowPixelHeight = DefaultResizeWindowHeight
     fdcfgDefaultResizeWindowSize = DefaultResizeWindowSize
+    fdcfgDefaultResizeWindowPixelWidth = DefaultResizeWindowWidth
+    genmFTO_RunSpeed = DefaultRunSpeed
+    fdcfgDefaultGoToRecSkipRec = DefaultSkipRec
+    ftoEmailDisplayName = DefaultSMTPDisplayName
+    ftoEmailEnableSsl = DefaultSMTPEnableSSL
+    ftoEmailPassword = DefaultSMTPPassword
+    fdcfgSMTPPort = DefaultSMTPPort
+    ftoEmailPort = DefaultSMTPPort
+    ftoEmailReqAuth = DefaultSMTPReqAuth
+    fdcfgSMTPServer = DefaultSMTPServer
+    fdcfgSMTPServerAddress = DefaultSMTPServer
+    ftoEmailSmtpServer = DefaultSMTPServer
+    ftoEmailUserName = DefaultSMTPUsername
     fdcfgDefaultStopTaskMsgType = DefaultStopTaskMsgType
+    fdcfgTiming = DefaultTimingSetting
     fdcfgDefaultWaitForCursorWaitType = DefaultWaitForCursorWaitType
+    fdcfgIncludeDeleteFilesAttributes = DeleteFileAttributes
+    fdcfgIncludeDeleteFilesSubfolders = DeleteFileSubfolders
+    ShowFutureFeaturesDiag = DiagnosticsShowFutureFeatures
+    TestLanguageNumbered = DiagnosticsTestLanguageNumbered
     enumFTO_ExperienceLevel = ExperienceLevel
     Experience_Level = ExperienceLevel
-    RunSpeed = genmFTO_RunSpeed
+    fdcfgDefaultLoopEndAt = LoopEndAt
+    fdcfgDefaultLoopStartAt = LoopStartAt
+    fdcfgDefaultLoopType = LoopTypeDefault
+    Divider_Loc = MainFormDividerLoc
+    fdcfgIncludeMoveFilesAttributes = MoveFileAttributes
+    fdcfgIncludeMoveFilesSubfolders = MoveFileSubfolders
+    Targeting_PTMode = PowerTargetingMode
+    fdcfgRecentDocs = RecentDoc
+    fdcfgMaximumRecentDocs = RecentDocCount
+    fdcfgIncludeRenameFilesAttributes = RenameFileAttributes
+    fdcfgIncludeRenameFilesSubfolders = RenameFileSubfolders
     fdcfgSelectorIcon = SelectorIcon
+    genmFTOShowSidePanels = ShowSideBars
+    enumFTO_StartupView = StartupView
+    Startup_View_Mode = StartupView
     fdcfgStayOnTop = StayOnTop
+    Stay_On_Top_Preference = StayOnTop
+    Current_Theme = Theme
+    eFTO_Theme = Theme
+    genmFTO_FOXTROTAppearanceTheme = Theme
+    genmFTO_FOXTROTSetExperienceLevel = UserExperienceLevelIDE
+    fdcfgViewCenterView = ViewCenterStartupView
+    fdcfgDefaultWaitForTargetWaitType = WaitForTargetWaitType
 End Enum
 
 Public Enum genmGetWindowCaptionMethod
     WM_GETTEXT
     InternalGetWindowText
     ' Meanings the parts name that the members above did not hold.
-    CaptionMethodDefault = 2
-    ceWindowText = 3
-    FromWindowText = 4
-    gWCap_InternalGetWindowText = 5
-    gWCap_InternalGetWindowTextLength = 6
+    gWCap_InternalGetWindowTextLength = 2
+    ' Other names the parts use for the members above; each reads back as that member.
+    gWCap_InternalGetWindowText = InternalGetWindowText
+    CaptionMethodDefault = WM_GETTEXT
+    ceWindowText = WM_GETTEXT
+    FromWindowText = WM_GETTEXT
 End Enum
 
 Public Enum genmGoToRecSkipRecOptions
@@ -1579,20 +1587,20 @@ Public Enum genmGoToRecRecord
     NextRec = 3
     LastRec = 4
     SpecificRec = 5
-    ' Meanings the parts name that the members above did not hold.
-    genmGoToRec_FIRST_RECORD = 6
-    genmGoToRec_LAST_RECORD = 7
-    genmGoToRec_NEXT_RECORD = 8
-    genmGoToRec_PREVIOUS_RECORD = 9
-    genmGoToRec_SPECIFIC_RECORD = 10
-    rrbToBeginning = 11
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmGoToRec_FIRST_RECORD = FirstRec
+    rrbToBeginning = FirstRec
+    genmGoToRec_LAST_RECORD = LastRec
+    genmGoToRec_NEXT_RECORD = NextRec
+    genmGoToRec_PREVIOUS_RECORD = PrevRec
+    genmGoToRec_SPECIFIC_RECORD = SpecificRec
 End Enum
 
 Public Enum genmGoToStart_StartLocation
     StartupTask
     CurrentTask
-    ' Meanings the parts name that the members above did not hold.
-    genmGoToStart_CURRENT_START = 2
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmGoToStart_CURRENT_START = CurrentTask
 End Enum
 
 Public Enum genmFtpLoginType
@@ -1609,16 +1617,15 @@ Public Enum genmFtpGoToFolderNavType
     SubFolder = 2
     ParentFolder = 3
     RootFolder = 4
-    ' Meanings the parts name that the members above did not hold.
-    genmFtpGoToFolderNavType_FullPath = 5
-    genmFtpGoToFolderNavType_ParentByNumOfLevels = 6
-    genmFtpGoToFolderNavType_Root = 7
-    genmGoTo_Absolute = 8
-    genmGoTo_AbsoluteRoot = 9
-    genmGoTo_Relative = 10
-    genmGoTo_UpLevels = 11
     ' Other names the parts use for the members above; each reads back as that member.
+    genmFtpGoToFolderNavType_ParentByNumOfLevels = ParentFolder
+    genmGoTo_UpLevels = ParentFolder
+    genmFtpGoToFolderNavType_Root = RootFolder
+    genmGoTo_AbsoluteRoot = RootFolder
+    genmFtpGoToFolderNavType_FullPath = SpecificFolder
+    genmGoTo_Absolute = SpecificFolder
     genmFtpGoToFolderNavType_SubFolder = SubFolder
+    genmGoTo_Relative = SubFolder
 End Enum
 
 ''' <summary>
@@ -1645,8 +1652,8 @@ Public Enum genmFileSizeOperator
     LargerThan = 2
     LargerThanOrEqualTo = 3
     EqualTo = 4
-    ' Meanings the parts name that the members above did not hold.
-    fopEqualTo = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    fopEqualTo = EqualTo
 End Enum
 
 ''' <summary>
@@ -1756,16 +1763,16 @@ Public Enum genmHllapiType
     ' Meanings the parts name that the members above did not hold.
     genmHllapiType_BlueZone = 5
     genmHllapiType_HostData = 6
-    genmHllapiType_Null = 7
-    genmHllapiType_PComm4 = 8
-    genmHllapiType_Reflection = 9
-    genmHllapiType_ReflectionNT = 10
-    genmHllapiType_Rumba = 11
-    genmHllapiType_Tandem6530 = 12
-    NoType = 13
-    Tandem_IBM2 = 14
-    Zephyr = 15
+    genmHllapiType_PComm4 = 7
+    genmHllapiType_Reflection = 8
+    genmHllapiType_ReflectionNT = 9
+    genmHllapiType_Rumba = 10
+    genmHllapiType_Tandem6530 = 11
+    Tandem_IBM2 = 12
+    Zephyr = 13
     ' Other names the parts use for the members above; each reads back as that member.
     genmRUMBA = genmHllapiType_Rumba
     gintFTHLLAPI_TANDEM = Tandem
+    genmHllapiType_Null = Unknown
+    NoType = Unknown
 End Enum

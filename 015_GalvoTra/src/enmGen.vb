@@ -10,11 +10,11 @@ Public Enum genmReflectionTemplate
     enm5250 = 2
     enmVT = 3
     enmWeb = 4
-    ' Meanings the parts name that the members above did not hold.
-    genmReflectionTemplate_NEW_3270 = 5
-    genmReflectionTemplate_NEW_5250 = 6
-    genmReflectionTemplate_NEW_VT = 7
-    genmReflectionTemplate_NEW_WEB_FORM = 8
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmReflectionTemplate_NEW_3270 = enm3270
+    genmReflectionTemplate_NEW_5250 = enm5250
+    genmReflectionTemplate_NEW_VT = enmVT
+    genmReflectionTemplate_NEW_WEB_FORM = enmWeb
 End Enum
 
 Public Enum genmRunState
@@ -37,38 +37,38 @@ Public Enum genmRunState
     seAllMarked = 9
     _maxAccessType = 9
     ' Meanings the parts name that the members above did not hold.
-    genmRunState_Stop = 10
-    genmRunStateErrorSuppressed = 11
-    genmRunStatePausing = 12
-    genmRunStateStep = 13
-    genRunStateCantRunNoCodeLoaded = 14
-    genRunStateCantRunTestStackIsbusy = 15
-    genRunStateFinished = 16
-    genRunStateHaltedErrTestStackIsBusyUserClickedRun = 17
-    genRunStateHaltedErrTryingToAddBreakpointNoCodeLoaded = 18
-    genRunStateHaltedUserAddedBreakpointToRunningCode = 19
-    genRunStateHaltedUserClickedBreakButton = 20
-    genRunStateHaltedUserClickedSingleStep = 21
-    genRunStateReadyToRunNoError = 22
-    genRunStateRunning = 23
-    gintCS_ABORTED = 24
-    gintSTATE_RUNNING = 25
-    InitialSessionStart = 26
-    rsAborted = 27
-    RunEverything = 28
-    RUNSTATE_DEBUGPAUSE = 29
-    RUNSTATE_DEBUGREGULAR = 30
-    RUNSTATE_DEBUGSTART = 31
-    RUNSTATE_PAUSED = 32
-    RUNSTATE_STOPPED = 33
+    genmRunStateErrorSuppressed = 10
+    genmRunStateStep = 11
+    genRunStateCantRunNoCodeLoaded = 12
+    genRunStateCantRunTestStackIsbusy = 13
+    genRunStateFinished = 14
+    genRunStateHaltedErrTestStackIsBusyUserClickedRun = 15
+    genRunStateHaltedErrTryingToAddBreakpointNoCodeLoaded = 16
+    genRunStateHaltedUserClickedSingleStep = 17
+    RUNSTATE_DEBUGSTART = 18
     ' Other names the parts use for the members above; each reads back as that member.
-    [STOP] = genmRunState_Stop
-    Running = genRunStateRunning
-    RUNSTATE_RUNNING = genRunStateRunning
+    enmRunState_Paused = Pause
     ePause = Pause
     genmRunState_Pause = Pause
-    enmRunState_Paused = RUNSTATE_PAUSED
-    genmRunStateStopped = RUNSTATE_STOPPED
+    genmRunStatePausing = Pause
+    genRunStateHaltedUserAddedBreakpointToRunningCode = Pause
+    genRunStateHaltedUserClickedBreakButton = Pause
+    RUNSTATE_DEBUGPAUSE = Pause
+    RUNSTATE_PAUSED = Pause
+    genRunStateReadyToRunNoError = Ready
+    genRunStateRunning = Run
+    gintSTATE_RUNNING = Run
+    RunEverything = Run
+    Running = Run
+    RUNSTATE_DEBUGREGULAR = Run
+    RUNSTATE_RUNNING = Run
+    genmRunState_Stop = StopScript
+    genmRunStateStopped = StopScript
+    gintCS_ABORTED = StopScript
+    rsAborted = StopScript
+    RUNSTATE_STOPPED = StopScript
+    [STOP] = StopScript
+    InitialSessionStart = Uninitialized
 End Enum
 
 
@@ -90,12 +90,13 @@ Public Enum genmReportType
     VariableDetailsReport = 3
     ' Meanings the parts name that the members above did not hold.
     constREPORT_DATA = 4
-    constREPORT_TASK = 5
-    constREPORT_VARIABLE = 6
-    genmReportType_SCRIPT = 7
-    genmReportType_VARIABLEDETAILS = 8
-    genmReportType_VARIABLES = 9
-    rtySilent = 10
+    rtySilent = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    constREPORT_TASK = ScriptReport
+    genmReportType_SCRIPT = ScriptReport
+    genmReportType_VARIABLEDETAILS = VariableDetailsReport
+    constREPORT_VARIABLE = VariablesReport
+    genmReportType_VARIABLES = VariablesReport
 End Enum
 
 Public Enum genmRPMCalcOpt
@@ -121,14 +122,14 @@ Public Enum genmRunOnce_WhenToRun
     VeryFirstRec = 4
     LastUnmarkedRec = 5
     VeryLastRec = 6
-    ' Meanings the parts name that the members above did not hold.
-    genmRunOnce_FirstRecord = 7
-    genmRunOnce_FirstUnEncountered = 8
-    genmRunOnce_FirstUnmarkedRecord = 9
-    genmRunOnce_LastRecord = 10
-    genmRunOnce_LastUnmarkedRecord = 11
-    genmRunOnce_Repeating = 12
-    genmRunOnce_Specific = 13
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmRunOnce_FirstUnEncountered = FirstEncounter
+    genmRunOnce_FirstUnmarkedRecord = FirstUnmarkedRec
+    genmRunOnce_LastUnmarkedRecord = LastUnmarkedRec
+    genmRunOnce_Repeating = RecurringEncounter
+    genmRunOnce_Specific = SpecificEncounter
+    genmRunOnce_FirstRecord = VeryFirstRec
+    genmRunOnce_LastRecord = VeryLastRec
 End Enum
 
 ''' <summary>
@@ -510,18 +511,18 @@ Public Enum genmRestorePointClass
     ProjectProperties = 10
     Task = 11
     MultipleConnections = 12
-    ' Meanings the parts name that the members above did not hold.
-    geRestorePointType_ActionClass = 13
-    geRestorePointType_DeploymentClass = 14
-    geRestorePointType_EmulatorConnectionClass = 15
-    geRestorePointType_ExcelConnectionClass = 16
-    geRestorePointType_FileTemplateClass = 17
-    geRestorePointType_FTPConnectionClass = 18
-    geRestorePointType_ListClass = 19
-    geRestorePointType_PDFConnectionClass = 20
-    geRestorePointType_ProjectPropertiesClass = 21
-    geRestorePointType_TaskClass = 22
-    geRestorePointType_VariableClass = 23
+    ' Other names the parts use for the members above; each reads back as that member.
+    geRestorePointType_ActionClass = Action
+    geRestorePointType_DeploymentClass = Deployment
+    geRestorePointType_EmulatorConnectionClass = EmulatorConnection
+    geRestorePointType_ExcelConnectionClass = ExcelConnection
+    geRestorePointType_FileTemplateClass = FileTemplate
+    geRestorePointType_FTPConnectionClass = FTPConnection
+    geRestorePointType_ListClass = List
+    geRestorePointType_PDFConnectionClass = PDFConnection
+    geRestorePointType_ProjectPropertiesClass = ProjectProperties
+    geRestorePointType_TaskClass = Task
+    geRestorePointType_VariableClass = Variable
 End Enum
 
 Public Enum genmRestorePointModifier
@@ -530,11 +531,11 @@ Public Enum genmRestorePointModifier
     Action_MouseSequence = 2
     Action_Loop = 3
     Action_MouseButton = 4
-    ' Meanings the parts name that the members above did not hold.
-    geRestorePointModifier_If = 5
-    geRestorePointModifier_Loop = 6
-    geRestorePointModifier_MouseButton = 7
-    geRestorePointModifier_MouseSequence = 8
+    ' Other names the parts use for the members above; each reads back as that member.
+    geRestorePointModifier_If = Action_If
+    geRestorePointModifier_Loop = Action_Loop
+    geRestorePointModifier_MouseButton = Action_MouseButton
+    geRestorePointModifier_MouseSequence = Action_MouseSequence
 End Enum
 
 ''' <summary>
@@ -554,7 +555,8 @@ Public Enum genmResponseCodes
     rcError = 1002
     rcQuery = 1003
     rcRequiresReboot = 1004
-    rcSucceed = 1005
+    ' Other names the parts use for the members above; each reads back as that member.
+    rcSucceed = Success
 End Enum
 
 ''' <summary>
@@ -564,9 +566,9 @@ Public Enum genmRunRepeatOpt
     Unlimited = 0
     Limit = 1
     PerDatabaseRec = 2
-    ' Meanings the parts name that the members above did not hold.
-    genmRunRepeatOpt_Infinite = 3
-    menmRunRepeatOpt_Repeat1 = 4
+    ' Other names the parts use for the members above; each reads back as that member.
+    menmRunRepeatOpt_Repeat1 = Limit
+    genmRunRepeatOpt_Infinite = Unlimited
 End Enum
 
 
@@ -647,10 +649,10 @@ Public Enum genmRandomNameGender
     MaleAndFemale = 0
     MaleOnly = 1
     FemaleOnly = 2
-    ' Meanings the parts name that the members above did not hold.
-    genmGender_All = 3
-    genmGender_Female = 4
-    genmGender_Male = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmGender_Female = FemaleOnly
+    genmGender_All = MaleAndFemale
+    genmGender_Male = MaleOnly
 End Enum
 
 Public Enum genmRandomLetterCase
@@ -681,11 +683,7 @@ Public Enum genmResizeWindowSize
     Size100Percent = 15
     SpecificSize = 16
     ' Meanings the parts name that the members above did not hold.
-    genmResizeWindowSize_CENTER100PERCENT = 17
-    genmResizeWindowSize_CENTER40PERCENT = 18
-    genmResizeWindowSize_CENTER60PERCENT = 19
-    genmResizeWindowSize_CENTER80PERCENT = 20
-    rswRestoreCurrentSize = 21
+    rswRestoreCurrentSize = 17
     ' Other names the parts use for the members above; each reads back as that member.
     genmResizeWindowSize_BOTTOMHALF = BottomHalf
     genmResizeWindowSize_BOTTOMLEFTQUARTER = BottomLeftQuarter
@@ -696,6 +694,10 @@ Public Enum genmResizeWindowSize
     genmResizeWindowSize_RIGHT40PERCENT = Right40Percent
     genmResizeWindowSize_RIGHT50PERCENT = Right50Percent
     genmResizeWindowSize_RIGHT60PERCENT = Right60Percent
+    genmResizeWindowSize_CENTER100PERCENT = Size100Percent
+    genmResizeWindowSize_CENTER40PERCENT = Size40Percent
+    genmResizeWindowSize_CENTER60PERCENT = Size60Percent
+    genmResizeWindowSize_CENTER80PERCENT = Size80Percent
     genmResizeWindowSize_SPECIFIC_SIZE = SpecificSize
     genmResizeWindowSize_TOPHALF = TopHalf
     genmResizeWindowSize_TOPLEFTQUARTER = TopLeftQuarter
@@ -714,20 +716,20 @@ Public Enum genmResizeImageType
     MaintainAspectPixelPadToFit = 103
     DoNotMaintainAspectPercentage = 104
     DoNotMaintainAspectPixel = 105
-    ' Meanings the parts name that the members above did not hold.
-    ExactSize = 106
-    FitToSize = 107
-    genmResizeImageType_CUSTOMDONTPRESERVE = 108
-    genmResizeImageType_CUSTOMPRESERVE = 109
-    genmResizeImageType_DONT_PRESERVE = 110
-    genmResizeImageType_HEIGHT = 111
-    genmResizeImageType_PERCENTAGE = 112
-    genmResizeImageType_WIDTH = 113
-    HeightPixels = 114
-    PercentSize = 115
-    PercentWidthHeight = 116
-    rsiPercentage = 117
-    WidthPixels = 118
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmResizeImageType_DONT_PRESERVE = DoNotMaintainAspectPercentage
+    PercentWidthHeight = DoNotMaintainAspectPercentage
+    ExactSize = DoNotMaintainAspectPixel
+    genmResizeImageType_CUSTOMDONTPRESERVE = DoNotMaintainAspectPixel
+    genmResizeImageType_PERCENTAGE = MaintainAspectPercentage
+    PercentSize = MaintainAspectPercentage
+    rsiPercentage = MaintainAspectPercentage
+    genmResizeImageType_HEIGHT = MaintainAspectPixelHeight
+    HeightPixels = MaintainAspectPixelHeight
+    FitToSize = MaintainAspectPixelPadToFit
+    genmResizeImageType_CUSTOMPRESERVE = MaintainAspectPixelPadToFit
+    genmResizeImageType_WIDTH = MaintainAspectPixelWidth
+    WidthPixels = MaintainAspectPixelWidth
 End Enum
 
 ''' <summary>
@@ -744,31 +746,30 @@ Public Enum genmRotateImageType
     Left270Degrees = 202
     RightCustom = 300
     LeftCustom = 301
-    ' Meanings the parts name that the members above did not hold.
-    CustomLeft = 302
-    CustomRight = 303
-    enmCustomAngle = 304
-    enmRotateImageType_Rotate180 = 305
-    enmRotateImageType_Rotate270Cw = 306
-    enmRotateImageType_Rotate90Cw = 307
-    enmRotateImageType_RotateCcw180 = 308
-    enmRotateImageType_RotateCcw270 = 309
-    genmRotateImageType_Left180 = 310
-    genmRotateImageType_Left270 = 311
-    genmRotateImageType_Left90 = 312
-    genmRotateImageType_Right180 = 313
-    genmRotateImageType_Right270 = 314
-    genmRotateImageType_Right90 = 315
-    ria90Degrees = 316
-    Rotate180Left = 317
-    Rotate180Right = 318
-    Rotate270Left = 319
-    Rotate270Right = 320
-    Rotate90Left = 321
-    Rotate90Right = 322
     ' Other names the parts use for the members above; each reads back as that member.
-    genmRotateImageType_CustomLeft = CustomLeft
-    genmRotateImageType_CustomRight = CustomRight
+    enmRotateImageType_RotateCcw180 = Left180Degrees
+    genmRotateImageType_Left180 = Left180Degrees
+    Rotate180Left = Left180Degrees
+    enmRotateImageType_RotateCcw270 = Left270Degrees
+    genmRotateImageType_Left270 = Left270Degrees
+    Rotate270Left = Left270Degrees
+    genmRotateImageType_Left90 = Left90Degrees
+    Rotate90Left = Left90Degrees
+    CustomLeft = LeftCustom
+    genmRotateImageType_CustomLeft = LeftCustom
+    enmRotateImageType_Rotate180 = Right180Degrees
+    genmRotateImageType_Right180 = Right180Degrees
+    Rotate180Right = Right180Degrees
+    enmRotateImageType_Rotate270Cw = Right270Degrees
+    genmRotateImageType_Right270 = Right270Degrees
+    Rotate270Right = Right270Degrees
+    enmRotateImageType_Rotate90Cw = Right90Degrees
+    genmRotateImageType_Right90 = Right90Degrees
+    ria90Degrees = Right90Degrees
+    Rotate90Right = Right90Degrees
+    CustomRight = RightCustom
+    enmCustomAngle = RightCustom
+    genmRotateImageType_CustomRight = RightCustom
 End Enum
 
 Public Enum genmRemoveBrowserBy
@@ -786,15 +787,15 @@ Public Enum genmRemoveBrowserBy
 
     HwndTopParentWindow = 3
     ' Meanings the parts name that the members above did not hold.
-    entRemoveBrowserBy_Hwnd = 4
-    entRemoveBrowserBy_Key = 5
-    gdmRemBrByHwnd = 6
-    gdmRemBrByKey = 7
-    hwndWebBrowser = 8
-    Kookie = 9
-    None = 10
+    hwndWebBrowser = 4
     ' Other names the parts use for the members above; each reads back as that member.
+    entRemoveBrowserBy_Key = CollectionKey
+    gdmRemBrByKey = CollectionKey
+    Kookie = CollectionKey
+    entRemoveBrowserBy_Hwnd = HwndIEServer
+    gdmRemBrByHwnd = HwndIEServer
     entRemoveBrowserBy_hWndTopParentWindow = HwndTopParentWindow
+    None = Unknown
 End Enum
 
 
@@ -803,9 +804,10 @@ Public Enum genmScreenShotImageTarget
     ImageFile = 1
     ImageViewer = 2
     ' Meanings the parts name that the members above did not hold.
-    DefaultImageViewer = 3
-    genmImageTargetWindowFull = 4
-    genmScreenShotImageTarget_File = 5
-    genmScreenShotImageTarget_FoxtrotImageViewer = 6
-    ImageViewer_FTLite = 7
+    genmImageTargetWindowFull = 3
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmScreenShotImageTarget_File = ImageFile
+    DefaultImageViewer = ImageViewer
+    genmScreenShotImageTarget_FoxtrotImageViewer = ImageViewer
+    ImageViewer_FTLite = ImageViewer
 End Enum

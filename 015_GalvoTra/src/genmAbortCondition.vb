@@ -1,8 +1,13 @@
 ''' <summary>
-''' Values of the abort condition setting, as the parts name them.
+''' The abort condition values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmAbortCondition
-    genmAbortCondition_Error = 1
-    genmAbortCondition_User_Paused_Execution = 2
-    genmAbortCondition_UsersRequest = 3
+    [Error] = 1
+    UserPaused = 2
+    UsersRequest = 3
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmAbortCondition_Error = [Error]
+    genmAbortCondition_User_Paused_Execution = UserPaused
+    genmAbortCondition_UsersRequest = UsersRequest
 End Enum

@@ -1,37 +1,39 @@
 ''' <summary>
-''' Values of the action colors setting, as the parts name them.
+''' The action colors values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmActionColors
-    COLOR_NONE = 1
-    constCOLOR_NONE = 2
-    genmColorLightBlue = 3
-    genmColorLightBrown = 4
-    genmColorLightCyan = 5
-    genmColorLightGreen = 6
-    genmColorLightHotPink = 7
-    genmColorLightLime = 8
-    genmColorLightOrange = 9
-    genmColorLightPeach = 10
-    genmColorLightPurple = 11
-    genmColorLightRed = 12
-    genmColorLightTurquoise = 13
-    genmColorLightYellow = 14
-    genmColorMildBlue = 15
-    genmColorMildBrown = 16
-    genmColorMildCyan = 17
-    genmColorMildDarkBlue = 18
-    genmColorMildGray = 19
-    genmColorMildGreen = 20
-    genmColorMildHotPink = 21
-    genmColorMildLime = 22
-    genmColorMildOrange = 23
-    genmColorMildPeach = 24
-    genmColorMildPurple = 25
-    genmColorMildRed = 26
-    genmColorMildTan = 27
-    genmColorMildTurquoise = 28
-    genmColorMildYellow = 29
-    gintCOLOR_DEFAULT = 30
+    None = 0
+    genmColorLightBlue = 1
+    genmColorLightBrown = 2
+    genmColorLightCyan = 3
+    genmColorLightGreen = 4
+    genmColorLightHotPink = 5
+    genmColorLightLime = 6
+    genmColorLightOrange = 7
+    genmColorLightPeach = 8
+    genmColorLightPurple = 9
+    genmColorLightRed = 10
+    genmColorLightTurquoise = 11
+    genmColorLightYellow = 12
+    genmColorMildBlue = 13
+    genmColorMildBrown = 14
+    genmColorMildCyan = 15
+    genmColorMildDarkBlue = 16
+    genmColorMildGray = 17
+    genmColorMildGreen = 18
+    genmColorMildHotPink = 19
+    genmColorMildLime = 20
+    genmColorMildOrange = 21
+    genmColorMildPeach = 22
+    genmColorMildPurple = 23
+    genmColorMildRed = 24
+    genmColorMildTan = 25
+    genmColorMildTurquoise = 26
+    genmColorMildYellow = 27
     ' Other names the parts use for the members above; each reads back as that member.
-    genmColorNone = COLOR_NONE
+    COLOR_NONE = None
+    constCOLOR_NONE = None
+    genmColorNone = None
+    gintCOLOR_DEFAULT = None
 End Enum

@@ -1,14 +1,15 @@
 ''' <summary>
-''' Values of the action error handling options setting, as the parts name them.
+''' The action error handling options values the parts use. Names that mean the same thing are
+''' aliases of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmActionErrorHandlingOptions
-    genmActionErrorHandlingOptions_Continue = 1
-    genmActionErrorHandlingOptions_Stop = 2
-    genmErrHandlingIgnoreSuppressError = 3
-    genmErrHandlingShowErrorMessage = 4
-    genmErrorHandlingFailIfNoDataCollected = 5
-    Prompt = 6
+    [Stop] = 1
+    [Continue] = 2
+    Prompt = 3
+    genmErrorHandlingFailIfNoDataCollected = 4
     ' Other names the parts use for the members above; each reads back as that member.
-    [Continue] = genmActionErrorHandlingOptions_Continue
-    [Stop] = genmActionErrorHandlingOptions_Stop
+    genmActionErrorHandlingOptions_Continue = [Continue]
+    genmErrHandlingIgnoreSuppressError = [Continue]
+    genmActionErrorHandlingOptions_Stop = [Stop]
+    genmErrHandlingShowErrorMessage = [Stop]
 End Enum

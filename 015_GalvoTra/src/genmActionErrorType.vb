@@ -1,19 +1,21 @@
 ''' <summary>
-''' Values of the action error type setting, as the parts name them.
+''' The action error type values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmActionErrorType
-    ActionNoError = 1
-    ActionUnexpectedInternalError = 2
-    AET_ActionProcessingError = 3
-    DBFieldUnidentifiable = 4
-    DBRecIsNothing = 5
-    FieldNotExist = 6
-    ftaErrType_NoDatabase = 7
-    genmActionErrorTypeNO_RECORDSET_FOR_SPECIFIED_TABLE = 8
-    genmActionErrorTypeUNRECOGNIZED_TOKEN = 9
-    gintACTION_ERROR_SOFT = 10
-    MissingVariable = 11
-    NoCurrentActionDBRec = 12
-    VariableNotExist = 13
-    VariableUnidentifiable = 14
+    ActionNoError = 0
+    ActionUnexpectedInternalError = 1
+    AET_ActionProcessingError = 2
+    DBFieldUnidentifiable = 3
+    DBRecIsNothing = 4
+    FieldNotExist = 5
+    ftaErrType_NoDatabase = 6
+    genmActionErrorTypeNO_RECORDSET_FOR_SPECIFIED_TABLE = 7
+    genmActionErrorTypeUNRECOGNIZED_TOKEN = 8
+    gintACTION_ERROR_SOFT = 9
+    VariableNotExist = 10
+    VariableUnidentifiable = 11
+    ' Other names the parts use for the members above; each reads back as that member.
+    NoCurrentActionDBRec = DBRecIsNothing
+    MissingVariable = VariableNotExist
 End Enum

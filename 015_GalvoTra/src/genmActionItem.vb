@@ -1,8 +1,9 @@
 ''' <summary>
-''' Values of the action item setting, as the parts name them.
+''' Text actions that callers compare with CAction.ActionType; each member therefore carries the
+''' number of the matching genmAction member.
 ''' </summary>
 Public Enum genmActionItem
-    actGetText = 1
-    actSetText = 2
-    actVerify = 3
+    actGetText = genmAction.GENM_ACTION_GET_TEXT_V14_2
+    actSetText = genmAction.GENM_ACTION_SET_TEXT_V14_2
+    actVerify = genmAction.GENM_ACTION_CHECK_TEXT_EXISTS
 End Enum

@@ -1,10 +1,11 @@
 ''' <summary>
-''' Values of the action type setting, as the parts name them.
+''' Step kinds that callers compare with CAction.ActionType; each member therefore carries the
+''' number of the matching genmAction member.
 ''' </summary>
 Public Enum genmActionType
-    atSequence = 1
-    genmActionTypeDoMouseSequence = 2
-    MouseSequence = 3
+    atSequence = genmAction.actSequence
+    MouseSequence = genmAction.actMouseSequence
     ' Other names the parts use for the members above; each reads back as that member.
     enm_Sequence = atSequence
+    genmActionTypeDoMouseSequence = MouseSequence
 End Enum

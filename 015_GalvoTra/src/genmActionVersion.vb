@@ -1,35 +1,36 @@
 ''' <summary>
-''' Values of the action version setting, as the parts name them.
+''' The comparison CAction.CompareVersion applies between a step's version and the version passed
+''' in.
 ''' </summary>
 Public Enum genmActionVersion
-    ActionVersion_1 = 1
-    eCurrentVer = 2
-    enmActionVersion_IsGreaterThanOrEqualTo = 3
-    enmActionVersion_IsLessThan = 4
-    enmScriptVersionID = 5
-    EqualTo = 6
-    gAV_GreaterThanOrEqual = 7
-    gAV_LessThanOrEqual = 8
-    GENM_VERSION_Browser_SIUMLS_1 = 9
-    GENM_VERSION_Browser_SSISIUMLS_1 = 10
-    genmActionVerGreaterThan = 11
-    genmActionVerGreaterThanOrEqual = 12
-    genmActionVerLessThan = 13
-    genmActionVerLessThanOrEqual = 14
-    genmActionVersion24 = 15
-    genmVersion_GreaterOrEqual = 16
-    genmVersion_LessOrEqual = 17
-    GreaterThan = 18
-    GreaterThanOrEqualTo = 19
-    LessThan = 20
-    LessThanOrEqualTo = 21
-    MajorVer = 22
-    MinorVer = 23
-    NotEqualTo = 24
-    Send = 25
-    V4_54 = 26
-    Version_3 = 27
-    Version_4 = 28
+    EqualTo = 1
+    NotEqualTo = 2
+    LessThan = 3
+    LessThanOrEqualTo = 4
+    GreaterThan = 5
+    GreaterThanOrEqualTo = 6
     ' Other names the parts use for the members above; each reads back as that member.
+    genmActionVerGreaterThan = GreaterThan
+    ActionVersion_1 = GreaterThanOrEqualTo
+    enmActionVersion_IsGreaterThanOrEqualTo = GreaterThanOrEqualTo
+    gAV_GreaterThanOrEqual = GreaterThanOrEqualTo
+    GENM_VERSION_Browser_SSISIUMLS_1 = GreaterThanOrEqualTo
+    genmActionVerGreaterThanOrEqual = GreaterThanOrEqualTo
+    genmActionVersion24 = GreaterThanOrEqualTo
+    genmVersion_GreaterOrEqual = GreaterThanOrEqualTo
+    MajorVer = GreaterThanOrEqualTo
+    Send = GreaterThanOrEqualTo
+    Version_4 = GreaterThanOrEqualTo
+    eCurrentVer = LessThan
+    enmActionVersion_IsLessThan = LessThan
+    enmScriptVersionID = LessThan
     gAV_LessThan = LessThan
+    GENM_VERSION_Browser_SIUMLS_1 = LessThan
+    genmActionVerLessThan = LessThan
+    V4_54 = LessThan
+    gAV_LessThanOrEqual = LessThanOrEqualTo
+    genmActionVerLessThanOrEqual = LessThanOrEqualTo
+    genmVersion_LessOrEqual = LessThanOrEqualTo
+    MinorVer = LessThanOrEqualTo
+    Version_3 = LessThanOrEqualTo
 End Enum

@@ -1,5 +1,6 @@
 ''' <summary>
-''' Values of the active directory authentication result setting, as the parts name them.
+''' The active directory authentication result values the parts use. Names that mean the same thing
+''' are aliases of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmActiveDirectoryAuthenticationResult
     Account_Disabled = 1
@@ -7,5 +8,5 @@ Public Enum genmActiveDirectoryAuthenticationResult
     Login_Failure = 3
     Password_Expired = 4
     Password_Incorrect = 5
-    Success = 6
+    Success = 0
 End Enum

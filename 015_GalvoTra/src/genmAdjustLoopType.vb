@@ -1,10 +1,11 @@
 ''' <summary>
-''' Values of the adjust loop type setting, as the parts name them.
+''' The adjust loop type values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmAdjustLoopType
-    constGOTOLOOP = 1
-    constLASTLOOP = 2
+    constRESTARTLOOP = 1
+    constPREVIOUSLOOP = 2
     constNEXTLOOP = 3
-    constPREVIOUSLOOP = 4
-    constRESTARTLOOP = 5
+    constLASTLOOP = 4
+    constGOTOLOOP = 5
 End Enum

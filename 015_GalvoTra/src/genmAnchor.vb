@@ -1,13 +1,14 @@
 ''' <summary>
-''' Values of the anchor setting, as the parts name them.
+''' The anchor values the parts use. Names that mean the same thing are aliases of one number, so a
+''' value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmAnchor
-    BottomCenter = 1
-    BottomLeft = 2
-    BottomRight = 3
+    TopCenter = 1
+    TopRight = 2
+    MiddleLeft = 3
     MiddleCenter = 4
-    MiddleLeft = 5
-    MiddleRight = 6
-    TopCenter = 7
-    TopRight = 8
+    MiddleRight = 5
+    BottomLeft = 6
+    BottomCenter = 7
+    BottomRight = 8
 End Enum

@@ -1,22 +1,24 @@
 ''' <summary>
-''' Values of the blockable features setting, as the parts name them.
+''' The blockable features values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmBlockableFeatures
     None = 0
     BrowserTargeting = 1
-    compActiveDirectoryAuth = 2
-    constBF_FEATURE = 3
-    constBF_FEATURE_EMAIL_V2 = 4
-    EmulatorTargeting = 5
-    ExcelTargeting = 6
-    FileFolderActions = 7
-    Foxtrot_Login = 8
-    FtpActions = 9
-    genmBlockableFeatureNone = 10
-    LDAP_Authentication = 11
-    LoginLDAP = 12
-    LoginSQL = 13
-    PdfTargeting = 14
-    ProgrammingTools = 15
-    WindowsTargeting = 16
+    constBF_FEATURE = 2
+    constBF_FEATURE_EMAIL_V2 = 3
+    EmulatorTargeting = 4
+    ExcelTargeting = 5
+    FileFolderActions = 6
+    Foxtrot_Login = 7
+    FtpActions = 8
+    LDAP_Authentication = 9
+    LoginSQL = 10
+    PdfTargeting = 11
+    ProgrammingTools = 12
+    WindowsTargeting = 13
+    ' Other names the parts use for the members above; each reads back as that member.
+    compActiveDirectoryAuth = LDAP_Authentication
+    LoginLDAP = LDAP_Authentication
+    genmBlockableFeatureNone = None
 End Enum

@@ -1,11 +1,15 @@
 ''' <summary>
-''' Values of the bot run state setting, as the parts name them.
+''' The bot run state values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmBotRunState
-    eBRS_Unknown = 0
-    ERROR_ON_START_SESSION = 1
-    Idle = 2
-    menmBotRunState_BREAK = 3
+    Unknown = 0
+    Break = 1
+    ERROR_ON_START_SESSION = 2
+    Idle = 3
     STARTED = 4
     STOPPED = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    menmBotRunState_BREAK = Break
+    eBRS_Unknown = Unknown
 End Enum

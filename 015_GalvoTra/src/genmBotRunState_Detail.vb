@@ -1,8 +1,9 @@
 ''' <summary>
-''' Values of the bot run state detail setting, as the parts name them.
+''' The bot run state detail values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmBotRunState_Detail
-    ebrsd_Unknown = 0
+    Unknown = 0
     BREAK_RequestedToStopOrRestart = 1
     BREAK_Terminating = 2
     Enterprise_Bot_Computer_CoreCount_Limit_Violation = 3
@@ -10,4 +11,6 @@ Public Enum genmBotRunState_Detail
     Idle_Default = 5
     Shutting_Down_ExpiredLicense = 6
     Waiting_For_MsgBox_Response = 7
+    ' Other names the parts use for the members above; each reads back as that member.
+    ebrsd_Unknown = Unknown
 End Enum

@@ -1,10 +1,11 @@
 ''' <summary>
-''' Values of the box color setting, as the parts name them.
+''' The box color values the parts use. Names that mean the same thing are aliases of one number, so
+''' a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmBoxColor
-    bclRed = 1
-    BOXCOLOR_AQUA = 2
-    BOXCOLOR_BLACK = 3
+    BOXCOLOR_BLACK = 1
+    bclRed = 2
+    BOXCOLOR_AQUA = 3
     BOXCOLOR_BLUE = 4
     BOXCOLOR_GOLD = 5
     BOXCOLOR_GRAY = 6
@@ -15,11 +16,12 @@ Public Enum genmBoxColor
     BOXCOLOR_ORANGE = 11
     BOXCOLOR_PINK = 12
     BOXCOLOR_PURPLE = 13
-    BOXCOLOR_RED = 14
-    BOXCOLOR_SILVER = 15
-    BOXCOLOR_VIOLET = 16
-    BOXCOLOR_YELLOW = 17
+    BOXCOLOR_SILVER = 14
+    BOXCOLOR_VIOLET = 15
+    BOXCOLOR_YELLOW = 16
     ' Other names the parts use for the members above; each reads back as that member.
+    BOXCOLOR_RED = bclRed
+    genmBoxColor_RED = bclRed
     genmBoxColor_AQUA = BOXCOLOR_AQUA
     genmBoxColor_BLACK = BOXCOLOR_BLACK
     genmBoxColor_BLUE = BOXCOLOR_BLUE
@@ -32,7 +34,6 @@ Public Enum genmBoxColor
     genmBoxColor_ORANGE = BOXCOLOR_ORANGE
     genmBoxColor_PINK = BOXCOLOR_PINK
     genmBoxColor_PURPLE = BOXCOLOR_PURPLE
-    genmBoxColor_RED = BOXCOLOR_RED
     genmBoxColor_SILVER = BOXCOLOR_SILVER
     genmBoxColor_VIOLET = BOXCOLOR_VIOLET
     genmBoxColor_YELLOW = BOXCOLOR_YELLOW

@@ -1,8 +1,10 @@
 ''' <summary>
-''' Values of the box display time type setting, as the parts name them.
+''' The box display time type values the parts use. Names that mean the same thing are aliases of
+''' one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmBoxDisplayTimeType
-    bdtSeconds = 1
-    BOXDISPLAYTIMETYPE_MILLISECONDS = 2
-    BOXDISPLAYTIMETYPE_SECONDS = 3
+    BOXDISPLAYTIMETYPE_MILLISECONDS = 1
+    bdtSeconds = 2
+    ' Other names the parts use for the members above; each reads back as that member.
+    BOXDISPLAYTIMETYPE_SECONDS = bdtSeconds
 End Enum

@@ -1,10 +1,12 @@
 ''' <summary>
-''' Values of the box thickness setting, as the parts name them.
+''' The box thickness values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmBoxThickness
-    BOXTHICKNESS_LARGE = 1
-    BOXTHICKNESS_MEDIUM = 2
-    BOXTHICKNESS_SMALL = 3
-    BOXTHICKNESS_TINY = 4
-    bthMedium = 5
+    BOXTHICKNESS_TINY = 1
+    BOXTHICKNESS_SMALL = 2
+    BOXTHICKNESS_LARGE = 3
+    bthMedium = 4
+    ' Other names the parts use for the members above; each reads back as that member.
+    BOXTHICKNESS_MEDIUM = bthMedium
 End Enum

@@ -1,23 +1,25 @@
 ''' <summary>
-''' Values of the browser status setting, as the parts name them.
+''' The state of the browser collection while windows are found and loaded; NotSet (0) is the start
+''' state.
 ''' </summary>
 Public Enum genmBrowserStatus
     NotSet = 0
     AllBrowsersLaunched = 1
     BrowserIsRefreshingCollection = 2
-    Browsing = 3
-    entBrowserStatus_Busy = 4
-    FoundNewBrowser_ProcessingFrameset = 5
-    genBrowserReadyStateComplete = 6
-    gintBROWSER_LOADING_SHELLWINDOWS_WINDOWREGISTERED = 7
-    Loading = 8
-    PreparingToAddIEFrameTabHostedWindow = 9
-    Ready = 10
+    Busy = 3
+    FoundNewBrowser_ProcessingFrameset = 4
+    gintBROWSER_LOADING_SHELLWINDOWS_WINDOWREGISTERED = 5
+    Loading = 6
+    PreparingToAddIEFrameTabHostedWindow = 7
+    Ready = 8
     ' Other names the parts use for the members above; each reads back as that member.
+    Browsing = Busy
+    entBrowserStatus_Busy = Busy
     gBrowserStatus_Loading = Loading
     genmBrowserStatus_Loading = Loading
     gintBROWSER_LOADING = Loading
     entBrowserStatus_Ready = Ready
     gBrowserStatus_Ready = Ready
+    genBrowserReadyStateComplete = Ready
     genmBrowserStatus_Ready = Ready
 End Enum

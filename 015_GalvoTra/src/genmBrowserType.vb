@@ -1,23 +1,25 @@
 ''' <summary>
-''' Values of the browser type setting, as the parts name them.
+''' The kind of window a browser object wraps; Unknown (0) is also the value of an unset field.
 ''' </summary>
 Public Enum genmBrowserType
-    None = 0
-    UNDEFINED = 1
-    Unknown = 2
-    AmisysTridentDlgFrame = 3
-    AttachmateReflectionTerminal = 4
-    entBrowserType_IETab = 5
-    gBrowserType_IE = 6
-    genmEmbeddedBrowser_IESvr = 7
-    HtmlHta = 8
-    IEBrowserTab = 9
-    NULL_TYPE = 10
-    OTHER_SHDOCVW_CONTROL = 11
-    Parentless = 12
-    PublicObject_IE = 13
-    TridentDlgFrame = 14
-    WindowsExplorer = 15
+    Unknown = 0
+    AmisysTridentDlgFrame = 1
+    AttachmateReflectionTerminal = 2
+    EmbeddedIEServer = 3
+    HtmlHta = 4
+    IE = 5
+    IEBrowserTab = 6
+    Parentless = 7
+    TridentDlgFrame = 8
+    WindowsExplorer = 9
     ' Other names the parts use for the members above; each reads back as that member.
+    genmEmbeddedBrowser_IESvr = EmbeddedIEServer
+    OTHER_SHDOCVW_CONTROL = EmbeddedIEServer
+    gBrowserType_IE = IE
+    PublicObject_IE = IE
+    entBrowserType_IETab = IEBrowserTab
     giBROWSERTYPE_UNKNOWN = Unknown
+    None = Unknown
+    NULL_TYPE = Unknown
+    UNDEFINED = Unknown
 End Enum

@@ -1,15 +1,21 @@
 ''' <summary>
-''' Values of the case adjustment setting, as the parts name them.
+''' The case change FormatText applies. FormatText treats a value above InitCap and below Undefined
+''' as invalid, so the four numbers keep that order.
 ''' </summary>
 Public Enum genmCaseAdjustment
-    gUNDEFINED = 0
-    None = 1
-    CaseCurrent = 2
-    ceNoCaseAdjustment = 3
-    CommonCaseAdj_Inline_Off = 4
-    giCASE_ADJUST_DOWN = 5
-    giCASE_ADJUST_INITCAP = 6
-    giCASE_ADJUST_UP = 7
-    pcaNone = 8
-    pcaUpperCase = 9
+    None = 0
+    Undefined = 4
+    Down = 2
+    InitCap = 3
+    Up = 1
+    ' Other names the parts use for the members above; each reads back as that member.
+    giCASE_ADJUST_DOWN = Down
+    giCASE_ADJUST_INITCAP = InitCap
+    CaseCurrent = None
+    ceNoCaseAdjustment = None
+    CommonCaseAdj_Inline_Off = None
+    pcaNone = None
+    gUNDEFINED = Undefined
+    giCASE_ADJUST_UP = Up
+    pcaUpperCase = Up
 End Enum

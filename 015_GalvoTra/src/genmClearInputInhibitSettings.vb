@@ -1,10 +1,13 @@
 ''' <summary>
-''' Values of the clear input inhibit settings setting, as the parts name them.
+''' The clear input inhibit settings values the parts use. Names that mean the same thing are
+''' aliases of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmClearInputInhibitSettings
+    Off = 0
     ClearIfInhibited = 1
-    genmClrInputInh3270 = 2
-    gintCLEAR_INPUT_INHIBIT_OFF = 3
-    gintCLEAR_INPUT_INHIBIT_ON = 4
-    WaitForUnlockState = 5
+    WaitForUnlockState = 2
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmClrInputInh3270 = ClearIfInhibited
+    gintCLEAR_INPUT_INHIBIT_ON = ClearIfInhibited
+    gintCLEAR_INPUT_INHIBIT_OFF = Off
 End Enum

@@ -1,10 +1,14 @@
 ''' <summary>
-''' Values of the clear variable clear type setting, as the parts name them.
+''' The clear variable clear type values the parts use. Names that mean the same thing are aliases
+''' of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmClearVariableClearType
-    cvtClearValue = 1
-    genmClearVariableClearType_ALL_BUT_THESE_VARIABLES = 2
-    genmClearVariableClearType_ALL_VARIABLES = 3
-    genmClearVariableClearType_THESE_VARIABLES = 4
-    genmClearVariableClearTypeContents = 5
+    AllVariables = 1
+    genmClearVariableClearType_THESE_VARIABLES = 2
+    genmClearVariableClearType_ALL_BUT_THESE_VARIABLES = 3
+    ClearValue = 4
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmClearVariableClearType_ALL_VARIABLES = AllVariables
+    cvtClearValue = ClearValue
+    genmClearVariableClearTypeContents = ClearValue
 End Enum

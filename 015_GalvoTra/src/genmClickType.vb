@@ -1,14 +1,17 @@
 ''' <summary>
-''' Values of the click type setting, as the parts name them.
+''' The click type values the parts use. Names that mean the same thing are aliases of one number,
+''' so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmClickType
-    enmMouseClick = 1
+    Click = 1
     enmMouseDoubleClick = 2
-    enmMouseDown = 3
-    enmMouseHover = 4
-    enmMouseMove = 5
-    enmMouseRightClick = 6
-    enmMouseSuperClick = 7
-    enmMouseUp = 8
-    SingleClick = 9
+    enmMouseRightClick = 3
+    enmMouseSuperClick = 4
+    enmMouseHover = 5
+    enmMouseDown = 6
+    enmMouseUp = 7
+    enmMouseMove = 8
+    ' Other names the parts use for the members above; each reads back as that member.
+    enmMouseClick = Click
+    SingleClick = Click
 End Enum

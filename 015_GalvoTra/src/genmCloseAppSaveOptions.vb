@@ -1,9 +1,14 @@
 ''' <summary>
-''' Values of the close app save options setting, as the parts name them.
+''' The close app save options values the parts use. Names that mean the same thing are aliases of
+''' one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmCloseAppSaveOptions
-    csoPrompt = 1
-    genmCloseApp_DISCARD = 2
-    genmCloseApp_PROMPT = 3
-    genmCloseApp_SAVE = 4
+    Prompt = 1
+    Save = 2
+    Discard = 3
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmCloseApp_DISCARD = Discard
+    csoPrompt = Prompt
+    genmCloseApp_PROMPT = Prompt
+    genmCloseApp_SAVE = Save
 End Enum

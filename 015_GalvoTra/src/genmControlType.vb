@@ -1,11 +1,18 @@
 ''' <summary>
-''' Values of the control type setting, as the parts name them.
+''' The control type values the parts use. Names that mean the same thing are aliases of one number,
+''' so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmControlType
-    gencCtrlExcelCell = 1
-    gencCtrlExcelColumn = 2
-    gencCtrlExcelRow = 3
-    genmControlType_ExcelTargetCell = 4
-    genmControlType_ExcelTargetRange = 5
-    genmControlType_ExcelTargetRowCol = 6
+    ExcelCell = 1
+    ExcelColumn = 2
+    ExcelRange = 3
+    ExcelRow = 4
+    ExcelRowCol = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    gencCtrlExcelCell = ExcelCell
+    genmControlType_ExcelTargetCell = ExcelCell
+    gencCtrlExcelColumn = ExcelColumn
+    genmControlType_ExcelTargetRange = ExcelRange
+    gencCtrlExcelRow = ExcelRow
+    genmControlType_ExcelTargetRowCol = ExcelRowCol
 End Enum

@@ -1,24 +1,30 @@
 ''' <summary>
-''' Values of the day in month setting, as the parts name them.
+''' The day in month values the parts use. Names that mean the same thing are aliases of one number,
+''' so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmDayInMonth
-    CompareToStringDate = 1
-    Day_in_month = 2
-    eWeekDay = 3
-    eWeekend = 4
-    First_weekday_in_the_month = 5
-    First_weekend_day_in_the_month = 6
-    FirstInMonth = 7
-    FirstWeekendInMonth = 8
-    genmDayInMonth_First = 9
-    genmDayInMonth_FirstWeekendDay = 10
-    genmDayInMonth_Last = 11
-    genmDayInMonth_LastWeekendDay = 12
-    LAST_DAY = 13
-    Last_weekday_in_the_month = 14
-    Last_weekend_day_in_the_month = 15
-    LastInMonth = 16
-    LastWeekendInMonth = 17
+    DayInMonth = 1
+    FirstWeekday = 2
+    LastWeekday = 3
+    FirstWeekendDay = 4
+    LastWeekendDay = 5
     ' Other names the parts use for the members above; each reads back as that member.
-    genmDayInMonthLast = genmDayInMonth_Last
+    CompareToStringDate = DayInMonth
+    Day_in_month = DayInMonth
+    eWeekDay = FirstWeekday
+    First_weekday_in_the_month = FirstWeekday
+    FirstInMonth = FirstWeekday
+    genmDayInMonth_First = FirstWeekday
+    eWeekend = FirstWeekendDay
+    First_weekend_day_in_the_month = FirstWeekendDay
+    FirstWeekendInMonth = FirstWeekendDay
+    genmDayInMonth_FirstWeekendDay = FirstWeekendDay
+    genmDayInMonth_Last = LastWeekday
+    LAST_DAY = LastWeekday
+    Last_weekday_in_the_month = LastWeekday
+    LastInMonth = LastWeekday
+    genmDayInMonth_LastWeekendDay = LastWeekendDay
+    genmDayInMonthLast = LastWeekendDay
+    Last_weekend_day_in_the_month = LastWeekendDay
+    LastWeekendInMonth = LastWeekendDay
 End Enum

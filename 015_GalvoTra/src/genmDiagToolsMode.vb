@@ -1,27 +1,32 @@
 ''' <summary>
-''' Values of the diag tools mode setting, as the parts name them.
+''' How the diagnostic tools panel is shown; Off (0) hides it.
 ''' </summary>
 Public Enum genmDiagToolsMode
-    None = 0
-    constDIAG_TOOLS_OFF = 1
-    constDIAG_TOOLS_ONALTDIAG = 2
-    constDIAG_TOOLS_ONALTTAB = 3
-    genmDiagToolsMode_ErrorCondition = 4
-    genmDiagToolsModeAdminAdvanced = 5
-    genmDiagToolsModeAdvanced = 6
-    genmDiagToolsModeBasic = 7
-    Hidden = 8
-    menmDiagToolsModeDialog = 9
-    menmDiagToolsModeHidden = 10
-    menmDiagToolsModeVisible = 11
-    menmDiagToolsOff = 12
-    Minimal = 13
-    Minimized = 14
-    Normal = 15
-    Off = 16
-    ShowAll = 17
-    Shown = 18
-    Standard = 19
+    Off = 0
+    Hidden = 1
+    Shown = 2
+    Dialog = 3
+    Minimal = 4
+    Basic = 5
+    Advanced = 6
+    AdminAdvanced = 7
+    ErrorCondition = 8
     ' Other names the parts use for the members above; each reads back as that member.
+    genmDiagToolsModeAdminAdvanced = AdminAdvanced
+    genmDiagToolsModeAdvanced = Advanced
+    genmDiagToolsModeBasic = Basic
+    constDIAG_TOOLS_ONALTDIAG = Dialog
+    menmDiagToolsModeDialog = Dialog
+    genmDiagToolsMode_ErrorCondition = ErrorCondition
+    menmDiagToolsModeHidden = Hidden
+    Minimized = Hidden
+    constDIAG_TOOLS_OFF = Off
     enumOff = Off
+    menmDiagToolsOff = Off
+    None = Off
+    constDIAG_TOOLS_ONALTTAB = Shown
+    menmDiagToolsModeVisible = Shown
+    Normal = Shown
+    ShowAll = Shown
+    Standard = Shown
 End Enum

@@ -1,15 +1,17 @@
 ''' <summary>
-''' Values of the diagnostic view display type setting, as the parts name them.
+''' The diagnostic view display type values the parts use. Names that mean the same thing are
+''' aliases of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmDiagnosticViewDisplayType
     Browsers = 1
     Emulators = 2
-    ftdvBROWSERS = 3
-    ftdvSAP_File = 4
-    ftdvSAP_Inspector = 5
-    ftdvUIA_DelayInspector = 6
-    ftdvUIA_File = 7
-    ftdvUIA_Inspector = 8
-    Pdfs = 9
-    Workbooks = 10
+    ftdvSAP_File = 3
+    ftdvSAP_Inspector = 4
+    ftdvUIA_DelayInspector = 5
+    ftdvUIA_File = 6
+    ftdvUIA_Inspector = 7
+    Pdfs = 8
+    Workbooks = 9
+    ' Other names the parts use for the members above; each reads back as that member.
+    ftdvBROWSERS = Browsers
 End Enum

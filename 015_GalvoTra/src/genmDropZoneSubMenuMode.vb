@@ -1,8 +1,24 @@
 ''' <summary>
-''' Values of the drop zone sub menu mode setting, as the parts name them.
+''' The drop zone sub menu mode values the parts use. Names that mean the same thing are aliases of
+''' one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmDropZoneSubMenuMode
-    genmDropZoneSubMenuMode_Cells = 1
-    genmDropZoneSubMenuMode_Columns = 2
-    genmDropZoneSubMenuMode_Rows = 3
+    Cells = 1
+    Columns = 2
+    Hllapi = 3
+    Images = 4
+    Rows = 5
+    Uninitialized = 0
+    WebTable = 6
+    ' Other names the parts use for the members above; each reads back as that member.
+    DZ_EXCEL_CELLS = Cells
+    genmDropZoneSubMenuMode_Cells = Cells
+    DZ_EXCEL_COLUMNS = Columns
+    genmDropZoneSubMenuMode_Columns = Columns
+    DZ_HLLAPI = Hllapi
+    DZ_IMAGES = Images
+    DZ_EXCEL_ROWS = Rows
+    genmDropZoneSubMenuMode_Rows = Rows
+    DZ_UNINITIALIZED = Uninitialized
+    DZ_WEBTABLE = WebTable
 End Enum

@@ -1,19 +1,26 @@
 ''' <summary>
-''' Values of the elem caption validation setting, as the parts name them.
+''' The elem caption validation values the parts use. Names that mean the same thing are aliases of
+''' one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmElemCaptionValidation
     NONE = 0
-    BestMatch_CompareElemCaption = 1
-    celcCompleteMatch = 2
-    celcDoNotValidate = 3
-    celcLeadingCharMatch = 4
-    celcNone = 5
-    celcTrailingCharMatch = 6
-    CUSTOM = 7
-    FULL = 8
-    genmElemCaption_VALIDATIONTYPE_LEADINGCHARS = 9
-    genmElemCaption_VALIDATIONTYPE_NONE = 10
-    genmElemCaption_VALIDATIONTYPE_WHOLE = 11
-    LEADING = 12
-    TRAILING = 13
+    DoNotValidate = 1
+    CompleteMatch = 2
+    LeadingCharMatch = 3
+    TrailingCharMatch = 4
+    BestMatch = 5
+    CUSTOM = 6
+    ' Other names the parts use for the members above; each reads back as that member.
+    BestMatch_CompareElemCaption = BestMatch
+    celcCompleteMatch = CompleteMatch
+    FULL = CompleteMatch
+    genmElemCaption_VALIDATIONTYPE_WHOLE = CompleteMatch
+    celcDoNotValidate = DoNotValidate
+    celcLeadingCharMatch = LeadingCharMatch
+    genmElemCaption_VALIDATIONTYPE_LEADINGCHARS = LeadingCharMatch
+    LEADING = LeadingCharMatch
+    celcNone = NONE
+    genmElemCaption_VALIDATIONTYPE_NONE = NONE
+    celcTrailingCharMatch = TrailingCharMatch
+    TRAILING = TrailingCharMatch
 End Enum

@@ -1,16 +1,24 @@
 ''' <summary>
-''' Values of the elem ID validation setting, as the parts name them.
+''' The elem ID validation values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmElemIDValidation
-    BestMatch_CompareElemID = 1
-    CompleteMatch_CompareElemID = 2
-    elidCompleteMatch = 3
-    elidDoNotValidate = 4
-    elidLeadingCharMatch = 5
-    elidNone = 6
-    elidTrailingCharMatch = 7
-    genmElemIDValidationLeadingChars = 8
-    IgnoreElemID_CompareElemID = 9
-    LeadingCharMatch_CompareElemID = 10
-    TrailingCharMatch_CompareElemID = 11
+    None = 0
+    DoNotValidate = 1
+    CompleteMatch = 2
+    LeadingCharMatch = 3
+    TrailingCharMatch = 4
+    BestMatch = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    BestMatch_CompareElemID = BestMatch
+    CompleteMatch_CompareElemID = CompleteMatch
+    elidCompleteMatch = CompleteMatch
+    elidDoNotValidate = DoNotValidate
+    IgnoreElemID_CompareElemID = DoNotValidate
+    elidLeadingCharMatch = LeadingCharMatch
+    genmElemIDValidationLeadingChars = LeadingCharMatch
+    LeadingCharMatch_CompareElemID = LeadingCharMatch
+    elidNone = None
+    elidTrailingCharMatch = TrailingCharMatch
+    TrailingCharMatch_CompareElemID = TrailingCharMatch
 End Enum

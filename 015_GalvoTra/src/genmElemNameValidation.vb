@@ -1,12 +1,20 @@
 ''' <summary>
-''' Values of the elem name validation setting, as the parts name them.
+''' The elem name validation values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmElemNameValidation
-    eenmElemNameVal_ElemName_DoNOTUse = 1
-    enmElemNameValidation_BestMatch = 2
-    enmElemNameValidation_CompleteMatch = 3
-    enmElemNameValidation_Ignore = 4
-    enmElemNameValidation_LeadingCharMatch = 5
-    enmElemNameValidation_TrailingCharMatch = 6
-    genmElemNameValidationTagNameOrID = 7
+    Ignore = 0
+    CompleteMatch = 1
+    LeadingCharMatch = 2
+    TrailingCharMatch = 3
+    BestMatch = 4
+    TagNameOrID = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    enmElemNameValidation_BestMatch = BestMatch
+    enmElemNameValidation_CompleteMatch = CompleteMatch
+    eenmElemNameVal_ElemName_DoNOTUse = Ignore
+    enmElemNameValidation_Ignore = Ignore
+    enmElemNameValidation_LeadingCharMatch = LeadingCharMatch
+    genmElemNameValidationTagNameOrID = TagNameOrID
+    enmElemNameValidation_TrailingCharMatch = TrailingCharMatch
 End Enum

@@ -1,8 +1,13 @@
 ''' <summary>
-''' Values of the email action priority setting, as the parts name them.
+''' The email action priority values the parts use. Names that mean the same thing are aliases of
+''' one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmEmailActionPriority
-    genmEmailActionPriority_High = 1
-    genmEmailActionPriority_Low = 2
-    ParEmailActionPriorityNormal = 3
+    Normal = 1
+    High = 2
+    Low = 3
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmEmailActionPriority_High = High
+    genmEmailActionPriority_Low = Low
+    ParEmailActionPriorityNormal = Normal
 End Enum

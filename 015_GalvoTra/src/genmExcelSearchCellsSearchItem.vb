@@ -1,5 +1,6 @@
 ''' <summary>
-''' Values of the excel search cells search item setting, as the parts name them.
+''' The excel search cells search item values the parts use. Names that mean the same thing are
+''' aliases of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmExcelSearchCellsSearchItem
     genmExcelSearchCells_TEXT = 1

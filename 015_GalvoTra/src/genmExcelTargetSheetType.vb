@@ -1,13 +1,14 @@
 ''' <summary>
-''' Values of the excel target sheet type setting, as the parts name them.
+''' The excel target sheet type values the parts use. Names that mean the same thing are aliases of
+''' one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmExcelTargetSheetType
     genmExcelTargetSheetType_ACTIVE_SHEET = 1
-    genmExcelTargetSheetType_SHEET_FIRST = 2
-    genmExcelTargetSheetType_SHEET_LAST = 3
-    genmExcelTargetSheetType_SHEET_NAME = 4
-    genmExcelTargetSheetType_SHEET_NAME_CONTAINING = 5
-    genmExcelTargetSheetType_SHEET_NEXT = 6
-    genmExcelTargetSheetType_SHEET_NUMBER = 7
-    genmExcelTargetSheetType_SHEET_PREVIOUS = 8
+    genmExcelTargetSheetType_SHEET_NAME = 2
+    genmExcelTargetSheetType_SHEET_NAME_CONTAINING = 3
+    genmExcelTargetSheetType_SHEET_NUMBER = 4
+    genmExcelTargetSheetType_SHEET_FIRST = 5
+    genmExcelTargetSheetType_SHEET_PREVIOUS = 6
+    genmExcelTargetSheetType_SHEET_NEXT = 7
+    genmExcelTargetSheetType_SHEET_LAST = 8
 End Enum

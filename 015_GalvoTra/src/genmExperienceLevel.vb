@@ -1,23 +1,27 @@
 ''' <summary>
-''' Values of the experience level setting, as the parts name them.
+''' The experience level a user chooses for the editor; Default (0) is the level of a user who has
+''' not chosen.
 ''' </summary>
 Public Enum genmExperienceLevel
-    eelDefault = 0
-    Advanced = 1
-    Beginner = 2
-    BeginnerXPLvl = 3
-    constEXPERIENCE_AMATEUR = 4
-    constEXPERIENCE_EXPERT = 5
-    constEXPERIENCE_PROFESSIONAL = 6
-    eelExpert = 7
-    eelNovice = 8
-    enumProfessional = 9
-    ExpertXPLvl = 10
-    Intermediate = 11
+    [Default] = 0
+    Novice = 1
+    Intermediate = 2
+    Expert = 3
     ' Other names the parts use for the members above; each reads back as that member.
-    enumBeginner = Beginner
-    ELExpert = eelExpert
-    enumExpert = eelExpert
-    genmExperienceLevel_Novice = eelNovice
+    eelDefault = [Default]
+    constEXPERIENCE_EXPERT = Expert
+    eelExpert = Expert
+    ELExpert = Expert
+    enumExpert = Expert
+    ExpertXPLvl = Expert
+    Advanced = Intermediate
+    constEXPERIENCE_PROFESSIONAL = Intermediate
     eelIntermediate = Intermediate
+    enumProfessional = Intermediate
+    Beginner = Novice
+    BeginnerXPLvl = Novice
+    constEXPERIENCE_AMATEUR = Novice
+    eelNovice = Novice
+    enumBeginner = Novice
+    genmExperienceLevel_Novice = Novice
 End Enum

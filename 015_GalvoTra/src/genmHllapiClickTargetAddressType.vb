@@ -1,5 +1,6 @@
 ''' <summary>
-''' Values of the hllapi click target address type setting, as the parts name them.
+''' The hllapi click target address type values the parts use. Names that mean the same thing are
+''' aliases of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmHllapiClickTargetAddressType
     genmHllapiClickTargetAddressType_CursorPos = 1

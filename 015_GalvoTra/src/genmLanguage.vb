@@ -1,5 +1,6 @@
 ''' <summary>
-''' Values of the language setting, as the parts name them.
+''' The language values the parts use. Names that mean the same thing are aliases of one number, so
+''' a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmLanguage
     Current = 1

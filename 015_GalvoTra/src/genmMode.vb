@@ -1,11 +1,18 @@
 ''' <summary>
-''' Values of the mode setting, as the parts name them.
+''' The mode values the parts use. Names that mean the same thing are aliases of one number, so a
+''' value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmMode
-    genmRunning = 1
-    genmStopped = 2
-    gintMODE_REMOTE = 3
-    gintMODE_WEB = 4
-    menmNormal = 5
-    RunRemote = 6
+    Normal = 1
+    Running = 2
+    Stopped = 3
+    Remote = 4
+    Web = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    menmNormal = Normal
+    gintMODE_REMOTE = Remote
+    RunRemote = Remote
+    genmRunning = Running
+    genmStopped = Stopped
+    gintMODE_WEB = Web
 End Enum

@@ -1,6 +1,7 @@
 ''' <summary>
-''' Values of the msg box style setting, as the parts name them.
+''' The msg box style values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmMsgBoxStyle
-    vbInformation = 1
+    vbInformation = 64
 End Enum

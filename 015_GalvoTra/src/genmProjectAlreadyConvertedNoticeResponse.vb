@@ -1,5 +1,7 @@
 ''' <summary>
-''' Values of the project already converted notice response setting, as the parts name them.
+''' The project already converted notice response values the parts use. Names that mean the same
+''' thing are aliases of one number, so a value set under one part's name reads back under
+''' another's.
 ''' </summary>
 Public Enum genmProjectAlreadyConvertedNoticeResponse
     CancelOperation = 1

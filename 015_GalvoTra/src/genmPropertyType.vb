@@ -352,11 +352,13 @@ Public Enum genmPropertyType
     BorderImageBorderSize = 334
     ' Meanings the parts name that the members above did not hold.
     ENGINE = 335
-    gencPropGeneral = 336
-    genmPropClickTargetBeforeSend = 337
-    genmPropTabOutAfterSend = 338
-    genmPropTypeExternal = 339
-    giPropertyType_Target = 340
-    ptpNormal = 341
-    typProperty = 342
+    General = 336
+    genmPropTypeExternal = 337
+    giPropertyType_Target = 338
+    ' Other names the parts use for the members above; each reads back as that member.
+    gencPropGeneral = General
+    ptpNormal = General
+    typProperty = General
+    genmPropClickTargetBeforeSend = SendDataClickTargetBefSend
+    genmPropTabOutAfterSend = SendDataTabOutAftSend
 End Enum

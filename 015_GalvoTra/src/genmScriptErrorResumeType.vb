@@ -10,11 +10,11 @@ Public Enum genmScriptErrorResumeType
    GoToStart
    GoToLabel
    JumpToLabel
-   ' Meanings the parts name that the members above did not hold.
-   genmScriptErrGoToLabel = 8
-   genmScriptErrGoToStart = 9
-   genmScriptErrJumpLabel = 10
-   genmScriptErrResumeNext = 11
-   genmScriptErrResumeRetry = 12
-   genmScriptErrResumeSkipToEnd = 13
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmScriptErrGoToLabel = GoToLabel
+   genmScriptErrGoToStart = GoToStart
+   genmScriptErrJumpLabel = JumpToLabel
+   genmScriptErrResumeRetry = RetryTheAction
+   genmScriptErrResumeNext = SkipTheAction
+   genmScriptErrResumeSkipToEnd = SkipToEnd
 End Enum

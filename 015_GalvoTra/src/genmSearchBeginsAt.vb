@@ -4,8 +4,8 @@ Public Enum genmSearchBeginsAt
    ''' </summary>
    FirstItem
    SelectedItem
-   ' Meanings the parts name that the members above did not hold.
-   Current = 2
-   First = 3
-   genmSearchBeginsAtTop = 4
+   ' Other names the parts use for the members above; each reads back as that member.
+   First = FirstItem
+   genmSearchBeginsAtTop = FirstItem
+   Current = SelectedItem
 End Enum

@@ -14,15 +14,16 @@ Public Enum genmSearchItemType
    FTPConnection
    PDFConnection
    ' Meanings the parts name that the members above did not hold.
-   DataTable = 12
-   EmailAccount = 13
-   EmulatorConnection = 14
-   EmulatorSessionSpecObjName = 15
-   ExcelConnection = 16
-   Log = 17
-   LookupList = 18
-   NWCConnection = 19
-   SlackConnection = 20
-   SQLConnection = 21
-   TaskName = 22
+   EmailAccount = 12
+   EmulatorSessionSpecObjName = 13
+   Log = 14
+   NWCConnection = 15
+   SlackConnection = 16
+   SQLConnection = 17
+   ' Other names the parts use for the members above; each reads back as that member.
+   DataTable = Data
+   EmulatorConnection = Emulator
+   ExcelConnection = ExcelWorkbook
+   LookupList = List
+   TaskName = Task
 End Enum

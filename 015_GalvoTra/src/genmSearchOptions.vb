@@ -1,15 +1,16 @@
 ''' <summary>
-''' Values of the search options setting, as the parts name them.
+''' The search options values the parts use. Names that mean the same thing are aliases of one
+''' number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmSearchOptions
     All = 1
     Backwards = 2
     Forward = 3
-    genmSearchOptions_FindAll = 4
-    genmSearchOptions_FindPrevious = 5
-    gintFIND_NEXT = 6
-    gintFIND_PREV = 7
-    gintSTART_SEARCHING = 8
+    gintSTART_SEARCHING = 4
     ' Other names the parts use for the members above; each reads back as that member.
-    genmSearchOptions_FindNext = gintFIND_NEXT
+    genmSearchOptions_FindAll = All
+    genmSearchOptions_FindPrevious = Backwards
+    gintFIND_PREV = Backwards
+    genmSearchOptions_FindNext = Forward
+    gintFIND_NEXT = Forward
 End Enum

@@ -4,6 +4,6 @@ Public Enum genmSearchScope
    ''' </summary>
    AllCols
    SpecificCol
-   ' Meanings the parts name that the members above did not hold.
-   CurrentColumn = 2
+   ' Other names the parts use for the members above; each reads back as that member.
+   CurrentColumn = SpecificCol
 End Enum

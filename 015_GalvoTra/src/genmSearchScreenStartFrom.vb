@@ -6,7 +6,7 @@ Public Enum genmSearchScreenStartFrom
    TopLeftCornerOfScreen
    BottomRightCornerOfScreen
    CursorPosition
-   ' Meanings the parts name that the members above did not hold.
-   [End] = 4
-   Home = 5
+   ' Other names the parts use for the members above; each reads back as that member.
+   [End] = BottomRightCornerOfScreen
+   Home = TopLeftCornerOfScreen
 End Enum

@@ -7,22 +7,21 @@ Public Enum genmSelectItem
    enmNext
    enmPrevious
    enmSpecific
-   ' Meanings the parts name that the members above did not hold.
-   genmSelectItemBy_INDEX = 5
-   gintSELECTIT_DOWN = 6
-   gintSELECTIT_NEXT = 7
-   gintSELECTIT_OPTIONSELECT = 8
-   gintSELECTIT_PREVIOUS = 9
-   gintSELECTIT_UP = 10
-   SpecificItem = 11
    ' Other names the parts use for the members above; each reads back as that member.
    First = enmFirst
    genmSelectItemFirst = enmFirst
    genmSelectItemLast = enmLast
    Last = enmLast
    genmSelectItemNext = enmNext
+   gintSELECTIT_DOWN = enmNext
+   gintSELECTIT_NEXT = enmNext
    [Next] = enmNext
    genmSelectItemPrevious = enmPrevious
+   gintSELECTIT_PREVIOUS = enmPrevious
+   gintSELECTIT_UP = enmPrevious
    Previous = enmPrevious
+   genmSelectItemBy_INDEX = enmSpecific
    genmSelectItemSpecific = enmSpecific
+   gintSELECTIT_OPTIONSELECT = enmSpecific
+   SpecificItem = enmSpecific
 End Enum

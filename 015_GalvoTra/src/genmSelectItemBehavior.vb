@@ -7,10 +7,9 @@ Public Enum genmSelectItemBehavior
    ''' Values are implicit, enmSelect 0 through enmGoToItem 3, so new members go after this one.
    ''' </summary>
    enmGoToItem
-   ' Meanings the parts name that the members above did not hold.
-   genmSelectItemBehaviorGoTo = 4
    ' Other names the parts use for the members above; each reads back as that member.
    genmSelectItemBehaviorDeselect = enmDeselect
+   genmSelectItemBehaviorGoTo = enmGoToItem
    genmSelectItemBehaviorSelect = enmSelect
    genmSelectItemBehaviorToggleSelection = enmToggleSelection
 End Enum

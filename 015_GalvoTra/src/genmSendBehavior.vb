@@ -7,13 +7,13 @@ Public Enum genmSendBehavior
    InsertAtBeg
    None
    ' Meanings the parts name that the members above did not hold.
-   actNoBehavior = 4
-   CommonSendBehavior_Refresh = 5
-   genmSendBehaviorPrepend = 6
-   genmSendBehaviorReplace = 7
-   genmSendBehaviorRowInsert = 8
-   InsertAtBegin = 9
-   SendBehaviorOptimized = 10
+   CommonSendBehavior_Refresh = 4
+   genmSendBehaviorRowInsert = 5
+   SendBehaviorOptimized = 6
    ' Other names the parts use for the members above; each reads back as that member.
    genmSendBehaviorAppend = Append
+   genmSendBehaviorPrepend = InsertAtBeg
+   InsertAtBegin = InsertAtBeg
+   actNoBehavior = None
+   genmSendBehaviorReplace = Overwrite
 End Enum

@@ -11,17 +11,17 @@ Public Enum genmSendKeyboard
    ' Meanings the parts name that the members above did not hold.
    Backspaces = 6
    ControlViaKey = 7
-   genmKeyboardDefault = 8
-   genmSendKeyboardBypass = 9
-   NoBackspaces = 10
-   NotUsed = 11
-   SendKeyboard_Simple = 12
-   SpeedSlow = 13
-   USEnglish = 14
+   NoBackspaces = 8
+   NotUsed = 9
+   SendKeyboard_Simple = 10
+   USEnglish = 11
    ' Other names the parts use for the members above; each reads back as that member.
+   genmSendKeyboardBypass = BypassKeyboard
    genmSendKeyboardFast = Fast
+   genmKeyboardDefault = Medium
    genmSendKeyboardMedium = Medium
    genmSendKeyboardSlow = Slow
+   SpeedSlow = Slow
    genmSendKeyboardVeryFast = VeryFast
    genmSendKeyboardVerySlow = VerySlow
 End Enum

@@ -9,14 +9,14 @@ Public Enum genmSequenceType
    TransferData
    ITISearch
    ' Meanings the parts name that the members above did not hold.
-   enmSequenceType_Invalid = 6
-   eToggleUIFreeze = 7
-   genmSeqDesktop = 8
-   genmSeqDOS = 9
-   genmSeqPocketPC = 10
-   REG_SENDDATA = 11
+   eToggleUIFreeze = 6
+   genmSeqDesktop = 7
+   genmSeqDOS = 8
+   genmSeqPocketPC = 9
    ' Other names the parts use for the members above; each reads back as that member.
    gintSEQUENCETYPE_ITI_SEARCH = ITISearch
    ITI_SEARCH = ITISearch
    ITI_SENDDATA = ITISendData
+   REG_SENDDATA = ITISendData
+   enmSequenceType_Invalid = Unknown
 End Enum

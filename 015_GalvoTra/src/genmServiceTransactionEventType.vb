@@ -1,5 +1,6 @@
 ''' <summary>
-''' Values of the service transaction event type setting, as the parts name them.
+''' The service transaction event type values the parts use. Names that mean the same thing are
+''' aliases of one number, so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmServiceTransactionEventType
     TEVENT_GP_BOT_STARTED = 1

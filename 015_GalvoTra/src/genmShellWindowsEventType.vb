@@ -5,10 +5,9 @@ Public Enum genmShellWindowsEventType
    Unknown
    WindowRegistered
    WindowRevoked
-   ' Meanings the parts name that the members above did not hold.
-   mcenmWINDOW_REGISTERED = 3
-   mcenmWINDOW_REVOKED = 4
    ' Other names the parts use for the members above; each reads back as that member.
    cWINDOWREGISTERED = WindowRegistered
+   mcenmWINDOW_REGISTERED = WindowRegistered
    cWINDOWREVOKED = WindowRevoked
+   mcenmWINDOW_REVOKED = WindowRevoked
 End Enum

@@ -5,6 +5,7 @@ Public Enum genmShowPromptFormat
    Text
    Number
    ' Meanings the parts name that the members above did not hold.
-   Numeric = 2
-   TextNumber = 3
+   TextNumber = 2
+   ' Other names the parts use for the members above; each reads back as that member.
+   Numeric = Number
 End Enum

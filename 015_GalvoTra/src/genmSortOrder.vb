@@ -8,8 +8,9 @@ Public Enum genmSortOrder
    AlphaDescending
    [_maxAccessType] = 2
    ' Meanings the parts name that the members above did not hold.
-   genmSortOrder_Ascending = 3
-   genmSortOrder_Descending = 4
-   genmSortOrder_None = 5
-   menmRowColSort = 6
+   menmRowColSort = 3
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmSortOrder_Ascending = AlphaAscending
+   genmSortOrder_Descending = AlphaDescending
+   genmSortOrder_None = Natural
 End Enum

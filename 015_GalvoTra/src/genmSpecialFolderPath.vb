@@ -33,11 +33,11 @@ Public Enum genmSpecialFolderPath
    CommonStartMenu = 25
    CommonStartup = 26
    genmSpecialFolderPath_ApplicationTemplates = 27
-   genmSpecialFolderPath_ProgramFilesCommon = 28
-   genmSpecialFolderPath_ProgramFilesCommonX86 = 29
-   gSFP_ProgramFiles_X86 = 30
-   gSFP_UserProfile = 31
+   genmSpecialFolderPath_ProgramFilesCommonX86 = 28
+   gSFP_ProgramFiles_X86 = 29
+   gSFP_UserProfile = 30
    ' Other names the parts use for the members above; each reads back as that member.
+   genmSpecialFolderPath_ProgramFilesCommon = CommonProgramFiles
    genmSpecialFolderPath_Desktop = Desktop
    genmSpecialFolderPath_InternetCache = InternetCache
    genmSpecialFolderPath_MyDocuments = MyDocuments

@@ -18,16 +18,17 @@ Public Enum genmSpecialItemsCategory
    Special
    Image
    ' Meanings the parts name that the members above did not hold.
-   genmSpecialItemsCategoryNone = 14
-   SPCAT_APPLICATION = 15
-   SPCAT_COMPUTER = 16
-   SPCAT_CURRENT_ITEM = 17
-   SPCAT_DATETIME = 18
-   SPCAT_FILE = 19
-   SPCAT_GENERATORS = 20
-   SPCAT_IMAGE = 21
-   SPCAT_LOOP = 22
-   SPCAT_OS_FOLDER = 23
-   SPCAT_PROJECT = 24
-   SPCAT_SCRIPT = 25
+   SPCAT_CURRENT_ITEM = 14
+   SPCAT_OS_FOLDER = 15
+   SPCAT_SCRIPT = 16
+   ' Other names the parts use for the members above; each reads back as that member.
+   SPCAT_APPLICATION = Application
+   SPCAT_COMPUTER = Computer
+   SPCAT_DATETIME = DateTime
+   SPCAT_FILE = FilesFolders
+   SPCAT_IMAGE = Image
+   SPCAT_LOOP = Loops_Common
+   SPCAT_PROJECT = Project
+   SPCAT_GENERATORS = Special
+   genmSpecialItemsCategoryNone = Unknown
 End Enum

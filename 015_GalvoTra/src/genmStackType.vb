@@ -7,10 +7,11 @@ Public Enum genmStackType
    ' Meanings the parts name that the members above did not hold.
    genmNoStackBeingUsed = 2
    genmStackType_MouseSequence = 3
-   genmStackType_Regular = 4
-   Run = 5
-   StartupStack = 6
-   stmEmpty = 7
-   stmTestScript = 8
-   Test = 9
+   StartupStack = 4
+   stmEmpty = 5
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmStackType_Regular = LiveStack
+   Run = LiveStack
+   stmTestScript = TestStack
+   Test = TestStack
 End Enum

@@ -4,7 +4,7 @@ Public Enum genmStayOnTopPreference
    ''' </summary>
    Off = 1
    [On]
-   ' Meanings the parts name that the members above did not hold.
-   sotAlways = 3
-   Yes = 4
+   ' Other names the parts use for the members above; each reads back as that member.
+   sotAlways = [On]
+   Yes = [On]
 End Enum

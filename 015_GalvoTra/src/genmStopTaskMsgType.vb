@@ -4,7 +4,7 @@ Public Enum genmStopTaskMsgType '9.9.5
    ''' </summary>
    [Default]
    None
-   ' Meanings the parts name that the members above did not hold.
-   genmStopTaskMsgType_HIDE = 2
-   stkNotify = 3
+   ' Other names the parts use for the members above; each reads back as that member.
+   stkNotify = [Default]
+   genmStopTaskMsgType_HIDE = None
 End Enum

@@ -8,12 +8,13 @@ Public Enum genmSystemManagementInfo
    NumberOfLogicalCores
    NumberOfPhysicalCores
    ' Meanings the parts name that the members above did not hold.
-   cNUM_CORES = 4
-   cNUM_LOGICIAL_PROCESSORS = 5
-   cNUM_PROCESSORS = 6
-   genmSystemManagementInfo_OS_Major_Version = 7
-   genmSystemManagementInfo_SerialNumber = 8
-   NoOfCores = 9
-   noOfProcessors = 10
-   NumberOfProcessors = 11
+   genmSystemManagementInfo_OS_Major_Version = 4
+   genmSystemManagementInfo_SerialNumber = 5
+   ' Other names the parts use for the members above; each reads back as that member.
+   cNUM_LOGICIAL_PROCESSORS = NumberOfLogicalCores
+   cNUM_CORES = NumberOfPhysicalCores
+   NoOfCores = NumberOfPhysicalCores
+   cNUM_PROCESSORS = NumberOfPhysicalProcessors
+   noOfProcessors = NumberOfPhysicalProcessors
+   NumberOfProcessors = NumberOfPhysicalProcessors
 End Enum

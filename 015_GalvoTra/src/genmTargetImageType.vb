@@ -8,18 +8,18 @@ Public Enum genmTargetImageType
    ' Meanings the parts name that the members above did not hold.
    enmTargetImageType_FullScreen = 3
    enmTargetImageType_PreviewBox = 4
-   FileNameProvided = 5
-   genmTargetImageType_CURRENT = 6
-   genmTargetImageType_FILE = 7
-   ImageViewer = 8
-   img_TargetImageTypeDisplayOnlyImageViewer = 9
-   itgBig = 10
-   PreviewImage = 11
-   Viewer = 12
-   ViewerImage = 13
+   ImageViewer = 5
+   img_TargetImageTypeDisplayOnlyImageViewer = 6
+   itgBig = 7
+   PreviewImage = 8
+   Viewer = 9
+   ViewerImage = 10
    ' Other names the parts use for the members above; each reads back as that member.
-   File = genmTargetImageType_FILE
-   genmTargetImageTypeFile = genmTargetImageType_FILE
+   File = ImageFile
+   FileNameProvided = ImageFile
+   genmTargetImageType_FILE = ImageFile
+   genmTargetImageTypeFile = ImageFile
    enmImageViewer = ImageViewer
    genmTargetImageTypeImageViewer = ImageViewer
+   genmTargetImageType_CURRENT = OpenImage
 End Enum

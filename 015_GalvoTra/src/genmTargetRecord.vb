@@ -9,10 +9,9 @@ Public Enum genmTargetRecord
    AllRecords
    SpecificRecord
    RecordRange
-   ' Meanings the parts name that the members above did not hold.
-   First = 7
    ' Other names the parts use for the members above; each reads back as that member.
    genmTargetRecord_ALL_RECORDS = AllRecords
+   First = CurrentRecord
    genmTargetRecord_CURRENT_RECORD = CurrentRecord
    genmTargetRecord_NEXT_RECORD = NextRecord
    genmTargetRecord_PREVIOUS_RECORD = PreviousRecord

@@ -10,25 +10,25 @@ Public Enum genmTaskType
    [MAX_VALID] = 2
    ' Meanings the parts name that the members above did not hold.
    Cursor = 3
-   ftTaskStandard = 4
-   genmMainTask = 5
-   genmStart = 6
-   genmTaskType_Function = 7
-   genmTaskType_Process = 8
-   MouseRecorderAction = 9
-   Regular = 10
-   ScriptTask = 11
-   sttFile = 12
-   Task = 13
-   TASK_MSE_SEQ = 14
-   TASK_RUNNABLE = 15
-   TemporaryTask = 16
-   ttGeneral = 17
-   ttMouseSeq = 18
+   genmTaskType_Function = 4
+   genmTaskType_Process = 5
+   sttFile = 6
+   TemporaryTask = 7
    ' Other names the parts use for the members above; each reads back as that member.
-   gintTASK_STANDARD = ftTaskStandard
    genmTaskTypeFunction = genmTaskType_Function
    genmTaskType_MouseSequence = MouseSequence
+   MouseRecorderAction = MouseSequence
+   TASK_MSE_SEQ = MouseSequence
+   ttMouseSeq = MouseSequence
+   ftTaskStandard = Secondary
+   genmMainTask = Secondary
+   gintTASK_STANDARD = Secondary
+   Regular = Secondary
+   ScriptTask = Secondary
+   Task = Secondary
+   TASK_RUNNABLE = Secondary
+   ttGeneral = Secondary
    ftTaskStartup = Startup
+   genmStart = Startup
    TASK_STARTUP = Startup
 End Enum

@@ -7,18 +7,19 @@ Public Enum genmTiming
    CustomWait
    WaitIndefinitely
    ' Meanings the parts name that the members above did not hold.
-   genmTiming_0_sec = 4
-   genmTiming_3_sec = 5
-   genmTiming_Custom = 6
-   genmTiming_Indefinitely = 7
-   genmTimingDefaultWait = 8
-   genmTimingImmediately = 9
-   genmTimingIndefinitelyDefaultLoop = 10
-   genmTimingSpecifiedWait = 11
-   menmMSECS = 12
-   tmgCustomWait = 13
-   tmgDefaultWait = 14
-   tmgIndefinite = 15
-   tmgNormal = 16
-   tmgNoWait = 17
+   menmMSECS = 4
+   ' Other names the parts use for the members above; each reads back as that member.
+   genmTiming_Custom = CustomWait
+   genmTimingSpecifiedWait = CustomWait
+   tmgCustomWait = CustomWait
+   genmTiming_0_sec = NoWait
+   genmTimingImmediately = NoWait
+   tmgNoWait = NoWait
+   genmTiming_3_sec = StandardWait
+   genmTimingDefaultWait = StandardWait
+   tmgDefaultWait = StandardWait
+   tmgNormal = StandardWait
+   genmTiming_Indefinitely = WaitIndefinitely
+   genmTimingIndefinitelyDefaultLoop = WaitIndefinitely
+   tmgIndefinite = WaitIndefinitely
 End Enum

@@ -8,5 +8,6 @@ Public Enum genmTipType
    ' Meanings the parts name that the members above did not hold.
    enm_GeneraImportant = 3
    enm_GeneraImportant2 = 4
-   enm_General = 5
+   ' Other names the parts use for the members above; each reads back as that member.
+   enm_General = Beginner
 End Enum

@@ -15,26 +15,26 @@ Public Enum genmTokenType
    TandemKeys = 8
    [_maxAccessType] = 8
    ' Meanings the parts name that the members above did not hold.
-   DBFieldName = 9
-   gintTOKEN_CONTROLKEY = 10
-   gintTOKEN_TANDEM_CONTROLKEY = 11
-   gintTOKEN_TYPE_DATABASE = 12
-   gintTOKEN_TYPE_EMULATOR_KEY = 13
-   gintTOKEN_TYPE_LOOPTRACER = 14
-   gintTOKEN_TYPE_NONE = 15
-   gintTOKEN_TYPE_SPECIAL_ITEM = 16
-   gintTOKEN_TYPE_TIME_VARIABLE = 17
-   gintTokenFieldLookup = 18
-   gintTokenLoop = 19
-   VariableName = 20
+   gintTOKEN_TYPE_LOOPTRACER = 9
+   gintTokenLoop = 10
    ' Other names the parts use for the members above; each reads back as that member.
+   gintTOKEN_CONTROLKEY = EmulatorKeys
+   gintTOKEN_TYPE_EMULATOR_KEY = EmulatorKeys
+   DBFieldName = Field
    gintTOKEN_FIELD = Field
+   gintTOKEN_TYPE_DATABASE = Field
    gintTokenField = Field
-   genmTokenTypeNone = gintTOKEN_TYPE_NONE
-   gintTokenNone = gintTOKEN_TYPE_NONE
-   gintTOKEN_SPECIALITEM = gintTOKEN_TYPE_SPECIAL_ITEM
+   gintTokenFieldLookup = Field
+   gintTOKEN_SPECIALITEM = Special
+   gintTOKEN_TYPE_SPECIAL_ITEM = Special
+   genmTokenTypeNone = [String]
+   gintTOKEN_TYPE_NONE = [String]
+   gintTokenNone = [String]
+   gintTOKEN_TANDEM_CONTROLKEY = TandemKeys
+   gintTOKEN_TYPE_TIME_VARIABLE = Variable
    gintTOKEN_TYPE_VARIABLE = Variable
    gintTOKEN_VARIABLE = Variable
    gintTokenVariable = Variable
+   VariableName = Variable
    gintTOKEN_TYPE_VIRTUAL_KEY = VirtualKey
 End Enum

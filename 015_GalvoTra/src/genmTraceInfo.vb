@@ -1,5 +1,6 @@
 ''' <summary>
-''' Values of the trace info setting, as the parts name them.
+''' The trace info values the parts use. Names that mean the same thing are aliases of one number,
+''' so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmTraceInfo
     genmTrace_NoProcessingInfo = 1

@@ -6,7 +6,8 @@ Public Enum genmTreatAsTableMode
    InteractWithHighlight
    ' Meanings the parts name that the members above did not hold.
    enmTreatAsTableMode_IsUnknown = 2
-   HighlightElementInCell = 3
-   HighlightTableItem = 4
-   None = 5
+   None = 3
+   ' Other names the parts use for the members above; each reads back as that member.
+   HighlightTableItem = ControlTableHighlight
+   HighlightElementInCell = InteractWithHighlight
 End Enum

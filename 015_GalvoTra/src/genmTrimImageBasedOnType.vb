@@ -12,18 +12,18 @@ Public Enum genmTrimImageBasedOnType 'V11.6
    BlackPixels = 105
    ' Meanings the parts name that the members above did not hold.
    enmTrimBasedOnPercentual = 106
-   genmTrimImageBasedOnType_BOTTOM_LEFT_PIXEL = 107
-   genmTrimImageBasedOnType_BOTTOM_RIGHT_PIXEL = 108
-   genmTrimImageBasedOnType_TOP_LEFT_PIXEL = 109
-   genmTrimImageBasedOnType_TOP_RIGHT_PIXEL = 110
-   genmTrimImageBasedOnTypeBlack = 111
-   genmTrimImageBasedOnTypeBottomLeftCorner = 112
-   genmTrimImageBasedOnTypeBottomRightCorner = 113
-   genmTrimImageBasedOnTypeTopLeftCorner = 114
-   genmTrimImageBasedOnTypeTopRightCorner = 115
-   genmTrimImageBasedOnTypeWhite = 116
-   itby100Pct = 117
+   itby100Pct = 107
    ' Other names the parts use for the members above; each reads back as that member.
-   genmTrimImageBasedOnType_BLACK = genmTrimImageBasedOnTypeBlack
-   genmTrimImageBasedOnType_WHITE = genmTrimImageBasedOnTypeWhite
+   genmTrimImageBasedOnType_BLACK = BlackPixels
+   genmTrimImageBasedOnTypeBlack = BlackPixels
+   genmTrimImageBasedOnType_BOTTOM_LEFT_PIXEL = BottomLeftPixelColor
+   genmTrimImageBasedOnTypeBottomLeftCorner = BottomLeftPixelColor
+   genmTrimImageBasedOnType_BOTTOM_RIGHT_PIXEL = BottomRightPixelColor
+   genmTrimImageBasedOnTypeBottomRightCorner = BottomRightPixelColor
+   genmTrimImageBasedOnType_TOP_LEFT_PIXEL = TopLeftPixelColor
+   genmTrimImageBasedOnTypeTopLeftCorner = TopLeftPixelColor
+   genmTrimImageBasedOnType_TOP_RIGHT_PIXEL = TopRightPixelColor
+   genmTrimImageBasedOnTypeTopRightCorner = TopRightPixelColor
+   genmTrimImageBasedOnType_WHITE = WhitePixels
+   genmTrimImageBasedOnTypeWhite = WhitePixels
 End Enum

@@ -14,6 +14,6 @@ Public Enum genmUserPropertyType
     SystemAccount = 9
     MustChangePW = 10
     CannotChangePW = 11
-    ' Meanings the parts name that the members above did not hold.
-    Password_Change_Required = 12
+    ' Other names the parts use for the members above; each reads back as that member.
+    Password_Change_Required = MustChangePW
 End Enum

@@ -6,8 +6,8 @@ Public Enum genmWaitForCursorWaitType
     WaitForCursorToArrive = 1
     WaitForCursorToLeave = 2
     WaitForCursorToChange = 3
-    ' Meanings the parts name that the members above did not hold.
-    genmWaitForCursor_WAIT_FOR_CURSOR_ARRIVAL = 4
-    genmWaitForCursor_WAIT_FOR_CURSOR_LEAVE = 5
-    wctUntilNormal = 6
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmWaitForCursor_WAIT_FOR_CURSOR_ARRIVAL = WaitForCursorToArrive
+    wctUntilNormal = WaitForCursorToChange
+    genmWaitForCursor_WAIT_FOR_CURSOR_LEAVE = WaitForCursorToLeave
 End Enum

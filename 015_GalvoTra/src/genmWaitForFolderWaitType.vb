@@ -5,7 +5,7 @@ Public Enum genmWaitForFolderWaitType
     [DEFAULT] = 1
     WaitToAppear = 1
     WaitToDisappear = 2
-    ' Meanings the parts name that the members above did not hold.
-    genmWaitForFolder_WAIT_FOR_FOLDER_TO_APPEAR = 3
-    genmWaitForFolder_WAIT_FOR_FOLDER_TO_DISAPPEAR = 4
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmWaitForFolder_WAIT_FOR_FOLDER_TO_APPEAR = WaitToAppear
+    genmWaitForFolder_WAIT_FOR_FOLDER_TO_DISAPPEAR = WaitToDisappear
 End Enum

@@ -6,7 +6,8 @@ Public Enum genmWaitForTargetWaitType
     ToAppear = 1
     ToDisappear = 2
     ' Meanings the parts name that the members above did not hold.
-    genmWaitForTarget_WAIT_FOR_TARGET_TO_APPEAR = 3
-    genmWaitForTarget_WAIT_FOR_TARGET_TO_DISAPPEAR = 4
-    WaitForDisabled = 5
+    WaitForDisabled = 3
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmWaitForTarget_WAIT_FOR_TARGET_TO_APPEAR = ToAppear
+    genmWaitForTarget_WAIT_FOR_TARGET_TO_DISAPPEAR = ToDisappear
 End Enum

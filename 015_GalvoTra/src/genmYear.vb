@@ -9,13 +9,14 @@ Public Enum genmYear
     CurrentWeek = 4
     Months = 5
     ' Meanings the parts name that the members above did not hold.
-    DaysInTheYear = 6
-    EmptyStringValue = 7
-    FullWeeksInTheMonths = 8
-    genmYear_EndDate = 9
-    genmYear_StartDate = 10
-    genmYear_WeekTotals = 11
-    MonthsInTheYear = 12
-    WeekOfTheYear = 13
-    WeeksInTheYear = 14
+    EmptyStringValue = 6
+    genmYear_EndDate = 7
+    genmYear_StartDate = 8
+    ' Other names the parts use for the members above; each reads back as that member.
+    WeekOfTheYear = CurrentWeek
+    DaysInTheYear = Days
+    FullWeeksInTheMonths = FullWeeks
+    MonthsInTheYear = Months
+    genmYear_WeekTotals = Weeks
+    WeeksInTheYear = Weeks
 End Enum

@@ -8,9 +8,10 @@ Public Enum genmZipDuplicatesMode
     Fail = 3
     ' Meanings the parts name that the members above did not hold.
     All = 4
-    ceOverwriteOlderZipItem = 5
-    genmDeleteDuplicates = 6
-    genmReportDuplicateFileError = 7
-    genmSkipDuplicateFile = 8
-    zIgnoreAllDuplicates = 9
+    ' Other names the parts use for the members above; each reads back as that member.
+    genmReportDuplicateFileError = Fail
+    ceOverwriteOlderZipItem = Replace
+    genmDeleteDuplicates = Replace
+    genmSkipDuplicateFile = Skip
+    zIgnoreAllDuplicates = Skip
 End Enum

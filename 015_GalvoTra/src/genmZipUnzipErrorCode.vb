@@ -11,17 +11,16 @@ Public Enum genmZipUnzipErrorCode
     DuplicatesFail = 5
     UnsupportedCompression = 6
     CorruptedData = 7
-    ' Meanings the parts name that the members above did not hold.
-    DirNotFound = 8
-    genmCreateDirectoryError = 9
-    genmErrorCZipArchive = 10
-    genmFileDoesNotExistError = 11
-    genmFileFormatError = 12
-    genmIncorrectFileFormat = 13
-    genmNotSupportedError = 14
-    genmReportDuplicateFileError = 15
-    NOERROR = 16
     ' Other names the parts use for the members above; each reads back as that member.
+    genmErrorCZipArchive = CorruptedData
+    genmFileFormatError = CorruptedData
+    genmIncorrectFileFormat = CorruptedData
+    DirNotFound = DirectoryNotFound
+    genmReportDuplicateFileError = DuplicatesFail
+    genmCreateDirectoryError = FailedCreatingDirectory
+    genmFileDoesNotExistError = FileNotFound
     genmSuccess = Success
+    NOERROR = Success
     genmUnknownError = UnknownError
+    genmNotSupportedError = UnsupportedCompression
 End Enum

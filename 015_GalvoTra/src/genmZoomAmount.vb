@@ -1,15 +1,16 @@
 ''' <summary>
-''' Values of the zoom amount setting, as the parts name them.
+''' The zoom amount values the parts use. Names that mean the same thing are aliases of one number,
+''' so a value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmZoomAmount
-    genmZoomAmount_100_percent = 1
-    genmZoomAmount_125_percent = 2
+    genmZoomAmount_400_percent = 1
+    genmZoomAmount_200_percent = 2
     genmZoomAmount_150_percent = 3
-    genmZoomAmount_200_percent = 4
-    genmZoomAmount_400_percent = 5
-    genmZoomAmount_50_percent = 6
-    genmZoomAmount_75_percent = 7
-    genmZoomAmount_DecreaseZoom = 8
-    genmZoomAmount_IncreaseZoom = 9
+    genmZoomAmount_125_percent = 4
+    genmZoomAmount_100_percent = 5
+    genmZoomAmount_75_percent = 6
+    genmZoomAmount_50_percent = 7
+    genmZoomAmount_IncreaseZoom = 8
+    genmZoomAmount_DecreaseZoom = 9
     genmZoomAmount_Selection = 10
 End Enum

@@ -15,16 +15,16 @@ Public Enum genmZoomBrowser
     ExactValue_50 = 9
     Custom = 10
     ' Meanings the parts name that the members above did not hold.
-    enm_100percent = 11
-    enm_125percent = 12
-    enm_150percent = 13
-    enm_200percent = 14
-    enm_400percent = 15
-    enm_50percent = 16
-    enm_75percent = 17
-    zbrtAuto = 18
+    zbrtAuto = 11
     ' Other names the parts use for the members above; each reads back as that member.
     enm_Custom = Custom
+    enm_100percent = ExactValue_100
+    enm_125percent = ExactValue_125
+    enm_150percent = ExactValue_150
+    enm_200percent = ExactValue_200
+    enm_400percent = ExactValue_400
+    enm_50percent = ExactValue_50
+    enm_75percent = ExactValue_75
     enm_ZoomIn = ZoomIn
     enm_ZoomOut = ZoomOut
 End Enum

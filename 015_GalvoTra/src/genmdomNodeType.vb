@@ -15,6 +15,6 @@ Public Enum genmdomNodeType
     DocumentTypeNode = 10
     DocumentFragmentNode = 11
     NotationNode = 12
-    ' Meanings the parts name that the members above did not hold.
-    PDDT_ELEMENT = 13
+    ' Other names the parts use for the members above; each reads back as that member.
+    PDDT_ELEMENT = ElementNode
 End Enum
