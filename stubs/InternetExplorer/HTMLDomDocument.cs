@@ -24,9 +24,12 @@ namespace mshtml
         internal int Version;
         internal int DisconnectedHResult;
         internal HTMLElementClass Active;
+        internal readonly object Sync = new object();
         internal readonly EventTargetData Events = new EventTargetData();
+        internal readonly List<HTMLWindowClass> FrameWindows = new List<HTMLWindowClass>();
         private readonly Dictionary<HtmlNode, object> mobjWrappers = new Dictionary<HtmlNode, object>();
         private List<HtmlNode> mobjAll;
+        private Dictionary<HtmlNode, int> mobjIndex;
         private int mintAllVersion = -1;
         private HTMLLayout mobjLayout;
 
@@ -68,12 +71,11 @@ namespace mshtml
         {
             int intDepth = 0;
             for (HTMLWindowClass w = Window.ParentWin; w != null; w = w.ParentWin) intDepth++;
-            Window.Frames.Clear();
             foreach (HtmlNode n in AllNodes())
             {
                 if (n.Name != "frame" && n.Name != "iframe") continue;
                 HTMLWindowClass objFrameWin = new HTMLWindowClass(Window, (HTMLElementClass)Wrap(n));
-                Window.Frames.Add(objFrameWin);
+                FrameWindows.Add(objFrameWin);
                 string strSrc = n.GetAttributeValue("src", "");
                 if (strSrc == "" || intDepth > 8)
                     new HTMLDocumentClass(objFrameWin, "about:blank", BlankPage);
@@ -86,7 +88,7 @@ namespace mshtml
         internal void Disconnect(int intHResult)
         {
             DisconnectedHResult = intHResult;
-            foreach (HTMLWindowClass w in Window.Frames)
+            foreach (HTMLWindowClass w in FrameWindows)
                 if (w.Doc != null) w.Doc.Disconnect(intHResult);
         }
 
@@ -105,11 +107,14 @@ namespace mshtml
             if (n == null) return null;
             if (n.NodeType == HtmlNodeType.Document) return this;
             object o;
-            if (!mobjWrappers.TryGetValue(n, out o))
+            lock (Sync)
             {
-                if (n.NodeType == HtmlNodeType.Element) o = new HTMLElementClass(this, n);
-                else o = new HTMLDOMTextNodeClass(this, n);
-                mobjWrappers[n] = o;
+                if (!mobjWrappers.TryGetValue(n, out o))
+                {
+                    if (n.NodeType == HtmlNodeType.Element) o = new HTMLElementClass(this, n);
+                    else o = new HTMLDOMTextNodeClass(this, n);
+                    mobjWrappers[n] = o;
+                }
             }
             return o;
         }
@@ -128,17 +133,27 @@ namespace mshtml
         /// <summary>Every element in document order (the order of sourceIndex).</summary>
         internal List<HtmlNode> AllNodes()
         {
-            if (mintAllVersion != Version || mobjAll == null)
+            lock (Sync)
             {
-                mobjAll = Hap.DocumentNode.Descendants().Where(n => n.NodeType == HtmlNodeType.Element).ToList();
-                mintAllVersion = Version;
+                if (mintAllVersion != Version || mobjAll == null)
+                {
+                    mobjAll = Hap.DocumentNode.Descendants().Where(n => n.NodeType == HtmlNodeType.Element).ToList();
+                    mobjIndex = new Dictionary<HtmlNode, int>();
+                    for (int i = 0; i < mobjAll.Count; i++) mobjIndex[mobjAll[i]] = i;
+                    mintAllVersion = Version;
+                }
+                return mobjAll;
             }
-            return mobjAll;
         }
 
         internal int SourceIndexOf(HtmlNode n)
         {
-            return AllNodes().IndexOf(n);
+            lock (Sync)
+            {
+                AllNodes();
+                int i;
+                return mobjIndex.TryGetValue(n, out i) ? i : -1;
+            }
         }
 
         internal HTMLElementCollectionClass Collection(IEnumerable<HtmlNode> nodes)
@@ -162,9 +177,12 @@ namespace mshtml
             get
             {
                 System.Drawing.Size sz = Window.ViewSize;
-                if (mobjLayout == null || mobjLayout.Version != Version || mobjLayout.View != sz)
-                    mobjLayout = new HTMLLayout(this, sz);
-                return mobjLayout;
+                lock (Sync)
+                {
+                    if (mobjLayout == null || mobjLayout.Version != Version || mobjLayout.View != sz)
+                        mobjLayout = new HTMLLayout(this, sz);
+                    return mobjLayout;
+                }
             }
         }
         #endregion
@@ -172,10 +190,6 @@ namespace mshtml
         #region IHTMLDocument2
         public IHTMLElementCollection all { get { Live(); return Collection(AllNodes()); } }
         public IHTMLElement body { get { Live(); return WrapElement(BodyNode); } }
-        public IHTMLElement activeElement { get { Live(); return Active ?? body; } }
-        public IHTMLElementCollection images { get { Live(); return Collection(AllNodes().Where(n => n.Name == "img")); } }
-        public IHTMLElementCollection links { get { Live(); return Collection(AllNodes().Where(n => (n.Name == "a" || n.Name == "area") && n.Attributes["href"] != null)); } }
-        public IHTMLElementCollection forms { get { Live(); return Collection(AllNodes().Where(n => n.Name == "form")); } }
 
         public string title
         {
@@ -201,10 +215,8 @@ namespace mshtml
             }
         }
 
-        public string readyState { get { Live(); return "complete"; } }
         public FramesCollection frames { get { Live(); return Window; } }
         public string url { get { Live(); return Url; } set { Live(); Window.navigate(value); } }
-        public string URL { get { return url; } set { url = value; } }
 
         public string domain
         {
@@ -214,7 +226,6 @@ namespace mshtml
                 Uri u;
                 return Uri.TryCreate(Url, UriKind.Absolute, out u) && !u.IsFile ? u.Host : "";
             }
-            set { Live(); }
         }
 
         /// <summary>The title, or the last part of the URL when the page has none.</summary>
@@ -295,7 +306,6 @@ namespace mshtml
         public IHTMLDOMNode firstChild { get { Live(); return (IHTMLDOMNode)Wrap(HtmlNode); } }
         public IHTMLDOMNode previousSibling { get { Live(); return null; } }
         public IHTMLDOMNode nextSibling { get { Live(); return null; } }
-        public string nodeName { get { return "#document"; } }
         public object ownerDocument { get { Live(); return null; } }
         #endregion
 
@@ -312,7 +322,7 @@ namespace mshtml
         internal readonly HTMLWindowClass ParentWin;
         internal readonly HTMLElementClass FrameElem;
         internal SHDocVw.InternetExplorer Browser;
-        internal readonly List<HTMLWindowClass> Frames = new List<HTMLWindowClass>();
+        internal List<HTMLWindowClass> Frames { get { return Doc == null ? new List<HTMLWindowClass>() : Doc.FrameWindows; } }
         internal volatile HTMLEventObjClass CurrentEvent;
         private string mstrName;
 

@@ -20,7 +20,6 @@ namespace mshtml
         private bool? mblnChecked;         // check box / radio state once set
         private bool? mblnSelected;        // option state once set
         private int mintScrollTop, mintScrollLeft;
-        internal string FocusValue;        // value when the control got the focus (change fires on leaving when it differs)
 
         internal HTMLElementClass(HTMLDocumentClass objDoc, HtmlNode objNode)
         {
@@ -172,7 +171,6 @@ namespace mshtml
         public string className { get { Live(); return Attr("class"); } set { Live(); SetAttr("class", value); Doc.Version++; } }
         public string id { get { Live(); return Attr("id"); } set { Live(); SetAttr("id", value); } }
         public string tagName { get { Live(); return Node.Name.ToUpperInvariant(); } }
-        public string nodeName { get { return tagName; } }
         public IHTMLElement parentElement { get { Live(); return Wrap(Node.ParentNode); } }
         public IHTMLStyle style { get { Live(); return new HTMLStyleClass(this); } }
         public object onclick { get { return Events.Get("click"); } set { Live(); Events.Set("click", value); } }
@@ -185,7 +183,6 @@ namespace mshtml
         public object onmouseup { get { return Events.Get("mouseup"); } set { Live(); Events.Set("mouseup", value); } }
         public object onfocusin { get { return Events.Get("focusin"); } set { Live(); Events.Set("focusin", value); } }
         public object onfocusout { get { return Events.Get("focusout"); } set { Live(); Events.Set("focusout", value); } }
-        public object onchange { get { return Events.Get("change"); } set { Live(); Events.Set("change", value); } }
         public object document { get { Live(); return Doc; } }
         public object ownerDocument { get { Live(); return Doc; } }
         public string title { get { Live(); return Attr("title"); } set { Live(); SetAttr("title", value); } }
@@ -304,6 +301,20 @@ namespace mshtml
             HTMLEvents.UserClick(this, r.X + r.Width / 2, r.Y + r.Height / 2);
         }
 
+        /// <summary>Elements that hold editable text (IE makes text ranges on these).</summary>
+        public bool isTextEdit
+        {
+            get
+            {
+                Live();
+                return Tag == "body" || Tag == "textarea" || Tag == "button"
+                    || (Tag == "input" && new[] { "text", "password", "hidden", "search", "email", "url", "tel", "number", "submit", "reset", "button" }.Contains(type));
+            }
+        }
+
+        public string language { get { Live(); return Attr("language"); } set { Live(); SetAttr("language", value); } }
+        public string lang { get { Live(); return Attr("lang"); } set { Live(); SetAttr("lang", value); } }
+
         public object children { get { Live(); return Collection(Node.ChildNodes.Where(n => n.NodeType == HtmlNodeType.Element)); } }
         public object all { get { Live(); return Collection(Node.Descendants().Where(n => n.NodeType == HtmlNodeType.Element)); } }
         #endregion
@@ -317,12 +328,6 @@ namespace mshtml
         {
             Live();
             HTMLEvents.Focus(Doc, this);
-        }
-
-        public void blur()
-        {
-            Live();
-            if (Doc.Active == this) HTMLEvents.Focus(Doc, null);
         }
 
         private int Border
@@ -393,7 +398,6 @@ namespace mshtml
         public IHTMLDOMNode parentNode { get { Live(); return (IHTMLDOMNode)Doc.Wrap(Node.ParentNode); } }
         public bool hasChildNodes() { Live(); return Node.HasChildNodes; }
         public IHTMLDOMNode firstChild { get { Live(); return (IHTMLDOMNode)Doc.Wrap(Node.FirstChild); } }
-        public IHTMLDOMNode lastChild { get { Live(); return (IHTMLDOMNode)Doc.Wrap(Node.LastChild); } }
         public IHTMLDOMNode previousSibling { get { Live(); return (IHTMLDOMNode)Doc.Wrap(Node.PreviousSibling); } }
         public IHTMLDOMNode nextSibling { get { Live(); return (IHTMLDOMNode)Doc.Wrap(Node.NextSibling); } }
         #endregion
@@ -621,6 +625,14 @@ namespace mshtml
             }
         }
 
+        public object bgColor { get { Live(); return Attr("bgcolor"); } set { Live(); SetAttr("bgcolor", Convert.ToString(value)); Repaint(); } }
+        public object borderColor { get { Live(); return Attr("bordercolor"); } set { Live(); SetAttr("bordercolor", Convert.ToString(value)); Repaint(); } }
+
+        private void Repaint()
+        {
+            if (Doc.Window.TopWin.Browser != null) Doc.Window.TopWin.Browser.Repaint();
+        }
+
         public int cellIndex
         {
             get
@@ -650,8 +662,6 @@ namespace mshtml
         }
 
         public int nodeType { get { Doc.Live(); return 3; } }
-        public string nodeName { get { return "#text"; } }
-        public object nodeValue { get { return data; } }
         public IHTMLDOMNode parentNode { get { Doc.Live(); return (IHTMLDOMNode)Doc.Wrap(Node.ParentNode); } }
         public bool hasChildNodes() { Doc.Live(); return false; }
         public IHTMLDOMNode firstChild { get { Doc.Live(); return null; } }
@@ -786,7 +796,7 @@ namespace mshtml
                     if (n.PreviousSibling != null) sb.Append('\t');
                     break;
             }
-            bool blnBlock = HTMLLayout.IsBlockTag(n.Name);
+            bool blnBlock = HTMLLayout.IsBlockTag(n.Name) && n.Name != "td" && n.Name != "th";
             if (blnBlock) NewLine(sb);
             foreach (HtmlNode c in n.ChildNodes) Walk(c, sb);
             if (blnBlock) NewLine(sb);

@@ -187,8 +187,7 @@ namespace mshtml
             }
         }
 
-        /// <summary>Moves the focus: focusout and blur on the element before (and change when its
-        /// value was edited), focusin and focus on the new one.</summary>
+        /// <summary>Moves the focus: focusout and blur on the element before, focusin and focus on the new one.</summary>
         internal static void Focus(HTMLDocumentClass d, HTMLElementClass objNew)
         {
             HTMLElementClass objOld = d.Active;
@@ -200,15 +199,11 @@ namespace mshtml
                 HTMLEventObjClass e = HTMLEventObjClass.Mouse(objOld, "focusout", 0, r.X, r.Y);
                 e.To = objNew;
                 Fire(objOld, e);
-                if (objOld.FocusValue != null && objOld.FocusValue != objOld.value)
-                    Fire(objOld, HTMLEventObjClass.Mouse(objOld, "change", 0, r.X, r.Y));
-                objOld.FocusValue = null;
                 Fire(objOld, HTMLEventObjClass.Mouse(objOld, "blur", 0, r.X, r.Y));
             }
             if (objNew != null)
             {
                 Rectangle r = objNew.Rect;
-                if (objNew.IsFormControl) objNew.FocusValue = objNew.value;
                 HTMLEventObjClass e = HTMLEventObjClass.Mouse(objNew, "focusin", 0, r.X, r.Y);
                 e.From = objOld;
                 Fire(objNew, e);

@@ -187,10 +187,9 @@ namespace mshtml
                 if (c.NodeType == HtmlNodeType.Text)
                 {
                     string t = HTMLParse.Collapse(HtmlEntity.DeEntitize(c.InnerText));
-                    if (lx == x) t = t.TrimStart();
-                    if (t == "") continue;
+                    if (t.Trim() == "") continue;
                     Rectangle u = Rectangle.Empty;
-                    foreach (string word in t.Split(' '))
+                    foreach (string word in t.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries))
                     {
                         string s = word + " ";
                         int ww = s.Length * CharWidth;

@@ -91,6 +91,9 @@ namespace SHDocVw
         bool Visible { get; set; }
         bool AddressBar { get; set; }
         bool FullScreen { get; set; }
+        bool Silent { get; set; }
+        bool RegisterAsBrowser { get; set; }
+        bool RegisterAsDropTarget { get; set; }
         tagREADYSTATE ReadyState { get; }
     }
 
@@ -118,6 +121,9 @@ namespace SHDocVw
         private bool mblnBusy;
         private bool mblnAddressBar = true;
         private bool mblnFullScreen;
+        private bool mblnSilent;
+        private bool mblnRegisterAsBrowser = true;
+        private bool mblnRegisterAsDropTarget = true;
         private tagREADYSTATE mvenmReadyState = tagREADYSTATE.READYSTATE_UNINITIALIZED;
         internal int Zoom = 100;
         internal int Cookie;
@@ -146,6 +152,17 @@ namespace SHDocVw
         }
 
         internal HTMLDocumentClass Doc { get { return mobjWindow.Doc; } }
+
+        /// <summary>The open browser that a window belongs to (its IEFrame, Frame Tab, TabWindowClass,
+        /// Shell DocObject View or Internet Explorer_Server window), or Nothing. This is what IE's
+        /// WM_HTML_GETOBJECT message with ObjectFromLresult gives for a page window.</summary>
+        public static InternetExplorer FromWindowHandle(IntPtr hwnd)
+        {
+            if (hwnd == IntPtr.Zero) return null;
+            foreach (InternetExplorer ie in new ShellWindows())
+                if (ie.mobjForm.OwnsWindow(hwnd)) return ie;
+            return null;
+        }
 
         private void Live()
         {
@@ -380,6 +397,11 @@ namespace SHDocVw
                 IEHost.Invoke(() => { mobjForm.SetFullScreen(value); return true; });
             }
         }
+
+        /// <summary>IE shows no dialogs when set; this stand-in shows none anyway.</summary>
+        public bool Silent { get { Live(); return mblnSilent; } set { Live(); mblnSilent = value; } }
+        public bool RegisterAsBrowser { get { Live(); return mblnRegisterAsBrowser; } set { Live(); mblnRegisterAsBrowser = value; } }
+        public bool RegisterAsDropTarget { get { Live(); return mblnRegisterAsDropTarget; } set { Live(); mblnRegisterAsDropTarget = value; } }
 
         public tagREADYSTATE ReadyState { get { Live(); return mvenmReadyState; } }
         #endregion

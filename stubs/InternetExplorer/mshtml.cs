@@ -41,6 +41,9 @@ namespace mshtml
         void click();
         object children { get; }
         object all { get; }
+        bool isTextEdit { get; }
+        string language { get; set; }
+        string lang { get; set; }
     }
 
     public interface IHTMLElement2
@@ -149,6 +152,8 @@ namespace mshtml
     public interface IHTMLTableCell
     {
         int cellIndex { get; }
+        object bgColor { get; set; }
+        object borderColor { get; set; }
     }
 
     public interface IHTMLEventObj
@@ -227,14 +232,10 @@ namespace mshtml
     {
         IHTMLElementCollection all { get; }
         IHTMLElement body { get; }
-        IHTMLElementCollection images { get; }
-        IHTMLElementCollection links { get; }
-        IHTMLElementCollection forms { get; }
         string title { get; set; }
-        string readyState { get; }
         FramesCollection frames { get; }
         string url { get; set; }
-        string domain { get; set; }
+        string domain { get; }
         string nameProp { get; }
         object onclick { get; set; }
         object onkeydown { get; set; }
