@@ -1,5 +1,4 @@
 using Accessibility;
-using FTMessageWindow;
 using FTTimer;
 using FenreBex.StructTypes;
 using Microsoft.Win32;
@@ -15,8 +14,6 @@ using System.Threading;
 using System.Windows.Forms;
 using EvlaRo;
 using GalvoTra;
-using FTXMLVariables;
-using Utilities;
 using MSExcel = Microsoft.Office.Interop.Excel;
 
 namespace FenreBex
