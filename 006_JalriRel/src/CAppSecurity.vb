@@ -75,7 +75,7 @@ Public Class CAppSecurity
 
 		'open the Configuration database in the data path
 		If objDatabase Is Nothing Then
-			objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+			objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 		Else
 			'flag that the database was already open and passed to us
 			blnIsOpenDatabase = True
@@ -281,7 +281,7 @@ ErrorHandler:
 
 		'open the Configuration database in the data path if one wasn't passed
 		If objDatabase Is Nothing Then
-			objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+			objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 		Else
 			'flag that the database was already open and passed to us
 			blnIsOpenDatabase = True
@@ -537,7 +537,7 @@ ErrorHandler:
 		'ensure result is initialized
 		GetProfileIDFromUsername = 0
 
-		objDatabase = objGenericAccessDatabase.OpenAccessDatabase(strFTConfigDBPath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+		objDatabase = objGenericAccessDatabase.OpenAccessDatabase(strFTConfigDBPath, False, True, gstrCORE_DB_PASSWORD, True)
 
 		'check to see if the user has a record in the database
 		strSQL = "SELECT ProfileID FROM Profiles WHERE Username = '" & Replace(strUsername, "'", "''") & "'"
@@ -598,7 +598,7 @@ TidyAndExit:
 
 		'get the user's profile
 		strSQL = "SELECT *  FROM Profiles WHERE ProfileID = " & CStr(intProfileID)
-		objADOConnection = objGenericAccessDatabase.OpenAccessDatabase(strDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+		objADOConnection = objGenericAccessDatabase.OpenAccessDatabase(strDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 		objRecordset = objADOConnection.OpenRecordset(strSQL, RecordsetTypeEnum.dbOpenSnapshot)
 
 		If Not objRecordset Is Nothing Then
@@ -663,7 +663,7 @@ ErrorHandler:
 		Dim objGenericAccessDatabase As New CGeneric_AccessDatabase
 
 		strSQL = "SELECT *  FROM Profiles WHERE ProfileID = " & CStr(intProfileID)
-		objADOConnection = objGenericAccessDatabase.OpenAccessDatabase(strDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+		objADOConnection = objGenericAccessDatabase.OpenAccessDatabase(strDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 		objRecordset = objADOConnection.OpenRecordset(strSQL, RecordsetTypeEnum.dbOpenSnapshot)
 
 		If Not objRecordset Is Nothing Then
@@ -740,7 +740,7 @@ ErrorHandler:
 		objGenericAccessDatabase = New CGeneric_AccessDatabase
 
 		'open the User database in the data path
-		objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+		objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 
 		If Not objDatabase Is Nothing Then
 			'Retrieve the profile from the specified access database
@@ -1089,14 +1089,14 @@ ErrorHandler:
 					venmProfileType = CType(objPropertyValue, GalvoTra.genmProfileType)
 
 					objGenericAccessDatabase = New CGeneric_AccessDatabase
-					objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+					objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 					strSQL = "UPDATE Profiles SET ProfileType = " & CStr(venmProfileType) & " WHERE ProfileID = " & CStr(intProfileID)
 					objDatabase.Execute(strSQL)
 				Case GalvoTra.genmUserPropertyType.Username
 					strUsername = CStr(objPropertyValue)
 
 					objGenericAccessDatabase = New CGeneric_AccessDatabase
-					objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+					objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 					strSQL = "UPDATE Profiles SET Username = '" & Replace(strUsername, "'", "''") & "' WHERE ProfileID = " & CStr(intProfileID)
 					objDatabase.Execute(strSQL)
 				Case GalvoTra.genmUserPropertyType.Password
@@ -1269,7 +1269,7 @@ ErrorHandler:
 		strEncryptedAccessCode = GenerateAccessCode(venmProfileType, strUserName, False, strNew_Password, venmNew_UserAccessLevel, blnNew_Disabled, blnNew_Locked, strNew_UserGUID, strNew_RecentDocPathsGUID, blnNew_SystemAccount, blnNew_MustChangePW, blnNew_CannotChangePW)
 
 		objGenericAccessDatabase = New CGeneric_AccessDatabase
-		objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+		objDatabase = objGenericAccessDatabase.OpenAccessDatabase(mstrDatabasePath, False, True, gstrCORE_DB_PASSWORD, True)
 
 		strSQL = "UPDATE Profiles SET AccessCode = '" & Replace(strEncryptedAccessCode, "'", "''") & "' WHERE ProfileID = " & CStr(intProfileID)
 		objDatabase.Execute(strSQL)

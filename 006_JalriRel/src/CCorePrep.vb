@@ -857,7 +857,7 @@ ErrorHandler:
 
         ' Tables are created before the conversion below, because the conversion inserts into
         ' Profiles and reads it.
-        objDatabase = mobjAccessDatabaseHelper.OpenAccessDatabase(strFilePath, True, True, "<CONFIG_DB_PASSWORD>", True)
+        objDatabase = mobjAccessDatabaseHelper.OpenAccessDatabase(strFilePath, True, True, gstrCORE_DB_PASSWORD, True)
 
         If (objDatabase Is Nothing) Then
 
@@ -1094,7 +1094,7 @@ ErrorHandler:
 
         CreateFTGlobals = True
 
-        objDatabase = mobjAccessDatabaseHelper.OpenAccessDatabase(strFilePath, True, True, "<GLOBALS_DB_PASSWORD>", True)
+        objDatabase = mobjAccessDatabaseHelper.OpenAccessDatabase(strFilePath, True, True, gstrCORE_DB_PASSWORD, True)
         If (objDatabase Is Nothing) = True Then
 
             CreateFTGlobals = False

@@ -294,9 +294,9 @@ Partial Public Class CEngine_Database
                 If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "AFTER calling objInputWorkspace.OpenDatabase().", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
 
                 If dbTempInput Is Nothing Then
-                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOTHING!", 0, 0, True, genmTraceLineColor.tlcError, True, False)
+                    If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOTHING!", 0, 0, True, genmTraceLineColor.tlcError, True, False)
                 Else
-                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOT Nothing.", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
+                    If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOT Nothing.", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
                 End If
 
                 strSQL = "SELECT * FROM [" & strTableName & "]"
@@ -308,9 +308,9 @@ Partial Public Class CEngine_Database
                 If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "AFTER calling objInputDatabase.OpenRecordset(strSQL).", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
 
                 If rsTempInput Is Nothing Then
-                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputRecordset is NOTHING!", 0, 0, True, genmTraceLineColor.tlcError, True, False)
+                    If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputRecordset is NOTHING!", 0, 0, True, genmTraceLineColor.tlcError, True, False)
                 Else
-                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputRecordset is NOT Nothing.", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
+                    If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputRecordset is NOT Nothing.", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
                 End If
 
             Else
@@ -327,9 +327,9 @@ Partial Public Class CEngine_Database
                 If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "AFTER calling objInputWorkspace.OpenDatabase().", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
 
                 If dbTempInput Is Nothing Then
-                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOTHING!", 0, 0, True, genmTraceLineColor.tlcError, True, False)
+                    If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOTHING!", 0, 0, True, genmTraceLineColor.tlcError, True, False)
                 Else
-                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOT Nothing.", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
+                    If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objInputDatabase is NOT Nothing.", 0, 0, False, genmTraceLineColor.tlcDefault, True, False)
                 End If
 
                 rsTempInput = dbTempInput.OpenRecordset(strTableName, intCursorType)

@@ -1317,7 +1317,7 @@ Error_Handler:
         If FileIO.FileSystem.GetFileInfo(strFTConfigFile_FullPath).IsReadOnly Then Exit Function
 
         'Must determine if the incoming database is protected or NOT
-        objDatabase = OpenAccessDatabase(strFTConfigFile_FullPath, False, True, "YOUR_CONFIG_DB_PASSWORD")
+        objDatabase = OpenAccessDatabase(strFTConfigFile_FullPath, False, True, gstrCORE_DB_PASSWORD)
         ' The call above passes blnPasswordProtected as True, so a file without a password gets
         ' one set during this open.
         If objDatabase Is Nothing Then Exit Function

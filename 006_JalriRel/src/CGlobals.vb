@@ -21,6 +21,9 @@ Imports System.Runtime.InteropServices
 <ComClass()> Public Class CGlobals
 
 #Region "Private Variables"
+	' Message box flags passed with FTError: OK button, warning icon.
+	Private Const MB_OK As Integer = &H0
+	Private Const MB_ICONWARNING As Integer = &H30
 	Private mobjDiagnostics As CDiag
 	Private mobjConst As CConstants
 	Private mobjCore As CCore
@@ -121,7 +124,7 @@ Imports System.Runtime.InteropServices
 
 		objGeneralDAO = New CGeneric_AccessDatabase()
 
-		objDB = objGeneralDAO.OpenAccessDatabase(strPath, False, True, "DATABASE_PASSWORD", True)
+		objDB = objGeneralDAO.OpenAccessDatabase(strPath, False, True, gstrCORE_DB_PASSWORD, True)
 
 		strWrk = "SELECT * FROM Globals"
 		objRS = objDB.OpenRecordset(strWrk, DAO.RecordsetTypeEnum.dbOpenDynaset)
@@ -297,7 +300,7 @@ ErrorHandler:
 
 		objGeneralDAO = New CGeneric_AccessDatabase()
 
-		objDB = objGeneralDAO.OpenAccessDatabase(strPath, False, True, "DATABASE_PASSWORD", True)
+		objDB = objGeneralDAO.OpenAccessDatabase(strPath, False, True, gstrCORE_DB_PASSWORD, True)
 
 		strSQL = "SELECT * FROM Globals"
 		objRS = objDB.OpenRecordset(strSQL, DAO.RecordsetTypeEnum.dbOpenDynaset)

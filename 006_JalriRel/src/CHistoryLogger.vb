@@ -3,7 +3,6 @@ Option Strict On
 Imports DAO
 Imports GalvoTra
 
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <ComClass()> _
 Public Class CHistoryLogger
     ''' <summary>
@@ -359,7 +358,7 @@ ErrorHandler:
             End If
 
             ' No is the default button, so pressing Enter does not purge.
-            If (MsgBox(vstrMessage, MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Purge History") <> MsgBoxResult.Yes) Then GoTo ExitSub
+            If (MsgBox(vstrMessage, MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, "Purge History") <> MsgBoxResult.Yes) Then GoTo ExitSub
         End If
 
         If mstrHistoryLogPath = "" Then GoTo ExitSub

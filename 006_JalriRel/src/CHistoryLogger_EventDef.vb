@@ -6,7 +6,6 @@ Imports GalvoTra
 ''' Holds the templates for one history event. LogHistory fills the %1..%3 placeholders in the
 ''' description and in both detail texts.
 ''' </summary>
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <ComClass()> _
 Public Class CHistoryLogger_EventDef
 

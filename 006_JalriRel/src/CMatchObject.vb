@@ -8,7 +8,6 @@ Imports System.Runtime.InteropServices
 '''     string comparison results.
 ''' </summary>
 ''' <remarks></remarks>
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass()> _
 Public Class CMatchObject
     Implements [IDisposable]

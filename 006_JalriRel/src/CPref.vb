@@ -4,12 +4,7 @@ Option Explicit On
 Imports MiraRex
 Imports GalvoTra
 
-''' <summary>
-''' ClassInterfaceType.None leaves COM clients with the interface that ComClass generates from the
-''' public members.
-''' </summary>
-<ComClass(),
- System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)>
+<ComClass()>
 Public Class CPref
 
     Private mintParentPrefType As Integer = 0                   ' //stores parent pref type

@@ -166,7 +166,7 @@ database_error:
         If FileIO.FileSystem.FileExists(mstrFTConfigFile_FullPath) = False Then Exit Function
 
         objAccessDatabase = New CGeneric_AccessDatabase
-        objDatabase = objAccessDatabase.OpenAccessDatabase(mstrFTConfigFile_FullPath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+        objDatabase = objAccessDatabase.OpenAccessDatabase(mstrFTConfigFile_FullPath, False, True, gstrCORE_DB_PASSWORD, True)
         If Not (objDatabase Is Nothing) Then
 
             '> Get Preference Variables stored in the database
@@ -397,7 +397,7 @@ database_error:
         End If
 
         objAccessDatabase = New CGeneric_AccessDatabase
-        objDatabase = objAccessDatabase.OpenAccessDatabase(mstrFTConfigFile_FullPath, False, True, "DB_PASSWORD_PLACEHOLDER", True)
+        objDatabase = objAccessDatabase.OpenAccessDatabase(mstrFTConfigFile_FullPath, False, True, gstrCORE_DB_PASSWORD, True)
         If Not (objDatabase Is Nothing) Then
 
             '> Write Core Preference Variables:

@@ -136,7 +136,7 @@ ErrorHandler:
 
         'Open the user database
         With objDatabaseUtility
-            objDatabase = .OpenAccessDatabase(mstrUserDatabasePath, True, True, "<user-database-password>", True)
+            objDatabase = .OpenAccessDatabase(mstrUserDatabasePath, True, True, gstrCORE_DB_PASSWORD, True)
         End With
 
         'Ensure the database connection is open

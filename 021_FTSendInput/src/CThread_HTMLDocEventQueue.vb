@@ -413,9 +413,9 @@ Public Class CThread_HTMLDocEventQueue
         If Me.mblnStopThread Then
           If Me.mobjDiagnostics IsNot Nothing Then
             If Me.mobjDiagnostics.IsTraceOn Then
-              Me.mobjDiagnostics.AddTraceItem(, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
+              Me.mobjDiagnostics.AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
               Me.mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "mblnStopThread = True -> STOP the Thread and Exit Gracefully!", 3)
-              Me.mobjDiagnostics.AddTraceItem(, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
+              Me.mobjDiagnostics.AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
             End If
           End If
           ' Exit Thread
@@ -425,9 +425,9 @@ Public Class CThread_HTMLDocEventQueue
 
             If Me.mobjDiagnostics IsNot Nothing Then
               If Me.mobjDiagnostics.IsTraceOn Then
-                Me.mobjDiagnostics.AddTraceItem(, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 1)
+                Me.mobjDiagnostics.AddTraceItem(Nothing, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 1)
                 Me.mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "The CHTMLDocEvents Queue is EMPTY -> Enter Wait state", 1)
-                Me.mobjDiagnostics.AddTraceItem(, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 1)
+                Me.mobjDiagnostics.AddTraceItem(Nothing, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 1)
               End If
             End If
 
@@ -440,9 +440,9 @@ Public Class CThread_HTMLDocEventQueue
                 If Me.mblnStopThread Then
                   If Me.mobjDiagnostics IsNot Nothing Then
                     If Me.mobjDiagnostics.IsTraceOn Then
-                      Me.mobjDiagnostics.AddTraceItem(, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
+                      Me.mobjDiagnostics.AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
                       Me.mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "WAITING Thread has been PULSED .. STOP the Thread and Exit Gracefully!", 3)
-                      Me.mobjDiagnostics.AddTraceItem(, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
+                      Me.mobjDiagnostics.AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
                     End If
                   End If
                   ' Exit Thread
@@ -450,9 +450,9 @@ Public Class CThread_HTMLDocEventQueue
                 Else
                   If Me.mobjDiagnostics IsNot Nothing Then
                     If Me.mobjDiagnostics.IsTraceOn Then
-                      Me.mobjDiagnostics.AddTraceItem(, "+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>", 3)
+                      Me.mobjDiagnostics.AddTraceItem(Nothing, "+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>", 3)
                       Me.mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "WAITING Thread has been PULSED .. continue processing", 3)
-                      Me.mobjDiagnostics.AddTraceItem(, "+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>", 3)
+                      Me.mobjDiagnostics.AddTraceItem(Nothing, "+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>+>", 3)
                     End If
                   End If
                 End If

@@ -4,7 +4,7 @@ Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 Imports AcrobatAccessLib
-Imports Interop.Excel
+Imports Excel = Microsoft.Office.Interop.Excel
 Imports System.Drawing
 Imports GalvoTra
 Imports EvlaRo.CDiag

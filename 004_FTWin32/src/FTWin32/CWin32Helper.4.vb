@@ -818,7 +818,7 @@ errHand:
         ' If the bitness is neither listed value, no lookup runs and the function returns False.
         Select Case mobjFenreBex.OperatingSystemBitness
 
-            Case FenreBex.genmOperatingSystemBitness.Bit32
+            Case GalvoTra.genmOperatingSystemBitness.Bit32
 
                 If mobjDiagnostics IsNot Nothing Then
                     If mobjDiagnostics.IsTraceOn = True And (mobjDiagnostics.LogHookedMsgs = True Or blnForceDiagnostics = True) Then
@@ -830,7 +830,7 @@ errHand:
             ' On 64-bit Windows the 64-bit lookup runs first and the 32-bit lookup is the
             ' fallback. strExceptionError keeps the 64-bit failure text even when the fallback
             ' succeeds, because the 32-bit call does not receive it.
-            Case FenreBex.genmOperatingSystemBitness.Bit64
+            Case GalvoTra.genmOperatingSystemBitness.Bit64
 
                 If mobjDiagnostics IsNot Nothing Then
                     If mobjDiagnostics.IsTraceOn = True And (mobjDiagnostics.LogHookedMsgs = True Or blnForceDiagnostics = True) Then

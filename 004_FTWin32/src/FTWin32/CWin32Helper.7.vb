@@ -36,26 +36,24 @@ Namespace FTWin32
 
             strFTCredentialProviderEncryptionPath = FinishPath(Environment.GetFolderPath(Environment.SpecialFolder.System), "FTCredentialProviderEncryption.dll")
 
-            If FileExists(FullFilePath:=strFTCredentialProviderPath, RecycleIfExists:=False, LongPath:=False) = True Then
+            If FileExists(strFullPath:=strFTCredentialProviderPath) = True Then
 
                 If Not (mobjDiagnostics Is Nothing) Then
                     If mobjDiagnostics.IsTraceOn = True Then
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="File Exists -> " & strFTCredentialProviderPath,
-                                                     indentLevel:=0,
-                                                     methodDuration:=0)
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="File Exists -> " & strFTCredentialProviderPath,
+                                                     intIndentLev:=0)
                     End If 'If (mobjDiagnostics.IsTraceOn = True) Then
                 End If 'If Not (mobjDiagnostics Is Nothing) Then
 
                 '2 of 2 files exist that make up the foxtrot crdential provider pair... Consider it installed
-                If FileExists(FullFilePath:=strFTCredentialProviderEncryptionPath, RecycleIfExists:=False, LongPath:=False) = True Then
+                If FileExists(strFullPath:=strFTCredentialProviderEncryptionPath) = True Then
 
                     If Not (mobjDiagnostics Is Nothing) Then
                         If mobjDiagnostics.IsTraceOn = True Then
-                            mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                         description:="File Exists -> " & strFTCredentialProviderEncryptionPath,
-                                                         indentLevel:=0,
-                                                         methodDuration:=0)
+                            mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                         strDetail:="File Exists -> " & strFTCredentialProviderEncryptionPath,
+                                                         intIndentLev:=0)
                         End If 'If (mobjDiagnostics.IsTraceOn = True) Then
                     End If 'If Not (mobjDiagnostics Is Nothing) Then
 
@@ -63,20 +61,18 @@ Namespace FTWin32
                     ' Else strFTCredentialProviderEncryptionPath
                 ElseIf Not (mobjDiagnostics Is Nothing) Then
                     If mobjDiagnostics.IsTraceOn = True Then
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="Missing File -> " & strFTCredentialProviderEncryptionPath,
-                                                     indentLevel:=0,
-                                                     methodDuration:=0)
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="Missing File -> " & strFTCredentialProviderEncryptionPath,
+                                                     intIndentLev:=0)
                     End If 'If (mobjDiagnostics.IsTraceOn = True) Then
                 End If 'If Not (mobjDiagnostics Is Nothing) Then
 
                 ' Else strFTCredentialProviderPath
             ElseIf Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="Missing File -> " & strFTCredentialProviderPath,
-                                                 indentLevel:=0,
-                                                 methodDuration:=0)
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="Missing File -> " & strFTCredentialProviderPath,
+                                                 intIndentLev:=0)
                 End If 'If (mobjDiagnostics.IsTraceOn = True) Then
             End If 'If Not (mobjDiagnostics Is Nothing) Then
 
@@ -87,10 +83,9 @@ Namespace FTWin32
 
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="Return -> " & CStr(blnIsFTCredentialProviderInstalled),
-                                                 indentLevel:=0,
-                                                 methodDuration:=0)
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="Return -> " & CStr(blnIsFTCredentialProviderInstalled),
+                                                 intIndentLev:=0)
                 End If 'If (mobjDiagnostics.IsTraceOn = True) Then
             End If 'If Not (mobjDiagnostics Is Nothing) Then
 
@@ -109,10 +104,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If 'If (mobjDiagnostics.IsTraceOn = True) Then
             End If 'If Not (mobjDiagnostics Is Nothing) Then
 
@@ -151,10 +146,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             ' Resuming after a failed lookup reaches the return with the flag still False.
@@ -179,11 +174,10 @@ ErrorHandler:
 
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="Call to mobjFenreBex.IsFoxtrotExeRunning() " &
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="Call to mobjFenreBex.IsFoxtrotExeRunning() " &
                                                                "Returned -> " & CStr(blnFoxtrotExeIsRunning),
-                                                 indentLevel:=1,
-                                                 methodDuration:=0)
+                                                 intIndentLev:=1)
                 End If 'If (mobjDiagnostics.IsTraceOn = True) Then
             End If 'If Not (mobjDiagnostics Is Nothing) Then
 
@@ -201,10 +195,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
 
@@ -231,11 +225,10 @@ ErrorHandler:
 
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="Call to mobjFenreBex.IsFoxtrotXExeRunning() " &
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="Call to mobjFenreBex.IsFoxtrotXExeRunning() " &
                                                                "Returned -> " & CStr(blnFoxtrotXExeIsRunning),
-                                                 indentLevel:=1,
-                                                 methodDuration:=0)
+                                                 intIndentLev:=1)
                 End If
             End If
 
@@ -253,10 +246,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
 
@@ -289,10 +282,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
 
@@ -328,17 +321,13 @@ ErrorHandler:
             ' must return paths ending in a backslash.
             strFTSessionControlCfgFilePath = strFTSessionControlCfgFolder & "FTSessionControl.cfg"
 
-            If (FileExists(FullFilePath:=strFTSessionControlCfgFilePath,
-                           RecycleIfExists:=True,
-                           LongPath:=False) = False) Then
+            If (FileExists(strFullPath:=strFTSessionControlCfgFilePath) = False) Then
 
                 ' Second place looked in, used only when the file is absent from the exe's virtual
                 ' directory.
                 strFTSessionControlCfgFilePath = strProgramDataFolder & "FTSessionControl.cfg"
 
-                If (FileExists(FullFilePath:=strFTSessionControlCfgFilePath,
-                               RecycleIfExists:=True,
-                               LongPath:=False) = True) Then
+                If (FileExists(strFullPath:=strFTSessionControlCfgFilePath) = True) Then
 
                     blnFTSessionControlCfgIsReady = True
 
@@ -359,10 +348,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
 
@@ -436,10 +425,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             IsFunction = blnResult
@@ -474,10 +463,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             IsIconic = blnResult
@@ -526,10 +515,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             ' An error resumes at the next statement rather than leaving the method.
@@ -571,9 +560,9 @@ ErrorHandler:
                 strIntranetKeyword = strURL 'CLUE_0002
                 If Not (mobjDiagnostics Is Nothing) Then 'CLUE_0002
                     If (mobjDiagnostics.IsTraceOn = True) Then _
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="URL wasn't parsed correctly --> rejected",
-                                                     indentLevel:=segsOfAddress)
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="URL wasn't parsed correctly --> rejected",
+                                                     intIndentLev:=segsOfAddress)
                 End If
 
             ElseIf (System.Net.IPAddress.TryParse(newUri.Host, newIP) = True) Then '  So, we have a Host, but this may be an IP:port
@@ -583,9 +572,9 @@ ErrorHandler:
                 strIntranetKeyword = newIP.ToString() 'CLUE_0002
                 If Not (mobjDiagnostics Is Nothing) Then 'CLUE_0002
                     If (mobjDiagnostics.IsTraceOn = True) Then _
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="URL is an IP --> rejected",
-                                                     indentLevel:=segsOfAddress)
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="URL is an IP --> rejected",
+                                                     intIndentLev:=segsOfAddress)
                 End If
 
             ElseIf (newUri.IsFile = True) Then 'filepath, no destination domain is at risk
@@ -597,9 +586,9 @@ ErrorHandler:
                 strIntranetKeyword = SegsofFilePath(SegsofFilePath.Length - 1) 'CLUE_0002
                 If Not (mobjDiagnostics Is Nothing) Then 'CLUE_0002
                     If (mobjDiagnostics.IsTraceOn = True) Then _
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="URL is a file --> rejected",
-                                                     indentLevel:=segsOfAddress)
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="URL is a file --> rejected",
+                                                     intIndentLev:=segsOfAddress)
                 End If
 
             ElseIf (newUri.Scheme <> System.Uri.UriSchemeHttp And newUri.Scheme <> System.Uri.UriSchemeHttps) Then 'none of : http:// or https:// is interecepted by Network Inspection @Firewall, we can reject these
@@ -607,9 +596,9 @@ ErrorHandler:
                 strIntranetKeyword = newUri.Host 'CLUE_0002
                 If Not (mobjDiagnostics Is Nothing) Then
                     If (mobjDiagnostics.IsTraceOn = True) Then _
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="URL not http or https --> rejected", 'CLUE_0002
-                                                     indentLevel:=segsOfAddress)
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="URL not http or https --> rejected", 'CLUE_0002
+                                                     intIndentLev:=segsOfAddress)
                 End If
 
             ElseIf (newUri.Host.Contains(".") = False) Then 'intranet host urls often dont have a dot, while internet urls do.. host.domain.com(:443)
@@ -619,9 +608,9 @@ ErrorHandler:
                 strIntranetKeyword = newUri.Host
                 If Not (mobjDiagnostics Is Nothing) Then 'CLUE_0002
                     If (mobjDiagnostics.IsTraceOn = True) Then _
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="URL contains no '.' --> rejected", 'CLUE_0002
-                                                     indentLevel:=segsOfAddress)
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="URL contains no '.' --> rejected", 'CLUE_0002
+                                                     intIndentLev:=segsOfAddress)
                 End If
 
             Else 'it is a url
@@ -640,9 +629,9 @@ ErrorHandler:
                         strIntranetKeyword = objIpAddress.ToString() 'CLUE_0002
                         If Not (mobjDiagnostics Is Nothing) Then ' CLUE_0002
                             If (mobjDiagnostics.IsTraceOn = True) Then _
-                                mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                             description:="URL's IPlookup returned a local IP --> rejected", 'CLUE_0002
-                                                             indentLevel:=segsOfAddress)
+                                mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                             strDetail:="URL's IPlookup returned a local IP --> rejected", 'CLUE_0002
+                                                             intIndentLev:=segsOfAddress)
                         End If
                         Exit For
 
@@ -654,9 +643,9 @@ ErrorHandler:
                     strIntranetKeyword = strURL
                     If Not (mobjDiagnostics Is Nothing) Then 'CLUE_0002
                         If (mobjDiagnostics.IsTraceOn = True) Then _
-                            mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                         description:="URL passed all of the intranet checks --> accepted", 'CLUE_0002
-                                                         indentLevel:=segsOfAddress)
+                            mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                         strDetail:="URL passed all of the intranet checks --> accepted", 'CLUE_0002
+                                                         intIndentLev:=segsOfAddress)
                     End If
                 End If
             End If
@@ -673,10 +662,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             Resume Next
@@ -712,7 +701,7 @@ ErrorHandler:
 
             If (GetWindowsRestrictedFolder(strDenyWindowsPath, strProgramFilesPath, strProgramData) = True) Then
 
-                If (IsSubDirectory(AncestorDirectory:=strDenyWindowsPath, SubDirectory:=strPath) = True) Or (IsSubDirectory(AncestorDirectory:=strProgramFilesPath, SubDirectory:=strPath) = True) Or (IsSubDirectory(AncestorDirectory:=strProgramData, SubDirectory:=strPath) = True) Then
+                If (IsSubDirectory(strRoot:=strDenyWindowsPath, strPath:=strPath) = True) Or (IsSubDirectory(strRoot:=strProgramFilesPath, strPath:=strPath) = True) Or (IsSubDirectory(strRoot:=strProgramData, strPath:=strPath) = True) Then
                     IsInWindowsRestrictedFolder = True
                 Else
                     IsInWindowsRestrictedFolder = False
@@ -730,10 +719,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
 
@@ -857,10 +846,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             IsLocalPath = blnResult
@@ -919,8 +908,7 @@ ErrorHandler:
 
                         strFTSessionControlCfgFilePath = strProgramDataFolder & "FTSessionControl.cfg"
 
-                        If (FileExists(FullFilePath:=strFTSessionControlCfgFilePath, RecycleIfExists:=True,
-                                       LongPath:=False) = False) Then
+                        If (FileExists(strFullPath:=strFTSessionControlCfgFilePath) = False) Then
 
                             blnIsNewFoxtrotSuiteInstall = True
 
@@ -948,10 +936,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             IsNewFoxtrotSuiteInstallation = blnIsNewFoxtrotSuiteInstall
@@ -979,14 +967,13 @@ ErrorHandler:
             If Not (mobjDiagnostics Is Nothing) Then
 
                 If (mobjDiagnostics.IsTraceOn = True) Then
-                    mobjDiagnostics.AddTraceEnter(callingMethod:=GetCurrentMethod(),
-                                                  indentLevel:=0)
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="Inbound params -> " &
+                    mobjDiagnostics.AddTraceEnter(objMethodBase:=GetCurrentMethod(),
+                                                  intIndentLev:=0)
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="Inbound params -> " &
                                                               "(hwndTarget=" & Hex(hwndTarget.ToInt32) & ")" &
                                                               "(hwndOwnerToMatch=" & Hex(hwndOwnerToMatch.ToInt32) & ")",
-                                                 indentLevel:=0,
-                                                 methodDuration:=0)
+                                                 intIndentLev:=0)
                 End If
             End If
 
@@ -998,11 +985,10 @@ ErrorHandler:
 
             If Not (mobjDiagnostics Is Nothing) Then
                 If (mobjDiagnostics.IsTraceOn = True) Then
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="GetWindow(hwndTarget=" & Hex(hwndTarget.ToInt32) & ", GW_OWNER) " &
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="GetWindow(hwndTarget=" & Hex(hwndTarget.ToInt32) & ", GW_OWNER) " &
                                                               "=> hwndRootOwner=" & Hex(hwndTargetOwner.ToInt32),
-                                                 indentLevel:=0,
-                                                 methodDuration:=0)
+                                                 intIndentLev:=0)
                 End If
             End If
 
@@ -1011,11 +997,10 @@ ErrorHandler:
 
             If Not (mobjDiagnostics Is Nothing) Then
                 If (mobjDiagnostics.IsTraceOn = True) Then
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="GetAncestor(hwndTarget=" & Hex(hwndTarget.ToInt32) & ", GA_ROOT) " &
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="GetAncestor(hwndTarget=" & Hex(hwndTarget.ToInt32) & ", GA_ROOT) " &
                                                               "=> hwndRoot=" & Hex(hwndTargetRoot.ToInt32),
-                                                 indentLevel:=0,
-                                                 methodDuration:=0)
+                                                 intIndentLev:=0)
                 End If
             End If
 
@@ -1025,11 +1010,10 @@ ErrorHandler:
 
             If Not (mobjDiagnostics Is Nothing) Then
                 If (mobjDiagnostics.IsTraceOn = True) Then
-                    mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                 description:="GetAncestor(hwndTarget=" & Hex(hwndTarget.ToInt32) & ", GA_ROOTOWNER) " &
+                    mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                 strDetail:="GetAncestor(hwndTarget=" & Hex(hwndTarget.ToInt32) & ", GA_ROOTOWNER) " &
                                                               "=> hwndRootOwner=" & Hex(hwndTargetRootOwner.ToInt32),
-                                                 indentLevel:=0,
-                                                 methodDuration:=0)
+                                                 intIndentLev:=0)
                 End If
             End If
 
@@ -1039,15 +1023,14 @@ ErrorHandler:
 
                 If Not (mobjDiagnostics Is Nothing) Then
                     If (mobjDiagnostics.IsTraceOn = True) Then
-                        mobjDiagnostics.AddTraceItem(callingMethod:=GetCurrentMethod(),
-                                                     description:="MATCH FOUND " &
+                        mobjDiagnostics.AddTraceItem(objMethodBase:=GetCurrentMethod(),
+                                                     strDetail:="MATCH FOUND " &
                                                                   "(hwndOwnerToMatch=" & Hex(hwndOwnerToMatch.ToInt32) & ")" &
                                                                   "(hwndOwner=" & Hex(hwndTargetOwner.ToInt32) & ")" &
                                                                   "(hwndRoot=" & Hex(hwndTargetRoot.ToInt32) & ")" &
                                                                   "(hwndRootOwner=" & Hex(hwndTargetRootOwner.ToInt32) & ")",
-                                                     indentLevel:=0,
-                                                     methodDuration:=0,
-                                                     lineColor:=GalvoTra.genmTraceLineColor.colGreenLight)
+                                                     intIndentLev:=0,
+                                                     venmColor:=GalvoTra.genmTraceLineColor.colGreenLight)
                     End If
                 End If
 
@@ -1064,8 +1047,8 @@ CleanUp:
 
             If Not (mobjDiagnostics Is Nothing) Then
                 If (mobjDiagnostics.IsTraceOn = True) Then
-                    mobjDiagnostics.AddTraceExit(callingMethod:=GetCurrentMethod(),
-                                                 indentLevel:=0)
+                    mobjDiagnostics.AddTraceExit(objMethodBase:=GetCurrentMethod(),
+                                                 intIndentLev:=0)
                 End If
             End If
 
@@ -1078,10 +1061,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             ' Resuming at CleanUp keeps the exit trace paired with the enter trace on the error
@@ -1133,10 +1116,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             Resume Next
@@ -1226,10 +1209,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             Resume Next
@@ -1261,10 +1244,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             IsPointOnAnyScreen = blnResult
@@ -1305,10 +1288,10 @@ ErrorHandler:
             strDescription = Err.Description
             If Not (mobjDiagnostics Is Nothing) Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceErr(callingMethod:=GetCurrentMethod(),
-                                                errorCode:=lngReturnCode,
-                                                description:=strDescription,
-                                                indentLevel:=0)
+                    mobjDiagnostics.AddTraceErr(objMethodBase:=GetCurrentMethod(),
+                                                intErrNo:=lngReturnCode,
+                                                strErrDescription:=strDescription,
+                                                intIndentLev:=0)
                 End If
             End If
             IsRestrictedFolderOperatingSystem = blnIsRestrictedFolderOperatingSystem

@@ -231,7 +231,7 @@ ErrorHandler:
             StartFoxtrot64Exe = False
 
             ' On anything but 64-bit Windows nothing is launched and the result is False.
-            If mobjFenreBex.OperatingSystemBitness = FenreBex.genmOperatingSystemBitness.Bit64 Then
+            If mobjFenreBex.OperatingSystemBitness = GalvoTra.genmOperatingSystemBitness.Bit64 Then
                 ' An empty directory means the folder of the executing assembly. If that folder is
                 ' missing, the function returns False without launching.
                 If strDirectory = "" Then
@@ -314,11 +314,11 @@ ErrorHandler:
             StartMsgHook_64Bit = False
 
             Select Case mobjFenreBex.OperatingSystemBitness
-                Case FenreBex.genmOperatingSystemBitness.Bit32
+                Case GalvoTra.genmOperatingSystemBitness.Bit32
                     If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                         mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "mobjFenreBex.OperatingSystemBitness => FenreBex.genmOperatingSystemBitness.Bit32 (32 Bit Windows)", 1, 0, False, GalvoTra.genmTraceLineColor.Black, True, False)
                     End If
-                Case FenreBex.genmOperatingSystemBitness.Bit64
+                Case GalvoTra.genmOperatingSystemBitness.Bit64
                     If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                         mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "mobjFenreBex.OperatingSystemBitness => FenreBex.genmOperatingSystemBitness.Bit64 (64 Bit Windows)", 1, 0, False, GalvoTra.genmTraceLineColor.Black, True, False)
                     End If

@@ -15,7 +15,7 @@ Imports Microsoft.VisualBasic.ApplicationServices
 Imports Microsoft.Win32
 
 Namespace FTWin32
-<ComClass()> Partial Public Class CWin32Helper
+Partial Public Class CWin32Helper
 #Region "New Interfaces"
     Private mobjDiagnostics As CDiag
 

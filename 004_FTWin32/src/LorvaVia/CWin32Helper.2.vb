@@ -12,7 +12,7 @@ Imports System.Security.Permissions
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 
-Namespace LorvaVia
+Namespace FTWin32
 Partial Public Class CWin32Helper
 
 

@@ -10,17 +10,12 @@ Imports Microsoft.Win32
 Imports FenreBex
 Imports EvlaRo
 Imports MiraRex
-Namespace LorvaVia
+Namespace FTWin32
 Partial Public Class CWin32Helper
 
 #Region "Private Declares"
 
 
-    ''' <summary>
-    ''' Every method checks this for Nothing and for IsTraceOn before tracing, so the helpers also
-    ''' run without a diagnostics object; errors are then dropped without a trace.
-    ''' </summary>
-    Private mobjDiagnostics As CDiag
 
 #End Region
 
