@@ -492,7 +492,8 @@ ErrorHandler:
                 Optional ByVal strRepeatChar As String = "=",
                 Optional ByVal intIndentLev As Int32 = 0,
                 Optional ByVal intLength As Int32 = 100,
-                Optional ByVal venmColor As genmTraceLineColor = 0)
+                Optional ByVal venmColor As genmTraceLineColor = 0,
+                Optional ByVal intThreadID As Int32 = -1)
 
       Dim strDivider As String = String.Empty
 
@@ -517,7 +518,7 @@ ErrorHandler:
       End If
 
       ' -> Build a divider trace-item by repeating the repeat-string until it fills the defined line length
-      Call AddTraceItem(Nothing, strDivider, intIndentLev, Nothing, Nothing, venmColor, True)
+      Call AddTraceItem(Nothing, strDivider, intIndentLev, Nothing, Nothing, venmColor, True, False, intThreadID)
 
       Exit Sub
 
@@ -529,10 +530,11 @@ ErrorHandler:
    Public Sub AddTraceEnter(
               ByVal objMethodBase As System.Reflection.MethodBase,
                 Optional ByVal intIndentLev As Int32 = 0,
-                Optional ByVal venmColor As genmTraceLineColor = 0)
+                Optional ByVal venmColor As genmTraceLineColor = 0,
+                Optional ByVal intThreadID As Int32 = -1)
       On Error GoTo ErrorHandler
 
-      Call AddTraceItem(objMethodBase, gstrENTER_TEXT, intIndentLev, Nothing, Nothing, venmColor, True)
+      Call AddTraceItem(objMethodBase, gstrENTER_TEXT, intIndentLev, Nothing, Nothing, venmColor, True, False, intThreadID)
 
       Exit Sub
 
@@ -595,11 +597,12 @@ ErrorHandler:
     ByVal intErrNo As Int32,
     ByVal strErrDescription As String,
     Optional ByVal intIndentLev As Int32 = 0,
-    Optional ByVal venmColor As genmTraceLineColor = 1)
+    Optional ByVal venmColor As genmTraceLineColor = 1,
+    Optional ByVal intThreadID As Int32 = -1)
         On Error GoTo ErrorHandler
         Dim strTraceIt As String = "ERROR " & intErrNo.ToString & ": " & strErrDescription
 
-        Call AddTraceItem(objMethodBase, strTraceIt, intIndentLev, Nothing, True, venmColor, True)
+        Call AddTraceItem(objMethodBase, strTraceIt, intIndentLev, Nothing, True, venmColor, True, False, intThreadID)
 
         Exit Sub
 
@@ -637,9 +640,10 @@ ErrorHandler:
     Public Sub AddTraceExit(
            ByVal objMethodBase As System.Reflection.MethodBase,
            Optional ByVal intIndentLev As Int32 = 0,
-           Optional ByVal venmColor As genmTraceLineColor = 0)
+           Optional ByVal venmColor As genmTraceLineColor = 0,
+           Optional ByVal intThreadID As Int32 = -1)
         On Error GoTo ErrorHandler
-        Call AddTraceItem(objMethodBase, gstrEXIT_TEXT, intIndentLev, Nothing, Nothing, venmColor, True)
+        Call AddTraceItem(objMethodBase, gstrEXIT_TEXT, intIndentLev, Nothing, Nothing, venmColor, True, False, intThreadID)
 
         Exit Sub
 
@@ -730,7 +734,8 @@ ErrorHandler:
      Optional ByVal blnIsError As Boolean = Nothing,
      Optional ByVal venmColor As genmTraceLineColor = 0,
      Optional ByVal blnSplitInto254CharLines As Boolean = True,
-     Optional ByVal blnLimitTo254Chars As Boolean = False)
+     Optional ByVal blnLimitTo254Chars As Boolean = False,
+     Optional ByVal intThreadID As Int32 = -1)
 
       Dim objTraceItem As CDiagTraceItem = Nothing
         Const intMaxLineChars As Integer = 254
@@ -753,6 +758,8 @@ ErrorHandler:
             End If
 
              strDetailRemainingChars = strDetail
+             ' The calling thread's ID (when the caller gives one) leads the line.
+             If (intThreadID >= 0) Then strDetailRemainingChars = "[Thread " & intThreadID & "] " & strDetailRemainingChars
              ' Truncation keeps 254 characters and then appends the 35-character marker, so the
              ' text grows to 289. With splitting also on, the marker spills into a second item of
              ' 35 characters.
@@ -1176,6 +1183,7 @@ ErrorHandler:
       ' Tracing is switched on last. The error handler resumes silently, so tracing is still
       ' enabled even when the file writes above fail.
       mblnTraceOn = True
+      Call RaiseStartDiagnosticTrace()
 
       Exit Sub
 
@@ -1191,6 +1199,7 @@ ErrorHandler:
       If (blnClearTraceItems) Then
          Me.Clear()
       End If
+      Call RaiseStopDiagnosticTrace()
 
       Exit Sub
 

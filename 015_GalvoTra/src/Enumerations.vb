@@ -1559,10 +1559,11 @@ End Enum
 Public Enum genmGetWindowCaptionMethod
     WM_GETTEXT
     InternalGetWindowText
-    ' Meanings the parts name that the members above did not hold.
-    gWCap_InternalGetWindowTextLength = 2
     ' Other names the parts use for the members above; each reads back as that member.
-    gWCap_InternalGetWindowText = InternalGetWindowText
+    ' CWin32Helper.GetWndCaption reads the text with WM_GETTEXT under gWCap_InternalGetWindowText (its
+    ' default) and with InternalGetWindowText only under gWCap_InternalGetWindowTextLength.
+    gWCap_InternalGetWindowText = WM_GETTEXT
+    gWCap_InternalGetWindowTextLength = InternalGetWindowText
     CaptionMethodDefault = WM_GETTEXT
     ceWindowText = WM_GETTEXT
     FromWindowText = WM_GETTEXT

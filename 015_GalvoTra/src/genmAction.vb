@@ -254,7 +254,7 @@ Public Enum genmAction
     actLockWorkstation = 245
     actLog = 246
     actLogOff = 247
-    actLoop = 248
+    actLoop = 1213
     actMarkRecord = 249
     actMaximizeWindow = 250
     actMenuClick = 251
@@ -264,7 +264,7 @@ Public Enum genmAction
     actMouseButton = 255
     actMouseButtonUp = 256
     actMouseDown = 257
-    actMouseSequence = 258
+    actMouseSequence = 1308
     actMouseUp = 259
     actMoveCursor = 260
     actMoveFile = 261
@@ -330,7 +330,7 @@ Public Enum genmAction
     actSelectRow = 321
     actSelectSheet = 322
     actSendData = 323
-    actSequence = 324
+    actSequence = 1917
     actSetBackground = 325
     actSetClipboard = 326
     actSetColumnWidth = 327
@@ -628,7 +628,7 @@ Public Enum genmAction
     enm_Click = actClick
     enmAction_Click = actClick
     genmActionClickTarget = actClick
-    gintMOUSE_CLICK_ACTION = actClick
+    gintMOUSE_CLICK_ACTION = actMouseSequence
     genmActionCloseApplication = actCloseApp
     genmActionCloseDataFile = actCloseData
     genmActionCloseTerminal = actCloseDocument
@@ -937,4 +937,6 @@ Public Enum genmAction
     genmActNoAction = genmActionUNDEFINED
     genmActNone = genmActionUNDEFINED
     gintAction = genmActionUNDEFINED
+    atSequence = actSequence
+    genmActLoopEnd = actEndLoop
 End Enum

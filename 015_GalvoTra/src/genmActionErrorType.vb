@@ -18,4 +18,6 @@ Public Enum genmActionErrorType
     ' Other names the parts use for the members above; each reads back as that member.
     NoCurrentActionDBRec = DBRecIsNothing
     MissingVariable = VariableNotExist
+    ftaErrType_UndefinedVariable = VariableNotExist
+    ftaErrType_NoField = FieldNotExist
 End Enum

@@ -9,7 +9,8 @@ Public Enum genmBotRunState_Detail
     Enterprise_Bot_Computer_CoreCount_Limit_Violation = 3
     ERR_ON_FAILED_LICENSE_STARTSESSION = 4
     Idle_Default = 5
-    Shutting_Down_ExpiredLicense = 6
+    ' The licence checks stop the start with this name; the start reads it as BREAK_Terminating.
+    Shutting_Down_ExpiredLicense = BREAK_Terminating
     Waiting_For_MsgBox_Response = 7
     ' Other names the parts use for the members above; each reads back as that member.
     ebrsd_Unknown = Unknown

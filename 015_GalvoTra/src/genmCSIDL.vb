@@ -3,5 +3,5 @@
 ''' value set under one part's name reads back under another's.
 ''' </summary>
 Public Enum genmCSIDL
-    genmCSIDL_FONTS = 1
+    genmCSIDL_FONTS = &H14 ' CSIDL_FONTS, the Win32 number
 End Enum

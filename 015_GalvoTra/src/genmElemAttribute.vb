@@ -59,4 +59,6 @@ Public Enum genmElemAttribute
     eValue = Value
     gEA_Value = Value
     value_ = Value
+    genfElemAttribute_href = Href
+    ELEMENT_ATTRIBUTE_VALUE = Value
 End Enum

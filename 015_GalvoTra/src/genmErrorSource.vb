@@ -4,4 +4,6 @@
 ''' </summary>
 Public Enum genmErrorSource
     Script = 1
+    ' Meanings the parts name that the members above did not hold.
+    esCtrl = 2
 End Enum

@@ -30,4 +30,5 @@ Public Enum genmSearchCandidateType
    HTMLElemCandidate = IHTMLElement
    mprmHTMLElem = IHTMLElement
    mprmNothing = Unknown
+   CandidateType_SearchResult_List = IHTMLElement
 End Enum

@@ -9,12 +9,14 @@ Public Enum genmTaskType
    MouseSequence = 2
    [MAX_VALID] = 2
    ' Meanings the parts name that the members above did not hold.
-   Cursor = 3
-   genmTaskType_Function = 4
-   genmTaskType_Process = 5
    sttFile = 6
    TemporaryTask = 7
    ' Other names the parts use for the members above; each reads back as that member.
+   ' A task's stored type is 0..2 (CTask.TaskType); reading a project maps Startup..Cursor, and
+   ' AddTask accepts Process..Function, so these are the bounds' names.
+   Cursor = MouseSequence
+   genmTaskType_Function = MouseSequence
+   genmTaskType_Process = Startup
    genmTaskTypeFunction = genmTaskType_Function
    genmTaskType_MouseSequence = MouseSequence
    MouseRecorderAction = MouseSequence

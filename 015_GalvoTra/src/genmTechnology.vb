@@ -77,4 +77,8 @@ Public Enum genmTechnology
    enmTechnology_Win32 = Windows
    enmTechnology_Windows = Windows
    enumTech_WIN32 = Windows
+   enmTechnologyAcrobat = AdobeAcrobat
+   enmTechnologyEmulator = Emulator
+   enmTechnologyExcel = Excel
+   enmTechnologyPDF = Pdf
 End Enum

@@ -37,4 +37,7 @@ Public Enum genmTokenType
    gintTokenVariable = Variable
    VariableName = Variable
    gintTOKEN_TYPE_VIRTUAL_KEY = VirtualKey
+   ftmUnknown = Unknown
+   ftmDatabaseField = Field
+   ftmVariable = Variable
 End Enum
