@@ -77,7 +77,7 @@ Public Class CCore
         End Set
     End Property
 
-    ''' <summary>The token engine (an object with TranslateEntireString(String, Boolean) As String).</summary>
+    ''' <summary>The token engine (an object with TranslateEntireString and TranslateNextTokenOnly).</summary>
     Public Property TokenEngine() As Object
         Get
             Return mobjTokenEngine
@@ -92,6 +92,15 @@ Public Class CCore
     Public Function TranslateEntireString(ByVal strStringToTranslate As String, Optional ByVal blnReplaceDoubleQuotes As Boolean = False) As String
         If mobjTokenEngine Is Nothing Then Return strStringToTranslate
         Return CStr(mobjTokenEngine.TranslateEntireString(strStringToTranslate, blnReplaceDoubleQuotes))
+    End Function
+
+    ''' <summary>
+    ''' Finds the next token in the text and gives its raw text, its value and where it stands
+    ''' (1-based start, length). False when there is none, or no token engine is registered.
+    ''' </summary>
+    Public Function TranslateNextTokenOnly(ByVal strStringToTranslate As String, ByRef strRawToken As String, ByRef strTokenValue As String, ByRef intTokenStartIndex As Integer, ByRef intTokenLength As Integer) As Boolean
+        If mobjTokenEngine Is Nothing Then Return False
+        Return CBool(mobjTokenEngine.TranslateNextTokenOnly(strStringToTranslate, strRawToken, strTokenValue, intTokenStartIndex, intTokenLength))
     End Function
 #End Region
 

@@ -37,6 +37,7 @@ Partial Public Class CEngine_Tokens
     Private mobjDiagnostics As EvlaRo.CDiag
 
     Private mobjDataGenerator As CGeneric_DataGenerator
+    Private mobjEngine_Database As CEngine_Database
 
     Private mobjTarget_Images As QuaneRio.CTarget_Images
     Private mobjRunSettings As CRunSettings
@@ -60,6 +61,8 @@ Partial Public Class CEngine_Tokens
         End Get
         Set(ByVal Value As CCore)
             mobjCore = Value
+            ' The core hands token translation (CCore.TranslateEntireString) to this engine.
+            If Value IsNot Nothing Then Value.TokenEngine = Me
         End Set
     End Property
     Public Property CurrentUser() As CUser
