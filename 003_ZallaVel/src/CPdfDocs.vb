@@ -17,6 +17,7 @@ Public Class CPdfDocs : Inherits FTCollection.CGeneric_Collection
     ''' AddPdfDocByObject gives it to new ones.
     ''' </summary>
     Private mobjPdfConnections As CPdfConnections
+    Private mobjFTWin32 As FTWin32.CWin32Helper
 
     ' **********************************************************************
     ' CUSTOM EVENTS

@@ -196,7 +196,7 @@ ErrHandler:
 
             If mobjDiagnostics.IsTraceOn Then
 
-                mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 0, GalvoTra.genmTraceLineColor.err)
+                mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 0, GalvoTra.genmTraceLineColor.ErrorColor)
 
             End If
 
@@ -296,7 +296,7 @@ ErrHandler:
 
             If mobjDiagnostics.IsTraceOn Then
 
-                mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 0, GalvoTra.genmTraceLineColor.err)
+                mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 0, GalvoTra.genmTraceLineColor.ErrorColor)
 
             End If
 
@@ -429,7 +429,7 @@ ErrHandler:
 
                 If mobjDiagnostics.LogHookedMsgs Then
 
-                    mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 1, GalvoTra.genmTraceLineColor.err)
+                    mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 1, GalvoTra.genmTraceLineColor.ErrorColor)
 
                 End If
 
@@ -503,7 +503,7 @@ ErrHandler:
 
             If mobjDiagnostics.IsTraceOn Then
 
-                mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 0, GalvoTra.genmTraceLineColor.err)
+                mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, intErrNum, strErrDesc, 0, GalvoTra.genmTraceLineColor.ErrorColor)
 
             End If
 

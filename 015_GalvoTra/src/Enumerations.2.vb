@@ -2111,7 +2111,6 @@ Public Enum genmProduct
   FOXTROTBOTV = 8
   FOXTROTX = 9
   Laser = 10
-  ProductFTX = 11
   PTP1828 = 12
   ' Other names the parts use for the members above; each reads back as that member.
   FTBase = Foxtrot
@@ -2121,6 +2120,7 @@ Public Enum genmProduct
   enmProduct_FoxtrotExtender = FoxtrotExtender
   FTLE = FoxtrotLegacy
   ProductLE = FoxtrotLegacy
+  ProductFTX = FoxtrotExtender
   FTX = ProductFTX
 End Enum
 

@@ -256,19 +256,19 @@ Public Enum genmHTMLEventType
     OnMouseOver
     OnMouseUp
     ' Meanings the parts name that the members above did not hold.
-    hetClick = 11
-    hetFocusIn = 12
-    hetFocusOut = 13
-    hetKeyDown = 14
-    hetKeyPress = 15
-    hetKeyUp = 16
-    hetMouseDown = 17
-    hetMouseMove = 18
-    hetMouseOver = 19
-    hetMouseUp = 20
     htmlIHTMLEventObj = 21
     htmlOnreadystatechange = 22
     ' Other names the parts use for the members above; each reads back as that member.
+    hetClick = OnClick
+    hetFocusIn = OnFocusIn
+    hetFocusOut = OnFocusOut
+    hetKeyDown = OnKeyDown
+    hetKeyPress = OnKeyPress
+    hetKeyUp = OnKeyUp
+    hetMouseDown = OnMouseDown
+    hetMouseMove = OnMouseMove
+    hetMouseOver = OnMouseOver
+    hetMouseUp = OnMouseUp
     Click = hetClick
     FocusIn = hetFocusIn
     FocusOut = hetFocusOut
@@ -643,13 +643,14 @@ Public Enum genmFTX
     Start_With_Windows
     Script_Project_Path
     Script_Project_Update_Path
-    ' Meanings the parts name that the members above did not hold.
-    fdcfgControlsPath = 4
-    fdcfgCoreMacroPath = 5
-    fdcfgNotifyUpdates = 6
-    FTXIntegrationPackage = 7
-    FTXPreferences = 8
     ' Other names the parts use for the members above; each reads back as that member.
+    ' (JalriRel's SetupFTXPrefs registers the three FTX prefs as Boolean, String, String under the
+    ' fdcfg names; 001 sets them under the enmFTX_ names and frmOptions reads them under the FTX names.)
+    fdcfgNotifyUpdates = Start_With_Windows
+    fdcfgCoreMacroPath = Script_Project_Path
+    fdcfgControlsPath = Script_Project_Update_Path
+    FTXPreferences = Start_With_Windows
+    FTXIntegrationPackage = Script_Project_Path
     enmFTX_ScriptProjectPath = Script_Project_Path
     enmFTX_ScriptProjectUpdatePath = Script_Project_Update_Path
     FTXScriptProjectUpdatePath = Script_Project_Update_Path

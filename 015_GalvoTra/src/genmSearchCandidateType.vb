@@ -6,13 +6,14 @@ Public Enum genmSearchCandidateType
    CHTMLDoc
    CHTMLTable
    IHTMLElement
-   ' Meanings the parts name that the members above did not hold.
-   CELLINHIGHLIGHTEDROW = 4
-   enmAC_MatchHTMLElems = 5
-   enmTableSrchCol = 6
-   genmSearchCandidateTypeTableCell = 7
-   IHTMLElementCollection = 8
    ' Other names the parts use for the members above; each reads back as that member.
+   ' (Candidates of cells, of a highlighted row and of element lists are elements; a column
+   ' search collects tables. CSearchCandidates adds only documents, tables or elements.)
+   CELLINHIGHLIGHTEDROW = IHTMLElement
+   enmAC_MatchHTMLElems = IHTMLElement
+   genmSearchCandidateTypeTableCell = IHTMLElement
+   IHTMLElementCollection = IHTMLElement
+   enmTableSrchCol = CHTMLTable
    BROWSERDOC = CHTMLDoc
    HTMLDocCandidate = CHTMLDoc
    mprmHTMLDoc = CHTMLDoc

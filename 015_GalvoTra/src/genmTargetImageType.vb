@@ -6,15 +6,17 @@ Public Enum genmTargetImageType
    OpenImage
    ImageFile
    ' Meanings the parts name that the members above did not hold.
-   enmTargetImageType_FullScreen = 3
-   enmTargetImageType_PreviewBox = 4
-   ImageViewer = 5
-   img_TargetImageTypeDisplayOnlyImageViewer = 6
    itgBig = 7
-   PreviewImage = 8
-   Viewer = 9
-   ViewerImage = 10
    ' Other names the parts use for the members above; each reads back as that member.
+   ' The open image in the image viewer (QuaneRio's menus, OpenImage and SaveImage use these).
+   enmTargetImageType_FullScreen = OpenImage
+   ImageViewer = OpenImage
+   img_TargetImageTypeDisplayOnlyImageViewer = OpenImage
+   Viewer = OpenImage
+   ViewerImage = OpenImage
+   ' An image file, worked on in a preview box.
+   enmTargetImageType_PreviewBox = ImageFile
+   PreviewImage = ImageFile
    File = ImageFile
    FileNameProvided = ImageFile
    genmTargetImageType_FILE = ImageFile

@@ -30,7 +30,7 @@ Public Enum genmVariableDataType
     geVariableDouble = Dbl
     gintDATATYPE_DECIMAL = Dbl
     tbCDBDouble = Dbl
-    geVariableInteger = Int
+    geVariableInteger = Lng
     geVariableShort = Int
     tbCDBLong = Lng
     gintDATATYPE_NUMBER = Numeric
