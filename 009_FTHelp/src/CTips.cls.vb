@@ -18,7 +18,7 @@ Public Class CTips
 
     'Private declarations
     Private mobjDiagnostics As CDiag
-    Private mobjConst As CConstants
+    Private mobjConst As MiraRex.CConstants
 
     'Public Properties
     Public Overrides ReadOnly Property Count() As Integer
@@ -299,7 +299,7 @@ ErrorHandler:
 
             ' Must be created before SetupTips because the tip texts read product names from it.
             ' If this constructor throws, SetupTips is skipped and the list stays empty.
-            mobjConst = New CConstants()
+            mobjConst = New MiraRex.CConstants()
 
             ' Any exception that escapes here is swallowed, so a caller always gets an instance,
             ' which may hold fewer tips or none.

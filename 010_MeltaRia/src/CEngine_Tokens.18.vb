@@ -518,7 +518,7 @@ CleanUp:
 
 				Dim dteDate01 As Date = CDate(strDate)
 
-				Dim strDateOfMonth As String = CStr(Day(dteDate01))
+				Dim strDateOfMonth As String = CStr(VB.Day(dteDate01))
 				Dim strDateYear As String = CStr(Year(dteDate01))
 				Dim strTempMonth As String
 				Dim strTempDate As String

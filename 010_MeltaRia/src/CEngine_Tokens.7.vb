@@ -64,7 +64,7 @@ Partial Public Class CEngine_Tokens
         ' mobjDiagnostics may be Nothing, so every trace call checks it before reading
         ' IsTraceOn.
         If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then _
-                mobjDiagnostics.AddTraceEnter(MethodInfo.GetCurrentMethod(), pintIndentLevel:=0, penmTraceLineColor:=cLngTraceLineColor)
+                mobjDiagnostics.AddTraceEnter(MethodInfo.GetCurrentMethod(), intIndentLev:=0, venmColor:=cLngTraceLineColor)
 
         'ERROR TRAPPING...
         On Error GoTo PROC_ERR
@@ -301,7 +301,7 @@ PROC_EXIT:
         ' on Nothing.
         If mobjDiagnostics Is Nothing Then Return DayInMonth
         If mobjDiagnostics.IsTraceOn Then _
-            mobjDiagnostics.AddTraceExit(MethodInfo.GetCurrentMethod(), pintIndentLevel:=0, penmTraceLineColor:=cLngTraceLineColor)
+            mobjDiagnostics.AddTraceExit(MethodInfo.GetCurrentMethod(), intIndentLev:=0, venmColor:=cLngTraceLineColor)
         ' This keeps execution from falling into PROC_ERR. The value returned is whatever was
         ' last assigned to DayInMonth.
         Exit Function
@@ -359,7 +359,7 @@ PROC_ERR:
         Const cLngTraceLineColor As Int32 = genmTraceLineColor.CF0080FF
 
         If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then _
-                mobjDiagnostics.AddTraceEnter(MethodInfo.GetCurrentMethod(), pintIndentLevel:=0, penmTraceLineColor:=cLngTraceLineColor)
+                mobjDiagnostics.AddTraceEnter(MethodInfo.GetCurrentMethod(), intIndentLev:=0, venmColor:=cLngTraceLineColor)
 
         'ERROR TRAPPING...
         On Error GoTo PROC_ERR
@@ -570,7 +570,7 @@ PROC_EXIT:
 
         If mobjDiagnostics Is Nothing Then Return DayNameInMonth
         If mobjDiagnostics.IsTraceOn Then _
-            mobjDiagnostics.AddTraceExit(MethodInfo.GetCurrentMethod(), pintIndentLevel:=0, penmTraceLineColor:=cLngTraceLineColor)
+            mobjDiagnostics.AddTraceExit(MethodInfo.GetCurrentMethod(), intIndentLev:=0, venmColor:=cLngTraceLineColor)
         ' This keeps execution from falling into PROC_ERR. The value returned is whatever was
         ' last assigned to DayNameInMonth.
         Exit Function

@@ -78,7 +78,7 @@ Partial Public Class CTargetBrowserHelper
                     .AddTraceItem_Legacy(strSrc, strProc, "Alt                        :[" & _
                         GetElemAttribute(objHTMLElem, genmElemAttribute.gEA_Alt) & "]", intIndent + 2)
                     .AddTraceItem_Legacy(strSrc, strProc, "InnerText                  :[" & _
-                        .LimitTraceLength(objHTMLElem.innerText) & "]", intIndent + 2)
+                        .LimitTraceLength(objHTMLElem.innerText, 1) & "]", intIndent + 2)
                     .AddTraceItem_Legacy(strSrc, strProc, "Value                      :[" & _
                         GetElemAttribute(objHTMLElem, genmElemAttribute.gEA_Value) & "]", intIndent + 2)
 
@@ -107,7 +107,7 @@ Partial Public Class CTargetBrowserHelper
                     .AddTraceItem_Legacy(strSrc, strProc, "Href                       :[" & _
                         GetElemAttribute(objHTMLElem, genmElemAttribute.gEA_Link) & "]", intIndent + 2)
                     .AddTraceItem_Legacy(strSrc, strProc, "InnerHTML                  :[" & _
-                        .LimitTraceLength(objHTMLElem.innerHTML) & "]", intIndent + 2)
+                        .LimitTraceLength(objHTMLElem.innerHTML, 1) & "]", intIndent + 2)
                     .AddTraceItem_Legacy(strSrc, strProc, "IsTextEdit                 :[" & _
                         objHTMLElem.isTextEdit & "]", intIndent + 2)
                     .AddTraceItem_Legacy(strSrc, strProc, "Language                   :[" & _
@@ -115,9 +115,9 @@ Partial Public Class CTargetBrowserHelper
                     .AddTraceItem_Legacy(strSrc, strProc, "Lang                       :[" & _
                         objHTMLElem.lang & "]", intIndent + 2)
                     .AddTraceItem_Legacy(strSrc, strProc, "OuterHTML                  :[" & _
-                        .LimitTraceLength(objHTMLElem.outerHTML) & "]", intIndent + 2)
+                        .LimitTraceLength(objHTMLElem.outerHTML, 1) & "]", intIndent + 2)
                     .AddTraceItem_Legacy(strSrc, strProc, "OuterText                  :[" & _
-                        .LimitTraceLength(objHTMLElem.outerText) & "]", intIndent + 2)
+                        .LimitTraceLength(objHTMLElem.outerText, 1) & "]", intIndent + 2)
 
                     .AddTraceItem_Legacy(strSrc, strProc, "Src                        :[" & _
                         GetElemAttribute(objHTMLElem, genmElemAttribute.gEA_Src) & "]", intIndent + 2)
@@ -168,7 +168,7 @@ Partial Public Class CTargetBrowserHelper
                         .AddTraceItem_Legacy(strSrc, strProc, "Alt                        :[" & _
                             GetElemAttribute(objParentHTMLElem, genmElemAttribute.gEA_Alt) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "InnerText                  :[" & _
-                            .LimitTraceLength(objParentHTMLElem.innerText) & "]", intIndent + 3)
+                            .LimitTraceLength(objParentHTMLElem.innerText, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "Value                      :[" & _
                             GetElemAttribute(objParentHTMLElem, genmElemAttribute.gEA_Value) & "]", intIndent + 3)
 
@@ -192,7 +192,7 @@ Partial Public Class CTargetBrowserHelper
                         .AddTraceItem_Legacy(strSrc, strProc, "Href                       :[" & _
                             GetElemAttribute(objParentHTMLElem, genmElemAttribute.gEA_Link) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "InnerHTML                  :[" & _
-                            .LimitTraceLength(objParentHTMLElem.innerHTML) & "]", intIndent + 3)
+                            .LimitTraceLength(objParentHTMLElem.innerHTML, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "IsTextEdit                 :[" & _
                             objParentHTMLElem.isTextEdit & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "Language                   :[" & _
@@ -200,9 +200,9 @@ Partial Public Class CTargetBrowserHelper
                         .AddTraceItem_Legacy(strSrc, strProc, "Lang                       :[" & _
                             objParentHTMLElem.lang & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "OuterHTML                  :[" & _
-                            .LimitTraceLength(objParentHTMLElem.outerHTML) & "]", intIndent + 3)
+                            .LimitTraceLength(objParentHTMLElem.outerHTML, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "OuterText                  :[" & _
-                            .LimitTraceLength(objParentHTMLElem.outerText) & "]", intIndent + 3)
+                            .LimitTraceLength(objParentHTMLElem.outerText, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "Src                        :[" & _
                             GetElemAttribute(objParentHTMLElem, genmElemAttribute.gEA_Src) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "SourceIndex                :[" & _
@@ -245,7 +245,7 @@ Partial Public Class CTargetBrowserHelper
                         .AddTraceItem_Legacy(strSrc, strProc, "Alt                        :[" & _
                             GetElemAttribute(objOffsetParentHTMLElem, genmElemAttribute.gEA_Alt) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "InnerText                  :[" & _
-                            .LimitTraceLength(objOffsetParentHTMLElem.innerText) & "]", intIndent + 3)
+                            .LimitTraceLength(objOffsetParentHTMLElem.innerText, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "Value                      :[" & _
                             GetElemAttribute(objOffsetParentHTMLElem, genmElemAttribute.gEA_Value) & "]", intIndent + 3)
 
@@ -268,7 +268,7 @@ Partial Public Class CTargetBrowserHelper
                         .AddTraceItem_Legacy(strSrc, strProc, "Href                       :[" & _
                             GetElemAttribute(objOffsetParentHTMLElem, genmElemAttribute.gEA_Link) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "InnerHTML                  :[" & _
-                            .LimitTraceLength(objOffsetParentHTMLElem.innerHTML) & "]", intIndent + 3)
+                            .LimitTraceLength(objOffsetParentHTMLElem.innerHTML, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "IsTextEdit                 :[" & _
                             objOffsetParentHTMLElem.isTextEdit & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "Language                   :[" & _
@@ -276,9 +276,9 @@ Partial Public Class CTargetBrowserHelper
                         .AddTraceItem_Legacy(strSrc, strProc, "Lang                       :[" & _
                             objOffsetParentHTMLElem.lang & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "OuterHTML                  :[" & _
-                            .LimitTraceLength(objOffsetParentHTMLElem.outerHTML) & "]", intIndent + 3)
+                            .LimitTraceLength(objOffsetParentHTMLElem.outerHTML, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "OuterText                  :[" & _
-                            .LimitTraceLength(objOffsetParentHTMLElem.outerText) & "]", intIndent + 3)
+                            .LimitTraceLength(objOffsetParentHTMLElem.outerText, 1) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "Src                        :[" & _
                             GetElemAttribute(objOffsetParentHTMLElem, genmElemAttribute.gEA_Src) & "]", intIndent + 3)
                         .AddTraceItem_Legacy(strSrc, strProc, "SourceIndex                :[" & _

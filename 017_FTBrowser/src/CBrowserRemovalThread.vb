@@ -4,7 +4,6 @@ Imports System.Reflection
 Imports System.Runtime.InteropServices
 Imports System.Threading
 
-<ClassInterface(ClassInterfaceType.None)>
 <ComClass()>
 Partial Public Class CBrowserRemovalThread
    Implements IDisposable

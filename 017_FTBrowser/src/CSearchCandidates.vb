@@ -9,7 +9,6 @@ Imports FTCollection.CGeneric_Collection
 ''' throughout, from 1 to Count. Lookups by position or key return Nothing instead of raising when
 ''' no item exists.
 ''' </summary>
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <ComClass()> _
 Public Class CSearchCandidates
 Inherits FTCollection.CGeneric_Collection
@@ -618,7 +617,7 @@ End Function
 'Assumes:
 '******************************************************************
 '
-Public Sub ClearCollection(ByVal blnDisposeChildObjects As Boolean)
+Public Sub ClearCollection(Optional ByVal blnDisposeChildObjects As Boolean = True)
     Dim lngErrNum As Integer
     Dim strErrDescrip As String
     

@@ -570,7 +570,7 @@ ErrLabel:
 
     End Sub
 
-    Public Function CompareVersion(ByVal venmComparisonOperator As genmActionVersion, ByVal intMajorVersion As Integer, ByVal intMinorVersion As Integer, ByVal intRevisionVersion As Integer, _
+    Public Function CompareVersion(ByVal venmComparisonOperator As genmActionVersion, ByVal intMajorVersion As Integer, ByVal intMinorVersion As Integer, Optional ByVal intRevisionVersion As Integer = 0, _
                                     Optional ByVal blnCompareModifiedVersion As Boolean = False) As Boolean
         '--------------------------------------------------------------------------------------------------------------------------------
 

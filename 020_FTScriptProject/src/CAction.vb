@@ -125,7 +125,7 @@ Partial Public Class CAction
     ''' Raised only after a stored value has really changed, and after the dirty flag is set.
     ''' Blocked, LineNum, GUID, ParentageDepth, ParentLineNum and ParentTables never raise it.
     ''' </summary>
-    Public Event ItemChanged()
+    Public Event ItemChanged As ItemChangedEventHandler
 
 #Region "Properties"
 

@@ -10,6 +10,7 @@ Public Class CAction_BrowserTables
 
     '***** Object variables
     Private mobjDiagnostics As EvlaRo.CDiag                     'Diagnostics object
+    Private mobjTargetBrowserHelper As CyleNo.CTargetBrowserHelper
 
 #End Region
 

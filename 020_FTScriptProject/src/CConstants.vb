@@ -1,3 +1,4 @@
+Imports JalriRel
 ''' <summary>
 ''' ComClass exposes the public members of this class to COM clients, so scripts can pass a genmStr
 ''' number and read back the matching string.

@@ -29,6 +29,7 @@ Partial Public Class CHTMLTable
     ''' </summary>
     Private mobjCurCell As IHTMLTableCell
     Private mobjDiagnostics As CDiag            ' reference to an outside Diagnostics object
+    Private mobjTargetBrowserHelper As CyleNo.CTargetBrowserHelper
 
     '------------------------------------------------------------------------------------------
     ' Informational Variables

@@ -35,6 +35,7 @@ Partial Public Class CHTMLTables
     '=====================================================================================================
 
     Private mobjDiagnostics As CDiag
+    Private mobjTargetBrowserHelper As CyleNo.CTargetBrowserHelper
 
     'Location where we were in the DOM where we initially started searching for Tables.
     Private mstrParentBrowserKey As String

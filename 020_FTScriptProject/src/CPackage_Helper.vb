@@ -922,7 +922,7 @@ ErrHandler:
     ''' APPNAME and a file name equal to the path string built from EXEPATH. Both comparisons ignore
     ''' case. A Nothing objTarget or any error returns False.
     ''' </summary>
-    Public Function WindowMatchesTargetExe(ByVal hwndCandidate As IntPtr, ByRef objTarget As FTWin32.CAction) As Boolean
+    Public Function WindowMatchesTargetExe(ByVal hwndCandidate As IntPtr, ByRef objTarget As CAction) As Boolean
         'Parameters:
         '   hwndCandidate
         '   objTarget
@@ -985,7 +985,7 @@ ErrHandler:
     ''' Uses the same rule as the handle overload, but the file name and description come from the
     ''' caller instead of being read from a window.
     ''' </summary>
-    Public Function WindowMatchesTargetExe(ByVal strCandidateFileNameExt As String, ByVal strCandidateFileDescription As String, ByRef objTarget As FTWin32.CAction) As Boolean
+    Public Function WindowMatchesTargetExe(ByVal strCandidateFileNameExt As String, ByVal strCandidateFileDescription As String, ByRef objTarget As CAction) As Boolean
         On Error GoTo ErrHandler
         Dim lngErr As Integer
         Dim strErr As String

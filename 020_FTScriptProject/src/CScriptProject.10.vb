@@ -144,7 +144,7 @@ Partial Public Class CScriptProject
                             objTask.CopyFromTask(TaskByGUID(strSequenceGUID, Nothing), True, True)
                             ' The task is added by name first, then filled, so the clipboard task
                             ' carries the same name as the source task.
-                            objClipboard.AddTask(objTask.TaskName, GalvoTra.genmTaskType.gintTASK_STANDARD)
+                            objClipboard.AddTask(objTask.TaskName, GalvoTra.genmTaskType.gintTASK_STANDARD, "")
                             objClipboard.Task(objTask.TaskName, Nothing).CopyFromTask(objTask, True, True)
                         End If
 

@@ -44,15 +44,15 @@ Partial Public Class CScriptProject
 
         enumTaskGroups = mobjTaskGroups.GetEnumerator
         Do While enumTaskGroups.MoveNext()
-            objTaskGroup = CType(enumTaskGroups.Current, JalriRel.CTaskGroup)
+            objTaskGroup = CType(enumTaskGroups.Current, CTaskGroup)
 
             enumTasks = objTaskGroup.Tasks.GetEnumerator
             Do While enumTasks.MoveNext()
-                objTask = CType(enumTasks.Current, JalriRel.CTask)
+                objTask = CType(enumTasks.Current, CTask)
 
                 enumActions = objTask.GetEnumerator
                 Do While enumActions.MoveNext()
-                    objAction = CType(enumActions.Current, JalriRel.CAction)
+                    objAction = CType(enumActions.Current, CAction)
 
                     objProperties = objAction.ExtProp
                     If objProperties.PropertyExists("FTP_LETTER") Then
@@ -141,15 +141,15 @@ ErrorHandler:
 
         enumTaskGroups = mobjTaskGroups.GetEnumerator
         Do While enumTaskGroups.MoveNext()
-            objTaskGroup = CType(enumTaskGroups.Current, JalriRel.CTaskGroup)
+            objTaskGroup = CType(enumTaskGroups.Current, CTaskGroup)
 
             enumTasks = objTaskGroup.Tasks.GetEnumerator
             Do While enumTasks.MoveNext()
-                objTask = CType(enumTasks.Current, JalriRel.CTask)
+                objTask = CType(enumTasks.Current, CTask)
 
                 enumActions = objTask.GetEnumerator
                 Do While enumActions.MoveNext()
-                    objAction = CType(enumActions.Current, JalriRel.CAction)
+                    objAction = CType(enumActions.Current, CAction)
 
                     objProperties = objAction.ExtProp
                     If objProperties.PropertyExists("PDF_LETTER") Then
@@ -229,15 +229,15 @@ ErrorHandler:
 
         enumTaskGroups = mobjTaskGroups.GetEnumerator
         Do While enumTaskGroups.MoveNext()
-            objTaskGroup = CType(enumTaskGroups.Current, JalriRel.CTaskGroup)
+            objTaskGroup = CType(enumTaskGroups.Current, CTaskGroup)
 
             enumTasks = objTaskGroup.Tasks.GetEnumerator
             Do While enumTasks.MoveNext()
-                objTask = CType(enumTasks.Current, JalriRel.CTask)
+                objTask = CType(enumTasks.Current, CTask)
 
                 enumActions = objTask.GetEnumerator
                 Do While enumActions.MoveNext()
-                    objAction = CType(enumActions.Current, JalriRel.CAction)
+                    objAction = CType(enumActions.Current, CAction)
 
                     objProperties = objAction.ExtProp
                     If objProperties.PropertyExists("EXCELLETTER") Then
@@ -403,7 +403,7 @@ ErrorHandler:
 
         Do While enumPkgButtons.MoveNext
 
-            objPkgButton = CType(enumPkgButtons.Current, JalriRel.CPackage_Button)
+            objPkgButton = CType(enumPkgButtons.Current, CPackage_Button)
 
             With rsO
                 .AddNew()
@@ -509,7 +509,7 @@ ErrorHandler:
 
             Do While enumPkgActions.MoveNext
 
-                objPkgAction = CType(enumPkgActions.Current, JalriRel.CPackage_Action)
+                objPkgAction = CType(enumPkgActions.Current, CPackage_Action)
 
                 ' Button actions and menu-item actions use the same PackageAction type and the
                 ' same keys. Only PKG_ACTION_PARENT_GUID tells whether the parent is a button or a
@@ -543,7 +543,7 @@ ErrorHandler:
 
             Do While enumPkgMenuItems.MoveNext
 
-                objPkgMenuItem = CType(enumPkgMenuItems.Current, JalriRel.CPackage_MenuItem)
+                objPkgMenuItem = CType(enumPkgMenuItems.Current, CPackage_MenuItem)
 
                 With rsO
                     .AddNew()
@@ -572,7 +572,7 @@ ErrorHandler:
 
                 Do While enumMenuPkgActions.MoveNext
 
-                    objPkgAction = CType(enumMenuPkgActions.Current, JalriRel.CPackage_Action)
+                    objPkgAction = CType(enumMenuPkgActions.Current, CPackage_Action)
 
                     With rsO
                         .AddNew()

@@ -4,7 +4,6 @@ Imports JalriRel.CStringEx
 Imports GalvoTra
 
 Partial Public Class CScriptProject
-    Implements _CScriptProject
 
 #Region " Events "
 

@@ -639,7 +639,7 @@ Partial Public Class CScriptProject
 				If mobjFTWin32.FileExists(strFullSavePath, True) Then
 					System.IO.File.Delete(strFullSavePath)
 				End If
-				objDiagnostics.WriteDiagnosticTrace(strFullSavePath, True)
+				objDiagnostics.WriteDiagnosticTrace(strFullSavePath, True, True, True, True)
 
 				' TFS 36641: Need to allow a keepfile path to pass in a just a file name, or just a path
 				' to the original location where the workspace was opened.
@@ -660,7 +660,7 @@ Partial Public Class CScriptProject
 					If mobjFTWin32.FileExists(strFullPath, True) Then
 						System.IO.File.Delete(strFullPath)
 					End If
-					objDiagnostics.WriteDiagnosticTrace(strFullPath, True)
+					objDiagnostics.WriteDiagnosticTrace(strFullPath, True, True, True, True)
 
 				End If
 			End If

@@ -55,6 +55,7 @@ Partial Public Class CScriptProject
     Private WithEvents mobjTaskGroups As CTaskGroups
     Private mobjDiagnostics As CDiag
     Private mobjFTWin32 As CWin32Helper
+    Private mobjAccessDatabaseHelper As CGeneric_AccessDatabase
     Private mobjCurrentUser As CUser
     Private mobjEmulatorConnections As CEmulatorConnections
     ''' <summary>

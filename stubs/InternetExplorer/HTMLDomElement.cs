@@ -10,7 +10,7 @@ using HtmlAgilityPack;
 
 namespace mshtml
 {
-    public class HTMLElementClass : IHTMLElement, IHTMLElement2, IHTMLElement3, IHTMLElement4, IHTMLDOMNode, IHTMLDOMNode2,
+    public partial class HTMLElementClass : IHTMLElement, IHTMLElement2, IHTMLElement3, IHTMLElement4, IHTMLDOMNode, IHTMLDOMNode2,
         IHTMLSelectElement, IHTMLOptionElement, IHTMLOptionElement3, IHTMLTable, IHTMLTableRow, IHTMLTableCell
     {
         internal readonly HTMLDocumentClass Doc;

@@ -71,6 +71,8 @@ namespace SHDocVw
         void Navigate(string URL, object Flags = null, object TargetFrameName = null, object PostData = null, object Headers = null);
         void Navigate2(object URL, object Flags = null, object TargetFrameName = null, object PostData = null, object Headers = null);
         void Refresh();
+        void Refresh2(ref object Level);
+        void GoHome();
         void Stop();
         void Quit();
         void ExecWB(OLECMDID cmdID, OLECMDEXECOPT cmdexecopt, object pvaIn = null, object pvaOut = null);
@@ -304,6 +306,19 @@ namespace SHDocVw
         {
             Live();
             Go(Doc.Url, null, null, null, null, false);
+        }
+
+        /// <summary>Every level reloads the page from its source here (there is no cache).</summary>
+        public void Refresh2(ref object Level)
+        {
+            Refresh();
+        }
+
+        /// <summary>The home page of this host is about:blank.</summary>
+        public void GoHome()
+        {
+            Live();
+            Navigate2("about:blank");
         }
 
         /// <summary>Pages load at once here, so there is never a download left to stop.</summary>

@@ -142,6 +142,9 @@ namespace mshtml
     public interface IHTMLTable
     {
         IHTMLElementCollection rows { get; }
+        int sourceIndex { get; }
+        int offsetLeft { get; }
+        int offsetTop { get; }
     }
 
     public interface IHTMLTableRow

@@ -180,11 +180,9 @@ namespace QuataTia
 								mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "WindowRegistered -> Remove Existing Handler", 0, 0, false, enmTemp);
 							}
 						}
-						// The COM handler is removed with ComAwareEventInfo against the stored
-						// ShellWindows. This is why mobjShellWindows is cleared only after both
-						// removals.
-						ComAwareEventInfo objEventInfo = new ComAwareEventInfo(typeof(SHDocVw.DShellWindowsEvents_Event), "WindowRegistered");
-						objEventInfo.RemoveEventHandler(mobjShellWindows, mobjWindowRegisteredHandler);
+						// The ShellWindows handler is removed from the stored ShellWindows. This is
+						// why mobjShellWindows is cleared only after both removals.
+						mobjShellWindows.WindowRegistered -= new SHDocVw.ShellWindowsEventHandler(mobjWindowRegisteredHandler);
 						mobjWindowRegisteredHandler = null;
 					}
 					else if (mobjDiagnostics != null)
@@ -224,8 +222,7 @@ namespace QuataTia
 								mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "WindowRevoked -> Remove Existing Handler", 0, 0, false, enmTemp);
 							}
 						}
-						ComAwareEventInfo objEventInfo = new ComAwareEventInfo(typeof(SHDocVw.DShellWindowsEvents_Event), "WindowRevoked");
-						objEventInfo.RemoveEventHandler(mobjShellWindows, mobjWindowRevokedHandler);
+						mobjShellWindows.WindowRevoked -= new SHDocVw.ShellWindowsEventHandler(mobjWindowRevokedHandler);
 						mobjWindowRevokedHandler = null;
 					}
 					else if (mobjDiagnostics != null)
@@ -320,6 +317,82 @@ namespace QuataTia
 
 		#region Other Methods
 		/// <summary>
+		/// Attaches the ShellWindows handler and the worker-level handler for one event type, the
+		/// counterpart of RemoveEventHandler. ShellWindows must be assigned first. Returns true
+		/// for either known type, also when its handlers were already attached.
+		/// </summary>
+		public bool AddEventHandler(genmShellWindowsEventType venmShellWindowsEventType)
+		{
+			genmTraceLineColor enmTemp = genmTraceLineColor.cBLACK;
+			bool blnTemp = false;
+
+			try
+			{
+				if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn == true)
+				{
+					mobjDiagnostics.AddTraceEnter(MethodBase.GetCurrentMethod(), venmShellWindowsEventType.ToString(), 0, enmTemp);
+				}
+
+				switch (venmShellWindowsEventType)
+				{
+					case genmShellWindowsEventType.cWINDOWREGISTERED:
+						if (mobjWindowRegisteredHandler == null)
+						{
+							// The stand-in ShellWindows raises plain .NET events; the stored
+							// delegate is wrapped in its delegate type, and RemoveEventHandler
+							// removes an equal wrapper.
+							mobjWindowRegisteredHandler = new SHDocVw.DShellWindowsEvents_WindowRegisteredEventHandler(HandleWindowRegistered);
+							mobjShellWindows.WindowRegistered += new SHDocVw.ShellWindowsEventHandler(mobjWindowRegisteredHandler);
+						}
+						if (mobjWindowRegisteredSTAHandler == null)
+						{
+							mobjWindowRegisteredSTAHandler = new DShellWindowsEvent_WindowRegistered(HandleWindowRegisteredSTA);
+							mobjShellWindowsEventHandlerThreads.WindowRegistered += mobjWindowRegisteredSTAHandler;
+						}
+						blnTemp = true;
+						break;
+
+					case genmShellWindowsEventType.cWINDOWREVOKED:
+						if (mobjWindowRevokedHandler == null)
+						{
+							mobjWindowRevokedHandler = new SHDocVw.DShellWindowsEvents_WindowRevokedEventHandler(HandleWindowRevoked);
+							mobjShellWindows.WindowRevoked += new SHDocVw.ShellWindowsEventHandler(mobjWindowRevokedHandler);
+						}
+						if (mobjWindowRevokedSTAHandler == null)
+						{
+							mobjWindowRevokedSTAHandler = new DShellWindowsEvent_WindowRevoked(HandleWindowRevokedSTA);
+							mobjShellWindowsEventHandlerThreads.WindowRevoked += mobjWindowRevokedSTAHandler;
+						}
+						blnTemp = true;
+						break;
+
+					default:
+						if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn == true)
+						{
+							mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "venmShellWindowsEventType=" + venmShellWindowsEventType.ToString() + " -> Unrecognized Event Type!", 0, 0, false, enmTemp);
+						}
+						break;
+				}
+			}
+			catch (Exception ex)
+			{
+				if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn == true)
+				{
+					mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Error: [" + ex.ToString() + "]", 0, 0, true, genmTraceLineColor.cRED);
+				}
+			}
+			finally
+			{
+				if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn == true)
+				{
+					mobjDiagnostics.AddTraceExit(MethodBase.GetCurrentMethod(), "Return = " + blnTemp.ToString(), 0, enmTemp);
+				}
+			}
+
+			return blnTemp;
+		}
+
+		/// <summary>
 		/// Detaches both the COM-level handler and the worker-level handler for one event type.
 		/// Returns true for either known type even when nothing was attached. Returns false for an
 		/// unrecognised type, or if an exception escapes to the outer catch.
@@ -357,11 +430,9 @@ namespace QuataTia
 							// of retrying.
 							try
 							{
-								// The handler is removed through ComAwareEventInfo rather than
-								// with -=, because the interop event type must be unhooked from
-								// the COM object's connection point.
-								ComAwareEventInfo objEventInfo = new ComAwareEventInfo(typeof(SHDocVw.DShellWindowsEvents_Event), "WindowRegistered");
-								objEventInfo.RemoveEventHandler(mobjShellWindows, mobjWindowRegisteredHandler);
+								// The stored delegate is wrapped the same way as in
+								// AddEventHandler, so the wrapper compares equal and is removed.
+								mobjShellWindows.WindowRegistered -= new SHDocVw.ShellWindowsEventHandler(mobjWindowRegisteredHandler);
 							}
 
 							catch (Exception ex)
@@ -422,8 +493,7 @@ namespace QuataTia
 							}
 							try
 							{
-								ComAwareEventInfo objEventInfo = new ComAwareEventInfo(typeof(SHDocVw.DShellWindowsEvents_Event), "WindowRevoked");
-								objEventInfo.RemoveEventHandler(mobjShellWindows, mobjWindowRevokedHandler);
+								mobjShellWindows.WindowRevoked -= new SHDocVw.ShellWindowsEventHandler(mobjWindowRevokedHandler);
 							}
 
 							catch (Exception ex)

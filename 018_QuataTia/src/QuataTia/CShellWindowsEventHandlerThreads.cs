@@ -340,7 +340,7 @@ namespace QuataTia
             {
                 if (ItemExists(intPositionIndex))
                 {
-                    return (CShellWindowsEventHandlerThread)ItemByIndex(intPositionIndex);
+                    return (CShellWindowsEventHandlerThread)get_ItemByIndex(intPositionIndex);
                 }
                 else
                 {
@@ -366,7 +366,7 @@ namespace QuataTia
             {
                 if (ItemExists(strKey))
                 {
-                    return (CShellWindowsEventHandlerThread)ItemByKey(strKey);
+                    return (CShellWindowsEventHandlerThread)get_ItemByKey(strKey);
                 }
                 else
                 {
@@ -599,7 +599,7 @@ namespace QuataTia
             {
                 if (ItemExists(intPositionIndex))
                 {
-                    return (CShellWindowsEventHandlerThread)ItemByIndex(intPositionIndex);
+                    return (CShellWindowsEventHandlerThread)get_ItemByIndex(intPositionIndex);
                 }
                 else
                 {
@@ -627,7 +627,7 @@ namespace QuataTia
             {
                 if (ItemExists(strKey))
                 {
-                    return (CShellWindowsEventHandlerThread)ItemByKey(strKey);
+                    return (CShellWindowsEventHandlerThread)get_ItemByKey(strKey);
                 }
                 else
                 {

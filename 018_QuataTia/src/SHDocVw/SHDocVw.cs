@@ -34,4 +34,7 @@ namespace SHDocVw
     /// </summary>
     [Guid("EAB22AC0-30C1-11CF-A7EB-0000C05BAE0B")]
     public delegate void DShellWindowsEvents_WindowRegisteredEventHandler([In] int lCookie);
+
+    [Guid("EAB22AC0-30C1-11CF-A7EB-0000C05BAE0B")]
+    public delegate void DShellWindowsEvents_WindowRevokedEventHandler([In] int lCookie);
 }
