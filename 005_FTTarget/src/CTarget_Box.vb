@@ -14,6 +14,9 @@ Imports FTTimer
     ' Win32 Helper unmanaged class for all the ByRef calls
     Private mobjFTWin32 As CWin32Helper
 
+    ' Diagnostics and tracing
+    Private mobjDiagnostics As CDiag
+
     ' Sleep is handled here
     Private mobjTimer As CHighPerformanceTimer
 

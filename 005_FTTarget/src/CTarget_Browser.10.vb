@@ -241,7 +241,7 @@ ErrorHandler:
 
         If Not mobjDiagnostics Is Nothing Then
             If mobjDiagnostics.IsTraceOn = True Then
-                mobjDiagnostics.AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), intIndentLevel:=3)
+                mobjDiagnostics.AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), intIndentLev:=3)
             End If
         End If
 
@@ -486,9 +486,9 @@ ErrorHandler:
                 If mobjDiagnostics.IsTraceOn = True Then
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
                         "FIRST Row has " & objFirstRow.cells.length & " Columns. > intNumHdrColsToRetrieve=" & _
-                        CStr(intNumHdrColsToRetrieve) & " -> intTotColsToRetrieve=" & CStr(intTotColsToRetrieve), intIndentLevel:=0)
+                        CStr(intNumHdrColsToRetrieve) & " -> intTotColsToRetrieve=" & CStr(intTotColsToRetrieve), intIndentLev:=0)
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
-                        "Loop through FIRST Row's Column Headers and retrieve Header Captions.", intIndentLevel:=0)
+                        "Loop through FIRST Row's Column Headers and retrieve Header Captions.", intIndentLev:=0)
                 End If
             End If
 
@@ -680,7 +680,7 @@ ErrorHandler:
 
         If Not mobjDiagnostics Is Nothing Then
             If mobjDiagnostics.IsTraceOn = True Then
-                mobjDiagnostics.AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), intIndentLevel:=1)
+                mobjDiagnostics.AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), intIndentLev:=1)
             End If
         End If
 
@@ -690,7 +690,7 @@ ErrorHandler:
                 If Not mobjDiagnostics Is Nothing Then
                     If mobjDiagnostics.IsTraceOn = True Then
                         mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
-                            "(objHTMLElem IS Nothing) AND (hwndIEServer = 0) -> Cannot Give IE Window Top Z-Order", intIndentLevel:=1)
+                            "(objHTMLElem IS Nothing) AND (hwndIEServer = 0) -> Cannot Give IE Window Top Z-Order", intIndentLev:=1)
                     End If
                 End If
                 GoTo ExitProc
@@ -705,7 +705,7 @@ ErrorHandler:
                                 "mobjFTWin32.IsWindow(hwndIEServer(" & _
                                 Hex(hwndIEServer.ToInt32) & ")) = False -> Window does NOT Exist ->> " & _
                                 " Cannot Give IE Window Top Z-Order!", _
-                                intIndentLevel:=1)
+                                intIndentLev:=1)
                         End If
                     End If
                     GoTo ExitProc
@@ -714,7 +714,7 @@ ErrorHandler:
                         If mobjDiagnostics.IsTraceOn = True Then
                             mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
                                 "hwndIEServer(" & Hex(hwndIEServer.ToInt32) & ") is a VALID 'Internet Explorer_Server' Window Handle!", _
-                                intIndentLevel:=1)
+                                intIndentLev:=1)
                         End If
                     End If
                 End If
@@ -723,7 +723,7 @@ ErrorHandler:
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn = True Then
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
-                        "Caller provided Target Elem Ref (objHTMLElem) -> Bef Call To -> GetElemsParentIEServerHandle()", intIndentLevel:=1)
+                        "Caller provided Target Elem Ref (objHTMLElem) -> Bef Call To -> GetElemsParentIEServerHandle()", intIndentLev:=1)
                 End If
             End If
 
@@ -734,7 +734,7 @@ ErrorHandler:
                 If mobjDiagnostics.IsTraceOn = True Then
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
                         "Aft Call To -> GetElemsParentIEServerHandle() -> Returned => hwndIEServer(" & _
-                        Hex(hwndIEServer.ToInt32) & ")", intIndentLevel:=1)
+                        Hex(hwndIEServer.ToInt32) & ")", intIndentLev:=1)
                 End If
             End If
         End If
@@ -745,7 +745,7 @@ ErrorHandler:
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
                         "Bef Call -> " & _
                         "BringWindowTopMost(hwndIEServer(" & Hex(hwndIEServer.ToInt32) & "), True)", _
-                        intIndentLevel:=1)
+                        intIndentLev:=1)
                 End If
             End If
             mobjFTWin32.BringWindowTopMost(hwndIEServer, IntPtr.Zero, True, 50, GalvoTra.genmOpMode.OpModeNormal, _
@@ -754,7 +754,7 @@ ErrorHandler:
                 If mobjDiagnostics.IsTraceOn = True Then
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
                         "Aft Call -> BringWindowTopMost(hwndIEServer(" & Hex(hwndIEServer.ToInt32) & "), True)", _
-                        intIndentLevel:=1)
+                        intIndentLev:=1)
                 End If
             End If
 
@@ -766,7 +766,7 @@ ErrorHandler:
                         If mobjDiagnostics.IsTraceOn = True Then
                             mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
                                 "Call to -> SetFocus_Browser(hwndIEServer(" & Hex(hwndIEServer.ToInt32) & "), False) -> FAILED -> IE Window is locked and does not allow interaction -> Ignore and CONTINUE!",
-                                intIndentLevel:=1)
+                                intIndentLev:=1)
                         End If
                     End If
                 Else
@@ -774,7 +774,7 @@ ErrorHandler:
                         If mobjDiagnostics.IsTraceOn = True Then
                             mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), _
                                 "Call to -> SetFocus_Browser(hwndIEServer(" & Hex(hwndIEServer.ToInt32) & "), False) -> SUCCESS -> IE Window given Input Focus", _
-                                intIndentLevel:=1)
+                                intIndentLev:=1)
                         End If
                     End If
                     blnSuccess = True
@@ -786,7 +786,7 @@ ErrorHandler:
         Else
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "(hwndIEServer = 0) -> Cannot Give IE Window Top Z-Order!", intIndentLevel:=1)
+                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "(hwndIEServer = 0) -> Cannot Give IE Window Top Z-Order!", intIndentLev:=1)
                 End If
             End If
         End If
@@ -796,7 +796,7 @@ ExitProc:
 
         If Not mobjDiagnostics Is Nothing Then
             If mobjDiagnostics.IsTraceOn = True Then
-                mobjDiagnostics.AddTraceExit(System.Reflection.MethodInfo.GetCurrentMethod(), intIndentLevel:=1)
+                mobjDiagnostics.AddTraceExit(System.Reflection.MethodInfo.GetCurrentMethod(), intIndentLev:=1)
             End If
         End If
 

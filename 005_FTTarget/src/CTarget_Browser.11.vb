@@ -18,7 +18,7 @@ Partial Public Class CTarget_Browser
     'EVENTS ***************************************************************************
 
     'Overload CTarget.HandleErrorCondition to handle Browser Errors...
-    Public Sub HandleErrorCondition(ByRef strCustomErrMsg As String)
+    Public Sub HandleErrorCondition(Optional ByRef strCustomErrMsg As String = "")
         On Error GoTo ERROR_HANDLER
         Dim strUnhandledErrMsg As String
 

@@ -7,11 +7,6 @@ Partial Public Class CTarget_Browser
 
 #Region "Private Declarations"
 
-    ''' <summary>
-    ''' Can be Nothing. Every trace call checks it and IsTraceOn first, so matching works the same
-    ''' with tracing off.
-    ''' </summary>
-    Private Property mobjDiagnostics As EvlaRo.CDiag
 
 #End Region
 
@@ -26,7 +21,7 @@ Partial Public Class CTarget_Browser
 	Public Function IsHTMLElem(ByVal objHTMLElem As mshtml.IHTMLElement, _
 								ByRef objAction As FTScriptProject.CAction, _
 								ByVal blnRequireTagName As Boolean, _
-								ByVal blnUseElemIDValidation As Boolean _
+								Optional ByVal blnUseElemIDValidation As Boolean = True _
 								) As Boolean
 
 		Dim enmElemIDValidation As genmElemIDValidation

@@ -8,11 +8,6 @@ Imports FTScriptProject
 
 Partial Public Class CTarget_Browser
 
-    ''' <summary>
-    ''' This may be Nothing. Every trace call checks that first and then checks IsTraceOn, so
-    ''' matching never depends on tracing.
-    ''' </summary>
-    Private Property mobjDiagnostics As CDiag
 
 
 #Region "IsHTMLElem_PreVer6_7, + 3 Overload Methods"

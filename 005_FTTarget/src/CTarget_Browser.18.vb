@@ -442,7 +442,7 @@ ErrorHandler:
 	''' Returns False for Stop and Continue. A non-blank strCustomMessage counts as an error even
 	''' when objHTMLElem is found. A message of only spaces counts as none.
 	''' </summary>
-	Public Function SetSLI(ByVal objHTMLElem As IHTMLElement, _
+	Public Function SetSLI(Optional ByVal objHTMLElem As IHTMLElement = Nothing, _
 					   Optional ByVal strCustomMessage As String = "") As Boolean
 
 		' *** SetSLI 

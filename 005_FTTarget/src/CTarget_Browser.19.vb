@@ -30,7 +30,7 @@ Partial Public Class CTarget_Browser
     ''' element, no handle, a handle IsWindow rejects, no matching CBrowser, or when every retry
     ''' fails.
     ''' </summary>
-    Public Function SwitchToTargetIEServerTab(ByVal objHTMLElem As mshtml.IHTMLElement, ByVal blnGiveIEWindowInputFocus As Boolean, ByRef hwndParentIEServer As IntPtr, Optional ByRef objElemsScreenRect As FTWin32.CRect = Nothing) As Boolean
+    Public Function SwitchToTargetIEServerTab(ByVal objHTMLElem As mshtml.IHTMLElement, Optional ByVal blnGiveIEWindowInputFocus As Boolean = False, Optional ByRef hwndParentIEServer As IntPtr = Nothing, Optional ByRef objElemsScreenRect As FTWin32.CRect = Nothing) As Boolean
 
         Const cstrSingleTabSupport_DISABLED As String = "Single IE Tab Support -> Return True!"
         Const cintMaxIETabSwitchRetryCount As Integer = 5
@@ -579,7 +579,7 @@ UnexpectedErrorHandler:
         If (blnClearDestinationBefCopy) Then
 
             Call objDestinationTables.ClearCollection()
-            Call objDestination_MatchObjs.ClearCollection()
+            Call objDestination_MatchObjs.ClearCollection(True)
 
         End If
 
@@ -623,7 +623,7 @@ UnexpectedErrorHandler:
     ''' Same pairing rules as the table copy, with each element candidate identified by its
     ''' ElemSourceIndex instead of a table key.
     ''' </summary>
-    Private Sub CopyMatchCollection_IHTMLElems(ByRef objSourceElems As FTBrowser.CSearchCandidates, ByRef objSource_MatchObjs As JalriRel.CMatchCollection, ByRef objDestinationElems As FTBrowser.CSearchCandidates, ByRef objDestination_MatchObjs As JalriRel.CMatchCollection, ByVal blnClearDestinationBefCopy As Boolean)
+    Private Sub CopyMatchCollection_IHTMLElems(ByRef objSourceElems As FTBrowser.CSearchCandidates, ByRef objSource_MatchObjs As JalriRel.CMatchCollection, ByRef objDestinationElems As FTBrowser.CSearchCandidates, ByRef objDestination_MatchObjs As JalriRel.CMatchCollection, Optional ByVal blnClearDestinationBefCopy As Boolean = True)
 
         Dim objElemCandidate As FTBrowser.CSearchCandidate = Nothing
 
@@ -647,7 +647,7 @@ UnexpectedErrorHandler:
         If (blnClearDestinationBefCopy) Then
 
             Call objDestinationElems.ClearCollection()
-            Call objDestination_MatchObjs.ClearCollection()
+            Call objDestination_MatchObjs.ClearCollection(True)
 
         End If
 

@@ -65,7 +65,7 @@ Partial Public Class CTarget_Browser
 
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    Call mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "BEFORE CLEARING the HIGHLIGHT.", 3, ColorCode, bsuppressshowtraceitems:=False, icolor:=genmTraceLineColor.gecNone, benclosein:=True)
+                    Call mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "BEFORE CLEARING the HIGHLIGHT.", 3, venmColor:=ColorCode)
                 End If
             End If
 
@@ -73,7 +73,7 @@ Partial Public Class CTarget_Browser
 
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn = True Then
-                    Call mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "AFTER CLEARING the HIGHLIGHT.", 3, ColorCode, bsuppressshowtraceitems:=False, icolor:=genmTraceLineColor.gecNone, benclosein:=True)
+                    Call mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "AFTER CLEARING the HIGHLIGHT.", 3, venmColor:=ColorCode)
                 End If
             End If
         End If

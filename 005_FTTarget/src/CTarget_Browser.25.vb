@@ -17,7 +17,6 @@ Partial Public Class CTarget_Browser
 
 #Region " Class-Scope Declarations "
 
-    Public WithEvents Abort As JalriRel.CAbort         'Abort object
 
 #End Region
 
@@ -26,7 +25,7 @@ Partial Public Class CTarget_Browser
     Private Sub GetElemsInfo(ByVal objHTMLElem As mshtml.IHTMLElement, _
                                 ByVal blnGetElemsParentIEHwnd As Boolean, ByRef hwndElemsParentIE As IntPtr, _
                                 ByVal blnGetElemsScreenRect As Boolean, ByRef objElemsScreenRect As FTWin32.CRect, _
-                                ByVal blnGetElemsBrowserType As Boolean, ByRef venmElemsBrowserType As genmBrowserType)
+                                ByVal blnGetElemsBrowserType As Boolean, Optional ByRef venmElemsBrowserType As genmBrowserType = genmBrowserType.giBROWSERTYPE_UNKNOWN)
 
         'objHTMLElem = HTML Elem Object for which to Get Info...
         'blnGetElemsParentIEHwnd = True whether Retrieve the Element's Parent IE Window Handle

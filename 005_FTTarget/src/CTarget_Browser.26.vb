@@ -91,7 +91,7 @@ Partial Public Class CTarget_Browser
 
         ' The caption, href and offset chain runs only in best match caption mode. In any other
         ' mode the search goes straight to the parent table stage on the original list.
-        If objAction.CaptionCheckMode = CaptionCheckMode_IsBestMatch Then
+        If objAction.CaptionCheckMode = genmCaptionCheckMode.CaptionCheckMode_IsBestMatch Then
             '-------------
             '1.  CAPTION
             '-------------
@@ -105,7 +105,7 @@ Partial Public Class CTarget_Browser
 
             ' Each stage writes into its own new pair of collections, so the input list is never
             ' altered and a later stage can restart from it.
-            objElemCandidates_BestCaptionMatch = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+            objElemCandidates_BestCaptionMatch = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
             objElemCandidates_BestCaptionMatch_MatchObjs = New CMatchCollection
             objElemCandidates_BestCaptionMatch_MatchObjs.Diagnostics = mobjDiagnostics
             ' This fills the best caption candidates and their match objects. Later stages read
@@ -169,7 +169,7 @@ Partial Public Class CTarget_Browser
                                           1, 0, False, genmTraceLineColor.TraceLineColor_Black, True, False)
                 End If
 
-                objElemCandidates_BestHrefMatchWithCaption = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+                objElemCandidates_BestHrefMatchWithCaption = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
                 objElemCandidates_BestHrefMatchWithCaption_MatchObjs = New CMatchCollection
                 objElemCandidates_BestHrefMatchWithCaption_MatchObjs.Diagnostics = mobjDiagnostics
                 ' The href filter is applied only to the candidates that survived the caption
@@ -191,7 +191,7 @@ Partial Public Class CTarget_Browser
                             objCandidateElem = GetSearchCandidate_Elem(objElemCandidates_BestHrefMatchWithCaption.Item(i))
                             AddElemTraceItem(MethodBase.GetCurrentMethod, "Elem(" & i & ")", objCandidateElem, 2, genmTraceLineColor.TraceLineColor_Black)
                             mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod, _
-                                                  "Elem(" & i & ") -> Href='" & mobjTargetBrowserHelper.GetElemAttribute(objCandidateElem, genfElemAttribute_href, vbNullString) & "'", _
+                                                  "Elem(" & i & ") -> Href='" & mobjTargetBrowserHelper.GetElemAttribute(objCandidateElem, genmElemAttribute.genfElemAttribute_href, vbNullString) & "'", _
                                                   2, 0, False, genmTraceLineColor.TraceLineColor_Black, True, False)
                         Next
                         mobjDiagnostics.AddTraceDivider("*", 1, 100, genmTraceLineColor.TraceLineColor_Black)
@@ -226,7 +226,7 @@ Partial Public Class CTarget_Browser
                                               "Search through candidate elements (with 'Best CAPTION' and 'Best HREF' Match) and refine search to find 'EXACT OFFSET Match'.", _
                                               1, 0, False, genmTraceLineColor.TraceLineColor_Black, True, False)
                     End If
-                    objElemCandidates_OffsetMatchWithCaptionAndHref = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+                    objElemCandidates_OffsetMatchWithCaptionAndHref = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
                     objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs = New CMatchCollection
                     objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs.Diagnostics = mobjDiagnostics
                     ' The offset filter narrows the caption and href survivors again, to those
@@ -339,7 +339,7 @@ Partial Public Class CTarget_Browser
 
         ' Execution reaches this stage whenever the caption chain did not settle on one element,
         ' or was skipped. It always works on the full original list, not on any narrowed one.
-        objElemCandidates_ParentTableMatch = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+        objElemCandidates_ParentTableMatch = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
         objElemCandidates_ParentTableMatch_MatchObjs = New CMatchCollection
         objElemCandidates_ParentTableMatch_MatchObjs.Diagnostics = mobjDiagnostics
         RefineElemSearchByParentTables(objElemCandidates, _
@@ -393,7 +393,7 @@ Partial Public Class CTarget_Browser
             '-----------
             '2     Use the Href to Screen the matches which may not have visible Caption
             '-----------
-            objElemCandidates_BestHrefMatchWithCaption = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+            objElemCandidates_BestHrefMatchWithCaption = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
             objElemCandidates_BestHrefMatchWithCaption_MatchObjs = New CMatchCollection
             objElemCandidates_BestHrefMatchWithCaption_MatchObjs.Diagnostics = mobjDiagnostics
             ' This reuses the href variables from the caption chain and assigns them a new
@@ -416,7 +416,7 @@ Partial Public Class CTarget_Browser
                         objCandidateElem = GetSearchCandidate_Elem(objElemCandidates_BestHrefMatchWithCaption.Item(i))
                         AddElemTraceItem(MethodBase.GetCurrentMethod, "Elem(" & i & ")", objCandidateElem, 2, genmTraceLineColor.TraceLineColor_Black)
                         mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod, _
-                                              "Elem(" & i & ") -> Href='" & mobjTargetBrowserHelper.GetElemAttribute(objCandidateElem, genfElemAttribute_href, vbNullString) & "'", _
+                                              "Elem(" & i & ") -> Href='" & mobjTargetBrowserHelper.GetElemAttribute(objCandidateElem, genmElemAttribute.genfElemAttribute_href, vbNullString) & "'", _
                                               2, 0, False, genmTraceLineColor.TraceLineColor_Black, True, False)
                     Next
                     mobjDiagnostics.AddTraceDivider("*", 1, 100, genmTraceLineColor.TraceLineColor_Black)
@@ -459,7 +459,7 @@ Partial Public Class CTarget_Browser
                 End If
                 ' The offset variables are reused in the same way and hold only matches taken from
                 ' this href list.
-                objElemCandidates_OffsetMatchWithCaptionAndHref = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+                objElemCandidates_OffsetMatchWithCaptionAndHref = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
                 objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs = New CMatchCollection
                 objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs.Diagnostics = mobjDiagnostics
                 RefineElemSearchByOffset(objElemCandidates_BestHrefMatchWithCaption, _
@@ -519,7 +519,7 @@ Partial Public Class CTarget_Browser
                                                       1, 0, False, genmTraceLineColor.TraceLineColor_Black, True, False)
                         End If
                     End If
-                    objElemCandidates_SourceIndexMatch = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+                    objElemCandidates_SourceIndexMatch = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
                     objElemCandidates_SourceIndexMatch_MatchObjs = New CMatchCollection
                     objElemCandidates_SourceIndexMatch_MatchObjs.Diagnostics = mobjDiagnostics
                     ' Source index is the last filter. It narrows the candidates that share both
@@ -586,7 +586,7 @@ Partial Public Class CTarget_Browser
                     ' When the offset filter removes every candidate, source index is tried on the
                     ' full href list instead. An offset miss therefore does not discard the href
                     ' matches.
-                    objElemCandidates_SourceIndexMatch = New CSearchCandidates(mobjDiagnostics, CandidateType_SearchResult_List)
+                    objElemCandidates_SourceIndexMatch = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
                     objElemCandidates_SourceIndexMatch_MatchObjs = New CMatchCollection
                     objElemCandidates_SourceIndexMatch_MatchObjs.Diagnostics = mobjDiagnostics
                     RefineElemSearchBySourceIndex(objElemCandidates_BestHrefMatchWithCaption, _

@@ -181,8 +181,8 @@ ErrorHandler_Exit:
                                                 "on 'ITI Element With Left Label' Properties",
                         _TRACE_LEVEL2)
             End If
-            objElemCandidates.Copy(objMatchingElems)
-            objElemCandidates_MatchObjs.Copy(objMatchingElems_MatchObjs)
+            objElemCandidates.Copy(objMatchingElems, True)
+            objElemCandidates_MatchObjs.Copy(objMatchingElems_MatchObjs, True)
         End If
 
         If objMatchObject IsNot Nothing Then objMatchObject = Nothing
@@ -264,7 +264,7 @@ ErrorHandler:
 
             ' Reset the Collections to Empty!
             objResultingCandidateElems.ClearCollection()
-            objResultingCandidateElems_MatchObjs.ClearCollection()
+            objResultingCandidateElems_MatchObjs.ClearCollection(True)
 
             If (objAction.CaptionCheckMode = 0) Or
                 (objAction.CaptionCheckMode = 1) Then
@@ -423,7 +423,7 @@ ErrorHandler:
 
             ' Reset the Collections to Empty!
             objResultingCandidateElems.ClearCollection()
-            objResultingCandidateElems_MatchObjs.ClearCollection()
+            objResultingCandidateElems_MatchObjs.ClearCollection(True)
 
             'Save each Elem as a matching item in objMatchingElements_MatchObjs!
             strTargetHref = UCase(objAction.ElemHref)
@@ -604,7 +604,7 @@ ErrorHandler:
 
             ' Reset the Collections to Empty!
             objResultingCandidateElems.ClearCollection()
-            objResultingCandidateElems_MatchObjs.ClearCollection()
+            objResultingCandidateElems_MatchObjs.ClearCollection(True)
 
 
             If (mobjDiagnostics IsNot Nothing) AndAlso (mobjDiagnostics.IsTraceOn) Then

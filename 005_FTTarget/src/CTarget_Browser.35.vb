@@ -19,13 +19,11 @@ Imports System.Reflection
 Partial Public Class CTarget_Browser
     Implements System.IDisposable
 
-    'Class used for diagnostics and tracing
-    Private Property mobjDiagnostics As CDiag
     'Class used for handling string tokens
 
 #Region "Translate Highlight/CutCopyPaste Properties (and Verify they are Valid) for use by the GoToAndHighlightText/CutCopyPasteText Functions"
     'To Be used by the NAVIGATE functions ONLY.
-    Private Function TranslateHighlightProperties(ByRef objAction As CAction, ByRef objTable As CHTMLTable, ByRef intRowCoordinate As Integer, ByRef intColumnCoordinate As Integer, ByRef strError As String, ByRef strErrMsgType As String, ByVal blnMoveIsRow As Boolean, ByVal blnIsStartHighlight As Boolean) As Boolean
+    Private Function TranslateHighlightProperties(ByRef objAction As CAction, ByRef objTable As CHTMLTable, ByRef intRowCoordinate As Integer, ByRef intColumnCoordinate As Integer, ByRef strError As String, ByRef strErrMsgType As String, ByVal blnMoveIsRow As Boolean, Optional ByVal blnIsStartHighlight As Boolean = False) As Boolean
         ' Reads the row and column values of the action, checks their tokens, translates them to
         ' numbers and checks them against the table. The values come from ROWPOS/COLPOS for a
         ' start highlight and from ROWNUM/COLNUM otherwise. Returns False with strError and

@@ -561,7 +561,7 @@ ErrorHandler:
 		' Output collections are cleared before grading, so anything the caller left in them is
 		' discarded.
 		objBestMatchElems.ClearCollection()
-		objBestMatchElems_MatchObjs.ClearCollection()
+		objBestMatchElems_MatchObjs.ClearCollection(True)
 
 		strTargetElemID = Me.AdjustDynamicNameOrID(strTargetElemID)
 		' If nothing is left of the Target ID after adjustment, there is nothing to grade against.

@@ -14,15 +14,6 @@ Imports GalvoTra
 Imports FTScriptProject.CAction
 Imports FTScriptProject.CActionExt
 Imports FTScriptProject.CProject
-Imports FTTarget.CTarget_Browser.EmailWebpageEventHandler
-Imports FTTarget.CTarget_Browser.ExecuteSelectItemComboboxEventHandler
-Imports FTTarget.CTarget_Browser.ExecuteSelectItemListboxEventHandler
-Imports FTTarget.CTarget_Browser.FTAbortProjectEventHandler
-Imports FTTarget.CTarget_Browser.FTErrorEventHandler
-Imports FTTarget.CTarget_Browser.FTNotifyEventHandler
-Imports FTTarget.CTarget_Browser.FTQueryEventHandler
-Imports FTTarget.CTarget_Browser.GetWinBMPEventHandler
-Imports FTTarget.CTarget_Browser.HTMLDocLogEventHandler
 Imports FTWin32.CRect
 Imports FenreBex.Win32Api
 Imports mshtml
@@ -35,6 +26,11 @@ Partial Public Class CTarget_Browser
     
 #Region "Special Declarations for PARTIAL CLASS"
     
+    ' Indent levels of the trace lines written by the element filtering methods.
+    Private Const gConstTraceIndentLevelZero As Integer = 0
+    Private Const _TRACE_LEVEL1 As Integer = 1
+    Private Const _TRACE_LEVEL2 As Integer = 2
+    Private Const _TRACE_LEVEL3 As Integer = 3
     
 #End Region
 
@@ -285,7 +281,7 @@ ErrorHandler:
         '               for "BROWSERTYPE" will represent the "better"/"sharper" TargetElem ACTUALLY Selected
         '               for this execution
 
-        Dim objActionExt_BrowserType As CActionExt
+        Dim objActionExt_BrowserType As CProperty
 
         ' Starts as UNKNOWN, and this is the value written to the action unless GetElemsInfo
         ' changes it.

@@ -114,7 +114,7 @@ Partial Public Class CTarget_Browser
                         strPropertyValue = mobjTargetBrowserHelper.GetHTMLSelectTotalCount(objElem)
 
                     Case "VALUE"
-                        strPropertyValue = mobjTargetBrowserHelper.GetElemAttribute(objElem, ELEMENT_ATTRIBUTE_VALUE, Nothing)
+                        strPropertyValue = mobjTargetBrowserHelper.GetElemAttribute(objElem, genmElemAttribute.ELEMENT_ATTRIBUTE_VALUE, Nothing)
                 End Select
 
                 ' TRIM and CAPITALIZE apply to every item, numbers included, before the
@@ -151,7 +151,7 @@ Partial Public Class CTarget_Browser
                     ElseIf Not mobjVariables.VariableExists(strVariable) Then
                         ' Only an existing variable is written. An unknown name becomes an
                         ' UndefinedVariable action error.
-                        mobjRunSettings.Error_Action.SetError(ftaErrType_UndefinedVariable, System.Reflection.MethodInfo.GetCurrentMethod(), strVariable)
+                        mobjRunSettings.Error_Action.SetError(genmActionErrorType.ftaErrType_UndefinedVariable, System.Reflection.MethodInfo.GetCurrentMethod(), strVariable)
                         Call HandleErrorCondition("")
                         GoTo Cleanup_Exit
                     Else
@@ -161,11 +161,11 @@ Partial Public Class CTarget_Browser
                     End If
                 Else
                     If mobjEngine_Database.RecIsNothing Then
-                        mobjRunSettings.Error_Action.SetError(ftaErrType_NoDatabase, System.Reflection.MethodInfo.GetCurrentMethod(), "")
+                        mobjRunSettings.Error_Action.SetError(genmActionErrorType.ftaErrType_NoDatabase, System.Reflection.MethodInfo.GetCurrentMethod(), "")
                         Call HandleErrorCondition("")
                         GoTo Cleanup_Exit
                     ElseIf Not mobjEngine_Database.FieldExists(strDBField) Then
-                        mobjRunSettings.Error_Action.SetError(ftaErrType_NoField, System.Reflection.MethodInfo.GetCurrentMethod(), strDBField)
+                        mobjRunSettings.Error_Action.SetError(genmActionErrorType.ftaErrType_NoField, System.Reflection.MethodInfo.GetCurrentMethod(), strDBField)
                         Call HandleErrorCondition("")
                         GoTo Cleanup_Exit
                     Else
@@ -246,7 +246,7 @@ ErrHandler:
 
         ' Initialize the information that is outputed to the user
         Dim intResult As GalvoTra.genmTargetInfoType = GalvoTra.genmTargetInfoType.ftmNoInfo
-        Dim intInfoDestination As GalvoTra.genmTokenType = ftmUnknown
+        Dim intInfoDestination As GalvoTra.genmTokenType = genmTokenType.ftmUnknown
         Dim lngColumn As Integer = -1
         Dim lngRow As Integer = -1
         Dim lngTotalColumns As Integer = 0
@@ -311,7 +311,7 @@ ErrHandler:
             GoTo Cleanup_Exit
         Else
             intInfoDestination = mobjEngine_Tokens.GetTokenType(strDestination)
-            If intInfoDestination = ftmUnknown Then
+            If intInfoDestination = genmTokenType.ftmUnknown Then
                 strErrMsg = "Unknown destination type"
                 If (Not mobjDiagnostics Is Nothing) Then
                     With mobjDiagnostics
@@ -323,7 +323,7 @@ ErrHandler:
                 GoTo Cleanup_Exit
             Else
                 Select Case intInfoDestination
-                    Case ftmDatabaseField
+                    Case genmTokenType.ftmDatabaseField
                         ' This uses the same slicing as Execute_CopyData, so "[!Field]" becomes
                         ' "Field". GetTokenType has already classified the prefix.
                         strFieldName = Mid(strDestination, 3, Len(strDestination) - 3)
@@ -335,7 +335,7 @@ ErrHandler:
                             strErrMsg = "The field '" & strFieldName & "' does not exist."
                             GoTo Cleanup_Exit
                         End If
-                    Case ftmVariable
+                    Case genmTokenType.ftmVariable
                         ' The variable's existence is not checked here. A failed write is reported
                         ' by the SetVariableValue check below.
                         strVariable = Mid(strDestination, 3, Len(strDestination) - 3)
@@ -389,13 +389,13 @@ ErrHandler:
                         ' current cell, -1 becomes 0.
                         lngColumn += 1 ' make table row start with 1 as the first instead of zero
                         Select Case intInfoDestination
-                            Case ftmDatabaseField
+                            Case genmTokenType.ftmDatabaseField
                                 ' Set the database value
                                 If Not mobjEngine_Database.SetFieldVal(strFieldName, lngColumn, True) Then
                                     strErrMsg = "FAILED to copy the current table column to the Database Field, '" & strFieldName & "'."
                                     GoTo Cleanup_Exit
                                 End If
-                            Case ftmVariable
+                            Case genmTokenType.ftmVariable
                                 If Not mobjVariables.SetVariableValue(strVariable, lngColumn, True) Then
                                     strErrMsg = "FAILED to copy the current table column to the variable, '" & strVariable & "'."
                                     GoTo Cleanup_Exit
@@ -409,13 +409,13 @@ ErrHandler:
                         ' reported as 0.
                         lngRow += 1 ' make table row start with 1 as the first instead of zero
                         Select Case intInfoDestination
-                            Case ftmDatabaseField
+                            Case genmTokenType.ftmDatabaseField
                                 ' Set the database value
                                 If Not mobjEngine_Database.SetFieldVal(strFieldName, lngRow, True) Then
                                     strErrMsg = "FAILED to copy the current table Row to the Database Field, '" & strFieldName & "'."
                                     GoTo Cleanup_Exit
                                 End If
-                            Case ftmVariable
+                            Case genmTokenType.ftmVariable
                                 If Not mobjVariables.SetVariableValue(strVariable, lngRow, True) Then
                                     strErrMsg = "FAILED to copy the current table Row to the variable, '" & strVariable & "'."
                                     GoTo Cleanup_Exit
@@ -426,13 +426,13 @@ ErrHandler:
                         End Select
                     Case GalvoTra.genmTargetInfoType.ftmIsHighLighted
                         Select Case intInfoDestination
-                            Case ftmDatabaseField
+                            Case genmTokenType.ftmDatabaseField
                                 ' Set the database value
                                 If Not mobjEngine_Database.SetFieldVal(strFieldName, bIsHighlighted, True) Then
                                     strErrMsg = "FAILED to copy the is highlighted value to the Database Field, '" & strFieldName & "'."
                                     GoTo Cleanup_Exit
                                 End If
-                            Case ftmVariable
+                            Case genmTokenType.ftmVariable
                                 If Not mobjVariables.SetVariableValue(strVariable, bIsHighlighted, True) Then
                                     strErrMsg = "FAILED to copy the is highlighted value to the variable, '" & strVariable & "'."
                                     GoTo Cleanup_Exit
@@ -443,13 +443,13 @@ ErrHandler:
                         End Select
                     Case GalvoTra.genmTargetInfoType.ftmTotalColumns
                         Select Case intInfoDestination
-                            Case ftmDatabaseField
+                            Case genmTokenType.ftmDatabaseField
                                 ' Set the database value
                                 If Not mobjEngine_Database.SetFieldVal(strFieldName, lngTotalColumns, True) Then
                                     strErrMsg = "FAILED to copy the total table columns to the Database Field, '" & strFieldName & "'."
                                     GoTo Cleanup_Exit
                                 End If
-                            Case ftmVariable
+                            Case genmTokenType.ftmVariable
                                 If Not mobjVariables.SetVariableValue(strVariable, lngTotalColumns, True) Then
                                     strErrMsg = "FAILED to copy the total table columns to the variable, '" & strVariable & "'."
                                     GoTo Cleanup_Exit
@@ -460,13 +460,13 @@ ErrHandler:
                         End Select
                     Case GalvoTra.genmTargetInfoType.ftmTotalRows
                         Select Case intInfoDestination
-                            Case ftmDatabaseField
+                            Case genmTokenType.ftmDatabaseField
                                 ' Set the database value
                                 If Not mobjEngine_Database.SetFieldVal(strFieldName, lngTotalRows, True) Then
                                     strErrMsg = "FAILED to copy the total table rows to the Database Field, '" & strFieldName & "'."
                                     GoTo Cleanup_Exit
                                 End If
-                            Case ftmVariable
+                            Case genmTokenType.ftmVariable
                                 If Not mobjVariables.SetVariableValue(strVariable, lngTotalRows, True) Then
                                     strErrMsg = "FAILED to copy the total table rows to the variable, '" & strVariable & "'."
                                     GoTo Cleanup_Exit

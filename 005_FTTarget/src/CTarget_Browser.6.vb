@@ -122,7 +122,7 @@ Partial Public Class CTarget_Browser
 
         ' The event handler fills objBMP by reference. If no handler is attached, or capture
         ' fails, it stays Nothing.
-        RaiseEvent GetWinBMP(Nothing, lngParentElementHwnd, mobjIHTMLElemRect, objBMP)
+        RaiseEvent GetWinBMP(Nothing, lngParentElementHwnd, mobjIHTMLElemRect, objBMP, False, 0, 0, False, Nothing)
         If objBMP Is Nothing Then
             SetSLI_Wnd(IntPtr.Zero, "Couldn't take a screenshot of the target.")
             GoTo CleanUp
@@ -709,7 +709,7 @@ CleanUp:
 
         ' This sits in CleanUp, so the wait happens after every outcome, including errors and
         ' early exits.
-        mobjRunSettings.RaiseEvent_WaitUntilBrowserIsReady(False)
+        mobjRunSettings.RaiseEvent_WaitUntilBrowserIsReady(False, 0)
 
         objIHTMLElem = Nothing
 

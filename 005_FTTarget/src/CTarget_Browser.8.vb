@@ -100,7 +100,7 @@ ErrorHandler:
     End Sub
 
 
-    Public Sub DiagnosticDump_MatchingHTMLDoc(ByRef objMatchObject As JalriRel.CMatchObject, ByRef objHTMLDoc As FTBrowser.CHTMLDoc, ByVal intDocIndex As Integer, ByRef objMethodBase As System.Reflection.MethodBase, ByVal intIndentLevel As Integer)
+    Public Sub DiagnosticDump_MatchingHTMLDoc(ByRef objMatchObject As JalriRel.CMatchObject, ByRef objHTMLDoc As FTBrowser.CHTMLDoc, ByVal intDocIndex As Integer, ByRef objMethodBase As System.Reflection.MethodBase, Optional ByVal intIndentLevel As Integer = 0)
         On Error GoTo ErrorHandler
         Dim intIdx As Integer
         Dim lngErrNumber As Integer
@@ -196,7 +196,7 @@ ErrorHandler:
     End Sub
 
 
-    Public Sub DiagnosticDump_MatchingElems(ByRef objMatchingElems As FTBrowser.CSearchCandidates, ByRef objMatchingElems_MatchObjs As JalriRel.CMatchCollection, ByRef objMethodBase As System.Reflection.MethodBase, ByVal strIntroDescriptionLine As String, ByVal intIndentLevel As Integer, Optional ByVal blnAddHTMLDocTrace As Boolean = False)
+    Public Sub DiagnosticDump_MatchingElems(ByRef objMatchingElems As FTBrowser.CSearchCandidates, ByRef objMatchingElems_MatchObjs As JalriRel.CMatchCollection, ByRef objMethodBase As System.Reflection.MethodBase, ByVal strIntroDescriptionLine As String, Optional ByVal intIndentLevel As Integer = 0, Optional ByVal blnAddHTMLDocTrace As Boolean = False)
         Dim objMatchObject As JalriRel.CMatchObject = Nothing
         Dim objElem As mshtml.IHTMLElement = Nothing
         Dim objHTMLDoc As FTBrowser.CHTMLDoc = Nothing
@@ -349,7 +349,7 @@ ErrorHandler:
     End Sub
 
 
-    Public Sub DiagnosticDump_MatchingTables(ByRef objMatchingTables As FTBrowser.CSearchCandidates, ByRef objMatchingTables_MatchObjs As JalriRel.CMatchCollection, ByRef objMethodBase As System.Reflection.MethodBase, ByVal strIntroDescriptionLine As String, ByVal intIndentLevel As Integer, Optional ByVal blnAddHTMLDocTrace As Boolean = False)
+    Public Sub DiagnosticDump_MatchingTables(ByRef objMatchingTables As FTBrowser.CSearchCandidates, ByRef objMatchingTables_MatchObjs As JalriRel.CMatchCollection, ByRef objMethodBase As System.Reflection.MethodBase, ByVal strIntroDescriptionLine As String, Optional ByVal intIndentLevel As Integer = 0, Optional ByVal blnAddHTMLDocTrace As Boolean = False)
         Dim objMatchObject As JalriRel.CMatchObject = Nothing
         Dim objTable As FTScriptProject.CHTMLTable = Nothing
         Dim objHTMLDoc As FTBrowser.CHTMLDoc = Nothing

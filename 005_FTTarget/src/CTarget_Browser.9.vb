@@ -34,7 +34,7 @@ Partial Public Class CTarget_Browser
     Public Function FindTargetElemInHighlightedCell(ByRef objAction As CAction, _
                                                     ByVal blnApplyRetryAttempts As Boolean, _
                                                     ByRef strRetErrMsg As String, _
-                                                    ByRef objOrigTargetTable As CHTMLTable _
+                                                    Optional ByRef objOrigTargetTable As CHTMLTable = Nothing _
                                                     ) As mshtml.IHTMLElement
 
         ' Errors never reach the caller. The handler traces them and resumes at the next
@@ -215,7 +215,7 @@ ErrHandler: 'ERROR HANDLING AREA
     ''' exactly as in FindTargetElemInHighlightedCell, and the same strRetErrMsg texts are used.
     ''' </summary>
     Public Function FindTargetHighlight(ByRef objAction As CAction, ByVal blnApplyRetryAttempts As Boolean, ByRef strRetErrMsg As String, _
-                                      ByRef objOrigTargetTable As CHTMLTable) As mshtml.IHTMLElement
+                                      Optional ByRef objOrigTargetTable As CHTMLTable = Nothing) As mshtml.IHTMLElement
 
         On Error GoTo ErrHandler
 

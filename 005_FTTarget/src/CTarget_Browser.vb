@@ -22,10 +22,14 @@ Partial Public Class CTarget_Browser
     ''' elements. Most shared helpers it is given are passed on to its browser collection and
     ''' target browser helper.
     ''' </summary>
-    Private mobjConst As CConstants
+    Private mobjConst As MiraRex.CConstants
     Private WithEvents mobjDiagnostics As CDiag
     Private WithEvents mobjSessionSettings As CSessionSettings
     Private WithEvents mobjBrowsers As CBrowsers
+    Private mobjCurTargetBrowser As CBrowser
+    Private mobjCurExecBrowser As CBrowser
+    Private mobjTargetBrowserHelper As CTargetBrowserHelper
+    Private mobjTargetHelper As CTarget_Helper
     Private mobjRunSettings As CRunSettings
     Private mobjFTWin32 As CWin32Helper
     Private mobjFTSendInput As CSendInput
@@ -395,7 +399,7 @@ Partial Public Class CTarget_Browser
                 mobjDiagnostics.AddTraceEnter(System.Reflection.MethodBase.GetCurrentMethod(), 0, genmTraceLineColor.gTraceLineColor_Black)
             End If
 
-            mobjConst = New CConstants()
+            mobjConst = New MiraRex.CConstants()
             ' The helper is created before the browser collection so the same instance can be
             ' handed to it two lines down. The Diagnostics, FTWin32Helper, RunSettings and
             ' SessionSettings setters then keep both objects in step.

@@ -26,6 +26,7 @@ Partial Public Class CTarget_FTP
 #Region "Private Class Variables..."
 
     Private mobjConst As MiraRex.CConstants
+    Private mobjDiagnostics As EvlaRo.CDiag
     Private mobjFTWin32 As FTWin32.CWin32Helper
     Private mobjRunSettings As JalriRel.CRunSettings
     Private mobjFtpConnections As ZenviZa.CFtpConnections

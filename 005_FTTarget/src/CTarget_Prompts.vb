@@ -19,6 +19,7 @@ Partial Public Class CTarget_Prompts
     Private mobjRunSettings As CRunSettings
     Private mobjStack As CStack
     Private mobjActionDefs As CActionDefs
+    Private mobjDiagnostics As EvlaRo.CDiag
 
 #End Region
 

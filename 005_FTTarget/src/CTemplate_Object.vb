@@ -7,6 +7,8 @@ Partial Public Class CTemplate_Object
 #Region "Class-level variables"
 
     'Object variables.
+    Private mobjDiagnostics As EvlaRo.CDiag
+
     Public Property Diagnostics() As EvlaRo.CDiag
         Get
             Diagnostics = mobjDiagnostics

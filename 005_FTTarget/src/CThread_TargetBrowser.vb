@@ -53,6 +53,7 @@ Partial Public Class CThread_TargetBrowser
     Private mobjThread_TargetBrowser As System.Threading.Thread
     'This is the worker thread which calls CreateTargetBrowser
     Private mobjTargetBrowser As FTTarget.CTarget_Browser
+    Private mobjDiagnostics As EvlaRo.CDiag
     ''' <summary>
     ''' This must be a new object before the worker starts, because both CreateTargetBrowser and
     ''' StopThread lock on it.

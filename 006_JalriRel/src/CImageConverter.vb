@@ -20,7 +20,7 @@ Public Class CImageConverter
 
         Dim objPicture As New stdole.StdPicture
         Using objBitmap As New Bitmap(objImage)
-            objPicture.Handle = objBitmap.GetHbitmap().ToInt32()
+            objPicture.Handle = objBitmap.GetHbitmap().ToInt64()
         End Using
         Return objPicture
     End Function

@@ -1463,14 +1463,15 @@ Public Enum genmObject_Property_Table
   Str = 4
   [Date] = 5
   Img = 6
-  ' Meanings the parts name that the members above did not hold.
-  gco_Action = 7
-  gco_Task = 8
-  genmCommon_Property_Table = 9
-  genmMain_Property_Table = 10
-  genmMeta_Property_Table = 11
-  mObjectProperty = 12
   ' Other names the parts use for the members above; each reads back as that member.
+  ' (020 reads with these the rows CScriptProject.17 writes: captions and class names, button
+  ' texts to Str; positions, sizes and types to Lng; anchors and visibility to Bln.)
+  gco_Action = Str
+  genmMeta_Property_Table = Str
+  gco_Task = Lng
+  genmMain_Property_Table = Lng
+  mObjectProperty = Lng
+  genmCommon_Property_Table = Bln
   BOOLEAN_PROPERTY_TABLE = Bln
   genmObject_Property_Table_GenericBooleanProperty = Bln
   DATE_PROPERTY_TABLE = [Date]

@@ -2,10 +2,13 @@ Public Enum genmFunctionCategory
     MSScriptEngine
     ValreLix
     ' Meanings the parts name that the members above did not hold.
-    Common = 2
     Custom = 3
-    Expression = 4
-    Special = 5
+    ' Other names the parts use for the members above; each reads back as that member.
+    ' (CFunctionDefs files a function as Common or Expression; the token engine evaluates the
+    ' Special ones itself, every Common one among them, and hands the rest to the script engine.)
+    Expression = MSScriptEngine
+    Common = ValreLix
+    Special = ValreLix
 End Enum
 
 Public Enum genmFunctionGroups

@@ -29,7 +29,7 @@ Public Enum genmTaskType
    ScriptTask = Secondary
    Task = Secondary
    TASK_RUNNABLE = Secondary
-   ttGeneral = Secondary
+   ttGeneral = Startup
    ftTaskStartup = Startup
    genmStart = Startup
    TASK_STARTUP = Startup

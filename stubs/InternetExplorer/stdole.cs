@@ -7,8 +7,8 @@ namespace stdole
 {
     public class StdPicture
     {
-        /// <summary>The bitmap handle (OLE_HANDLE); 0 for a picture without a bitmap.</summary>
-        public int Handle { get; set; }
+        /// <summary>The bitmap handle (OLE_HANDLE, as wide as the host's handles); 0 for a picture without a bitmap.</summary>
+        public long Handle { get; set; }
 
         /// <summary>Width of the bitmap in HIMETRIC units (0.01 mm), as OLE pictures give it.</summary>
         public int Width { get { return Himetric(true); } }

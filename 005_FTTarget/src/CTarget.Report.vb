@@ -1,0 +1,155 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports System.Text
+Imports System.Drawing.Printing
+Imports GalvoTra
+Imports JalriRel
+Imports FTScriptProject
+
+''' <summary>
+''' The reports of the Reports menu: the project's tasks with their actions, its variables, and
+''' the data source (fields and records) the project runs on.
+''' </summary>
+Partial Public Class CTarget
+
+#Region "Reports"
+
+    ''' <summary>
+    ''' Builds the report of the type and shows it in a window; with blnPrintReport it is printed
+    ''' instead, and with a file path it is written to that file. False when there is nothing to
+    ''' report on (no project, or an unknown report type) or the output fails.
+    ''' </summary>
+    Public Function DisplayReport(ByVal venmReportType As genmReportType, ByVal blnPrintReport As Boolean, ByVal strFilePath As String) As Boolean
+        Dim strTitle As String = ""
+        Dim strReport As String
+
+        Try
+            strReport = BuildReport(venmReportType, strTitle)
+            If strReport = "" Then Return False
+
+            If strFilePath <> "" Then File.WriteAllText(strFilePath, strReport)
+            If blnPrintReport Then
+                PrintReport(strTitle, strReport)
+            ElseIf strFilePath = "" Then
+                ShowReport(strTitle, strReport)
+            End If
+            Return True
+
+        Catch objException As Exception
+            If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then
+                mobjDiagnostics.AddTraceItem(Reflection.MethodBase.GetCurrentMethod(), "Error: " & objException.Message, 0, 0, True)
+            End If
+            Return False
+        End Try
+    End Function
+
+    Private Function BuildReport(ByVal venmReportType As genmReportType, ByRef strTitle As String) As String
+        Dim sbReport As New StringBuilder
+        Dim intLine As Integer
+
+        If mobjScriptProject Is Nothing Then Return ""
+
+        Select Case venmReportType
+            Case genmReportType.ScriptReport
+                strTitle = "Task Report"
+                sbReport.AppendLine(strTitle & ": " & mobjScriptProject.ScriptProjectName)
+                For Each objTaskGroup As CTaskGroup In mobjScriptProject.TaskGroups
+                    sbReport.AppendLine()
+                    sbReport.AppendLine("Task group: " & objTaskGroup.TaskGroupName)
+                    For Each objTask As CTask In objTaskGroup.Tasks
+                        sbReport.AppendLine("  Task: " & objTask.TaskName)
+                        intLine = 0
+                        For Each objAction As CAction In objTask
+                            intLine += 1
+                            sbReport.AppendLine("    " & intLine & ". " & ActionText(objAction))
+                        Next
+                    Next
+                Next
+
+            Case genmReportType.VariablesReport, genmReportType.VariableDetailsReport
+                strTitle = "Variable Report"
+                sbReport.AppendLine(strTitle & ": " & mobjScriptProject.ScriptProjectName)
+                sbReport.AppendLine()
+                If mobjScriptProject.Variables IsNot Nothing Then
+                    For Each objVariable As CVariable In mobjScriptProject.Variables
+                        sbReport.AppendLine(objVariable.Name & " = " & CStr(objVariable.Value & ""))
+                        If venmReportType = genmReportType.VariableDetailsReport AndAlso objVariable.Description <> "" Then
+                            sbReport.AppendLine("    " & objVariable.Description)
+                        End If
+                    Next
+                End If
+
+            Case genmReportType.constREPORT_DATA
+                strTitle = "Data Report"
+                sbReport.AppendLine(strTitle & ": " & mobjScriptProject.ScriptProjectName)
+                sbReport.AppendLine()
+                If mobjDataEng Is Nothing OrElse Not mobjDataEng.IsOpen Then
+                    sbReport.AppendLine("No data source is open.")
+                Else
+                    sbReport.AppendLine("Data source: " & Path.Combine(mobjDataEng.DatabasePath, mobjDataEng.DatabaseName))
+                    sbReport.AppendLine("Table: " & mobjDataEng.TableName)
+                    sbReport.AppendLine("Records: " & mobjDataEng.RecordCount)
+                    sbReport.AppendLine("Fields:")
+                    For intField As Integer = 0 To mobjDataEng.FieldCount() - 1
+                        sbReport.AppendLine("  " & mobjDataEng.FieldName(intField))
+                    Next
+                End If
+
+            Case Else
+                Return ""
+        End Select
+
+        Return sbReport.ToString()
+    End Function
+
+    ''' <summary>The action's name and its first detail line, as the task editor lists it.</summary>
+    Private Function ActionText(ByVal objAction As CAction) As String
+        Dim strName As String = objAction.ActionTypeAsString
+        Dim strDetail As String = objAction.GetDetailLineCaption(1)
+
+        If mobjActionDefs IsNot Nothing Then strName = mobjActionDefs.RetrieveActionNameFromActionType(objAction.ActionType)
+        If strDetail <> "" Then Return strName & " - " & strDetail
+        Return strName
+    End Function
+
+    Private Shared Sub ShowReport(ByVal strTitle As String, ByVal strReport As String)
+        Using frmReport As New Form
+            Dim txtReport As New TextBox With {
+                .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both, .WordWrap = False,
+                .Dock = DockStyle.Fill, .Font = New Font(FontFamily.GenericMonospace, 9.0F), .Text = strReport}
+            frmReport.Text = strTitle
+            frmReport.Size = New Size(640, 480)
+            frmReport.StartPosition = FormStartPosition.CenterScreen
+            frmReport.Controls.Add(txtReport)
+            AddHandler frmReport.Shown, Sub() txtReport.Select(0, 0)
+            frmReport.ShowDialog()
+        End Using
+    End Sub
+
+    Private Shared Sub PrintReport(ByVal strTitle As String, ByVal strReport As String)
+        Dim aryLines() As String = strReport.Replace(vbCrLf, vbLf).Split(CChar(vbLf))
+        Dim intNext As Integer = 0
+
+        Using objDocument As New PrintDocument
+            objDocument.DocumentName = strTitle
+            AddHandler objDocument.PrintPage,
+                Sub(sender As Object, e As PrintPageEventArgs)
+                    Using objFont As New Font(FontFamily.GenericMonospace, 9.0F)
+                        Dim sngY As Single = e.MarginBounds.Top
+                        Do While intNext < aryLines.Length AndAlso sngY + objFont.Height <= e.MarginBounds.Bottom
+                            e.Graphics.DrawString(aryLines(intNext), objFont, Brushes.Black, e.MarginBounds.Left, sngY)
+                            sngY += objFont.Height
+                            intNext += 1
+                        Loop
+                    End Using
+                    e.HasMorePages = intNext < aryLines.Length
+                End Sub
+            objDocument.Print()
+        End Using
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,103 @@
+Option Strict Off
+Option Explicit On
+
+Imports FTScriptProject
+Imports GalvoTra
+Imports Xunit
+
+''' <summary>
+''' Browser actions executed through the session's target, as the run does, on pages of the
+''' Internet Explorer stand-in: the recorded element is found in the page and worked on.
+''' </summary>
+Public Class CTarget_BrowserTests
+    Implements IDisposable
+
+    Private mobjIE As SHDocVw.InternetExplorer
+    Private ReadOnly mobjTarget As FTTarget.CTarget = NewTarget()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mobjTarget.Dispose()
+        If mobjIE IsNot Nothing Then mobjIE.Quit()
+    End Sub
+
+    Private Function Open(ByVal strBody As String) As Object
+        mobjIE = OpenBrowser(WritePage("page.html", "<html><head><title>Page</title></head><body>" & strBody & "</body></html>"))
+        mobjTarget.Target_Browser.RefreshBrowsers()
+        Return mobjIE.Document
+    End Function
+
+    <Fact>
+    Public Sub RecordedElementIsFoundAndClickedWithTheMouse()
+        Dim objDoc As Object = Open("<p>Text</p><input type='button' id='btnSave' name='btnSave' value='Save'>")
+        Dim intClicks As Integer = 0
+        objDoc.getElementById("btnSave").onclick = New Func(Of Boolean)(Function()
+                                                                             intClicks += 1
+                                                                             Return True
+                                                                         End Function)
+        Dim objAction As CAction = AsCurrentAction(mobjTarget, RecordedAction(genmAction.enmAction_Click, "INPUT", "btnSave", "Save", "BYPASSMOUSE", False))
+
+        Assert.True(mobjTarget.Target_Browser.Execute_Click(objAction, genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction, IntPtr.Zero))
+        Pump(300)
+        Assert.Equal(1, intClicks)
+    End Sub
+
+    <Fact>
+    Public Sub TextIsTypedIntoAnInputAndCopiedBackIntoAVariable()
+        Dim objDoc As Object = Open("<p>Name</p><input type='text' id='txtName' name='txtName' value='old'>")
+        Dim objSend As CAction = AsCurrentAction(mobjTarget, RecordedAction(genmAction.actSendData, "INPUT", "txtName", "old",
+            "DATA", "Ann Smith", "ENCRYPTED", False, "TRIM", CInt(genmTrim.NoChange), "CAPITALIZE", CInt(genmCaseAdjustment.None),
+            "BEHAVIOR", CInt(genmSendBehavior.Overwrite), "KEYBOARDOVERRIDE", CInt(genmSendKeyboardOverride.Auto), "KEYBOARD", CInt(genmSendKeyboard.Medium)))
+
+        Assert.True(mobjTarget.Target_Browser.Execute_SendData(objSend))
+        Assert.Equal("Ann Smith", objDoc.getElementById("txtName").getAttribute("value"))
+
+        mobjTarget.ScriptProject.Variables.AddVariableByName("Name", genmVariableDataType.Str, "")
+        Dim objCopy As CAction = AsCurrentAction(mobjTarget, RecordedAction(genmAction.actCopyData, "INPUT", "txtName", "Ann Smith",
+            "ITEMTOCOPY", "VALUE", "DESTINATION", "[%Name]", "TRIM", CInt(genmTrim.NoChange), "CAPITALIZE", CInt(genmCaseAdjustment.None)))
+
+        Assert.Equal(1, mobjTarget.Target_Browser.Execute_CopyData(objCopy))
+        Assert.Equal("Ann Smith", CStr(mobjTarget.ScriptProject.Variables.Variable("Name").Value))
+    End Sub
+
+    <Fact>
+    Public Sub OptionOfAListIsSelected()
+        Dim objDoc As Object = Open("<select id='selCity' name='selCity'><option>Oslo</option><option>Paris</option><option>Rome</option></select>")
+        Dim objAction As CAction = AsCurrentAction(mobjTarget, RecordedAction(genmAction.actSelectItem, "SELECT", "selCity", "Oslo",
+            "TYPE", CInt(genmSelectItem.SpecificItem), "SPECIFICITEM", "Rome", "SPECIFICITEMVALUE", ""))
+
+        Assert.True(mobjTarget.Target_Browser.Execute_SelectItem(objAction))
+        Assert.Equal(2, CType(objDoc.getElementById("selCity"), mshtml.IHTMLSelectElement).selectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub HighlightedTableCellIsCopiedIntoAVariable()
+        Open("<table id='tblPeople'><tr><th>Name</th><th>City</th></tr><tr><td>Ann</td><td>Oslo</td></tr><tr><td>Bob</td><td>Rome</td></tr></table>")
+        Dim objTable As CHTMLTable = mobjTarget.Target_Browser.Browsers(1).HTMLDocs(1).Tables(1)
+        mobjTarget.ScriptProject.Variables.AddVariableByName("City", genmVariableDataType.Str, "")
+
+        Dim objHighlight As CAction = RecordedTable(mobjTarget, RecordedAction(genmAction.actStartHighlight, "TABLE", "tblPeople", "",
+            "ROWPOS", "3", "COLPOS", "2"), objTable)
+        Dim objCopy As CAction = RecordedTable(mobjTarget, RecordedAction(genmAction.actCopyData, "TD", "", "",
+            "ITEMTOCOPY", "TEXT", "DESTINATION", "[%City]", "TRIM", CInt(genmTrim.NoChange), "CAPITALIZE", CInt(genmCaseAdjustment.None)), objTable)
+        objCopy.TreatAsTable = True
+
+        Assert.True(mobjTarget.Target_Browser.Execute_StartHighlight(AsCurrentAction(mobjTarget, objHighlight)))
+        Assert.Equal(1, mobjTarget.Target_Browser.Execute_CopyData(AsCurrentAction(mobjTarget, objCopy)))
+        Assert.Equal("Rome", CStr(mobjTarget.ScriptProject.Variables.Variable("City").Value))
+    End Sub
+
+    <Fact>
+    Public Sub ElementThatIsNotThereStopsTheRunWithTheTargetNotFoundMessage()
+        Open("<input type='button' id='btnSave' name='btnSave' value='Save'>")
+        Dim strMessage As String = Nothing
+        AddHandler mobjTarget.FTError, Sub(strMsg As String, strTitle As String, intErr As Integer, intFlags As Integer) strMessage = strMsg
+        Dim objAction As CAction = RecordedAction(genmAction.enmAction_Click, "INPUT", "btnGone", "Gone", "BYPASSMOUSE", False)
+        objAction.ExtProp.SetValue("ERRORHANDLING", CInt(genmActionErrorHandlingOptions.Stop))
+
+        Assert.False(mobjTarget.Target_Browser.Execute_Click(AsCurrentAction(mobjTarget, objAction), genmBringTopMostBehavior.None, IntPtr.Zero))
+        Assert.StartsWith("The script has been stopped.  The target was not found.", strMessage)
+        Assert.EndsWith("in the task named ""Main"".", strMessage)
+        Assert.True(mobjTarget.Abort.Aborted)
+    End Sub
+
+End Class

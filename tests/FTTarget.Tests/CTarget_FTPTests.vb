@@ -1,0 +1,77 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports FTScriptProject
+Imports GalvoTra
+Imports MiraRex.CConstants
+Imports Xunit
+
+''' <summary>
+''' FTP actions executed through the session's target on the project's FTP connection, against a
+''' real local FTP server.
+''' </summary>
+Public Class CTarget_FTPTests
+    Implements IDisposable
+
+    Private ReadOnly mobjTarget As FTTarget.CTarget = NewTarget()
+    Private ReadOnly mobjServer As New FtpServer
+    Private ReadOnly mstrLocal As String = Path.Combine(Path.GetTempPath(), "fttarget_ftp_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(mstrLocal)
+        Assert.True(mobjTarget.ScriptProject.FtpConnections.AddFtpConnection("A", "127.0.0.1", CStr(mobjServer.Port),
+            genmFtpLoginType.UsernameAndPassword, FtpServer.USER, FtpServer.PASSWORD, ""))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mobjTarget.Dispose()
+        mobjServer.Dispose()
+        Directory.Delete(mstrLocal, True)
+    End Sub
+
+    ''' <summary>An FTP action of the project: its extended properties named by the constants the target reads.</summary>
+    Private Function FtpAction(ByVal venmType As genmAction, ByVal ParamArray aryProps() As Object) As CAction
+        Dim objAction As New CAction With {.ActionType = venmType}
+        For intIndex As Integer = 0 To UBound(aryProps) Step 2
+            AddProp(objAction, mobjTarget.Target_FTP.Constants.GetConst(CType(aryProps(intIndex), genm)).ToString, aryProps(intIndex + 1))
+        Next
+        Return objAction
+    End Function
+
+    <Fact>
+    Public Sub LogsOnCreatesAFolderUploadsAndDownloadsAFile()
+        Dim strErr As String = ""
+        Dim strSource As String = Path.Combine(mstrLocal, "report.txt")
+        File.WriteAllText(strSource, "quarterly figures")
+        With mobjTarget.Target_FTP
+            Assert.True(.Execute_FtpLogOn(FtpAction(genmAction.actFtpLogOn, genm.cprConnection_Letter, "A"), strErr), strErr)
+            Assert.True(.Execute_FtpCreateFolder(FtpAction(genmAction.actFtpCreateFolder, genm.cprConnection_Letter, "A",
+                                                           genm.cprCreate_Folder_Name, "inbox"), strErr), strErr)
+            Assert.True(Directory.Exists(Path.Combine(mobjServer.Root, "inbox")))
+
+            Assert.True(.Execute_FtpUpload(FtpAction(genmAction.actFtpUploadFile, genm.cprConnection_Letter, "A",
+                                                     genm.cprFile_To_Upload, strSource, genm.cprUpload_Overwrite_File, False), strErr), strErr)
+            Assert.Equal("quarterly figures", File.ReadAllText(Path.Combine(mobjServer.Root, "report.txt")))
+
+            Dim strDown As String = Path.Combine(mstrLocal, "down")
+            Assert.True(.Execute_FtpDownload(FtpAction(genmAction.actFtpDownloadFile, genm.cprConnection_Letter, "A",
+                                                       genm.cprFile_To_Download, "report.txt", genm.cprDownload_To_Folder, strDown,
+                                                       genm.cprDownload_Overwrite_File, False), strErr), strErr)
+            Assert.Equal("quarterly figures", File.ReadAllText(Path.Combine(strDown, "report.txt")))
+
+            Assert.True(.Execute_FtpLogOff(FtpAction(genmAction.actFtpLogOff, genm.cprConnection_Letter, "A"), strErr), strErr)
+            Assert.False(.Execute_FtpUpload(FtpAction(genmAction.actFtpUploadFile, genm.cprConnection_Letter, "A",
+                                                      genm.cprFile_To_Upload, strSource, genm.cprUpload_Overwrite_File, True), strErr))
+            Assert.Equal("Unable to upload the file because the connection is closed.", strErr)
+        End With
+    End Sub
+
+    <Fact>
+    Public Sub LogOnToALetterWithoutAConnectionFails()
+        Dim strErr As String = ""
+        Assert.False(mobjTarget.Target_FTP.Execute_FtpLogOn(FtpAction(genmAction.actFtpLogOn, genm.cprConnection_Letter, "B"), strErr))
+        Assert.Equal("FTP Connection B does not exist.", strErr)
+    End Sub
+
+End Class
