@@ -63,6 +63,16 @@ Public Class CActionDef
         End Set
     End Property
 
+    ''' <summary>
+    ''' Whether an action of this type may be deleted, cut or copied by the user: every type but
+    ''' End Task, which closes each task (the editor drops it from any selection).
+    ''' </summary>
+    Public ReadOnly Property Deletable() As Boolean
+        Get
+            Deletable = (mvenmActionType <> GalvoTra.genmAction.enm_EndTask)
+        End Get
+    End Property
+
     Public Property AllowClearInputInhibit() As Boolean
         Get
             AllowClearInputInhibit = mblnAllowClearInputInhibit

@@ -198,6 +198,7 @@ Partial Public Class CScriptProject
                         End With 'objClipboard.StartupTask
                     End If
                 Next objClipAction
+                objClipboard.NoteClipboardRestrictions(CurrentTask)
 
                 If Not blnObjClipboardProvided Then
                     '---We just did a menu copy action

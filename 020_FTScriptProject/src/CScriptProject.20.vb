@@ -713,6 +713,8 @@ INIT_ERROR:
             .CreateProperty("SCRIPTPROJECTRL", GalvoTra.genmPropertyDataType.ptyDTBoolean, GalvoTra.genmPropertyType.ptpNormal, Nothing, Nothing, False)
             'SCRIPTPROJECTRL (default value "false")
             .SetValue("SCRIPTPROJECTRL", False, False)
+            ' The botflow publishing state lives in these same properties (PUBLISH_*).
+            mobjPublish = New CPublish(mobjProjectProperties)
 
         End With
 

@@ -424,7 +424,7 @@ errHand:
         GetFoxtrotProgramDataFolder = ""
 
         ' Only these three values use CommonApplicationData; every other operating system value
-        ' takes the branch below.
+        ' takes a branch below (UNIX its own).
         If lOS = GalvoTra.genmOperatingSystem.WinVista OrElse lOS = GalvoTra.genmOperatingSystem.Win7 OrElse lOS = GalvoTra.genmOperatingSystem.Win10 Then
             '   Put the Foxtrot Control Program in the All User - Vista UAC Alternate
 
@@ -439,6 +439,11 @@ errHand:
             If IsValidPath(strOSDriveFolder, "", "", False) = True Then
                 GetFoxtrotProgramDataFolder = strFoxtrotProgramDataFolder
             End If
+
+        ElseIf lOS = GalvoTra.genmOperatingSystem.UNIX Then
+            '   Mono: the all-users application data folder; the drive-letter checks of IsValidPath do not apply to its paths
+            strOSDriveFolder = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+            If System.IO.Directory.Exists(strOSDriveFolder) Then GetFoxtrotProgramDataFolder = strOSDriveFolder & "\Foxtrot Suite\"
 
         Else
             '   Put the Foxtrot Control Program in the All User - OLDER OS's Alternate
@@ -764,7 +769,7 @@ errHand:
                     If InStr(1, lstrFullExeFilePath, "\??\", Microsoft.VisualBasic.CompareMethod.Text) = 1 Then
                         lstrFullExeFilePath = Mid(lstrFullExeFilePath, Len("\??\") + 1)
                     End If
-                    GetPathElements(lstrFullExeFilePath, pstrExeDirectory, pstrExeFileName, pstrExeFileExtension, "", False)
+                    GetPathElements(lstrFullExeFilePath, pstrExeDirectory, pstrExeFileName, pstrExeFileExtension, "", True)
                 End If
 
                 vstructProcInfo.ExeDirectory = pstrExeDirectory

@@ -548,7 +548,7 @@ GetOperatingSystemBitnessGenErr:
         ' below.
         Do While lngPos <> 0
             Select Case Mid$(strFullPath, lngPos, 1)
-                Case ".", "\"
+                Case ".", "\", System.IO.Path.DirectorySeparatorChar
                     ' A "." or "\" ends the scan. If no "!" was seen before it, the separator
                     ' position is set to one past the end, so the table name is empty and the path
                     ' is kept whole.
@@ -593,7 +593,7 @@ GetOperatingSystemBitnessGenErr:
             'the case, then we know that it is not a file extension
 
             'get the last '\' position
-            lngPos = InStrRev(strFullPath, "\")
+            lngPos = Math.Max(InStrRev(strFullPath, "\"), InStrRev(strFullPath, System.IO.Path.DirectorySeparatorChar))
             ' Example: "C:\db\file.mdb" has its last "." at 11 and its last "\" at 6. That gives
             ' extension ".mdb", file name "file" and directory "C:\db", which becomes "C:\db\" at
             ' the end.
@@ -636,7 +636,7 @@ GetOperatingSystemBitnessGenErr:
             If blnPathEndsWithFile Then
                 'We assume that the final 'file' should have a file extension
                 'check to make sure we have a full path
-                lngPos = InStrRev(strFullPath, "\")
+                lngPos = Math.Max(InStrRev(strFullPath, "\"), InStrRev(strFullPath, System.IO.Path.DirectorySeparatorChar))
                 ' Any nonzero position counts as True here, meaning a "\" was found.
                 If lngPos Then
                     'set the FileName
@@ -661,8 +661,8 @@ GetOperatingSystemBitnessGenErr:
 
         'tack the trailing '\' on the directory
         If Trim(strDirectory) <> "" And _
-           UCase(Right(strDirectory, 1)) <> "\" Then
-            strDirectory &= "\"
+           UCase(Right(strDirectory, 1)) <> System.IO.Path.DirectorySeparatorChar Then
+            strDirectory &= System.IO.Path.DirectorySeparatorChar
         End If
 
 GetPathElementsExit:
