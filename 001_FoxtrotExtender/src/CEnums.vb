@@ -7,6 +7,8 @@ Public Class CEnums
     Public Enum enum_ButtonType
         ButtonType_MenuButton
         ButtonType_HotButton
+        ' A menu button whose menu is built on its click (frmPanel.btnMain_Click): one value with MenuButton.
+        ButtonType_NotSet = ButtonType_MenuButton
     End Enum
 
     Public Enum enum_IconType

@@ -14,7 +14,7 @@ Imports JalriRel
 <ComClass()>
 Public Class CHelper
 
-    Private mobjConst As CConstants
+    Private mobjConst As MiraRex.CConstants
     Private mobjDiagnostics As CDiag = Nothing
     Private mobjFTWin32 As CWin32Helper = Nothing
     Private mobjFenreBex As CWin32APIHelper = Nothing
@@ -145,7 +145,7 @@ Public Class CHelper
         Try
             mobjFTWin32 = New CWin32Helper
             mobjFenreBex = New CWin32APIHelper
-            mobjConst = New CConstants
+            mobjConst = New MiraRex.CConstants
 
             mblnWaitingForFoxtrotToCompleteStartup = False
             mblnWaitingForFoxtrotToProcessDDECommand = False
@@ -707,7 +707,7 @@ ErrorHandler:
             ' This is the exe folder, without a trailing backslash.
             .FTConfigFile_FullPath = GetLocalExePath
             .ProfileID = 1
-            .UserName = mobjConst.GetConst(CConstants.genm.enmUser_User)
+            .UserName = mobjConst.GetConst(MiraRex.CConstants.genm.enmUser_User)
             .Password = ""
             .ProfileType = genmProfileType.enmProfileType_Standard
             .UserAccessLevel = genmUserAccessLevel.enmAccessLevel_None
@@ -729,7 +729,7 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' The engine is recognized only by a main window titled exactly "Foxtrot_FTX". A process
+    ''' The engine is recognized only by a main window titled exactly gstrFOXTROTONE_APP_TITLE. A process
     ''' without a main window has an empty title and is not found. The first match is returned; with
     ''' no match, the ByRef argument is left unchanged.
     ''' </summary>
@@ -738,7 +738,7 @@ ErrorHandler:
             IsFoxtrotOneRunning = False
             Dim objProcesses = System.Diagnostics.Process.GetProcesses()
             For Each objProcess In objProcesses
-                If objProcess.MainWindowTitle = "Foxtrot_FTX" Then
+                If objProcess.MainWindowTitle = gstrFOXTROTONE_APP_TITLE Then
                     objFoxtrotOneProcess = objProcess
                     Return True
                 End If

@@ -467,14 +467,14 @@ Public Class frmDiagnostics
                 Me.mobjDiagnostics.IsTraceOn = True
                 Me.cmdStartStopTrace.Text = "Stop Trace"
                 Me.mobjDiagnostics.Clear()
-                Me.mobjDiagnostics.AddTraceItem(, ">>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>")
-                Me.mobjDiagnostics.AddTraceItem(, "                    START TRACE")
-                Me.mobjDiagnostics.AddTraceItem(, ">>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>")
+                Me.mobjDiagnostics.AddTraceItem(Nothing, ">>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>")
+                Me.mobjDiagnostics.AddTraceItem(Nothing, "                    START TRACE")
+                Me.mobjDiagnostics.AddTraceItem(Nothing, ">>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>>")
             Else
                 'Turn off trace
-                Me.mobjDiagnostics.AddTraceItem(, "<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<")
-                Me.mobjDiagnostics.AddTraceItem(, "                    STOP TRACE")
-                Me.mobjDiagnostics.AddTraceItem(, "<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<")
+                Me.mobjDiagnostics.AddTraceItem(Nothing, "<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<")
+                Me.mobjDiagnostics.AddTraceItem(Nothing, "                    STOP TRACE")
+                Me.mobjDiagnostics.AddTraceItem(Nothing, "<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<<")
                 Me.mobjDiagnostics.IsTraceOn = False
                 Me.cmdStartStopTrace.Text = "Start Trace"
                 ' This appends to whatever rows gridTrace already holds.

@@ -3,7 +3,7 @@ Module modConstants_ProductInfo
     ''' <summary>
     ''' If matched against a window title, case and spacing must match exactly.
     ''' </summary>
-    Public Const gstrFOXTROTONE_APP_TITLE As String = "Foxtrot_FTX"
+    Public Const gstrFOXTROTONE_APP_TITLE As String = "FoxtrotX" 'the title Foxtrot gives its main window when started with /FoxtrotX
     Public Const gstrPRODUCT_NAME_FOXTROTX As String = "Foxtrot Extender"
 
     Public Const gstrMSG_LISTENER_FORM_TITLE As String = "Foxtrot Extender Listener"

@@ -3,13 +3,10 @@ Option Explicit On
 
 ''' <summary>
 ''' The abort state of one execution run, shared by the executor, the targets and the token
-''' engine. AbortScript records why the run stops and raises ScriptAborted; ScriptError holds where
-''' the error happened. Reset clears both for the next run.
+''' engine. AbortScript records why the run stops; ScriptError holds where the error happened.
 ''' </summary>
 <ComClass()>
 Public Class CAbort
-
-    Public Event ScriptAborted(ByVal venmAbortCondition As GalvoTra.genmAbortCondition)
 
     Private mblnAborted As Boolean
     Private mvenmAbortCondition As GalvoTra.genmAbortCondition
@@ -43,13 +40,6 @@ Public Class CAbort
     Public Sub AbortScript(ByVal venmAbortCondition As GalvoTra.genmAbortCondition)
         mblnAborted = True
         mvenmAbortCondition = venmAbortCondition
-        RaiseEvent ScriptAborted(venmAbortCondition)
-    End Sub
-
-    Public Sub Reset()
-        mblnAborted = False
-        mvenmAbortCondition = CType(0, GalvoTra.genmAbortCondition)
-        If mobjScriptError IsNot Nothing Then mobjScriptError.ClearErrorInfo()
     End Sub
 
 End Class

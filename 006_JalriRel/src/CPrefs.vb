@@ -2319,6 +2319,7 @@ database_error:
         AddFTOPref(genmFTO.fdcfgDefaultWaitForTargetWaitType, genmPrefDataType.pldtInteger, genmWaitForTargetWaitType.WaitForDisabled, genmFTOPrefCategory.pfcActionDefaults)
         AddFTOPref(genmFTO.fdcfgDefaultGoToBrowserZoom, genmPrefDataType.pldtInteger, genmZoomBrowser.zbrtAuto, genmFTOPrefCategory.pfcActionDefaults)
         AddFTOPref(genmFTO.fdcfgDefaultGoToBrowserZoomPercentage, genmPrefDataType.pldtInteger, 100, genmFTOPrefCategory.pfcActionDefaults)
+        AddFoxtrotFTOPrefs()
         Exit Sub
 
 database_error:

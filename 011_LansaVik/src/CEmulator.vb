@@ -44,13 +44,10 @@ Public Class CEmulator
     ''' <summary>
     ''' The emulator's display window (the window whose screen position names its HLLAPI session).
     ''' </summary>
-    Public Property WindowHandle() As IntPtr
+    Public ReadOnly Property WindowHandle() As IntPtr
         Get
             Return mhWndEmulator
         End Get
-        Set(value As IntPtr)
-            mhWndEmulator = value
-        End Set
     End Property
 
 #End Region

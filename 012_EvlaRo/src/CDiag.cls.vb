@@ -547,16 +547,17 @@ ErrorHandler:
               ByVal objMethodBase As System.Reflection.MethodBase,
             ByVal strInsertDetail As String,
             Optional ByVal intIndentLev As Int32 = 0,
-            Optional ByVal venmColor As genmTraceLineColor = 0)
+            Optional ByVal venmColor As genmTraceLineColor = 0,
+            Optional ByVal intThreadID As Int32 = -1)
         On Error GoTo ErrorHandler
 
         ' VB string comparison treats Nothing as equal to "", so a Nothing detail also falls back
         ' to the plain enter text.
         If (strInsertDetail = "") Then
-            Call AddTraceEnter(objMethodBase, intIndentLev, venmColor)
+            Call AddTraceEnter(objMethodBase, intIndentLev, venmColor, intThreadID)
 
         Else
-            Call AddTraceItem(objMethodBase, gstrENTER_TEXT_BEG & strInsertDetail & gstrENTER_TEXT_END, intIndentLev, Nothing, Nothing, venmColor, True)
+            Call AddTraceItem(objMethodBase, gstrENTER_TEXT_BEG & strInsertDetail & gstrENTER_TEXT_END, intIndentLev, Nothing, Nothing, venmColor, True, False, intThreadID)
 
         End If
 
@@ -655,15 +656,16 @@ ErrorHandler:
     ByVal objMethodBase As System.Reflection.MethodBase,
     ByVal strInsertDetail As String,
     Optional ByVal intIndentLev As Int32 = 0,
-    Optional ByVal venmColor As genmTraceLineColor = 0)
+    Optional ByVal venmColor As genmTraceLineColor = 0,
+    Optional ByVal intThreadID As Int32 = -1)
         On Error GoTo ErrorHandler
 
         ' VB string comparison treats Nothing as equal to "", so a Nothing detail also falls back
         ' to the plain exit text.
         If (strInsertDetail = "") Then
-            Call AddTraceExit(objMethodBase, intIndentLev, venmColor)
+            Call AddTraceExit(objMethodBase, intIndentLev, venmColor, intThreadID)
         Else
-            Call AddTraceItem(objMethodBase, gstrEXIT_TEXT_BEG & strInsertDetail & gstrEXIT_TEXT_END, intIndentLev, Nothing, Nothing, venmColor, True)
+            Call AddTraceItem(objMethodBase, gstrEXIT_TEXT_BEG & strInsertDetail & gstrEXIT_TEXT_END, intIndentLev, Nothing, Nothing, venmColor, True, False, intThreadID)
 
         End If
 

@@ -16,7 +16,6 @@ Partial Public Class frmMain
 
 #Region "Objects"
 
-    Public WithEvents Run As FOXSession.CRun
 
 #End Region
 

@@ -715,33 +715,8 @@ ErrorHandler:
         ' mvenmStartupStep is read after this call and decides which step comes next.
         If Init_App_DuringSplashScreen_GetLicense_StartSession(strMSG, mvenmStartupStep) = True Then
 
-            ' For a license warning, FinalStep is handed to the OK-button message instead of being
-            ' run here.
-            If mvenmStartupStep = menmStartupStep.LicenseWarning Then
+            DoStartupStep_AfterSessionStarted(strMSG)
 
-                ShowStartupMsgWithOkBtn(strMSG, menmStartupStep.FinalStep)
-
-                ShowStep(mvenmStartupStep)
-            Else
-
-                'Show the welcome page if the experience level has not yet been set.
-                If DirectCast(mobjSession.CurrentUser.FTOPrefVal(genmFTO.Experience_Level), genmExperienceLevel) = genmExperienceLevel.BeginnerXPLvl Then
-
-                    ' Command() is the process command line. A beginner launched with arguments is
-                    ' switched to expert and skips the welcome page.
-                    If Not Command().Trim = String.Empty Then
-
-                        ApplyExperienceLevel(genmExperienceLevel.ExpertXPLvl)
-                    Else
-                        ' The final step is not run on this path.
-                        ShowStep(menmStartupStep.Welcome)
-
-                        GoTo skip
-                    End If
-                End If
-
-                DoStartupStep_FinalStep()
-            End If
         Else
 
             'Changes made in Init_App_DuringSplashScreen_LogOn has determined whether the message is to only show the message in the message box or a message box and quit the app.
@@ -768,6 +743,52 @@ ErrorHandler:
         MyPrintErr(System.Reflection.MethodInfo.GetCurrentMethod, lngErrNum, strErrDesc)
         Resume Next
     End Sub
+    ''' <summary>
+    ''' The start's next step once the session has started (the licence granted): a licence warning
+    ''' waits for its OK, a user who has not chosen an experience level gets the welcome page, else
+    ''' the final step (home screen).
+    ''' </summary>
+    Private Sub DoStartupStep_AfterSessionStarted(ByVal strMSG As String)
+        On Error GoTo ErrorHandler
+
+        ' For a license warning, FinalStep is handed to the OK-button message instead of being
+        ' run here.
+        If mvenmStartupStep = menmStartupStep.LicenseWarning Then
+
+            ShowStartupMsgWithOkBtn(strMSG, menmStartupStep.FinalStep)
+
+            ShowStep(mvenmStartupStep)
+        Else
+
+            'Show the welcome page if the experience level has not yet been set.
+            If DirectCast(mobjSession.CurrentUser.FTOPrefVal(genmFTO.Experience_Level), genmExperienceLevel) = genmExperienceLevel.BeginnerXPLvl Then
+
+                ' Command() is the process command line. A beginner launched with arguments is
+                ' switched to expert and skips the welcome page.
+                If Not Command().Trim = String.Empty Then
+
+                    ApplyExperienceLevel(genmExperienceLevel.ExpertXPLvl)
+                Else
+                    ' The final step is not run on this path.
+                    ShowStep(menmStartupStep.Welcome)
+
+                    Exit Sub
+                End If
+            End If
+
+            DoStartupStep_FinalStep()
+        End If
+
+        Exit Sub
+
+ErrorHandler:
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrDesc As String = Err.Description
+        If mobjDiag IsNot Nothing Then If mobjDiag.IsTraceOn = True Then mobjDiag.AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod, lngErrNum, strErrDesc)
+        MyPrintErr(System.Reflection.MethodInfo.GetCurrentMethod, lngErrNum, strErrDesc)
+        Resume Next
+    End Sub
+
     ''' <summary>
     ''' Handles the Login username password screen.
     ''' </summary>

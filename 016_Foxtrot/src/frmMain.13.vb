@@ -313,14 +313,14 @@ ErrHandler:
             End If
             If mobjDiag IsNot Nothing Then
                 If mobjDiag.IsTraceOn Then
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "The Screen was not available and the calculation for coordinates and size on the primary screen FAILED.", 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "WorkAreaHeight -> " & CStr(objScreen.WorkingArea.Height), 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocatonX [" & intCurrentAppLocatonX.ToString & "] is NOT Greater Than Workarea.X position ->" & objScreen.WorkingArea.X.ToString & " OR ", 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocationX [" & intCurrentAppLocatonX.ToString & "] is NOT Less than WorkingAreaWidth + Workarea.X position->" & (objScreen.WorkingArea.Width + objScreen.WorkingArea.X).ToString & " OR ", 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocatonY [" & intCurrentAppLocatonY.ToString & "] is NOT Greater Than Workarea.Y position ->" & objScreen.WorkingArea.Y.ToString & " OR ", 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocatonY [" & intCurrentAppLocatonY.ToString & "] is NOT  Less Than WorkingAreaHeight + Workarea.Y position ->" & (objScreen.WorkingArea.Y + objScreen.WorkingArea.Height).ToString, 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "Primary = " & objScreen.Primary, 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
-                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "DeviceName = " & objScreen.DeviceName, 0, 0, False, FOXEnum.genmTraceLineColor.Err, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "The Screen was not available and the calculation for coordinates and size on the primary screen FAILED.", 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "WorkAreaHeight -> " & CStr(objScreen.WorkingArea.Height), 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocatonX [" & intCurrentAppLocatonX.ToString & "] is NOT Greater Than Workarea.X position ->" & objScreen.WorkingArea.X.ToString & " OR ", 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocationX [" & intCurrentAppLocatonX.ToString & "] is NOT Less than WorkingAreaWidth + Workarea.X position->" & (objScreen.WorkingArea.Width + objScreen.WorkingArea.X).ToString & " OR ", 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocatonY [" & intCurrentAppLocatonY.ToString & "] is NOT Greater Than Workarea.Y position ->" & objScreen.WorkingArea.Y.ToString & " OR ", 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "intCurrentAppLocatonY [" & intCurrentAppLocatonY.ToString & "] is NOT  Less Than WorkingAreaHeight + Workarea.Y position ->" & (objScreen.WorkingArea.Y + objScreen.WorkingArea.Height).ToString, 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "Primary = " & objScreen.Primary, 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
+                    mobjDiag.AddTraceItem(MethodBase.GetCurrentMethod, "DeviceName = " & objScreen.DeviceName, 0, 0, False, FOXEnum.genmTraceLineColor.Red, True)
                 End If
             End If
 

@@ -165,6 +165,30 @@ PROC_ERR:
             If Not mobjDiag Is Nothing AndAlso mobjDiag.IsTraceOn Then mobjDiag.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "StartSession Returned True -> Successfully created CSession object!", 0, 0, False, FOXEnum.genmTraceLineColor.Black, True, False, -1)
         End With
 
+        Init_App_DuringSplashScreen_GetLicense_StartSession = Init_App_AfterSessionStarted()
+
+PROC_EXIT:
+        On Error Resume Next
+        Exit Function
+
+PROC_ERR:
+        Dim lngErrNum As Integer = Err.Number
+        Dim strErrDesc As String = Err.Description
+        MyPrintErr(System.Reflection.MethodBase.GetCurrentMethod, lngErrNum, strErrDesc)
+        Resume Next
+    End Function
+
+    ''' <summary>
+    ''' What follows a started session (a granted licence): command line, users, the session's
+    ''' icon and product, history purge, the message listener, and the bars that read the session.
+    ''' True when done.
+    ''' </summary>
+    Private Function Init_App_AfterSessionStarted() As Boolean
+
+        On Error GoTo PROC_ERR
+
+        Init_App_AfterSessionStarted = False
+
         ' Only a non-blank command line sets the operation mode and flags the arguments for later
         ' handling.
         If Trim(mstrCommandLine) <> "" Then
@@ -239,7 +263,7 @@ PROC_ERR:
             .LastPrepBeforeDisplay()
         End With
 
-        Init_App_DuringSplashScreen_GetLicense_StartSession = True
+        Init_App_AfterSessionStarted = True
 
 PROC_EXIT:
         On Error Resume Next

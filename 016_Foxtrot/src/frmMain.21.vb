@@ -47,9 +47,9 @@ Partial Public Class frmMain
         'ID364:FT10 Foxtrot title in execution log and status message
         If Not My.Application.Info.Title = "Foxtrot" Then FOXDiag.modDiag.MyPrintMsg(System.Reflection.MethodBase.GetCurrentMethod, "The Application Title of the Foxtrot botflow has been changed to '" & My.Application.Info.Title & "'." & vbNewLine & "Please change it to 'Foxtrot' to provide full support for DDE.Cytemex internal notification")
 
-        ' mblnBotMode is set to True before any switch is read. None of the branches below clears
-        ' it; they only trace its value.
-        mblnBotMode = True
+        ' Not a bot unless /BOT says so (the branches below trace "will NOT be initialize in Bot
+        ' Mode" for the other switches).
+        mblnBotMode = False
 
         '.NET Best Practice Guidelines do NOT permit case-sensitivity in comparisons...
         If InStr(1, UCase(Command), "/BOT") > 0 Then

@@ -4,10 +4,10 @@ Option Explicit On
 Imports System.IO
 Imports FTControls = FOXControls
 Imports FTSession = FOXSession
-Imports GalvoTra = FOXEnum
-Imports FenreBex = FOXWin32API
-Imports FTDiag = FOXDiag
-Imports FTWin32 = FOXWin32
+'Imports GalvoTra = FOXEnum (FOXEnum is GalvoTra itself: Foxtrot.vbproj joins them)
+'Imports FenreBex = FOXWin32API (FOXWin32API is FenreBex itself)
+Imports FTDiag = EvlaRo
+'Imports FTWin32 = FOXWin32 (FOXWin32 is FTWin32 itself)
 Imports FTUtils = FOXCore.modUtils
 Imports FTDialogs = FOXControls.modDialogs
 Imports FOXCollection

@@ -374,8 +374,6 @@ Partial Public Class frmMain
 #End Region
 
    'Popup sizes
-   Private Const mintSWITCH_USER_POPUP_WIDTH As Integer = 830
-   Private Const mintSWITCH_USER_POPUP_HEIGHT As Integer = 570
    Private Const mintPASSWORD_USER_POPUP_WIDTH As Integer = 432
    Private Const mintPASSWORD_USER_POPUP_HEIGHT As Integer = 278
 

@@ -951,7 +951,7 @@ ErrHandler:
 
             ' strTargetFileName is strDrive & strDir exactly as GetPathElements returns them, and
             ' the comparison uses that string unchanged.
-            mobjFTWin32.GetPathElements(CStr(objTarget.ExtProp.Value("EXEPATH")), strRelPath, strDrive, strDir)
+            mobjFTWin32.GetPathElements(CStr(objTarget.ExtProp.Value("EXEPATH")), strRelPath, strDrive, strDir, "", True)
             strTargetFileName = strDrive & strDir
 
             If UCase(strTargetFileDescription) = UCase(strCandidateFileDescription) And UCase(strTargetFileName) = UCase(strCandidateFileName) Then
@@ -1002,7 +1002,7 @@ ErrHandler:
         Else
             strTargetFileDescription = CStr(objTarget.ExtProp.Value("APPNAME"))
 
-            mobjFTWin32.GetPathElements(CStr(objTarget.ExtProp.Value("EXEPATH")), strRelPath, strDrive, strDir)
+            mobjFTWin32.GetPathElements(CStr(objTarget.ExtProp.Value("EXEPATH")), strRelPath, strDrive, strDir, "", True)
             strTargetFileName = strDrive & strDir
 
             If UCase(strTargetFileDescription) = UCase(strCandidateFileDescription) And UCase(strTargetFileName) = UCase(strCandidateFileNameExt) Then

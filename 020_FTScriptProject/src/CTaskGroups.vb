@@ -80,7 +80,7 @@ Public Class CTaskGroups
 		End Set
 	End Property
 
-	Public ReadOnly Property Item(ByVal intPositionIndex As Integer) As CTaskGroup
+	Default Public Overloads ReadOnly Property Item(ByVal intPositionIndex As Integer) As CTaskGroup
 		Get
 			' An out-of-range position returns Nothing rather than raising an error.
 			If ItemExists(intPositionIndex) Then

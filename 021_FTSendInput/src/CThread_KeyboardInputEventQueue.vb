@@ -3,7 +3,7 @@ Option Explicit On
 
 ''' <summary>
 ''' The thread that sends the keyboard input events of CSendInput.KeyboardInputEvents, in order and
-''' one SendInput call each, pausing KeyDelayMilliseconds between them. It ends after the last event
+''' one SendInput call each, pausing 10 ms between them. It ends after the last event
 ''' (status CompletedSendOfAllKeystrokes unless the document already reported the last one) or when
 ''' StopThread is called, e.g. by CThread_HTMLDocEventQueue once the sequence is complete.
 ''' </summary>
@@ -13,7 +13,7 @@ Public Class CThread_KeyboardInputEventQueue
   Private mobjSendInput As CSendInput
   Private mobjDiagnostics As EvlaRo.CDiag = Nothing
   Private mblnStopThread As Boolean
-  Private mintKeyDelayMilliseconds As Integer = 10
+  Private Const mintKEY_DELAY_MILLISECONDS As Integer = 10
 
   Public Property Diagnostics() As EvlaRo.CDiag
     Get
@@ -30,15 +30,6 @@ Public Class CThread_KeyboardInputEventQueue
     End Get
     Set(ByVal value As CSendInput)
       mobjSendInput = value
-    End Set
-  End Property
-
-  Public Property KeyDelayMilliseconds() As Integer
-    Get
-      Return mintKeyDelayMilliseconds
-    End Get
-    Set(ByVal value As Integer)
-      mintKeyDelayMilliseconds = value
     End Set
   End Property
 
@@ -81,7 +72,7 @@ Public Class CThread_KeyboardInputEventQueue
             If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "SendInput FAILED for event " & intIndex)
             Exit Sub
           End If
-          If mintKeyDelayMilliseconds > 0 Then System.Threading.Thread.Sleep(mintKeyDelayMilliseconds)
+          System.Threading.Thread.Sleep(mintKEY_DELAY_MILLISECONDS)
         Next
 
         If .KeyboardInputEventStatus <> GalvoTra.genmKeyboardInputEventStatus.ReceivedLastInputEvent Then

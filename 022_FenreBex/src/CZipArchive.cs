@@ -54,11 +54,6 @@ namespace FenreBex
                 get { return mobjEntry.FullName.EndsWith("/") || mobjEntry.FullName.EndsWith("\\"); }
             }
 
-            public DateTime LastModFileDateTime
-            {
-                get { return mobjEntry.LastWriteTime.LocalDateTime; }
-            }
-
             public Stream GetStream(FileMode enmMode, FileAccess enmAccess)
             {
                 return mobjEntry.Open();

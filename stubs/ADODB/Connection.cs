@@ -14,10 +14,7 @@ namespace ADODB
     {
         private SqliteConnection mobjConn;
 
-        public string ConnectionString { get; set; } = "";
-        public CursorLocationEnum CursorLocation { get; set; } = CursorLocationEnum.adUseServer;
-        public int ConnectionTimeout { get; set; } = 15;
-        public int State => mobjConn != null ? (int)ObjectStateEnum.adStateOpen : (int)ObjectStateEnum.adStateClosed;
+        private string ConnectionString = "";
 
         public void Open(string ConnectionString = "", string UserID = "", string Password = "", int Options = -1)
         {
@@ -78,21 +75,17 @@ namespace ADODB
                         string name = r.GetString(0);
                         string type = r.GetString(1) == "view" ? "VIEW"
                             : (name.StartsWith("sqlite_", StringComparison.OrdinalIgnoreCase) || name.StartsWith("__dao_", StringComparison.OrdinalIgnoreCase) ? "SYSTEM TABLE" : "TABLE");
-                        rows.Add(new object[] { DBNull.Value, DBNull.Value, name, type, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value });
+                        rows.Add(new object[] { name, type });
                     }
             }
             rows.Sort((a, b) =>
             {
-                int c = string.CompareOrdinal((string)a[3], (string)b[3]);
-                return c != 0 ? c : string.Compare((string)a[2], (string)b[2], StringComparison.OrdinalIgnoreCase);
+                int c = string.CompareOrdinal((string)a[1], (string)b[1]);
+                return c != 0 ? c : string.Compare((string)a[0], (string)b[0], StringComparison.OrdinalIgnoreCase);
             });
             var rs = new Recordset();
-            rs.CursorLocation = CursorLocationEnum.adUseClient;
-            foreach (var n in new[] { "TABLE_CATALOG", "TABLE_SCHEMA", "TABLE_NAME", "TABLE_TYPE", "TABLE_GUID", "DESCRIPTION" })
+            foreach (var n in new[] { "TABLE_NAME", "TABLE_TYPE" })
                 rs.Fields.Append(n, DataTypeEnum.adVarWChar, 255);
-            rs.Fields.Append("TABLE_PROPID", DataTypeEnum.adInteger);
-            rs.Fields.Append("DATE_CREATED", DataTypeEnum.adDate);
-            rs.Fields.Append("DATE_MODIFIED", DataTypeEnum.adDate);
             rs.OpenWith(rows);
             return rs;
         }

@@ -1,8 +1,7 @@
 // Stand-in for the ADODB COM library: Recordset, Fields, Field. A recordset here is client-side
 // and in memory (fields appended, then Open without a source, or the result of
-// Connection.OpenSchema); its rows live in a System.Data.DataTable, so Sort, Filter and Find run
-// as System.Data expressions. Values written to a field go to the current row at once, as ADO
-// does for a client cursor; Update ends the edit, CancelUpdate takes it back.
+// Connection.OpenSchema); its rows live in a System.Data.DataTable. Values written to a field go
+// to the current row at once, as ADO does for a client cursor. Only the members the parts call.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -25,7 +24,6 @@ namespace ADODB
 
         public static COMException NoCurrent() => Make(3021, "Either BOF or EOF is True, or the current record has been deleted. Requested operation requires a current record.");
         public static COMException Closed() => Make(3704, "Operation is not allowed when the object is closed.");
-        public static COMException NotAllowed() => Make(3219, "Operation is not allowed in this context.");
         public static COMException NotFound() => Make(3265, "Item cannot be found in the collection corresponding to the requested name or ordinal.");
         public static bool IsMissing(object v) => v == null || v is System.Reflection.Missing;
     }
@@ -34,93 +32,25 @@ namespace ADODB
     public class Recordset
     {
         private readonly DataTable mobjTable = new DataTable();
-        private readonly List<DataRow> mobjAll = new List<DataRow>();
-        private List<DataRow> mobjView = new List<DataRow>();
+        private readonly List<DataRow> mobjRows = new List<DataRow>();
         internal readonly List<Field> FieldList = new List<Field>();
         private readonly Fields mobjFields;
         private int mintPos = -1;
-        private bool mblnCurDeleted;
-        private ObjectStateEnum menmState = ObjectStateEnum.adStateClosed;
-        private EditModeEnum menmEdit = EditModeEnum.adEditNone;
-        private object[] mobjOriginal;
-        private string mstrSort = "";
-        private object mobjFilter = 0;
+        private bool mblnOpen;
 
         public Recordset() { mobjFields = new Fields(this); }
 
         #region Properties
         public CursorLocationEnum CursorLocation { get; set; } = CursorLocationEnum.adUseServer;
-        public CursorTypeEnum CursorType { get; set; } = CursorTypeEnum.adOpenForwardOnly;
         public LockTypeEnum LockType { get; set; } = LockTypeEnum.adLockReadOnly;
-        public int State => (int)menmState;
-        public EditModeEnum EditMode => menmEdit;
-        public object Source { get; private set; } = "";
+        public int State => (int)(mblnOpen ? ObjectStateEnum.adStateOpen : ObjectStateEnum.adStateClosed);
         public Fields Fields => mobjFields;
 
-        /// <summary>Default member: rs("Field") is rs.Fields("Field").</summary>
-        public Field this[object Index] => mobjFields[Index];
+        public bool BOF { get { CheckOpen(); return mobjRows.Count == 0 || mintPos < 0; } }
+        public bool EOF { get { CheckOpen(); return mobjRows.Count == 0 || mintPos >= mobjRows.Count; } }
+        public int RecordCount { get { CheckOpen(); return mobjRows.Count; } }
 
-        public bool BOF { get { CheckOpen(); return mobjView.Count == 0 || mintPos < 0; } }
-        public bool EOF { get { CheckOpen(); return mobjView.Count == 0 || mintPos >= mobjView.Count; } }
-        public int RecordCount { get { CheckOpen(); return mobjView.Count; } }
-
-        public int AbsolutePosition
-        {
-            get
-            {
-                CheckOpen();
-                if (mobjView.Count == 0) return (int)PositionEnum.adPosUnknown;
-                if (mintPos < 0) return (int)PositionEnum.adPosBOF;
-                if (mintPos >= mobjView.Count) return (int)PositionEnum.adPosEOF;
-                return mintPos + 1;
-            }
-            set
-            {
-                CheckOpen();
-                if (value < 1 || value > mobjView.Count) throw AdoErr.Make(3001, "Arguments are of the wrong type, are out of acceptable range, or are in conflict with one another.");
-                Leave();
-                mintPos = value - 1;
-            }
-        }
-
-        public object Bookmark
-        {
-            get { CheckOpen(); if (!HasCurrent) throw AdoErr.NoCurrent(); return mobjView[mintPos]; }
-            set
-            {
-                CheckOpen();
-                int i = value is DataRow r ? mobjView.IndexOf(r) : -1;
-                if (i < 0) throw AdoErr.Make(3001, "Arguments are of the wrong type, are out of acceptable range, or are in conflict with one another.");
-                Leave();
-                mintPos = i;
-            }
-        }
-
-        /// <summary>"Field [ASC|DESC], ..." orders the rows; "" restores the original order.</summary>
-        public string Sort
-        {
-            get => mstrSort;
-            set
-            {
-                CheckOpen();
-                mstrSort = value ?? "";
-                Rebuild();
-            }
-        }
-
-        /// <summary>A criteria string ("Field = 'x' AND ...") or adFilterNone.</summary>
-        public object Filter
-        {
-            get => mobjFilter;
-            set
-            {
-                CheckOpen();
-                mobjFilter = AdoErr.IsMissing(value) ? 0 : value;
-                Rebuild();
-            }
-        }
-
-        private bool HasCurrent => !mblnCurDeleted && mintPos >= 0 && mintPos < mobjView.Count;
+        private bool HasCurrent => mintPos >= 0 && mintPos < mobjRows.Count;
         #endregion
 
         #region Open / Close
@@ -128,13 +58,12 @@ namespace ADODB
         public void Open(object Source = null, object ActiveConnection = null, CursorTypeEnum CursorType = CursorTypeEnum.adOpenUnspecified,
                          LockTypeEnum LockType = LockTypeEnum.adLockUnspecified, int Options = -1)
         {
-            if (menmState == ObjectStateEnum.adStateOpen) throw AdoErr.Make(3705, "Operation is not allowed when the object is open.");
+            if (mblnOpen) throw AdoErr.Make(3705, "Operation is not allowed when the object is open.");
             if (!AdoErr.IsMissing(Source) && !(Source is string s && s == ""))
                 throw AdoErr.Make(3709, "The stand-in opens only recordsets without a source (fields appended, then Open).");
             if (FieldList.Count == 0) throw AdoErr.Make(3001, "Arguments are of the wrong type, are out of acceptable range, or are in conflict with one another.");
-            if (CursorType != CursorTypeEnum.adOpenUnspecified) this.CursorType = CursorType;
             if (LockType != LockTypeEnum.adLockUnspecified) this.LockType = LockType;
-            menmState = ObjectStateEnum.adStateOpen;
+            mblnOpen = true;
             mintPos = -1;
         }
 
@@ -146,25 +75,23 @@ namespace ADODB
                 var row = mobjTable.NewRow();
                 for (int i = 0; i < vals.Length && i < FieldList.Count; i++) row[i] = FieldList[i].Convert(vals[i]);
                 mobjTable.Rows.Add(row);
-                mobjAll.Add(row);
+                mobjRows.Add(row);
             }
-            Rebuild();
+            mintPos = mobjRows.Count == 0 ? -1 : 0;
         }
 
         public void Close()
         {
             CheckOpen();
-            menmState = ObjectStateEnum.adStateClosed;
+            mblnOpen = false;
             mobjTable.Rows.Clear();
-            mobjAll.Clear();
-            mobjView.Clear();
+            mobjRows.Clear();
             mintPos = -1;
-            menmEdit = EditModeEnum.adEditNone;
         }
 
         internal void AppendField(Field f)
         {
-            if (menmState == ObjectStateEnum.adStateOpen) throw AdoErr.NotAllowed();
+            if (mblnOpen) throw AdoErr.Make(3219, "Operation is not allowed in this context.");
             if (FieldList.Any(x => string.Equals(x.Name, f.Name, StringComparison.OrdinalIgnoreCase)))
                 throw AdoErr.Make(3367, "Object is already in collection. Cannot append.");
             f.Index = FieldList.Count;
@@ -176,197 +103,66 @@ namespace ADODB
         #region Navigation
         public void MoveFirst()
         {
-            CheckOpen(); Leave();
-            if (mobjView.Count == 0) throw AdoErr.NoCurrent();
-            mblnCurDeleted = false;
+            CheckOpen();
+            if (mobjRows.Count == 0) throw AdoErr.NoCurrent();
             mintPos = 0;
         }
 
         public void MoveLast()
         {
-            CheckOpen(); Leave();
-            if (mobjView.Count == 0) throw AdoErr.NoCurrent();
-            mblnCurDeleted = false;
-            mintPos = mobjView.Count - 1;
+            CheckOpen();
+            if (mobjRows.Count == 0) throw AdoErr.NoCurrent();
+            mintPos = mobjRows.Count - 1;
         }
 
         public void MoveNext()
         {
-            CheckOpen(); Leave();
-            if (mblnCurDeleted) { mblnCurDeleted = false; return; }
+            CheckOpen();
             if (EOF) throw AdoErr.NoCurrent();
             mintPos++;
         }
 
-        public void MovePrevious()
+        public void Move(int NumRecords)
         {
-            CheckOpen(); Leave();
-            if (mblnCurDeleted) { mblnCurDeleted = false; mintPos--; return; }
-            if (BOF) throw AdoErr.NoCurrent();
-            mintPos--;
-        }
-
-        public void Move(int NumRecords, object Start = null)
-        {
-            CheckOpen(); Leave();
-            int from = mintPos;
-            if (!AdoErr.IsMissing(Start))
-            {
-                if (Start is DataRow r) from = mobjView.IndexOf(r);
-                else if (Convert.ToInt32(Start) == (int)BookmarkEnum.adBookmarkFirst) from = 0;
-                else if (Convert.ToInt32(Start) == (int)BookmarkEnum.adBookmarkLast) from = mobjView.Count - 1;
-            }
-            else if (mblnCurDeleted) from = mintPos - 1;
-            else if ((EOF && NumRecords > 0) || (BOF && NumRecords < 0) || mobjView.Count == 0) throw AdoErr.NoCurrent();
-            mblnCurDeleted = false;
-            int np = from + NumRecords;
-            mintPos = np < 0 ? -1 : (np > mobjView.Count ? mobjView.Count : np);
-        }
-
-        private void Leave()
-        {
-            menmEdit = EditModeEnum.adEditNone;
-            mobjOriginal = null;
+            CheckOpen();
+            if ((EOF && NumRecords > 0) || (BOF && NumRecords < 0) || mobjRows.Count == 0) throw AdoErr.NoCurrent();
+            int np = mintPos + NumRecords;
+            mintPos = np < 0 ? -1 : (np > mobjRows.Count ? mobjRows.Count : np);
         }
         #endregion
 
         #region Editing
+        /// <summary>Adds an empty row and makes it the current one; values written to its fields go to it at once.</summary>
         public void AddNew(object FieldList = null, object Values = null)
         {
             CheckOpen();
-            if (LockType == LockTypeEnum.adLockReadOnly) throw AdoErr.Make(3251, "Current Recordset does not support updating. This may be a limitation of the provider, or of the selected locktype.");
-            Leave();
             var row = mobjTable.NewRow();
             mobjTable.Rows.Add(row);
-            mobjAll.Add(row);
-            mobjView.Add(row);
-            mintPos = mobjView.Count - 1;
-            mblnCurDeleted = false;
-            menmEdit = EditModeEnum.adEditAdd;
-            if (!AdoErr.IsMissing(FieldList)) Update(FieldList, Values);
+            mobjRows.Add(row);
+            mintPos = mobjRows.Count - 1;
         }
 
-        public void Update(object Fields = null, object Values = null)
-        {
-            CheckOpen();
-            if (!AdoErr.IsMissing(Fields))
-            {
-                if (Fields is Array names && Values is Array vals)
-                    for (int i = 0; i < names.Length; i++) this.Fields[names.GetValue(i)].Value = vals.GetValue(i);
-                else this.Fields[Fields].Value = Values;
-            }
-            Leave();
-        }
-
-        public void UpdateBatch(AffectEnum AffectRecords = AffectEnum.adAffectAll) => Leave();
-
-        public void CancelUpdate()
-        {
-            CheckOpen();
-            if (menmEdit == EditModeEnum.adEditAdd)
-            {
-                var row = mobjView[mintPos];
-                mobjView.RemoveAt(mintPos);
-                mobjAll.Remove(row);
-                mobjTable.Rows.Remove(row);
-                mintPos = mobjView.Count - 1;
-            }
-            else if (menmEdit == EditModeEnum.adEditInProgress && mobjOriginal != null)
-            {
-                var row = mobjView[mintPos];
-                for (int i = 0; i < mobjOriginal.Length; i++) row[i] = mobjOriginal[i];
-            }
-            Leave();
-        }
-
-        public void Delete(AffectEnum AffectRecords = AffectEnum.adAffectCurrent)
-        {
-            CheckOpen();
-            if (!HasCurrent) throw AdoErr.NoCurrent();
-            Leave();
-            var row = mobjView[mintPos];
-            mobjView.RemoveAt(mintPos);
-            mobjAll.Remove(row);
-            mobjTable.Rows.Remove(row);
-            mblnCurDeleted = true;
-        }
+        /// <summary>Values are written to the current row as they are set, so there is nothing left to save.</summary>
+        public void Update(object Fields = null, object Values = null) => CheckOpen();
 
         internal object GetValue(int i)
         {
             CheckOpen();
             if (!HasCurrent) throw AdoErr.NoCurrent();
-            return mobjView[mintPos][i];
+            return mobjRows[mintPos][i];
         }
 
         internal void SetValue(int i, object value)
         {
             CheckOpen();
             if (!HasCurrent) throw AdoErr.NoCurrent();
-            var row = mobjView[mintPos];
-            if (menmEdit == EditModeEnum.adEditNone)
-            {
-                mobjOriginal = row.ItemArray;
-                menmEdit = EditModeEnum.adEditInProgress;
-            }
-            row[i] = FieldList[i].Convert(value);
-        }
-        #endregion
-
-        #region Sort, Filter, Find
-        private void Rebuild()
-        {
-            Leave();
-            IEnumerable<DataRow> rows = mobjAll;
-            string filter = mobjFilter is string s ? s : "";
-            try
-            {
-                if (filter != "" || mstrSort != "")
-                {
-                    var chosen = mobjTable.Select(filter, mstrSort);
-                    rows = mstrSort != "" ? chosen : mobjAll.Intersect(chosen);
-                }
-                mobjView = rows.ToList();
-            }
-            catch (Exception ex) when (ex is EvaluateException || ex is SyntaxErrorException || ex is IndexOutOfRangeException || ex is InvalidExpressionException)
-            {
-                throw AdoErr.Make(3001, "Arguments are of the wrong type, are out of acceptable range, or are in conflict with one another. (" + ex.Message + ")");
-            }
-            mblnCurDeleted = false;
-            mintPos = mobjView.Count == 0 ? -1 : 0;
-        }
-
-        /// <summary>Moves to the next row meeting a one-field criterion; EOF (or BOF backwards) when none does.</summary>
-        public void Find(string Criteria, int SkipRecords = 0, SearchDirectionEnum SearchDirection = SearchDirectionEnum.adSearchForward, object Start = null)
-        {
-            CheckOpen();
-            HashSet<DataRow> match;
-            try { match = new HashSet<DataRow>(mobjTable.Select(Criteria)); }
-            catch (Exception ex) when (ex is EvaluateException || ex is SyntaxErrorException || ex is InvalidExpressionException)
-            {
-                throw AdoErr.Make(3001, "Arguments are of the wrong type, are out of acceptable range, or are in conflict with one another. (" + ex.Message + ")");
-            }
-            int step = SearchDirection == SearchDirectionEnum.adSearchBackward ? -1 : 1;
-            int from = mintPos;
-            if (!AdoErr.IsMissing(Start))
-            {
-                if (Start is DataRow r) from = mobjView.IndexOf(r);
-                else if (Convert.ToInt32(Start) == (int)BookmarkEnum.adBookmarkFirst) from = 0;
-                else if (Convert.ToInt32(Start) == (int)BookmarkEnum.adBookmarkLast) from = mobjView.Count - 1;
-            }
-            Leave();
-            mblnCurDeleted = false;
-            for (int i = from + SkipRecords * step; i >= 0 && i < mobjView.Count; i += step)
-            {
-                if (i < 0) continue;
-                if (match.Contains(mobjView[i])) { mintPos = i; return; }
-            }
-            mintPos = step > 0 ? mobjView.Count : -1;
+            mobjRows[mintPos][i] = FieldList[i].Convert(value);
         }
         #endregion
 
         private void CheckOpen()
         {
-            if (menmState != ObjectStateEnum.adStateOpen) throw AdoErr.Closed();
+            if (!mblnOpen) throw AdoErr.Closed();
         }
     }
 
@@ -396,53 +192,31 @@ namespace ADODB
         }
 
         public void Append(string Name, DataTypeEnum Type, int DefinedSize = 0, FieldAttributeEnum Attrib = FieldAttributeEnum.adFldUnspecified, object FieldValue = null)
-            => mobjRs.AppendField(new Field(mobjRs, Name, Type, DefinedSize, Attrib));
+            => mobjRs.AppendField(new Field(mobjRs, Name, Type));
 
-        public void Refresh() { }
         public IEnumerator GetEnumerator() => mobjRs.FieldList.ToArray().GetEnumerator();
     }
 
     /// <summary>A recordset field. VB reads its Value through IConvertible (CStr(fld), ...).</summary>
-    public class Field : IConvertible
+    public class Field : StandIns.ConvertibleValue
     {
         private readonly Recordset mobjRs;
         internal int Index;
 
-        internal Field(Recordset rs, string name, DataTypeEnum type, int size, FieldAttributeEnum attrib)
+        internal Field(Recordset rs, string name, DataTypeEnum type)
         {
             mobjRs = rs;
             Name = name;
             Type = type;
-            DefinedSize = size;
-            Attributes = attrib == FieldAttributeEnum.adFldUnspecified ? (int)(FieldAttributeEnum.adFldUpdatable | FieldAttributeEnum.adFldIsNullable | FieldAttributeEnum.adFldMayBeNull) : (int)attrib;
         }
 
         public string Name { get; }
         public DataTypeEnum Type { get; }
-        public int DefinedSize { get; }
-        public int Attributes { get; }
-        public byte Precision => 0;
-        public byte NumericScale => 0;
 
-        public object Value
+        public override object Value
         {
             get => mobjRs.GetValue(Index);
             set => mobjRs.SetValue(Index, value);
-        }
-
-        public object OriginalValue => Value;
-        public object UnderlyingValue => Value;
-
-        public int ActualSize
-        {
-            get
-            {
-                object v = Value;
-                if (v is DBNull) return 0;
-                if (v is string s) return s.Length;
-                if (v is byte[] b) return b.Length;
-                return DefinedSize;
-            }
         }
 
         internal Type ClrType
@@ -495,26 +269,5 @@ namespace ADODB
         }
 
         public override string ToString() => System.Convert.ToString(Value, CultureInfo.CurrentCulture);
-
-        #region IConvertible (VB reads the Value through it)
-        private IConvertible V => Value as IConvertible;
-        TypeCode IConvertible.GetTypeCode() => Value is DBNull ? TypeCode.DBNull : (V?.GetTypeCode() ?? TypeCode.Object);
-        bool IConvertible.ToBoolean(IFormatProvider p) => V.ToBoolean(p);
-        byte IConvertible.ToByte(IFormatProvider p) => V.ToByte(p);
-        char IConvertible.ToChar(IFormatProvider p) => V.ToChar(p);
-        DateTime IConvertible.ToDateTime(IFormatProvider p) => V.ToDateTime(p);
-        decimal IConvertible.ToDecimal(IFormatProvider p) => V.ToDecimal(p);
-        double IConvertible.ToDouble(IFormatProvider p) => V.ToDouble(p);
-        short IConvertible.ToInt16(IFormatProvider p) => V.ToInt16(p);
-        int IConvertible.ToInt32(IFormatProvider p) => V.ToInt32(p);
-        long IConvertible.ToInt64(IFormatProvider p) => V.ToInt64(p);
-        sbyte IConvertible.ToSByte(IFormatProvider p) => V.ToSByte(p);
-        float IConvertible.ToSingle(IFormatProvider p) => V.ToSingle(p);
-        string IConvertible.ToString(IFormatProvider p) => V?.ToString(p) ?? "";
-        object IConvertible.ToType(Type t, IFormatProvider p) => V.ToType(t, p);
-        ushort IConvertible.ToUInt16(IFormatProvider p) => V.ToUInt16(p);
-        uint IConvertible.ToUInt32(IFormatProvider p) => V.ToUInt32(p);
-        ulong IConvertible.ToUInt64(IFormatProvider p) => V.ToUInt64(p);
-        #endregion
     }
 }

@@ -34,7 +34,8 @@ namespace DAO
         private Database(Workspace ws, string path, string connect, bool readOnly)
         {
             mobjWorkspace = ws;
-            mstrPath = path;
+            // SQLite opens the file natively, where MONO_IOMAP does not map Windows separators.
+            mstrPath = Path.DirectorySeparatorChar == '/' ? path.Replace('\\', '/') : path;
             Connect = connect;
             mblnReadOnly = readOnly;
         }
@@ -121,9 +122,7 @@ namespace DAO
         public string Name => mstrPath;
         public string Connect { get; set; }
         public bool Updatable => !mblnReadOnly;
-        public int RecordsAffected { get; private set; }
         public string Version => "4.0";
-        public int QueryTimeout { get; set; } = 60;
         public TableDefs TableDefs { get { Check(); return new TableDefs(this); } }
         public Properties Properties { get { Check(); return mobjProperties ?? (mobjProperties = new Properties(this, "db")); } }
         public Recordsets Recordsets => new Recordsets(OpenSets);
@@ -190,24 +189,13 @@ namespace DAO
             if (mblnReadOnly) throw DaoErr.ReadOnly();
             try
             {
-                RecordsAffected = Exec(sql);
+                Exec(sql);
                 NormalizeDates(t, f);
             }
             catch (Exception ex) when (!(ex is System.Runtime.InteropServices.COMException))
             {
                 throw DaoErr.FromSqlite(ex, sql);
             }
-        }
-
-        public TableDef CreateTableDef(object Name = null, object Attributes = null, object SourceTableName = null, object Connect = null)
-        {
-            Check();
-            var tdf = new TableDef();
-            if (!JetSql.IsMissing(Name)) tdf.Name = Name.ToString();
-            tdf.Attributes = JetSql.Opt(Attributes, 0);
-            if (!JetSql.IsMissing(SourceTableName)) tdf.SourceTableName = SourceTableName.ToString();
-            if (!JetSql.IsMissing(Connect)) tdf.Connect = Connect.ToString();
-            return tdf;
         }
 
         public QueryDef CreateQueryDef(object Name = null, object SQLText = null)

@@ -1,4 +1,4 @@
-// Stand-in for the DAO COM library: DBEngine, Workspace(s), Database(s) collection, Error(s).
+// Stand-in for the DAO COM library: DBEngine, Workspace, Database(s) collection, Error(s).
 // A database is an SQLite file at the path the caller names (.mdb, .fsp, ...).
 using System;
 using System.Collections;
@@ -12,30 +12,17 @@ namespace DAO
     public class DBEngine
     {
         internal static readonly List<Error> LastErrors = new List<Error>();
-        private readonly Workspaces mobjWorkspaces;
+        private readonly Workspace mobjDefaultWorkspace;
 
         public DBEngine()
         {
-            mobjWorkspaces = new Workspaces();
-            mobjWorkspaces.Items.Add(new Workspace(this, "#Default Workspace#", "admin", WorkspaceTypeEnum.dbUseJet));
+            mobjDefaultWorkspace = new Workspace(this, "#Default Workspace#", "admin", WorkspaceTypeEnum.dbUseJet);
         }
 
-        public Workspaces Workspaces => mobjWorkspaces;
         public Errors Errors => new Errors(LastErrors);
         public string Version => "3.6";
-        public string SystemDB { get; set; } = "";
-        public string DefaultUser { get; set; } = "admin";
-        public string DefaultPassword { get; set; } = "";
 
-        private Workspace DefaultWorkspace
-        {
-            get
-            {
-                if (mobjWorkspaces.Items.Count == 0)
-                    mobjWorkspaces.Items.Add(new Workspace(this, "#Default Workspace#", "admin", WorkspaceTypeEnum.dbUseJet));
-                return mobjWorkspaces.Items[0];
-            }
-        }
+        private Workspace DefaultWorkspace => mobjDefaultWorkspace;
 
         public Workspace CreateWorkspace(string Name, string UserName, string Password = "", object UseType = null)
         {
@@ -56,7 +43,7 @@ namespace DAO
             var db = Database.Open(DefaultWorkspace, SrcName, false, false, JetSql.IsMissing(SrcLocale) ? "" : SrcLocale.ToString());
             try
             {
-                db.Exec("VACUUM INTO '" + DstName.Replace("'", "''") + "'");
+                db.Exec("VACUUM INTO @p0", DstName);
             }
             finally
             {
@@ -117,16 +104,6 @@ namespace DAO
         }
     }
 
-    public class Workspaces : IEnumerable
-    {
-        internal readonly List<Workspace> Items = new List<Workspace>();
-        public int Count => Items.Count;
-        public Workspace this[object Item] => Collections.Find(Items, Item, w => w.Name);
-        public void Append(object Object) => Items.Add((Workspace)Object);
-        public void Refresh() { }
-        public IEnumerator GetEnumerator() => Items.ToArray().GetEnumerator();
-    }
-
     public class Databases : IEnumerable
     {
         internal readonly List<Database> Items = new List<Database>();
@@ -148,8 +125,6 @@ namespace DAO
         public int Number { get; }
         public string Description { get; }
         public string Source { get; }
-        public int HelpContext => 0;
-        public string HelpFile => "";
     }
 
     public class Errors : IEnumerable

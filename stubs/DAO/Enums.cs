@@ -42,10 +42,4 @@ namespace DAO
         dbFixedField = 1, dbDescending = 1, dbVariableField = 2, dbAutoIncrField = 16,
         dbUpdatableField = 32, dbSystemField = 8192, dbHyperlinkField = 32768
     }
-
-    public enum DatabaseTypeEnum
-    {
-        dbVersion10 = 1, dbEncrypt = 2, dbDecrypt = 4, dbVersion11 = 8, dbVersion20 = 16,
-        dbVersion30 = 32, dbVersion40 = 64
-    }
 }

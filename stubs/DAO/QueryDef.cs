@@ -24,7 +24,6 @@ namespace DAO
         public string Name { get; set; }
         public string SQL { get; set; }
         public Parameters Parameters => mobjParameters;
-        public int RecordsAffected { get; private set; }
         public bool Updatable => true;
 
         public Recordset OpenRecordset(object Type = null, object Options = null, object LockEdit = null)
@@ -40,7 +39,7 @@ namespace DAO
             string sql = JetSql.Translate(SQL, Args().Keys);
             try
             {
-                using (var cmd = mobjDb.Cmd(sql, Args())) RecordsAffected = cmd.ExecuteNonQuery();
+                using (var cmd = mobjDb.Cmd(sql, Args())) cmd.ExecuteNonQuery();
             }
             catch (Exception ex) when (!(ex is System.Runtime.InteropServices.COMException))
             {

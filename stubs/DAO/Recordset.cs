@@ -212,7 +212,6 @@ namespace DAO
         public bool NoMatch { get; private set; }
         public string Filter { get; set; } = "";
         public string Sort { get; set; } = "";
-        public bool LockEdits { get; set; } = true;
         public short EditMode => (short)menmEdit;
         public Fields Fields { get { Check(); return new Fields(this); } }
 
@@ -427,13 +426,6 @@ namespace DAO
             Leave();
         }
 
-        public void CancelUpdate(object UpdateType = null)
-        {
-            Check();
-            if (menmEdit == EditModeEnum.dbEditNone) throw DaoErr.Make(3020, "Update or CancelUpdate without AddNew or Edit.");
-            Leave();
-        }
-
         /// <summary>Deletes the current record; it stays current (deleted) until the next move.</summary>
         public void Delete()
         {
@@ -577,7 +569,6 @@ namespace DAO
         }
 
         public void FindFirst(string Criteria) => Find(Criteria, 0, 1);
-        public void FindLast(string Criteria) { Check(); Find(Criteria, RowList.Count - 1, -1); }
         public void FindNext(string Criteria) { Check(); Find(Criteria, mblnCurDeleted ? mintPos : Math.Max(mintPos + 1, 0), 1); }
         public void FindPrevious(string Criteria) { Check(); Find(Criteria, Math.Min(mintPos - 1, RowList.Count - 1), -1); }
 

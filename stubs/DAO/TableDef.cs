@@ -105,9 +105,6 @@ namespace DAO
 
         public int Attributes { get; set; }
         public string Connect { get; set; } = "";
-        public string SourceTableName { get; set; } = "";
-        public string ValidationRule { get; set; } = "";
-        public string ValidationText { get; set; } = "";
         public bool Updatable => Db == null || !Db.IsReadOnly;
 
         public int RecordCount
@@ -253,7 +250,7 @@ namespace DAO
     /// of a recordset, whose Value is the current record's. Reads of the Value convert like VB
     /// default-member access (CStr(fld), fld &amp; "", ...) through IConvertible.
     /// </summary>
-    public class Field : IConvertible
+    public class Field : StandIns.ConvertibleValue
     {
         private string mstrName = "";
         private short mintType = (short)DataTypeEnum.dbText;
@@ -262,7 +259,6 @@ namespace DAO
         private bool mblnAllowZeroLength;
         private bool mblnRequired;
         private object mobjDefault = "";
-        private short mintOrdinal;
         private readonly List<Property> mobjPendingProps = new List<Property>();
         private Database mobjDb;
         private string mstrTable;
@@ -280,7 +276,6 @@ namespace DAO
                 mintSize = JetSql.FixedSize(c.Type, c.Size),
                 mintAttributes = c.AutoIncr ? (int)FieldAttributeEnum.dbAutoIncrField | (int)FieldAttributeEnum.dbFixedField
                                  : (c.Type == DataTypeEnum.dbText || c.Type == DataTypeEnum.dbMemo ? (int)FieldAttributeEnum.dbVariableField : (int)FieldAttributeEnum.dbFixedField),
-                mintOrdinal = (short)ordinal,
                 mblnRequired = c.NotNull && c.Type != DataTypeEnum.dbBoolean,
                 mobjDefault = c.Default ?? "",
                 mobjDb = db,
@@ -304,7 +299,6 @@ namespace DAO
                 mintSize = JetSql.FixedSize(c.Type, c.Size),
                 mintAttributes = c.AutoIncr ? (int)FieldAttributeEnum.dbAutoIncrField | (int)FieldAttributeEnum.dbFixedField
                                  : (c.SourceField != null ? (int)FieldAttributeEnum.dbUpdatableField : 0),
-                mintOrdinal = (short)index,
                 Rs = rs,
                 Index = index
             };
@@ -381,13 +375,6 @@ namespace DAO
             set => mobjDefault = value;
         }
 
-        public short OrdinalPosition
-        {
-            get => mintOrdinal;
-            set => mintOrdinal = value;
-        }
-
-        public string SourceField => Rs != null ? Rs.Data.Cols[Index].SourceField ?? "" : mstrName;
         public string SourceTable => Rs != null ? Rs.Data.Cols[Index].SourceTable ?? "" : mstrTable ?? "";
 
         /// <summary>True when a value may be written through this field now.</summary>
@@ -401,7 +388,7 @@ namespace DAO
             }
         }
 
-        public object Value
+        public override object Value
         {
             get
             {
@@ -457,27 +444,6 @@ namespace DAO
         }
 
         public override string ToString() => Rs != null ? Convert.ToString(Value, CultureInfo.CurrentCulture) : mstrName;
-
-        #region IConvertible (VB reads the Value through it)
-        private IConvertible V => Value as IConvertible;
-        TypeCode IConvertible.GetTypeCode() => Value is DBNull ? TypeCode.DBNull : (V?.GetTypeCode() ?? TypeCode.Object);
-        bool IConvertible.ToBoolean(IFormatProvider p) => V.ToBoolean(p);
-        byte IConvertible.ToByte(IFormatProvider p) => V.ToByte(p);
-        char IConvertible.ToChar(IFormatProvider p) => V.ToChar(p);
-        DateTime IConvertible.ToDateTime(IFormatProvider p) => V.ToDateTime(p);
-        decimal IConvertible.ToDecimal(IFormatProvider p) => V.ToDecimal(p);
-        double IConvertible.ToDouble(IFormatProvider p) => V.ToDouble(p);
-        short IConvertible.ToInt16(IFormatProvider p) => V.ToInt16(p);
-        int IConvertible.ToInt32(IFormatProvider p) => V.ToInt32(p);
-        long IConvertible.ToInt64(IFormatProvider p) => V.ToInt64(p);
-        sbyte IConvertible.ToSByte(IFormatProvider p) => V.ToSByte(p);
-        float IConvertible.ToSingle(IFormatProvider p) => V.ToSingle(p);
-        string IConvertible.ToString(IFormatProvider p) => V?.ToString(p) ?? "";
-        object IConvertible.ToType(Type t, IFormatProvider p) => V.ToType(t, p);
-        ushort IConvertible.ToUInt16(IFormatProvider p) => V.ToUInt16(p);
-        uint IConvertible.ToUInt32(IFormatProvider p) => V.ToUInt32(p);
-        ulong IConvertible.ToUInt64(IFormatProvider p) => V.ToUInt64(p);
-        #endregion
     }
 
     public class Property

@@ -260,7 +260,7 @@ namespace mshtml
         public IHTMLWindow2 parentWindow { get { Live(); return Window; } }
 
         /// <summary>The deepest element at a point of the document's client area, or Nothing.</summary>
-        public IHTMLElement elementFromPoint(int x, int y)
+        internal IHTMLElement elementFromPoint(int x, int y)
         {
             Live();
             return WrapElement(Layout.ElementAt(x, y));

@@ -41,7 +41,6 @@ namespace mshtml
     {
         internal HTMLElementClass Src;
         internal HTMLElementClass From;
-        internal HTMLElementClass To;
         internal string EventType = "";
         internal int DocX, DocY;
         private Point mptScreenOrigin;
@@ -77,7 +76,6 @@ namespace mshtml
             keyCode = s.keyCode;
             button = s.button;
             From = s.From;
-            To = s.To;
             if (s.Src != null)
             {
                 DocX = s.DocX;
@@ -93,7 +91,6 @@ namespace mshtml
         public object returnValue { get; set; }
         public bool cancelBubble { get; set; }
         public IHTMLElement fromElement { get { return From; } }
-        public IHTMLElement toElement { get { return To; } }
         public int keyCode { get; set; }
         public int button { get; internal set; }
         public string type { get { return EventType; } }
@@ -197,7 +194,6 @@ namespace mshtml
             {
                 Rectangle r = objOld.Rect;
                 HTMLEventObjClass e = HTMLEventObjClass.Mouse(objOld, "focusout", 0, r.X, r.Y);
-                e.To = objNew;
                 Fire(objOld, e);
                 Fire(objOld, HTMLEventObjClass.Mouse(objOld, "blur", 0, r.X, r.Y));
             }

@@ -42,11 +42,8 @@ namespace SHDocVw
     public delegate void DWebBrowserEvents2_DownloadBeginEventHandler();
     public delegate void DWebBrowserEvents2_DownloadCompleteEventHandler();
     public delegate void DWebBrowserEvents2_ProgressChangeEventHandler(int Progress, int ProgressMax);
-    public delegate void DWebBrowserEvents2_TitleChangeEventHandler(string Text);
     public delegate void DWebBrowserEvents2_FileDownloadEventHandler(bool ActiveDocument, ref bool Cancel);
     public delegate void DWebBrowserEvents2_NewWindow2EventHandler(ref object ppDisp, ref bool Cancel);
-    public delegate void DWebBrowserEvents2_OnQuitEventHandler();
-    public delegate void DWebBrowserEvents2_OnVisibleEventHandler(bool Visible);
 
     /// <summary>A browser's events as plain .NET events (IE raises them through connection points).</summary>
     public interface DWebBrowserEvents2_Event
@@ -57,11 +54,8 @@ namespace SHDocVw
         event DWebBrowserEvents2_DownloadBeginEventHandler DownloadBegin;
         event DWebBrowserEvents2_DownloadCompleteEventHandler DownloadComplete;
         event DWebBrowserEvents2_ProgressChangeEventHandler ProgressChange;
-        event DWebBrowserEvents2_TitleChangeEventHandler TitleChange;
         event DWebBrowserEvents2_FileDownloadEventHandler FileDownload;
         event DWebBrowserEvents2_NewWindow2EventHandler NewWindow2;
-        event DWebBrowserEvents2_OnQuitEventHandler OnQuit;
-        event DWebBrowserEvents2_OnVisibleEventHandler OnVisible;
     }
 
     public interface IWebBrowser2
@@ -137,11 +131,8 @@ namespace SHDocVw
         public event DWebBrowserEvents2_DownloadBeginEventHandler DownloadBegin;
         public event DWebBrowserEvents2_DownloadCompleteEventHandler DownloadComplete;
         public event DWebBrowserEvents2_ProgressChangeEventHandler ProgressChange;
-        public event DWebBrowserEvents2_TitleChangeEventHandler TitleChange;
         public event DWebBrowserEvents2_FileDownloadEventHandler FileDownload;
         public event DWebBrowserEvents2_NewWindow2EventHandler NewWindow2;
-        public event DWebBrowserEvents2_OnQuitEventHandler OnQuit;
-        public event DWebBrowserEvents2_OnVisibleEventHandler OnVisible;
 
         public InternetExplorer()
         {
@@ -183,7 +174,6 @@ namespace SHDocVw
         internal void OnTitleChanged()
         {
             mobjForm.ShowPage();
-            if (TitleChange != null) TitleChange(Doc.title != "" ? Doc.title : Doc.Url);
         }
         #endregion
 
@@ -340,7 +330,6 @@ namespace SHDocVw
         internal void Closed()
         {
             if (mblnQuit) return;
-            if (OnQuit != null) OnQuit();
             mblnQuit = true;
             Doc.Disconnect(HTMLDocumentClass.RPC_E_DISCONNECTED);
             ShellWindows.Revoke(this);
@@ -392,7 +381,6 @@ namespace SHDocVw
                 Live();
                 if (value == mobjForm.FrameVisible) return;
                 IEHost.Invoke(() => { mobjForm.Visible = value; return true; });
-                if (OnVisible != null) OnVisible(value);
             }
         }
 

@@ -1,5 +1,5 @@
 // Stand-in for the MSScriptControl COM library (Microsoft Script Control). Eval hands VBScript
-// expressions to Flee (see VbsExpression); ExecuteStatement and AddCode run assignments
+// expressions to Flee (see VbsExpression); ExecuteStatement runs assignments
 // ("x = expr", "obj.Prop = expr") and calls ("obj.Method a, b") and nothing else: any other
 // VBScript statement raises the Error event with a script error, as a failing script does.
 // ScriptControl is the interface VB declares (WithEvents ... As MSScriptControl.ScriptControl,
@@ -19,10 +19,7 @@ namespace MSScriptControl
     public interface IScriptError
     {
         int Number { get; }
-        string Source { get; }
         string Description { get; }
-        string HelpFile { get; }
-        int HelpContext { get; }
         string Text { get; }
         int Line { get; }
         int Column { get; }
@@ -32,24 +29,17 @@ namespace MSScriptControl
     public interface IScriptControl
     {
         string Language { get; set; }
-        int Timeout { get; set; }
-        bool AllowUI { get; set; }
-        bool UseSafeSubset { get; set; }
         IScriptError Error { get; }
         void AddObject(string Name, object Object, bool AddMembers = false);
-        void Reset();
-        void AddCode(string Code);
         object Eval(string Expression);
         void ExecuteStatement(string Statement);
     }
 
     public delegate void DScriptControlSource_ErrorEventHandler();
-    public delegate void DScriptControlSource_TimeoutEventHandler();
 
     public interface DScriptControlSource_Event
     {
         event DScriptControlSource_ErrorEventHandler Error;
-        event DScriptControlSource_TimeoutEventHandler Timeout;
     }
 
     [ComImport, Guid("3C1A7F52-9B0E-4F6D-A8E2-5D7C19B04E61"), CoClass(typeof(ScriptControlClass))]
@@ -60,20 +50,17 @@ namespace MSScriptControl
     internal sealed class ScriptError : IScriptError
     {
         public int Number { get; private set; }
-        public string Source { get; private set; } = "";
         public string Description { get; private set; } = "";
-        public string HelpFile => "";
-        public int HelpContext => 0;
         public string Text { get; private set; } = "";
         public int Line { get; private set; }
         public int Column { get; private set; }
 
-        internal void Set(int number, string source, string description, string text, int line, int column)
+        internal void Set(int number, string description, string text, int line, int column)
         {
-            Number = number; Source = source; Description = description; Text = text; Line = line; Column = column;
+            Number = number; Description = description; Text = text; Line = line; Column = column;
         }
 
-        public void Clear() => Set(0, "", "", "", 0, 0);
+        public void Clear() => Set(0, "", "", 0, 0);
     }
 
     [ProgId("MSScriptControl.ScriptControl")]
@@ -83,12 +70,8 @@ namespace MSScriptControl
         private readonly Dictionary<string, object> mobjVariables = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
         private readonly ScriptError mobjError = new ScriptError();
         private DScriptControlSource_ErrorEventHandler mobjOnError;
-        private DScriptControlSource_TimeoutEventHandler mobjOnTimeout;
 
         public string Language { get; set; } = "";
-        public int Timeout { get; set; } = 10000;
-        public bool AllowUI { get; set; } = true;
-        public bool UseSafeSubset { get; set; }
         public IScriptError Error => mobjError;
 
         event DScriptControlSource_ErrorEventHandler DScriptControlSource_Event.Error
@@ -97,26 +80,11 @@ namespace MSScriptControl
             remove => mobjOnError -= value;
         }
 
-        event DScriptControlSource_TimeoutEventHandler DScriptControlSource_Event.Timeout
-        {
-            add => mobjOnTimeout += value;
-            remove => mobjOnTimeout -= value;
-        }
-
         public void AddObject(string Name, object Object, bool AddMembers = false)
         {
             if (mobjObjects.ContainsKey(Name)) throw new COMException("Specified name is already in use", unchecked((int)0x800A0411));
             mobjObjects[Name] = Object;
         }
-
-        public void Reset()
-        {
-            mobjObjects.Clear();
-            mobjVariables.Clear();
-            mobjError.Clear();
-        }
-
-        public void AddCode(string Code) => ExecuteStatement(Code);
 
         public object Eval(string Expression)
         {
@@ -275,7 +243,7 @@ namespace MSScriptControl
         /// <summary>Records the script error, raises the Error event, then fails the call.</summary>
         private void Fail(int number, string description, string text, int line, int column)
         {
-            mobjError.Set(number, "Microsoft VBScript runtime error", description, text, line, column);
+            mobjError.Set(number, description, text, line, column);
             mobjOnError?.Invoke();
             throw new COMException(description, unchecked((int)0x800A0000) | number);
         }

@@ -1,9 +1,9 @@
 /*
  * Stand-in for the Windows API DLLs (see ftwin32.h): gdi32 and the device-context calls of user32,
- * enough for screenshots and pixels. A window DC reads the screen (the X root window) where the
- * window is; a memory DC draws into its selected bitmap. Bitmaps are libgdiplus bitmaps, which is
- * what Mono's System.Drawing takes as an HBITMAP (Image.FromHbitmap, Bitmap.GetHbitmap), so a
- * captured bitmap goes straight into .NET and back.
+ * enough for pixels and the outlines the parts draw. A window DC reads the screen (the X root
+ * window) where the window is; a memory DC draws into its selected bitmap. Bitmaps are libgdiplus
+ * bitmaps, which is what Mono's System.Drawing takes as an HBITMAP (Bitmap.GetHbitmap), so a
+ * .NET bitmap can be selected into a memory DC.
  */
 #include "ftwin32.h"
 #include <dlfcn.h>
@@ -177,22 +177,6 @@ static uint32_t *capture_screen(int x, int y, int w, int h)
     return px;
 }
 
-static uint32_t *read_bitmap(void *bmp, int x, int y, int w, int h)
-{
-    uint32_t *px = calloc((size_t)w * h, 4);
-    int bw, bh;
-    if (!bmp_size(bmp, &bw, &bh)) return px;
-    int x0 = x < 0 ? 0 : x, y0 = y < 0 ? 0 : y, x1 = x + w > bw ? bw : x + w, y1 = y + h > bh ? bh : y + h;
-    if (x1 <= x0 || y1 <= y0) return px;
-    GpRect r = { x0, y0, x1 - x0, y1 - y0 };
-    GpBitmapData bd;
-    if (gp.Lock(bmp, &r, ImageLockModeRead, PixelFormat32bppARGB, &bd) != 0) return px;
-    for (int j = 0; j < r.Height; j++)
-        memcpy(&px[(size_t)(y0 - y + j) * w + (x0 - x)], (char *)bd.Scan0 + (size_t)j * bd.Stride, (size_t)r.Width * 4);
-    gp.Unlock(bmp, &bd);
-    return px;
-}
-
 static void write_bitmap(void *bmp, int x, int y, int w, int h, const uint32_t *px)
 {
     int bw, bh;
@@ -226,14 +210,6 @@ static void write_window(gdiobj *dc, int x, int y, int w, int h, const uint32_t 
     ft_unlock();
 }
 
-static uint32_t *read_dc(gdiobj *dc, int x, int y, int w, int h)
-{
-    if (dc->kind == K_MEMORY_DC) return read_bitmap(dc->bitmap, x, y, w, h);
-    int ox, oy;
-    dc_origin(dc, &ox, &oy);
-    return capture_screen(ox + x, oy + y, w, h);
-}
-
 static void write_dc(gdiobj *dc, int x, int y, int w, int h, const uint32_t *px)
 {
     if (dc->kind == K_MEMORY_DC) write_bitmap(dc->bitmap, x, y, w, h, px);
@@ -261,8 +237,6 @@ static HANDLE window_dc(HWND hwnd, int whole)
 }
 
 API HANDLE GetDC(HWND hwnd) { return window_dc(hwnd, 0); }
-API HANDLE GetWindowDC(HWND hwnd) { return window_dc(hwnd, 1); }
-API HANDLE GetDCEx(HWND hwnd, HANDLE rgn, DWORD flags) { (void)rgn; return window_dc(hwnd, (flags & 1) != 0); }
 
 API int ReleaseDC(HWND hwnd, HANDLE hdc)
 {
@@ -297,27 +271,6 @@ API BOOL DeleteDC(HANDLE hdc)
     if (!dc || (dc->kind != K_MEMORY_DC && dc->kind != K_WINDOW_DC)) return FALSE;
     dc->kind = K_FREE;
     return TRUE;
-}
-
-API HANDLE CreateCompatibleBitmap(HANDLE hdc, int w, int h)
-{
-    if (!obj(hdc) || w <= 0 || h <= 0 || !gp_load()) { ft_set_error(ERROR_INVALID_PARAMETER); return 0; }
-    void *bmp = NULL;
-    if (gp.CreateFromScan0(w, h, 0, PixelFormat32bppARGB, NULL, &bmp) != 0 || !bmp) return 0;
-    uint32_t *px = malloc((size_t)w * h * 4);
-    for (int i = 0; i < w * h; i++) px[i] = 0xFF000000;
-    write_bitmap(bmp, 0, 0, w, h, px);
-    free(px);
-    return (HANDLE)bmp;
-}
-
-API HANDLE CreateBitmap(int w, int h, UINT planes, UINT bits, const void *data)
-{
-    (void)planes; (void)bits; (void)data;
-    HANDLE dc = CreateCompatibleDC(0);
-    HANDLE bmp = CreateCompatibleBitmap(dc, w, h);
-    DeleteDC(dc);
-    return bmp;
 }
 
 static int bitmap_selected(void *bmp)
@@ -360,31 +313,9 @@ API BOOL DeleteObject(HANDLE h)
     return gp.Dispose(bmp) == 0;
 }
 
-API HANDLE GetStockObject(int i)
-{
-    static HANDLE stock[20];
-    static const COLORREF colors[] = { 0xFFFFFF, 0xC0C0C0, 0x808080, 0x404040, 0x000000, 0, 0xFFFFFF, 0x000000, 0 };
-    if (i < 0 || i > 8) return 0;
-    if (!stock[i]) {
-        HANDLE h = new_obj(i <= 5 ? K_BRUSH : K_PEN);
-        obj(h)->stock = 1;
-        obj(h)->color = colors[i];
-        stock[i] = h;
-    }
-    return stock[i];
-}
-
 API HANDLE CreateSolidBrush(COLORREF c)
 {
     HANDLE h = new_obj(K_BRUSH);
-    if (h) obj(h)->color = c & 0xFFFFFF;
-    return h;
-}
-
-API HANDLE CreatePen(int style, int width, COLORREF c)
-{
-    (void)style; (void)width;
-    HANDLE h = new_obj(K_PEN);
     if (h) obj(h)->color = c & 0xFFFFFF;
     return h;
 }
@@ -403,22 +334,6 @@ API HANDLE GetSysColorBrush(int idx)
     return brushes[idx];
 }
 
-API HANDLE CreateRectRgn(int l, int t, int r, int b)
-{
-    HANDLE h = new_obj(K_REGION);
-    if (h) { obj(h)->rect.left = l; obj(h)->rect.top = t; obj(h)->rect.right = r; obj(h)->rect.bottom = b; }
-    return h;
-}
-
-API int SetROP2(HANDLE hdc, int mode)
-{
-    gdiobj *dc = obj(hdc);
-    if (!dc) return 0;
-    int old = dc->rop2;
-    dc->rop2 = mode;
-    return old;
-}
-
 /* ---- blits and pixels ---------------------------------------------------------------------------- */
 
 #define SRCCOPY 0x00CC0020
@@ -428,62 +343,7 @@ API int SetROP2(HANDLE hdc, int mode)
 #define DSTINVERT 0x00550009
 #define CAPTUREBLT 0x40000000
 
-static BOOL blit(HANDLE hdst, int xd, int yd, int wd, int hd, HANDLE hsrc, int xs, int ys, int ws, int hs, DWORD rop)
-{
-    gdiobj *dst = obj(hdst), *src = obj(hsrc);
-    rop &= ~CAPTUREBLT;
-    if (!dst || wd <= 0 || hd <= 0) { ft_set_error(ERROR_INVALID_PARAMETER); return FALSE; }
-    if (dst->kind == K_MEMORY_DC && !dst->bitmap) return TRUE;   /* the 1x1 default bitmap */
-    uint32_t *px;
-    if (rop == BLACKNESS || rop == WHITENESS) {
-        px = malloc((size_t)wd * hd * 4);
-        for (int i = 0; i < wd * hd; i++) px[i] = rop == BLACKNESS ? 0xFF000000 : 0xFFFFFFFF;
-    } else if (rop == DSTINVERT) {
-        px = read_dc(dst, xd, yd, wd, hd);
-        for (int i = 0; i < wd * hd; i++) px[i] = 0xFF000000 | ~px[i];
-    } else {
-        if (!src) { ft_set_error(ERROR_INVALID_HANDLE); return FALSE; }
-        if (ws <= 0 || hs <= 0) return FALSE;
-        uint32_t *sp = read_dc(src, xs, ys, ws, hs);
-        if (ws == wd && hs == hd) px = sp;
-        else {
-            px = malloc((size_t)wd * hd * 4);
-            for (int j = 0; j < hd; j++)
-                for (int i = 0; i < wd; i++)
-                    px[(size_t)j * wd + i] = sp[(size_t)(j * hs / hd) * ws + (i * ws / wd)];
-            free(sp);
-        }
-        if (rop == NOTSRCCOPY)
-            for (int i = 0; i < wd * hd; i++) px[i] = 0xFF000000 | ~px[i];
-    }
-    write_dc(dst, xd, yd, wd, hd, px);
-    free(px);
-    return TRUE;
-}
-
-API BOOL BitBlt(HANDLE dst, int x, int y, int w, int h, HANDLE src, int xs, int ys, DWORD rop)
-{
-    return blit(dst, x, y, w, h, src, xs, ys, w, h, rop);
-}
-
-API BOOL StretchBlt(HANDLE dst, int x, int y, int w, int h, HANDLE src, int xs, int ys, int ws, int hs, DWORD rop)
-{
-    return blit(dst, x, y, w, h, src, xs, ys, ws, hs, rop);
-}
-
 /* PW_CLIENTONLY (1): only the client area. */
-API BOOL PrintWindow(HWND hwnd, HANDLE hdc, UINT flags)
-{
-    HANDLE src = (flags & 1) ? GetDC(hwnd) : GetWindowDC(hwnd);
-    RECT r;
-    if (!src || !ft_lock()) { if (src) ReleaseDC(hwnd, src); return FALSE; }
-    Window w = ft_xw(hwnd);
-    int ok = ft_root_rect((flags & 1) ? w : ft_frame(w), &r);
-    ft_unlock();
-    BOOL res = ok && blit(hdc, 0, 0, r.right - r.left, r.bottom - r.top, src, 0, 0, r.right - r.left, r.bottom - r.top, SRCCOPY);
-    ReleaseDC(hwnd, src);
-    return res;
-}
 
 #define CLR_INVALID 0xFFFFFFFFu
 
@@ -529,15 +389,6 @@ static void fill(gdiobj *dc, int x, int y, int w, int h, COLORREF c)
     for (int i = 0; i < w * h; i++) px[i] = argb;
     write_dc(dc, x, y, w, h, px);
     free(px);
-}
-
-API int FillRect(HANDLE hdc, const RECT *r, HANDLE brush)
-{
-    gdiobj *dc = obj(hdc), *b = obj(brush);
-    if (!dc || !r) return 0;
-    COLORREF c = b ? b->color : GetSysColor((int)brush - 1);
-    fill(dc, r->left, r->top, r->right - r->left, r->bottom - r->top, c);
-    return 1;
 }
 
 API int FrameRect(HANDLE hdc, const RECT *r, HANDLE brush)
@@ -599,59 +450,3 @@ typedef struct {
 } BITMAPINFOHEADER;
 
 /* 24- and 32-bit BI_RGB rows (bottom-up for a positive height, as on Windows). */
-API int GetDIBits(HANDLE hdc, HANDLE hbm, UINT start, UINT lines, void *bits, BITMAPINFOHEADER *bi, UINT usage)
-{
-    (void)hdc; (void)usage;
-    int w, h;
-    if (!bi || !bmp_size(as_bitmap(hbm), &w, &h)) return 0;
-    if (!bits) {
-        bi->biWidth = w;
-        bi->biHeight = h;
-        bi->biPlanes = 1;
-        if (bi->biBitCount != 24) bi->biBitCount = 32;
-        bi->biCompression = 0;
-        bi->biSizeImage = (DWORD)(((w * bi->biBitCount + 31) / 32) * 4 * h);
-        return h;
-    }
-    if (bi->biBitCount != 32 && bi->biBitCount != 24) return 0;
-    uint32_t *px = read_bitmap(as_bitmap(hbm), 0, 0, w, h);
-    int bpp = bi->biBitCount / 8, stride = ((w * bi->biBitCount + 31) / 32) * 4, done = 0;
-    int bottomup = bi->biHeight > 0;
-    for (UINT k = 0; k < lines && start + k < (UINT)h; k++) {
-        int row = (int)(start + k), src_row = bottomup ? h - 1 - row : row;
-        BYTE *dst = (BYTE *)bits + (size_t)k * stride;
-        for (int i = 0; i < w; i++) {
-            uint32_t p = px[(size_t)src_row * w + i];
-            dst[i * bpp] = p & 0xFF;
-            dst[i * bpp + 1] = (p >> 8) & 0xFF;
-            dst[i * bpp + 2] = (p >> 16) & 0xFF;
-            if (bpp == 4) dst[i * bpp + 3] = 0;
-        }
-        done++;
-    }
-    free(px);
-    return done;
-}
-
-API int GetDeviceCaps(HANDLE hdc, int idx)
-{
-    (void)hdc;
-    Display *d = ft_lock();
-    if (!d) return 0;
-    int s = DefaultScreen(d), r = 0;
-    switch (idx) {
-    case 4: r = DisplayWidthMM(d, s); break;                     /* HORZSIZE */
-    case 6: r = DisplayHeightMM(d, s); break;                    /* VERTSIZE */
-    case 8: case 118: r = DisplayWidth(d, s); break;             /* HORZRES, DESKTOPHORZRES */
-    case 10: case 117: r = DisplayHeight(d, s); break;           /* VERTRES, DESKTOPVERTRES */
-    case 12: r = DefaultDepth(d, s) >= 24 ? 32 : DefaultDepth(d, s); break;   /* BITSPIXEL */
-    case 14: r = 1; break;                                       /* PLANES */
-    case 24: r = -1; break;                                      /* NUMCOLORS */
-    case 38: r = 0x1 | 0x8 | 0x800; break;                       /* RASTERCAPS: BITBLT, BITMAP64, STRETCHBLT */
-    case 88: case 90: r = 96; break;                             /* LOGPIXELSX, LOGPIXELSY */
-    case 116: r = 60; break;                                     /* VREFRESH */
-    default: r = 0; break;
-    }
-    ft_unlock();
-    return r;
-}

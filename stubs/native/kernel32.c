@@ -101,38 +101,12 @@ API BOOL FreeLibrary(HANDLE h)
     return dlclose((void *)h) == 0;
 }
 
-API HANDLE GetModuleHandleA(const char *name)
-{
-    if (!name) return (HANDLE)dlopen(NULL, RTLD_NOW);
-    HANDLE h = load_library(name);
-    if (h) dlclose((void *)h);
-    return h;
-}
-
-API HANDLE GetModuleHandleW(const WCHAR *name) { char *s = ft_w2u(name); HANDLE h = GetModuleHandleA(s); free(s); return h; }
-
 API HANDLE GetCurrentProcess(void) { return (HANDLE)-1; }
-API BOOL CloseHandle(HANDLE h) { return h != 0; }
 
 /* This process is a native process of the host, never a 32-bit one under WOW64. */
 API BOOL IsWow64Process(HANDLE h, BOOL *wow64) { (void)h; if (wow64) *wow64 = FALSE; return TRUE; }
 
 API void Sleep(DWORD ms) { usleep((useconds_t)ms * 1000); }
-
-API DWORD GetTickCount(void)
-{
-    struct timespec ts;
-    clock_gettime(CLOCK_MONOTONIC, &ts);
-    return (DWORD)(ts.tv_sec * 1000 + ts.tv_nsec / 1000000);
-}
-
-API void RtlMoveMemory(void *d, const void *s, size_t n) { memmove(d, s, n); }
-API void CopyMemory(void *d, const void *s, size_t n) { memmove(d, s, n); }
-API void MoveMemory(void *d, const void *s, size_t n) { memmove(d, s, n); }
-API void RtlZeroMemory(void *d, size_t n) { memset(d, 0, n); }
-API void ZeroMemory(void *d, size_t n) { memset(d, 0, n); }
-API void RtlFillMemory(void *d, size_t n, BYTE v) { memset(d, v, n); }
-API void FillMemory(void *d, size_t n, BYTE v) { memset(d, v, n); }
 
 /* ---- directories, drives, locale ------------------------------------------------------------------- */
 
@@ -209,8 +183,6 @@ API DWORD GetUserDefaultLCID(void)
         if (strncmp(n, t[i].prefix, strlen(t[i].prefix)) == 0) return t[i].lcid;
     return 0x0409;
 }
-
-API DWORD GetSystemDefaultLCID(void) { return GetUserDefaultLCID(); }
 
 static int locale_info(DWORD type, char *out, size_t cap)
 {
@@ -332,8 +304,6 @@ API DWORD FormatMessageW(DWORD flags, const void *source, DWORD id, DWORD lang, 
     free(s);
     return n;
 }
-
-API HANDLE LocalFree(HANDLE h) { free((void *)h); return 0; }
 
 /* ---- INI files ------------------------------------------------------------------------------------- */
 
@@ -609,21 +579,6 @@ API BOOL WritePrivateProfileStringW(const WCHAR *section, const WCHAR *key, cons
     return r;
 }
 
-API UINT GetPrivateProfileIntA(const char *section, const char *key, int def, const char *file)
-{
-    char buf[64];
-    if (profile_get(section, key, "", buf, sizeof buf, file) == 0) return (UINT)def;
-    return (UINT)strtol(buf, NULL, 0);
-}
-
-API UINT GetPrivateProfileIntW(const WCHAR *section, const WCHAR *key, int def, const WCHAR *file)
-{
-    char *s = ft_w2u(section), *k = ft_w2u(key), *f = ft_w2u(file);
-    UINT r = GetPrivateProfileIntA(s, k, def, f);
-    free(s); free(k); free(f);
-    return r;
-}
-
 /* ---- advapi32 ---------------------------------------------------------------------------------- */
 
 static const char *user_name(void)
@@ -803,7 +758,6 @@ API UINT GetStateTextW(DWORD bit, WCHAR *buf, UINT max)
 
 /* VARIANT: 8 bytes of type and reserved words, then the value (two pointers wide). */
 API HRESULT VariantClear(void *v) { if (v) memset(v, 0, 8 + 2 * sizeof(void *)); return S_OK; }
-API void VariantInit(void *v) { if (v) memset(v, 0, 8 + 2 * sizeof(void *)); }
 
 /* ---- mpr / uxtheme -------------------------------------------------------------------------------- */
 

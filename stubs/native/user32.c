@@ -333,18 +333,6 @@ API HWND FindWindowExW(HWND parent, HWND after, const WCHAR *cls, const WCHAR *t
     return h;
 }
 
-API BOOL EnumWindows(WNDENUMPROC proc, LPARAM lp)
-{
-    if (!proc || !ft_lock()) return FALSE;
-    wlist l = {0};
-    list_toplevels(&l);
-    ft_unlock();
-    for (int i = 0; i < l.n; i++)
-        if (!proc(l.w[i], lp)) break;
-    free(l.w);
-    return TRUE;
-}
-
 static void list_descendants(Window parent, wlist *out)
 {
     wlist l = {0};
@@ -378,8 +366,6 @@ API HWND GetDesktopWindow(void)
     return r;
 }
 
-API HWND GetShellWindow(void) { return 0; }
-
 enum { GW_HWNDFIRST = 0, GW_HWNDLAST = 1, GW_HWNDNEXT = 2, GW_HWNDPREV = 3, GW_OWNER = 4, GW_CHILD = 5 };
 
 API HWND GetWindow(HWND hwnd, UINT cmd)
@@ -408,9 +394,6 @@ API HWND GetWindow(HWND hwnd, UINT cmd)
     ft_unlock();
     return result;
 }
-
-API HWND GetNextWindow(HWND hwnd, UINT cmd) { return GetWindow(hwnd, cmd); }
-API HWND GetTopWindow(HWND hwnd) { return GetWindow(hwnd ? hwnd : GetDesktopWindow(), GW_CHILD); }
 
 API HWND GetParent(HWND hwnd)
 {
@@ -441,18 +424,6 @@ API HWND GetAncestor(HWND hwnd, UINT flags)
                 for (Window o; (o = owner_of(r)) != 0 && o != r;) r = o;
         }
     }
-    ft_unlock();
-    return r;
-}
-
-API BOOL IsChild(HWND parent, HWND hwnd)
-{
-    if (!ft_lock()) return FALSE;
-    BOOL r = FALSE;
-    Window want = ft_xw(parent), w = ft_xw(hwnd);
-    if (ft_valid(w))
-        for (Window p = logical_parent(w); p; p = logical_parent(p))
-            if (p == want) { r = TRUE; break; }
     ft_unlock();
     return r;
 }
@@ -505,16 +476,6 @@ API BOOL IsIconic(HWND hwnd)
     return r;
 }
 
-API BOOL IsZoomed(HWND hwnd)
-{
-    if (!ft_lock()) return FALSE;
-    Window w = valid_handle(hwnd);
-    BOOL r = w && net_state_has(ft_frame(w), "_NET_WM_STATE_MAXIMIZED_VERT") && net_state_has(ft_frame(w), "_NET_WM_STATE_MAXIMIZED_HORZ");
-    ft_unlock();
-    return r;
-}
-
-API BOOL IsWindowEnabled(HWND hwnd) { return IsWindow(hwnd); }
 API BOOL EnableWindow(HWND hwnd, BOOL enable) { (void)hwnd; (void)enable; return FALSE; }
 
 /* ---- text and class ---------------------------------------------------------------------------- */
@@ -540,15 +501,6 @@ static void set_text(Window w, const char *s)
         XFree(tp.value);
     }
     ft_unlock();
-}
-
-API int GetWindowTextA(HWND hwnd, char *buf, int max)
-{
-    char *s = text_of(hwnd);
-    if (!s) { if (buf && max > 0) buf[0] = 0; return 0; }
-    int n = ft_copy_a(s, buf, max);
-    free(s);
-    return n;
 }
 
 API int GetWindowTextW(HWND hwnd, WCHAR *buf, int max)
@@ -614,9 +566,6 @@ API int GetClassNameW(HWND hwnd, WCHAR *buf, int max)
     return n;
 }
 
-API UINT RealGetWindowClassA(HWND hwnd, char *buf, UINT max) { return (UINT)GetClassNameA(hwnd, buf, (int)max); }
-API UINT RealGetWindowClassW(HWND hwnd, WCHAR *buf, UINT max) { return (UINT)GetClassNameW(hwnd, buf, (int)max); }
-
 /* ---- geometry ------------------------------------------------------------------------------------ */
 
 /* The outer rectangle: the window manager's frame included when there is one. */
@@ -678,86 +627,6 @@ API BOOL GetClientRect(HWND hwnd, RECT *r)
     ft_unlock();
     return ok;
 }
-
-static BOOL translate(Window from, Window to, POINT *p, int n)
-{
-    Display *d = ft_lock();
-    if (!d) return FALSE;
-    BOOL ok = TRUE;
-    for (int i = 0; i < n; i++) {
-        int x, y;
-        Window child;
-        if (!XTranslateCoordinates(d, from, to, p[i].x, p[i].y, &x, &y, &child)) { ok = FALSE; break; }
-        p[i].x = x;
-        p[i].y = y;
-    }
-    ft_unlock();
-    return ok;
-}
-
-API BOOL ClientToScreen(HWND hwnd, POINT *p)
-{
-    Window w = valid_handle(hwnd);
-    return w && p && translate(w, GetDesktopWindow(), p, 1);
-}
-
-API BOOL ScreenToClient(HWND hwnd, POINT *p)
-{
-    Window w = valid_handle(hwnd);
-    return w && p && translate(GetDesktopWindow(), w, p, 1);
-}
-
-API int MapWindowPoints(HWND from, HWND to, POINT *p, UINT n)
-{
-    Window f = from ? ft_xw(from) : GetDesktopWindow(), t = to ? ft_xw(to) : GetDesktopWindow();
-    if (!p || !translate(f, t, p, (int)n)) return 0;
-    return 1;
-}
-
-static Window deepest_at(int x, int y)
-{
-    Display *d = ft_lock();
-    Window root = ft_root(), cur = root, child = 0;
-    int cx, cy;
-    while (XTranslateCoordinates(d, root, cur, x, y, &cx, &cy, &child) && child) cur = child;
-    ft_unlock();
-    return cur;
-}
-
-API HWND WindowFromPoint(POINT pt)
-{
-    if (!ft_lock()) return 0;
-    Window w = deepest_at(pt.x, pt.y);
-    HWND r = (w == ft_root()) ? w : ft_canon(w);
-    ft_unlock();
-    return r;
-}
-
-API HWND ChildWindowFromPoint(HWND parent, POINT pt)
-{
-    if (!ft_lock()) return 0;
-    Window p = valid_handle(parent), r = 0;
-    if (p) {
-        POINT sp = pt;
-        translate(p, ft_root(), &sp, 1);
-        RECT pr;
-        if (window_rect(p, &pr) && sp.x >= pr.left && sp.x < pr.right && sp.y >= pr.top && sp.y < pr.bottom) {
-            r = p;
-            wlist l = {0};
-            list_children(p, &l);
-            for (int i = 0; i < l.n; i++) {
-                RECT cr;
-                if (window_rect(l.w[i], &cr) && sp.x >= cr.left && sp.x < cr.right && sp.y >= cr.top && sp.y < cr.bottom) { r = l.w[i]; break; }
-            }
-            free(l.w);
-        }
-    }
-    ft_unlock();
-    return r;
-}
-
-API HWND ChildWindowFromPointEx(HWND parent, POINT pt, UINT flags) { (void)flags; return ChildWindowFromPoint(parent, pt); }
-API HWND RealChildWindowFromPoint(HWND parent, POINT pt) { return ChildWindowFromPoint(parent, pt); }
 
 static void move_resize(Window w, int x, int y, int cx, int cy, int move, int size)
 {
@@ -870,8 +739,6 @@ static BOOL show_window(HWND hwnd, int cmd)
 
 API BOOL ShowWindow(HWND hwnd, int cmd) { return show_window(hwnd, cmd); }
 API BOOL ShowWindowAsync(HWND hwnd, int cmd) { show_window(hwnd, cmd); return IsWindow(hwnd); }
-API BOOL CloseWindow(HWND hwnd) { show_window(hwnd, SW_MINIMIZE); return IsWindow(hwnd); }
-API BOOL OpenIcon(HWND hwnd) { show_window(hwnd, SW_RESTORE); return IsWindow(hwnd); }
 
 API BOOL BringWindowToTop(HWND hwnd)
 {
@@ -895,9 +762,6 @@ API BOOL InvalidateRect(HWND hwnd, const RECT *r, BOOL erase)
 }
 
 API BOOL InvalidateRgn(HWND hwnd, HANDLE rgn, BOOL erase) { (void)rgn; return InvalidateRect(hwnd, NULL, erase); }
-API BOOL UpdateWindow(HWND hwnd) { return IsWindow(hwnd); }
-API BOOL RedrawWindow(HWND hwnd, const RECT *r, HANDLE rgn, UINT flags) { (void)rgn; (void)flags; return InvalidateRect(hwnd, r, TRUE); }
-API BOOL LockWindowUpdate(HWND hwnd) { (void)hwnd; return TRUE; }
 
 /* ---- styles ------------------------------------------------------------------------------------- */
 
@@ -984,17 +848,6 @@ API LONG GetWindowLongA(HWND hwnd, int idx)
 
 API LONG GetWindowLongW(HWND hwnd, int idx) { return GetWindowLongA(hwnd, idx); }
 
-API intptr_t GetWindowLongPtrA(HWND hwnd, int idx)
-{
-    if (!ft_lock()) return 0;
-    Window w = valid_handle(hwnd);
-    long v = w ? window_long(w, idx) : 0;
-    ft_unlock();
-    return idx == GWL_STYLE || idx == GWL_EXSTYLE ? (intptr_t)(uint32_t)v : (intptr_t)v;
-}
-
-API intptr_t GetWindowLongPtrW(HWND hwnd, int idx) { return GetWindowLongPtrA(hwnd, idx); }
-
 API LONG SetWindowLongA(HWND hwnd, int idx, LONG value)
 {
     if (!ft_lock()) return 0;
@@ -1005,8 +858,6 @@ API LONG SetWindowLongA(HWND hwnd, int idx, LONG value)
 }
 
 API LONG SetWindowLongW(HWND hwnd, int idx, LONG value) { return SetWindowLongA(hwnd, idx, value); }
-API intptr_t SetWindowLongPtrA(HWND hwnd, int idx, intptr_t value) { return SetWindowLongA(hwnd, idx, (LONG)value); }
-API intptr_t SetWindowLongPtrW(HWND hwnd, int idx, intptr_t value) { return SetWindowLongA(hwnd, idx, (LONG)value); }
 
 API LRESULT CallWindowProcA(void *proc, HWND hwnd, UINT msg, WPARAM wp, LPARAM lp)
 {
@@ -1155,10 +1006,6 @@ API HWND SetActiveWindow(HWND hwnd)
     return (w && activate(w)) ? old : 0;
 }
 
-API BOOL SwitchToThisWindow(HWND hwnd, BOOL alt) { (void)alt; show_window(hwnd, SW_RESTORE); return SetForegroundWindow(hwnd); }
-API BOOL AllowSetForegroundWindow(DWORD pid) { (void)pid; return TRUE; }
-API BOOL LockSetForegroundWindow(UINT code) { (void)code; return TRUE; }
-
 API HWND GetFocus(void)
 {
     Display *d = ft_lock();
@@ -1185,8 +1032,6 @@ API HWND SetFocus(HWND hwnd)
 
 static __thread HWND t_capture;
 API HWND SetCapture(HWND hwnd) { HWND old = t_capture; t_capture = hwnd; return old; }
-API HWND GetCapture(void) { return t_capture; }
-API BOOL ReleaseCapture(void) { t_capture = 0; return TRUE; }
 
 /* ---- process and thread ------------------------------------------------------------------------- */
 
@@ -1217,9 +1062,6 @@ API DWORD GetWindowThreadProcessId(HWND hwnd, DWORD *pid)
     if (pid) *pid = p;
     return p;
 }
-
-API DWORD GetCurrentThreadId(void) { return (DWORD)syscall(SYS_gettid); }
-API DWORD GetCurrentProcessId(void) { return (DWORD)getpid(); }
 
 /* X has one input queue for every client: attaching succeeds and changes nothing. */
 API BOOL AttachThreadInput(DWORD attach, DWORD to, BOOL on) { (void)on; return attach != 0 && to != 0; }
@@ -1330,8 +1172,6 @@ API LRESULT SendMessageA(HWND h, UINT m, WPARAM wp, LPARAM lp) { return send_mes
 API LRESULT SendMessageW(HWND h, UINT m, WPARAM wp, LPARAM lp) { return send_message(h, m, wp, lp, 1, 0); }
 API BOOL PostMessageA(HWND h, UINT m, WPARAM wp, LPARAM lp) { return (BOOL)send_message(h, m, wp, lp, 0, 1); }
 API BOOL PostMessageW(HWND h, UINT m, WPARAM wp, LPARAM lp) { return (BOOL)send_message(h, m, wp, lp, 1, 1); }
-API BOOL SendNotifyMessageA(HWND h, UINT m, WPARAM wp, LPARAM lp) { return (BOOL)send_message(h, m, wp, lp, 0, 1); }
-API BOOL SendNotifyMessageW(HWND h, UINT m, WPARAM wp, LPARAM lp) { return (BOOL)send_message(h, m, wp, lp, 1, 1); }
 
 static LRESULT send_timeout(HWND h, UINT m, WPARAM wp, LPARAM lp, UINT flags, UINT timeout, uintptr_t *result, int wide)
 {
@@ -1344,9 +1184,6 @@ static LRESULT send_timeout(HWND h, UINT m, WPARAM wp, LPARAM lp, UINT flags, UI
 
 API LRESULT SendMessageTimeoutA(HWND h, UINT m, WPARAM wp, LPARAM lp, UINT f, UINT t, uintptr_t *r) { return send_timeout(h, m, wp, lp, f, t, r, 0); }
 API LRESULT SendMessageTimeoutW(HWND h, UINT m, WPARAM wp, LPARAM lp, UINT f, UINT t, uintptr_t *r) { return send_timeout(h, m, wp, lp, f, t, r, 1); }
-
-API BOOL PostThreadMessageA(DWORD tid, UINT m, WPARAM wp, LPARAM lp) { (void)tid; (void)m; (void)wp; (void)lp; ft_set_error(ERROR_INVALID_PARAMETER); return FALSE; }
-API BOOL PostThreadMessageW(DWORD tid, UINT m, WPARAM wp, LPARAM lp) { return PostThreadMessageA(tid, m, wp, lp); }
 
 /* Registered messages are numbered from the X atom of their name, so every program on the display
    gets the same number for the same name (0xC000..0xFFFF as on Windows). */
@@ -1365,9 +1202,8 @@ static UINT register_message(const char *name)
 API UINT RegisterWindowMessageA(const char *name) { return register_message(name); }
 API UINT RegisterWindowMessageW(const WCHAR *name) { char *s = ft_w2u(name); UINT r = register_message(s); free(s); return r; }
 
-/* Shell hook and hot keys need a window manager's notifications this host does not give. */
-API BOOL RegisterShellHookWindow(HWND hwnd) { (void)hwnd; return FALSE; }
-API BOOL DeregisterShellHookWindow(HWND hwnd) { (void)hwnd; return FALSE; }
+/* Hot keys need a window manager's notifications this host does not give. The shell hook
+   (RegisterShellHookWindow, DeregisterShellHookWindow) is in shellhook.c. */
 API BOOL RegisterHotKey(HWND hwnd, int id, UINT mods, UINT vk) { (void)hwnd; (void)id; (void)mods; (void)vk; ft_set_error(1409); return FALSE; }
 API BOOL UnregisterHotKey(HWND hwnd, int id) { (void)hwnd; (void)id; ft_set_error(1419); return FALSE; }
 
@@ -1472,17 +1308,6 @@ API BOOL RemoveMenu(HANDLE hmenu, UINT item, UINT flags)
     return TRUE;
 }
 
-API BOOL DeleteMenu(HANDLE hmenu, UINT item, UINT flags) { return RemoveMenu(hmenu, item, flags); }
-
-API BOOL EnableMenuItem(HANDLE hmenu, UINT item, UINT flags)
-{
-    menuitem *it = find_item(menu_of(hmenu), item, (flags & MF_BYPOSITION) != 0);
-    if (!it) return -1;
-    UINT old = it->state & MFS_GRAYED;
-    it->state = (it->state & ~MFS_GRAYED) | (flags & MFS_GRAYED);
-    return (BOOL)old;
-}
-
 API BOOL DrawMenuBar(HWND hwnd)
 {
     Window w = valid_handle(hwnd);
@@ -1535,10 +1360,7 @@ API BOOL SetCursorPos(int x, int y)
     return TRUE;
 }
 
-API BOOL ClipCursor(const RECT *r) { (void)r; return TRUE; }
-
 static UINT g_dblclick = 500;
-API UINT GetDoubleClickTime(void) { return g_dblclick; }
 API BOOL SetDoubleClickTime(UINT ms) { g_dblclick = ms ? ms : 500; return TRUE; }
 
 /* ---- metrics, colours, parameters ----------------------------------------------------------------- */
@@ -1645,44 +1467,6 @@ unsigned ft_vk_to_keysym(unsigned vk)
     }
 }
 
-static int key_is_down(Display *d, KeySym ks)
-{
-    char keys[32];
-    KeyCode kc = ks ? XKeysymToKeycode(d, ks) : 0;
-    if (!kc) return 0;
-    XQueryKeymap(d, keys);
-    return (keys[kc / 8] >> (kc % 8)) & 1;
-}
-
-static short key_state(int vk)
-{
-    Display *d = ft_lock();
-    if (!d) return 0;
-    int down = 0;
-    if (vk >= 1 && vk <= 6 && vk != 3) {
-        Window r, c;
-        int rx, ry, wx, wy;
-        unsigned mask = 0;
-        XQueryPointer(d, ft_root(), &r, &c, &rx, &ry, &wx, &wy, &mask);
-        down = (vk == 1 && (mask & Button1Mask)) || (vk == 2 && (mask & Button3Mask)) || (vk == 4 && (mask & Button2Mask));
-    } else if (vk == 0x10) down = key_is_down(d, XK_Shift_L) || key_is_down(d, XK_Shift_R);
-    else if (vk == 0x11) down = key_is_down(d, XK_Control_L) || key_is_down(d, XK_Control_R);
-    else if (vk == 0x12) down = key_is_down(d, XK_Alt_L) || key_is_down(d, XK_Alt_R);
-    else down = key_is_down(d, ft_vk_to_keysym((unsigned)vk));
-    ft_unlock();
-    return down ? (short)0x8000 : 0;
-}
-
-API short GetAsyncKeyState(int vk) { return key_state(vk); }
-API short GetKeyState(int vk) { return key_state(vk); }
-
-API BOOL GetKeyboardState(BYTE *keys)
-{
-    if (!keys) return FALSE;
-    for (int vk = 0; vk < 256; vk++) keys[vk] = (key_state(vk) & 0x8000) ? 0x80 : 0;
-    return TRUE;
-}
-
 /* US layout: virtual key and shift state (high byte 1) of a character; -1 when none. */
 static short vk_scan(int ch)
 {
@@ -1702,30 +1486,8 @@ static short vk_scan(int ch)
 
 API short VkKeyScanA(char ch) { return vk_scan((unsigned char)ch); }
 API short VkKeyScanW(WCHAR ch) { return vk_scan(ch); }
-API short VkKeyScanExA(char ch, HANDLE hkl) { (void)hkl; return vk_scan((unsigned char)ch); }
-API short VkKeyScanExW(WCHAR ch, HANDLE hkl) { (void)hkl; return vk_scan(ch); }
 
 /* Scan codes are the X keycodes less 8 (the evdev/xfree86 convention). */
-API UINT MapVirtualKeyA(UINT code, UINT type)
-{
-    Display *d = ft_lock();
-    if (!d) return 0;
-    UINT r = 0;
-    if (type == 0 || type == 3) {                                   /* VK -> scan code */
-        KeyCode kc = XKeysymToKeycode(d, ft_vk_to_keysym(code));
-        r = kc ? kc - 8 : 0;
-    } else if (type == 1) {                                          /* scan code -> VK */
-        KeySym ks = XkbKeycodeToKeysym(d, (KeyCode)(code + 8), 0, 0);
-        for (UINT vk = 1; vk < 256 && !r; vk++) if (ft_vk_to_keysym(vk) == ks) r = vk;
-    } else if (type == 2) {                                          /* VK -> character */
-        KeySym ks = ft_vk_to_keysym(code);
-        r = (ks >= 0x20 && ks < 0x7F) ? (UINT)toupper((int)ks) : 0;
-    }
-    ft_unlock();
-    return r;
-}
-
-API UINT MapVirtualKeyW(UINT code, UINT type) { return MapVirtualKeyA(code, type); }
 
 /* A key press or release of keysym ks; a keysym without a key is put on a spare keycode for the
    event. Lock held. */
@@ -1871,5 +1633,3 @@ API UINT SendInput(UINT n, const BYTE *inputs, int cb)
     ft_unlock();
     return done;
 }
-
-API BOOL BlockInput(BOOL block) { (void)block; return FALSE; }

@@ -11,14 +11,6 @@ Imports Xunit
 ''' </summary>
 Public Class CSendInputTests
 
-    Private Shared Sub Pump(ByVal intMilliseconds As Integer)
-        Dim dtEnd As Date = Now.AddMilliseconds(intMilliseconds)
-        Do While Now < dtEnd
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
-
     <Fact>
     Public Sub SendsKeysAndCompletesWhenDocumentReportsLastKeyUp()
         Dim objSendInput As New CSendInput
@@ -26,26 +18,26 @@ Public Class CSendInputTests
         Using frm As New Form, txtTarget As New TextBox
             frm.Controls.Add(txtTarget)
             frm.Show()
-            Pump(500)
+            CWin32HelperTests.Pump(500)
             Call New FTWin32.CWin32Helper().ActivateWindow(frm.Handle)
             txtTarget.Focus()
-            Pump(300)
+            CWin32HelperTests.Pump(300)
 
             objSendInput.KeyboardInputEvents.Add(New CKeyboardInputEvent(0, AscW("q"c), True, False))
             objSendInput.KeyboardInputEvents.Add(New CKeyboardInputEvent(0, AscW("q"c), False, False))
             Assert.True(objSendInput.SendKeyboardInputEvents())
             Assert.True(objSendInput.DetectNonVirtualKeys)
-            Pump(500)
+            CWin32HelperTests.Pump(500)
             Assert.Equal("q", txtTarget.Text)
 
             ' A key-up first does not match the expected key-down: the event is dropped, status says so.
             objSendInput.Thread_HTMLDocEventQueue.AddHTMLDocEvent(genmHTMLDocEvent.OnKeyUp)
-            Pump(200)
+            CWin32HelperTests.Pump(200)
             Assert.Equal(genmKeyboardInputEventStatus.InputEventDidNotMatch, objSendInput.KeyboardInputEventStatus)
 
             objSendInput.Thread_HTMLDocEventQueue.AddHTMLDocEvent(genmHTMLDocEvent.OnKeyDown)
             objSendInput.Thread_HTMLDocEventQueue.AddHTMLDocEvent(genmHTMLDocEvent.OnKeyUp)
-            Pump(300)
+            CWin32HelperTests.Pump(300)
             Assert.Equal(genmKeyboardInputEventStatus.ReceivedLastInputEvent, objSendInput.KeyboardInputEventStatus)
             Assert.False(objSendInput.DetectNonVirtualKeys)
         End Using

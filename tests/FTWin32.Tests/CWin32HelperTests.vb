@@ -23,7 +23,7 @@ Public Class CWin32HelperTests
         If Directory.Exists(mstrTempFolder) Then Directory.Delete(mstrTempFolder, True)
     End Sub
 
-    Private Shared Sub Pump(ByVal intMilliseconds As Integer)
+    Friend Shared Sub Pump(ByVal intMilliseconds As Integer)
         Dim dtEnd As Date = Now.AddMilliseconds(intMilliseconds)
         Do While Now < dtEnd
             Application.DoEvents()

@@ -295,7 +295,7 @@ PROC_ERR:
         Resume Next
     End Function
 
-    Public Function PromptForOpenFileName(ByVal intOwnerHandle As Integer, ByVal strDlgBoxTitle As String, ByVal strInitialDirectory As String, ByVal strFileFilter As String, ByRef strReturnedFullPath As String, Optional ByVal strGuaranteedFileExt As String = "", Optional ByVal blnCheckFileExists As Boolean = True, Optional ByVal blnCheckPathExists As Boolean = True, Optional ByVal intPrefsFilterIndex As Integer = 1, Optional ByRef intFileFilterIndex As Integer = 1, Optional ByRef strDefaultFileName As String = "") As Boolean
+    Public Function PromptForOpenFileName(ByVal intOwnerHandle As Integer, ByVal strDlgBoxTitle As String, ByVal strInitialDirectory As String, ByVal strFileFilter As String, ByRef strReturnedFullPath As String, Optional ByVal strGuaranteedFileExt As String = "", Optional ByVal blnCheckFileExists As Boolean = True, Optional ByVal blnCheckPathExists As Boolean = True, Optional ByVal intPrefsFilterIndex As Integer = 1, Optional ByRef intFileFilterIndex As Integer = 1, Optional ByRef strDefaultFileName As String = "", Optional ByVal blnShowReadOnly As Boolean = False) As Boolean
 
         Dim dlg As OpenFileDialog = Nothing
         Dim nw As System.Windows.Forms.NativeWindow = Nothing
@@ -323,6 +323,7 @@ PROC_ERR:
             .CheckFileExists = blnCheckFileExists
             .CheckPathExists = blnCheckPathExists
             .FileName = strDefaultFileName
+            .ShowReadOnly = blnShowReadOnly
             If Not intOwnerHandle = 0 Then
                 nw = New NativeWindow
                 'Make hwnd Owner of dialog

@@ -92,12 +92,6 @@ namespace QuataTia
 				mobjWebBrowser = value;
 			}
 		}
-
-		/// <summary>Number of workers kept alive by a DocumentComplete subscriber.</summary>
-		public int STAThreadCount
-		{
-			get { lock (mcolSTAThreads) { return mcolSTAThreads.Count; } }
-		}
 		#endregion
 
 		#region Constructors and Destructors

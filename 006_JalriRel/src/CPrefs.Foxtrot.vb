@@ -1,0 +1,42 @@
+Option Explicit On
+
+Imports GalvoTra
+
+''' <summary>The preferences the main window (016) reads and writes.</summary>
+Partial Public Class CPrefs
+
+    ''' <summary>Writes the preferences that changed.</summary>
+    Public Function WriteAllPrefs() As Boolean
+        Return WriteAllPrefs(False)
+    End Function
+
+    ''' <summary>The FTO preferences of the main window, with their defaults (SetupFTOPrefs adds them).</summary>
+    Private Sub AddFoxtrotFTOPrefs()
+        AddFTOPref(genmFTO.Current_Theme, genmPrefDataType.pldtInteger, CInt(genmAppThemes.eAT_Blue), genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.Experience_Level, genmPrefDataType.pldtInteger, CInt(genmExperienceLevel.BeginnerXPLvl), genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.UserExperienceLevelIDE, genmPrefDataType.pldtInteger, CInt(genmExperienceLevel.eelDefault), genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.Startup_View_Mode, genmPrefDataType.pldtInteger, CInt(genmStartupView.Options), genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.ShowSideBars, genmPrefDataType.pldtBoolean, True, genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.RunSpeed, genmPrefDataType.pldtInteger, 2, genmFTOPrefCategory.RunSettings)
+        AddFTOPref(genmFTO.ftoGEN_ENCRYPTION_FOLDER, genmPrefDataType.Str, System.IO.Path.GetTempPath(), genmFTOPrefCategory.Folders)
+        AddFTOPref(genmFTO.ShowFutureFeaturesDiag, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.TestLanguageNumbered, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.TestLanguageSetup, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.DiagnosticsTestLanguageInline, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.PowerTargetingMode, genmPrefDataType.pldtInteger, 0, genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.MainFormDividerLoc, genmPrefDataType.pldtInteger, 50, genmFTOPrefCategory.General)
+        For Each venmWindowPref As genmFTO In {genmFTO.MainFormHeightDuringLastSave, genmFTO.MainFormLocX, genmFTO.MainFormLocY,
+                                               genmFTO.MainFormWidthDuringLastSave, genmFTO.MainFormWindowHeightAsPercentageOfScreen,
+                                               genmFTO.MainFormWindowWidthAsPercentageOfScreen, genmFTO.MainFormWorkingScreenLocX,
+                                               genmFTO.MainFormWorkingScreenLocY, genmFTO.Preference_Bot_Primary_Height,
+                                               genmFTO.Preference_Bot_Primary_Width, genmFTO.Preference_Bot_Primary_X_Coordinate,
+                                               genmFTO.Preference_Bot_Primary_Y_Coordinate, genmFTO.Preference_Min_Application_Height_Percent,
+                                               genmFTO.Preference_Min_Application_Width_Percent, genmFTO.Preference_Override_Height,
+                                               genmFTO.Preference_Override_Width}
+            AddFTOPref(venmWindowPref, genmPrefDataType.pldtInteger, 0, genmFTOPrefCategory.General)
+        Next
+        AddFTOPref(genmFTO.MainFormIsMaximized, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
+        AddFTOPref(genmFTO.Preference_Override_Maximize_On_Start, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
+    End Sub
+
+End Class

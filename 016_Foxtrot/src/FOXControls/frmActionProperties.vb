@@ -1,0 +1,103 @@
+Option Explicit On
+
+Imports FTScriptProject
+
+Namespace Global.FOXControls
+
+    ''' <summary>
+    ''' Edits an action: its caption and its extended properties (name / value), the values the run
+    ''' reads (VARIABLE and VALUE of a Set Variable, ITEMA / OPERATOR / ITEMB of an If, LOOPTYPE and
+    ''' LOOPENDVALUE of a loop ...). A new row adds a property. With ReadOnlyView the form only
+    ''' shows them (the task editor's "details").
+    ''' </summary>
+    Public Class frmActionProperties
+        Inherits Form
+
+        Private WithEvents txtCaption As New TextBox
+        Private WithEvents grdProperties As New DataGridView
+        Private WithEvents btnOK As New Button
+        Private WithEvents btnCancel As New Button
+        Private ReadOnly lblCaption As New Label
+        Private ReadOnly lblTitle As New Label
+        Private mobjAction As CAction
+        Private mblnReadOnly As Boolean
+
+        Public Sub New()
+            Me.Text = "Action"
+            Me.FormBorderStyle = FormBorderStyle.Sizable
+            Me.StartPosition = FormStartPosition.CenterParent
+            Me.MinimizeBox = False
+            Me.ShowInTaskbar = False
+            Me.ClientSize = New Size(460, 360)
+            lblTitle.SetBounds(10, 8, 440, 20)
+            lblTitle.Font = New Font(Me.Font, FontStyle.Bold)
+            lblCaption.SetBounds(10, 34, 60, 20)
+            lblCaption.Text = "Caption"
+            txtCaption.SetBounds(74, 32, 376, 22)
+            txtCaption.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
+            With grdProperties
+                .SetBounds(10, 62, 440, 250)
+                .Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right Or AnchorStyles.Bottom
+                .Name = "grdProperties"
+                .Columns.Add("colName", "Property")
+                .Columns.Add("colValue", "Value")
+                .Columns(0).Width = 150
+                .Columns(1).AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+                .RowHeadersVisible = False
+                .AllowUserToDeleteRows = False
+            End With
+            btnOK.Text = "OK"
+            btnOK.SetBounds(294, 324, 75, 25)
+            btnOK.Anchor = AnchorStyles.Right Or AnchorStyles.Bottom
+            btnCancel.Text = "Cancel"
+            btnCancel.DialogResult = DialogResult.Cancel
+            btnCancel.SetBounds(375, 324, 75, 25)
+            btnCancel.Anchor = AnchorStyles.Right Or AnchorStyles.Bottom
+            Me.Controls.AddRange(New Control() {lblTitle, lblCaption, txtCaption, grdProperties, btnOK, btnCancel})
+            Me.AcceptButton = btnOK
+            Me.CancelButton = btnCancel
+        End Sub
+
+        ''' <summary>The action shown; set before ShowDialog (with its kind's name as the title).</summary>
+        Public Sub SetAction(ByVal objAction As CAction, ByVal strActionName As String, Optional ByVal blnReadOnly As Boolean = False)
+            mobjAction = objAction
+            mblnReadOnly = blnReadOnly
+            lblTitle.Text = strActionName
+            Me.Text = strActionName
+            txtCaption.Text = objAction.Caption
+            txtCaption.ReadOnly = blnReadOnly
+            grdProperties.Rows.Clear()
+            For Each objProperty As JalriRel.CProperty In objAction.ExtProp
+                Dim strValue As String = String.Empty
+                If objProperty.Value IsNot Nothing AndAlso Not IsDBNull(objProperty.Value) Then strValue = CStr(objProperty.Value)
+                grdProperties.Rows.Add(objProperty.Name, strValue)
+            Next
+            grdProperties.ReadOnly = blnReadOnly
+            grdProperties.AllowUserToAddRows = Not blnReadOnly
+            btnCancel.Visible = Not blnReadOnly
+        End Sub
+
+        ''' <summary>Writes the caption and the property rows back to the action (the caller does it after OK).</summary>
+        Public Sub ApplyToAction()
+            mobjAction.Caption = txtCaption.Text
+            For Each objRow As DataGridViewRow In grdProperties.Rows
+                If objRow.IsNewRow Then Continue For
+                Dim strName As String = CStr(objRow.Cells(0).Value)
+                If strName Is Nothing OrElse strName.Trim = "" Then Continue For
+                strName = strName.Trim.ToUpper
+                Dim strValue As String = If(CStr(objRow.Cells(1).Value), String.Empty)
+                If Not mobjAction.ExtProp.PropertyExists(strName) Then
+                    mobjAction.ExtProp.CreateProperty(strName, FOXEnum.genmPropertyDataType.genmStrType, FOXEnum.genmPropertyType.genmPropTypeExternal)
+                End If
+                mobjAction.ExtProp.SetValue(strName, strValue)
+            Next
+        End Sub
+
+        Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+            grdProperties.EndEdit()
+            Me.DialogResult = DialogResult.OK
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,319 @@
+Option Explicit On
+
+Imports System.ComponentModel
+Imports FTScriptProject
+Imports FOXSession
+
+Namespace Global.FOXControls
+
+    ''' <summary>
+    ''' The builder bar: the kinds of action a botflow can hold (the project's action definitions,
+    ''' by group), searchable. Choosing one makes the new action (an If with its End If, a loop with
+    ''' its end), lets the user fill it in and puts it into the current task after the current
+    ''' action, as the task editor inserts (undoable). It also starts the mouse recorder.
+    ''' </summary>
+    Public Class ucBuilderBar
+        Inherits UserControl
+
+        Public Enum menmBuilderBarStyle
+            Simple = 0
+            menmBB_TaskEditor = 1
+        End Enum
+
+#Region "Events"
+        Public Event DiagOn()
+        Public Event FTError(ByVal strMsg As String, ByRef strMsgTitle As String, ByVal intErrNum As Integer)
+        Public Event RecorderStopped()
+        Public Event StartBlackout()
+        Public Event StopBlackOut()
+#End Region
+
+#Region "Private members"
+        Private Const mintCOLLAPSED_WIDTH As Integer = 28
+        Private WithEvents txtSearch As TextBox
+        Private WithEvents tvwActions As TreeView
+        Private WithEvents btnCollapse As Button
+        Private mobjSession As CSession
+        Private menmStyle As menmBuilderBarStyle = menmBuilderBarStyle.Simple
+        Private mblnCollapsed As Boolean
+        Private mblnRedraw As Boolean = True
+        Private mblnBlackedOut As Boolean
+        Private mintExpandedWidth As Integer
+        Private mobjSelectorIcon As Image
+        Private mobjMiniSelectorIcon As Image
+        Private mobjPreviewUnavailableImage As Image
+        Private WithEvents mfrmRecorder As frmMouseRecorder
+#End Region
+
+        Public Sub New()
+            btnCollapse = New Button With {.Name = "btnCollapse", .Text = "<", .Dock = DockStyle.Top, .Height = 22}
+            txtSearch = New TextBox With {.Name = "txtSearch", .Dock = DockStyle.Top}
+            tvwActions = New TreeView With {.Name = "tvwActions", .Dock = DockStyle.Fill, .HideSelection = False}
+            Me.Controls.Add(tvwActions)
+            Me.Controls.Add(txtSearch)
+            Me.Controls.Add(btnCollapse)
+        End Sub
+
+#Region "Properties"
+        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+        Public Property Session As CSession
+            Get
+                Return mobjSession
+            End Get
+            Set(value As CSession)
+                mobjSession = value
+                Call FillActions()
+            End Set
+        End Property
+
+        Public Property Style As menmBuilderBarStyle
+            Get
+                Return menmStyle
+            End Get
+            Set(value As menmBuilderBarStyle)
+                menmStyle = value
+            End Set
+        End Property
+
+        ''' <summary>The width of the bar when collapsed (the main window lays the editor out from it).</summary>
+        Public ReadOnly Property CollapsedWidth As Integer
+            Get
+                Return mintCOLLAPSED_WIDTH
+            End Get
+        End Property
+
+        Public Property Redraw As Boolean
+            Get
+                Return mblnRedraw
+            End Get
+            Set(value As Boolean)
+                mblnRedraw = value
+                If value Then tvwActions.EndUpdate() Else tvwActions.BeginUpdate()
+            End Set
+        End Property
+
+        Public Property BlackedOut As Boolean
+            Get
+                Return mblnBlackedOut
+            End Get
+            Set(value As Boolean)
+                mblnBlackedOut = value
+                tvwActions.Enabled = Not value
+                txtSearch.Enabled = Not value
+            End Set
+        End Property
+
+        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+        Public Property SelectorIcon As Image
+            Get
+                Return mobjSelectorIcon
+            End Get
+            Set(value As Image)
+                mobjSelectorIcon = value
+            End Set
+        End Property
+
+        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+        Public Property MiniSelectorIcon As Image
+            Get
+                Return mobjMiniSelectorIcon
+            End Get
+            Set(value As Image)
+                mobjMiniSelectorIcon = value
+            End Set
+        End Property
+
+        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+        Public Property PreviewUnavailableImage As Image
+            Get
+                Return mobjPreviewUnavailableImage
+            End Get
+            Set(value As Image)
+                mobjPreviewUnavailableImage = value
+            End Set
+        End Property
+
+        ''' <summary>The list of action kinds (for the ones that drive the bar).</summary>
+        <Browsable(False)>
+        Public ReadOnly Property ActionTree As TreeView
+            Get
+                Return tvwActions
+            End Get
+        End Property
+#End Region
+
+#Region "Action kinds"
+        ''' <summary>Lists the listable action kinds by group, those whose name holds the search text.</summary>
+        Private Sub FillActions()
+            tvwActions.BeginUpdate()
+            Try
+                tvwActions.Nodes.Clear()
+                If mobjSession Is Nothing OrElse mobjSession.ActionDefs Is Nothing Then Exit Sub
+                Dim strFilter As String = txtSearch.Text.Trim
+                For Each objDef As CActionDef In mobjSession.ActionDefs
+                    If Not objDef.Listable Then Continue For
+                    If strFilter <> "" AndAlso objDef.ActionName.IndexOf(strFilter, StringComparison.OrdinalIgnoreCase) < 0 Then Continue For
+                    Dim strGroup As String = If(objDef.ActionGroup = "", "Other", objDef.ActionGroup)
+                    Dim objGroupNode As TreeNode
+                    If tvwActions.Nodes.ContainsKey(strGroup) Then
+                        objGroupNode = tvwActions.Nodes(strGroup)
+                    Else
+                        objGroupNode = tvwActions.Nodes.Add(strGroup, strGroup)
+                    End If
+                    objGroupNode.Nodes.Add(objDef.ActionKey, objDef.ActionName).Tag = objDef.ActionType
+                Next
+                If strFilter <> "" Then tvwActions.ExpandAll()
+            Finally
+                tvwActions.EndUpdate()
+            End Try
+        End Sub
+
+        ''' <summary>Shows the action kinds whose name holds the text (typing in the task editor starts this).</summary>
+        Public Sub StartSearching(ByVal strSearchValue As String)
+            If mblnCollapsed Then Collapse(False)
+            txtSearch.Text = strSearchValue
+            txtSearch.Focus()
+            txtSearch.SelectionStart = txtSearch.TextLength
+        End Sub
+
+        Private Sub txtSearch_TextChanged(sender As Object, e As EventArgs) Handles txtSearch.TextChanged
+            Call FillActions()
+        End Sub
+
+        Private Sub txtSearch_KeyDown(sender As Object, e As KeyEventArgs) Handles txtSearch.KeyDown
+            If e.KeyCode = Keys.Enter Then
+                Dim objFirst As TreeNode = FirstActionNode()
+                If objFirst IsNot Nothing Then Call AddAction(CType(objFirst.Tag, FOXEnum.genmAction))
+                e.SuppressKeyPress = True
+            End If
+        End Sub
+
+        Private Function FirstActionNode() As TreeNode
+            For Each objGroup As TreeNode In tvwActions.Nodes
+                If objGroup.Nodes.Count > 0 Then Return objGroup.Nodes(0)
+            Next
+            Return Nothing
+        End Function
+
+        Private Sub tvwActions_NodeMouseDoubleClick(sender As Object, e As TreeNodeMouseClickEventArgs) Handles tvwActions.NodeMouseDoubleClick
+            If e.Node IsNot Nothing AndAlso e.Node.Tag IsNot Nothing Then Call AddAction(CType(e.Node.Tag, FOXEnum.genmAction))
+        End Sub
+
+        ''' <summary>
+        ''' Makes a new action of a kind (with the actions that close it), lets the user fill it in and
+        ''' puts it into the current task. False when the user cancelled or no task is open.
+        ''' </summary>
+        Public Function AddAction(ByVal venmActionType As FOXEnum.genmAction) As Boolean
+            If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Return False
+            Dim aryActions() As CAction = NewActions(venmActionType)
+            Dim strName As String = mobjSession.ActionDefs.RetrieveActionNameFromActionType(venmActionType)
+            Using frmEdit As New frmActionProperties
+                frmEdit.SetAction(aryActions(0), strName)
+                If frmEdit.ShowDialog(Me.FindForm()) <> DialogResult.OK Then Return False
+                frmEdit.ApplyToAction()
+            End Using
+            Dim objProject As CProject = TryCast(mobjSession.Project, CProject)
+            If objProject IsNot Nothing Then objProject.Command.SaveState(mobjSession.Project.CurrentTask.TaskName, "Add " & strName)
+            ucTaskEditor.InsertActionsIntoTask(mobjSession.Project.CurrentTask, aryActions)
+            If mobjSession.Project.Dirty IsNot Nothing Then mobjSession.Project.Dirty.Dirty = True
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' The new action(s) of a kind: an If with its End If and a loop with its end share a GUID;
+        ''' the properties the run reads are there, empty, for the user to fill in.
+        ''' </summary>
+        Public Shared Function NewActions(ByVal venmActionType As FOXEnum.genmAction) As CAction()
+            Dim objAction As CAction = NewAction(venmActionType)
+            Select Case venmActionType
+                Case FOXEnum.genmAction.actIf
+                    Dim strGUID As String = Guid.NewGuid().ToString().ToUpper()
+                    Call SetProperties(objAction, "IFGUID", strGUID, "ITEMA", "", "OPERATOR", "Is Equal To", "ITEMB", "", "COMPARISONTYPE", "Auto", "INTERACTIVE", "False")
+                    Return {objAction, NewAction(FOXEnum.genmAction.actEndIf, "IFGUID", strGUID)}
+                Case FOXEnum.genmAction.actLoop
+                    Dim strGUID As String = Guid.NewGuid().ToString().ToUpper()
+                    Call SetProperties(objAction, "LOOPGUID", strGUID, "LOOPENDVALUE", "1", "LOOPLISTNAME", "", "LOOPSTARTVALUE", "")
+                    ' The loop trackers read these as numbers (the kinds as their enums).
+                    Call SetNumber(objAction, "LOOPTYPE", CInt(FOXEnum.genmLoopType.genmLoopTypeCounter))
+                    Call SetNumber(objAction, "LOOPINCREMENT", 1)
+                    Call SetNumber(objAction, "LOOPSTARTTYPE", 0)
+                    Call SetNumber(objAction, "LOOPENDTYPE", 0)
+                    Return {objAction, NewAction(FOXEnum.genmAction.actEndLoop, "LOOPGUID", strGUID)}
+                Case FOXEnum.genmAction.actSetVariable
+                    Call SetProperties(objAction, "VARIABLE", "", "VALUE", "")
+                Case FOXEnum.genmAction.actRunTask
+                    Call SetProperties(objAction, "TASKNAME", "")
+            End Select
+            Return {objAction}
+        End Function
+
+        Private Shared Function NewAction(ByVal venmActionType As FOXEnum.genmAction, ByVal ParamArray aryProperties() As String) As CAction
+            Dim objAction As New CAction
+            objAction.ActionType = venmActionType
+            Call SetProperties(objAction, aryProperties)
+            Return objAction
+        End Function
+
+        Private Shared Sub SetNumber(ByVal objAction As CAction, ByVal strName As String, ByVal intValue As Integer)
+            If Not objAction.ExtProp.PropertyExists(strName) Then
+                objAction.ExtProp.CreateProperty(strName, FOXEnum.genmPropertyDataType.Lng, FOXEnum.genmPropertyType.genmPropTypeExternal)
+            End If
+            objAction.ExtProp.SetValue(strName, intValue)
+        End Sub
+
+        Private Shared Sub SetProperties(ByVal objAction As CAction, ByVal ParamArray aryProperties() As String)
+            For intIndex As Integer = 0 To aryProperties.Length - 2 Step 2
+                If Not objAction.ExtProp.PropertyExists(aryProperties(intIndex)) Then
+                    objAction.ExtProp.CreateProperty(aryProperties(intIndex), FOXEnum.genmPropertyDataType.genmStrType, FOXEnum.genmPropertyType.genmPropTypeExternal)
+                End If
+                objAction.ExtProp.SetValue(aryProperties(intIndex), aryProperties(intIndex + 1))
+            Next
+        End Sub
+#End Region
+
+#Region "Collapse"
+        ''' <summary>Folds the bar to a narrow strip (blnCollapse False: opens it).</summary>
+        Public Sub Collapse(ByVal blnCollapse As Boolean)
+            If blnCollapse = mblnCollapsed Then Exit Sub
+            mblnCollapsed = blnCollapse
+            If blnCollapse Then
+                mintExpandedWidth = Math.Max(Me.Width, mintCOLLAPSED_WIDTH)
+                Me.Width = mintCOLLAPSED_WIDTH
+                btnCollapse.Text = ">"
+            Else
+                Me.Width = Math.Max(mintExpandedWidth, 180)
+                btnCollapse.Text = "<"
+            End If
+            txtSearch.Visible = Not blnCollapse
+            tvwActions.Visible = Not blnCollapse
+        End Sub
+
+        Private Sub btnCollapse_Click(sender As Object, e As EventArgs) Handles btnCollapse.Click
+            Call Collapse(Not mblnCollapsed)
+        End Sub
+#End Region
+
+#Region "Recorder"
+        ''' <summary>Starts recording mouse clicks into the current task (frmMouseRecorder).</summary>
+        Public Sub StartRecording()
+            If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Exit Sub
+            If mfrmRecorder IsNot Nothing AndAlso Not mfrmRecorder.IsDisposed Then
+                mfrmRecorder.BringToFront()
+                Exit Sub
+            End If
+            mfrmRecorder = New frmMouseRecorder With {.Session = mobjSession}
+            RaiseEvent StartBlackout()
+            mfrmRecorder.Show()
+            mfrmRecorder.StartRecording()
+        End Sub
+
+        Private Sub mfrmRecorder_FormClosed(sender As Object, e As FormClosedEventArgs) Handles mfrmRecorder.FormClosed
+            mfrmRecorder = Nothing
+            RaiseEvent StopBlackOut()
+            RaiseEvent RecorderStopped()
+        End Sub
+#End Region
+
+    End Class
+
+End Namespace

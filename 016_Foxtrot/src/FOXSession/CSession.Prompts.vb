@@ -1,0 +1,45 @@
+Option Explicit On
+
+Namespace Global.FOXSession
+
+    Partial Public Class CSession
+
+        ''' <summary>Asks the task editor to open the action editor of a task's action (the editor handles it).</summary>
+        Public Event EditActionRequested(ByVal strTaskName As String, ByVal intActionIndex As Integer)
+
+        Private WithEvents mobjCommand As FOXControls.CCommand
+
+        ''' <summary>Makes the task current and asks the task editor to edit its action at intActionIndex.</summary>
+        Public Sub RequestEditAction(ByVal strTaskName As String, ByVal intActionIndex As Integer)
+            If mobjProject Is Nothing OrElse Not mobjProject.TaskExists(strTaskName) Then Exit Sub
+            mobjProject.SetCurrentTask(strTaskName, True)
+            RaiseEvent EditActionRequested(strTaskName, intActionIndex)
+        End Sub
+
+        ''' <summary>Follows the project's undo/redo object (called when the project is set up).</summary>
+        Friend Sub WireProjectCommand()
+            mobjCommand = If(mobjProject Is Nothing, Nothing, mobjProject.Command)
+        End Sub
+
+        Private Sub mobjCommand_StacksChanged(ByVal blnCanUndo As Boolean, ByVal blnCanRedo As Boolean) Handles mobjCommand.StacksChanged
+            RaiseEvent EnableUndoButton(blnCanUndo)
+            RaiseEvent EnableRedoButton(blnCanRedo)
+        End Sub
+
+        ''' <summary>The run asks the main form to show a prompt action's question (frmMain handles ShowPrompt).</summary>
+        Public Function RequestPrompt(ByRef objAction As FTScriptProject.CAction, ByRef strValue As String, ByRef venmResponse As FOXEnum.genmMsgBoxResult) As Boolean
+            Dim blnSuccess As Boolean = False
+            RaiseEvent ShowPrompt(objAction, strValue, venmResponse, blnSuccess)
+            Return blnSuccess
+        End Function
+
+        ''' <summary>The run asks the main form for a file or folder (frmMain handles ShowFileFolderPromptDialog).</summary>
+        Public Function RequestFileFolderPrompt(ByRef objAction As FTScriptProject.CAction, ByRef strSelection As String) As Boolean
+            Dim blnSuccess As Boolean = False
+            RaiseEvent ShowFileFolderPromptDialog(objAction, strSelection, blnSuccess)
+            Return blnSuccess
+        End Function
+
+    End Class
+
+End Namespace

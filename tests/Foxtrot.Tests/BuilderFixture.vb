@@ -1,0 +1,191 @@
+Option Explicit On
+
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports FTScriptProject
+Imports GalvoTra
+Imports Xunit
+
+''' <summary>
+''' The main window behind the licence check with a new botflow open, as the builder jobs start
+''' from it: the session started for a user, the window's bars given the session (its SessionInit
+''' step) and the window's own "new botflow" command run. Actions are made as the builder bar makes
+''' them and put in through the task editor.
+''' </summary>
+Public Class BuilderFixture
+    Implements IDisposable
+
+    Public ReadOnly Harness As FoxtrotHarness
+
+    Public Sub New()
+        Harness = New FoxtrotHarness
+        Harness.AddUser("builder", "Builder#1")
+        Harness.StartSessionBehindLicence("builder")
+        Harness.Form.Show()
+        FoxtrotHarness.Pump(300)
+        Harness.Invoke("DoCmd_NewProject")
+        FoxtrotHarness.Pump(100)
+    End Sub
+
+    Public ReadOnly Property Session As FOXSession.CSession
+        Get
+            Return Harness.Session
+        End Get
+    End Property
+
+    ''' <summary>A control or field of the main window (WithEvents fields included).</summary>
+    Public Function Member(Of T)(ByVal strName As String) As T
+        Dim objType As Type = GetType(Foxtrot.frmMain)
+        Const enmFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim objField As FieldInfo = objType.GetField(strName, enmFlags)
+        If objField Is Nothing Then objField = objType.GetField("_" & strName, enmFlags)
+        If objField IsNot Nothing Then Return CType(objField.GetValue(Harness.Form), T)
+        Return CType(objType.GetProperty(strName, enmFlags).GetValue(Harness.Form), T)
+    End Function
+
+    Public Sub SetMember(ByVal strName As String, ByVal objValue As Object)
+        Dim objField As FieldInfo = GetType(Foxtrot.frmMain).GetField(strName, BindingFlags.Instance Or BindingFlags.NonPublic)
+        objField.SetValue(Harness.Form, objValue)
+    End Sub
+
+    Public ReadOnly Property TaskEditor As FOXControls.ucTaskEditor
+        Get
+            Return Member(Of FOXControls.ucTaskEditor)("ucTaskEditor1")
+        End Get
+    End Property
+
+    Public ReadOnly Property ItemsView As FOXControls.ucItemsView
+        Get
+            Return Member(Of FOXControls.ucItemsView)("ucItemsView1")
+        End Get
+    End Property
+
+    Public ReadOnly Property RunBar As FOXControls.ucRunBar
+        Get
+            Return Member(Of FOXControls.ucRunBar)("ucRunBar1")
+        End Get
+    End Property
+
+    Public ReadOnly Property MainTask As CTask
+        Get
+            Return Session.Project.CurrentTask
+        End Get
+    End Property
+
+    ''' <summary>A new action of a kind as the builder bar makes it, with the properties given as name/value pairs.</summary>
+    Public Shared Function NewActions(ByVal venmType As genmAction, ByVal ParamArray aryProperties() As Object) As CAction()
+        Dim aryActions() As CAction = FOXControls.ucBuilderBar.NewActions(venmType)
+        For intIndex As Integer = 0 To aryProperties.Length - 2 Step 2
+            Dim strName As String = CStr(aryProperties(intIndex))
+            If Not aryActions(0).ExtProp.PropertyExists(strName) Then
+                aryActions(0).ExtProp.CreateProperty(strName, genmPropertyDataType.genmStrType, genmPropertyType.genmPropTypeExternal)
+            End If
+            aryActions(0).ExtProp.SetValue(strName, aryProperties(intIndex + 1))
+        Next
+        Return aryActions
+    End Function
+
+    ''' <summary>Puts actions in after the editor's line (0: after its current action).</summary>
+    Public Sub Insert(ByVal intAfterLine As Integer, ByVal aryActions() As CAction)
+        If intAfterLine > 0 Then TaskEditor.ActiveAction = intAfterLine
+        Assert.True(TaskEditor.InsertActions(aryActions))
+    End Sub
+
+    ''' <summary>A variable of the botflow, made as the items view's "add variable" makes it.</summary>
+    Public Sub AddVariable(ByVal strName As String, Optional ByVal strValue As String = "")
+        Using objDriver As New BuilderDialogDriver(Of FOXControls.frmVariable)(
+                Sub(f)
+                    BuilderDialogDriver(Of FOXControls.frmVariable).SetText(f, "txtName", strName)
+                    BuilderDialogDriver(Of FOXControls.frmVariable).SetText(f, "txtValue", strValue)
+                    BuilderDialogDriver(Of FOXControls.frmVariable).Click(f, "btnOK")
+                End Sub)
+            ItemsView.DoCmd_AddVariable()
+        End Using
+    End Sub
+
+    Public Function VariableValue(ByVal strName As String) As String
+        Return CStr(Session.Project.Variables.RetrieveVariableValue(strName))
+    End Function
+
+    Public Function Types() As genmAction()
+        Return Enumerable.Range(1, MainTask.ActionCount).Select(Function(i) MainTask.Action(i).ActionType).ToArray()
+    End Function
+
+    ''' <summary>Clicks a button of a control as the user does.</summary>
+    Public Shared Sub ClickButton(ByVal objParent As Control, ByVal strName As String)
+        DirectCast(objParent.Controls.Find(strName, True)(0), Button).PerformClick()
+    End Sub
+
+    Public Shared Function TempFolder() As String
+        Dim strFolder As String = Path.Combine(Path.GetTempPath(), "FoxtrotBuilder_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strFolder)
+        Return strFolder
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Session.Run.StopRun()
+        Catch
+        End Try
+        Harness.Dispose()
+    End Sub
+
+End Class
+
+''' <summary>
+''' Drives a modal dialog as a user would: a timer ticking inside the dialog's message loop hands
+''' the visible dialog of type T to the next step (message boxes are closed and their captions kept).
+''' </summary>
+Public Class BuilderDialogDriver(Of T As Form)
+    Implements IDisposable
+
+    Public ReadOnly MessageCaptions As New List(Of String)
+    Private ReadOnly mobjSteps As New Queue(Of Action(Of T))
+    Private ReadOnly mobjTimer As New Timer With {.Interval = 100}
+    Private mblnStepRunning As Boolean
+
+    Public Sub New(ParamArray objSteps As Action(Of T)())
+        For Each objStep In objSteps
+            mobjSteps.Enqueue(objStep)
+        Next
+        AddHandler mobjTimer.Tick, AddressOf OnTick
+        mobjTimer.Start()
+    End Sub
+
+    Private Sub OnTick(sender As Object, e As EventArgs)
+        For Each objForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not TypeOf objForm Is T AndAlso objForm.Visible AndAlso objForm.GetType().FullName.Contains("MessageBox") Then
+                MessageCaptions.Add(objForm.Text)
+                objForm.Close()
+                Return
+            End If
+        Next
+        If mblnStepRunning OrElse mobjSteps.Count = 0 Then Return
+        Dim objDialog As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+        If objDialog Is Nothing Then Return
+        Dim objStep As Action(Of T) = mobjSteps.Dequeue()
+        mblnStepRunning = True
+        objDialog.BeginInvoke(New Action(Sub()
+                                             Try
+                                                 objStep(objDialog)
+                                             Finally
+                                                 mblnStepRunning = False
+                                             End Try
+                                         End Sub))
+    End Sub
+
+    Public Shared Sub SetText(ByVal objForm As Form, ByVal strControlName As String, ByVal strText As String)
+        objForm.Controls.Find(strControlName, True)(0).Text = strText
+    End Sub
+
+    Public Shared Sub Click(ByVal objForm As Form, ByVal strButtonName As String)
+        DirectCast(objForm.Controls.Find(strButtonName, True)(0), Button).PerformClick()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mobjTimer.Stop()
+        mobjTimer.Dispose()
+    End Sub
+
+End Class

@@ -1,0 +1,266 @@
+Option Explicit On
+
+Imports System.IO
+Imports FTScriptProject
+Imports GalvoTra
+Imports Xunit
+
+''' <summary>
+''' The builder jobs of the main window behind the licence check: a botflow built through the task
+''' editor and run through the run bar, pause / stop / breakpoints, undo, variables from the items
+''' view used in tokens, search, the tasks report, data records turned off.
+''' </summary>
+Public Class BuilderTests
+
+    ''' <summary>Set Flag; loop 3 times: if Flag is yes, click the page's button.</summary>
+    <Fact>
+    Public Sub BuiltBotflow_RunsToItsEnd_LoopRanThreeTimes_PageSawTheClicks()
+        Dim strPage As String = Path.Combine(BuilderFixture.TempFolder(), "click.html")
+        File.WriteAllText(strPage, "<html><head><title>Click</title></head><body><button id='btnSave' name='btnSave'>Save</button></body></html>")
+        Dim objIE As New SHDocVw.InternetExplorer
+        objIE.Visible = True
+        objIE.Navigate2(strPage)
+        FoxtrotHarness.Pump(300)
+        Dim intClicks As Integer = 0
+        CType(CType(objIE.Document, Object).getElementById("btnSave"), mshtml.IHTMLElement).onclick =
+            New Func(Of Boolean)(Function()
+                                     intClicks += 1
+                                     Return True
+                                 End Function)
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .AddVariable("Flag")
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Flag", "VALUE", "yes"))
+                .Insert(1, BuilderFixture.NewActions(genmAction.actLoop, "LOOPENDVALUE", "3"))
+                .Insert(2, BuilderFixture.NewActions(genmAction.actIf, "ITEMA", "[%Flag]", "OPERATOR", "Is Equal To", "ITEMB", "yes"))
+                Dim aryClick() As CAction = BuilderFixture.NewActions(genmAction.enmAction_Click, "TIMING", CInt(genmTiming.tmgNoWait))
+                With aryClick(0)
+                    .ElemTagName = "BUTTON"
+                    .ElemID = "btnSave"
+                    .ElemName = "btnSave"
+                    .Caption = "Save"
+                End With
+                .Insert(3, aryClick)
+                Assert.Equal({genmAction.actSetVariable, genmAction.actLoop, genmAction.actIf, genmAction.enmAction_Click,
+                              genmAction.actEndIf, genmAction.actEndLoop, genmAction.actEndTask}, .Types())
+
+                .Harness.Invoke("DoCmd_DiagRefreshBrowsers", True)
+                Dim intLoopBody As Integer = 0
+                AddHandler .Session.Run.ActionExecuting, Sub(a, t, l) If a.ActionType = genmAction.actIf Then intLoopBody += 1
+                .RunBar.ExecuteScript()
+                FoxtrotHarness.Pump(300)
+
+                Assert.Equal("", .Session.Run.LastError)
+                Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
+                Assert.Equal(3, intLoopBody)
+                Assert.Equal(3, intClicks)
+            End With
+        End Using
+        objIE.Quit()
+    End Sub
+
+    <Fact>
+    Public Sub PauseHaltsTheRunAfterItsAction_StopEndsIt()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .AddVariable("Count")
+                .Insert(1, BuilderFixture.NewActions(genmAction.actLoop, "LOOPENDVALUE", "5"))
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Count", "VALUE", "pass"))
+                Dim intPasses As Integer = 0
+                AddHandler .Session.Run.ActionExecuting,
+                    Sub(a, t, l)
+                        If a.ActionType <> genmAction.actSetVariable Then Exit Sub
+                        intPasses += 1
+                        If intPasses = 2 Then BuilderFixture.ClickButton(.RunBar, "btnPause")
+                        If intPasses = 4 Then BuilderFixture.ClickButton(.RunBar, "btnStop")
+                    End Sub
+
+                .RunBar.ExecuteScript()
+                Assert.Equal(2, intPasses)
+                Assert.Equal(genmRunState.genmRunState_Pause, .Session.Run.RunState)
+
+                .RunBar.ExecuteScript()
+                Assert.Equal(4, intPasses)
+                Assert.Equal(genmRunState.genRunStateReadyToRunNoError, .Session.Run.RunState)
+                Assert.Equal(1, .Session.Run.Stack.GetTopStackItem().ActionPointer)
+            End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BreakpointHaltsOnItsAction_ResumeRunsIt()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .AddVariable("A")
+                .AddVariable("B")
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "A", "VALUE", "1"))
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "B", "VALUE", "2"))
+                .TaskEditor.ActiveAction = 2
+                .TaskEditor.DoCmd_ToggleBreakpoint()
+                Assert.True(.MainTask.Action(2).Breakpoint)
+
+                .RunBar.ExecuteScript()
+                Assert.Equal(genmRunState.genmRunState_Pause, .Session.Run.RunState)
+                Assert.Equal(2, .Session.Run.Stack.GetTopStackItem().ActionPointer)
+                Assert.Equal("1", .VariableValue("A"))
+                Assert.Equal("", .VariableValue("B"))
+
+                .RunBar.ExecuteScript()
+                Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
+                Assert.Equal("2", .VariableValue("B"))
+            End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UndoRestoresADeletedAction_RedoDeletesItAgain()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "A", "VALUE", "1"))
+                .Insert(1, BuilderFixture.NewActions(genmAction.actNote))
+                .Insert(2, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "B", "VALUE", "2"))
+
+                .TaskEditor.DoCmd_Delete(2)
+                Assert.Equal({genmAction.actSetVariable, genmAction.actSetVariable, genmAction.actEndTask}, .Types())
+
+                .Harness.Invoke("tbrMain_ItemClicked", FOXCommonControls.ccToolbar.genmToolbarItemType.Button, "UNDO", Drawing.Rectangle.Empty)
+                Assert.Equal({genmAction.actSetVariable, genmAction.actNote, genmAction.actSetVariable, genmAction.actEndTask}, .Types())
+                Assert.Equal("B", CStr(.MainTask.Action(3).ExtProp.Value("VARIABLE")))
+                Assert.Equal(.MainTask.ActionCount, .TaskEditor.ActionList.Items.Count)
+
+                .Harness.Invoke("tbrMain_ItemClicked", FOXCommonControls.ccToolbar.genmToolbarItemType.Button, "REDO", Drawing.Rectangle.Empty)
+                Assert.Equal({genmAction.actSetVariable, genmAction.actSetVariable, genmAction.actEndTask}, .Types())
+            End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VariableAddedInTheItemsView_IsUsedByATokenInAnAction()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .AddVariable("Customer", "Ann")
+                .AddVariable("Greeting")
+                Assert.Equal(1, .ItemsView.Grid.GetRowIndexByCellText("Customer", 1))
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Greeting", "VALUE", "Hello [%Customer]"))
+
+                .RunBar.ExecuteScript()
+                Assert.Equal("Hello Ann", .VariableValue("Greeting"))
+            End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ActionUsingAMissingVariable_StopsTheRunWithTheError_ErrorTaskRunsWhenThereIsOne()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .AddVariable("Done")
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Nowhere", "VALUE", "x"))
+                .RunBar.ExecuteScript()
+                Assert.Equal(genmRunState.GenError, .Session.Run.RunState)
+                Assert.Contains("Nowhere", .Session.Run.LastError)
+
+                .Session.Project.AddTask("OnError", genmTaskType.Secondary, "", .Session.Project.CurrentTaskGroup.TaskGroupName, "", True, False)
+                .Session.Project.SetErrorTask("OnError", True, True)
+                Dim objErrorTask As CTask = .Session.Project.Task("OnError")
+                ucTaskEditorInsert(objErrorTask, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Done", "VALUE", "handled"))
+                .RunBar.ExecuteScript()
+                Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
+                Assert.Equal("handled", .VariableValue("Done"))
+            End With
+        End Using
+    End Sub
+
+    Private Shared Sub ucTaskEditorInsert(ByVal objTask As CTask, ByVal aryActions() As CAction)
+        objTask.MoveTo(1, False)
+        FOXControls.ucTaskEditor.InsertActionsIntoTask(objTask, aryActions)
+    End Sub
+
+    <Fact>
+    Public Sub SearchFindsAnActionByText_AndStepsToTheNext()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "A", "VALUE", "apple pie"))
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "B", "VALUE", "banana"))
+                .Insert(2, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "C", "VALUE", "apple juice"))
+                .Insert(3, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "D", "VALUE", "cherry"))
+                .Insert(4, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "E", "VALUE", "apple tart"))
+                .TaskEditor.ActiveAction = 2
+                .SetMember("mstrStringToSearch", "apple")
+                .SetMember("mvenmItemsToSearch", genmItemsToSearch.gintCURRENT_TASK)
+                .SetMember("mblnNewSearch", True)
+
+                .Harness.Invoke("DoCmd_Search", genmSearchOptions.genmSearchOptions_FindNext)
+                Assert.Equal(3, .TaskEditor.ActiveAction)
+                Assert.Equal(3, .Session.Engine_Search.SearchResults.Count)
+
+                .Harness.Invoke("DoCmd_Search", genmSearchOptions.genmSearchOptions_FindNext)
+                Assert.Equal(5, .TaskEditor.ActiveAction)
+            End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TasksReport_ListsTheTasks()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .Session.Project.AddTask("Invoices", genmTaskType.Secondary, "", .Session.Project.CurrentTaskGroup.TaskGroupName, "", True, False)
+                .ItemsView.SwitchView(genmViewCenterView.Tasks, False)
+                Assert.True(.ItemsView.Grid.GetRowIndexByCellText("Invoices", 1) > 0)
+
+                Dim strReport As String = Path.Combine(BuilderFixture.TempFolder(), "tasks.txt")
+                Assert.True(.Session.Target.DisplayReport(genmReportType.constREPORT_TASK, False, strReport))
+                Dim strText As String = File.ReadAllText(strReport)
+                Assert.Contains("Invoices", strText)
+                Assert.Contains(.MainTask.TaskName, strText)
+            End With
+        End Using
+    End Sub
+
+    ''' <summary>Three records, the second turned off: a run once per record runs the other two.</summary>
+    <Fact>
+    Public Sub DataSourceOpened_RecordTurnedOff_RunPassesItOver()
+        Dim strData As String = Path.Combine(BuilderFixture.TempFolder(), "people.mdb")
+        Dim objHelper As New JalriRel.CGeneric_AccessDatabase
+        Dim objDb As DAO.Database = objHelper.OpenAccessDatabase(strData, True)
+        Dim objTable As DAO.TableDef = objHelper.CreateTable(objDb, "People", "ID")
+        objHelper.CreateField(objTable, "Name", DAO.DataTypeEnum.dbText, 50)
+        Dim objRs As DAO.Recordset = objDb.OpenRecordset("People", DAO.RecordsetTypeEnum.dbOpenTable)
+        For Each strName In {"Ann", "Ben", "Cid"}
+            objRs.AddNew()
+            objRs.Fields("Name").Value = strName
+            objRs.Update()
+        Next
+        objRs.Close()
+        objDb.Close()
+
+        Using objFixture As New BuilderFixture
+            With objFixture
+                Assert.True(.ItemsView.DoCmd_OpenData(strData))
+                Assert.Equal(genmViewCenterView.Data, .ItemsView.CurrentView)
+                Assert.Equal(3, .Session.DataEng.RecordCount)
+
+                Using objDriver As New BuilderDialogDriver(Of FOXControls.frmGoToRecord)(
+                        Sub(f)
+                            CType(f.Controls.Find("numRecord", True)(0), Windows.Forms.NumericUpDown).Value = 2
+                            BuilderDialogDriver(Of FOXControls.frmGoToRecord).Click(f, "btnOK")
+                        End Sub)
+                    .Harness.Invoke("ShowGoToRecordForm")
+                End Using
+                Assert.Equal(2, .Session.DataEng.CurRecPtr)
+                .Harness.Invoke("DoCmd_MarkRecord")
+                Assert.Equal(1, .Session.DataEng.MarkedRecords())
+                Assert.Equal("Off", CStr(.ItemsView.Grid.Rows(1).Cells("colStatus").Value))
+
+                .AddVariable("Names")
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Names", "VALUE", "[%Names][!Name]"))
+                With .Session.Run.RunSettings
+                    .Repeat = True
+                    .RepeatOption = genmRunRepeatOpt.PerDatabaseRec
+                End With
+                .RunBar.ExecuteScript()
+                Assert.Equal("AnnCid", .VariableValue("Names"))
+            End With
+        End Using
+    End Sub
+
+End Class
