@@ -82,7 +82,6 @@ typedef struct {
     HANDLE brush, pen;
     COLORREF color;     /* brush / pen colour */
     RECT rect;          /* region */
-    int rop2;
 } gdiobj;
 
 #define GDI_BASE 0x00D00000u
@@ -106,7 +105,6 @@ static HANDLE new_obj(int kind)
         if (g_obj[i].kind == K_FREE) {
             memset(&g_obj[i], 0, sizeof(gdiobj));
             g_obj[i].kind = kind;
-            g_obj[i].rop2 = 13;   /* R2_COPYPEN */
             pthread_mutex_unlock(&g_gdi);
             return GDI_BASE + (HANDLE)i;
         }
@@ -334,16 +332,7 @@ API HANDLE GetSysColorBrush(int idx)
     return brushes[idx];
 }
 
-/* ---- blits and pixels ---------------------------------------------------------------------------- */
-
-#define SRCCOPY 0x00CC0020
-#define NOTSRCCOPY 0x00330008
-#define BLACKNESS 0x00000042
-#define WHITENESS 0x00FF0062
-#define DSTINVERT 0x00550009
-#define CAPTUREBLT 0x40000000
-
-/* PW_CLIENTONLY (1): only the client area. */
+/* ---- pixels and outlines ----------------------------------------------------------------------- */
 
 #define CLR_INVALID 0xFFFFFFFFu
 
