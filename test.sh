@@ -8,6 +8,7 @@ if [ -z "${DISPLAY:-}" ]; then
   xvfb=$!; trap 'kill $xvfb' EXIT; export DISPLAY=:97; sleep 1
 fi
 export MONO_IOMAP=all
+mkdir -p "/usr/share/Foxtrot Suite"   # the data folder the installer makes on Windows
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 mapfile -t dlls < <(find tests -path '*/bin/*' -name '*.Tests.dll' | sort)
 [ ${#dlls[@]} -eq 0 ] || mono "$runner" "${dlls[@]}" -parallel none

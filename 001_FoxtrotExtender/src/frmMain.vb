@@ -253,21 +253,24 @@ Public Class frmMain
 
 #Region "Tray Menu"
 
+    ''' <summary>
+    ''' Options is shown modeless: its OK hides it before saving and closes it afterwards, which a
+    ''' modal dialog under Mono would already close (and clear) at the Hide.
+    ''' </summary>
     Private Sub ShowOptions()
         If mfrmOptions IsNot Nothing Then
             mfrmOptions.Activate()
             Exit Sub
         End If
         mfrmOptions = New frmOptions
-        Try
-            mfrmOptions.Helper = mobjHelper
-            mfrmOptions.Diagnostics = mobjDiagnostics
-            mfrmOptions.Icons = mobjIcons
-            mfrmOptions.ShowDialog()
-        Finally
-            mfrmOptions.Dispose()
-            mfrmOptions = Nothing
-        End Try
+        mfrmOptions.Helper = mobjHelper
+        mfrmOptions.Diagnostics = mobjDiagnostics
+        mfrmOptions.Icons = mobjIcons
+        mfrmOptions.Show()
+    End Sub
+
+    Private Sub mfrmOptions_FormClosed(sender As Object, e As FormClosedEventArgs) Handles mfrmOptions.FormClosed
+        mfrmOptions = Nothing
     End Sub
 
     Private Sub mnuOptions_Click(sender As Object, e As EventArgs)

@@ -2112,9 +2112,10 @@ Public Enum genmProduct
   FOXTROTBOTV = 8
   FOXTROTX = 9
   Laser = 10
+  ' The base of all products: CUser.InitializePrefs makes every product's preference set for it.
+  FTBase = 11
   PTP1828 = 12
   ' Other names the parts use for the members above; each reads back as that member.
-  FTBase = Foxtrot
   FTO = Foxtrot
   ProductFTO = Foxtrot
   FTAT = FoxtrotAT

@@ -1455,7 +1455,6 @@ Public Enum genmFTO
     FTO_USEROVERRIDEPATH = 9557
     FTO_USERPREFERENCESPATH = 9558
     ftoGEN_ENCRYPTION_FOLDER = 9559
-    genmFTO_Breakpoints = 9560
     genmFTO_DisplayMode = 9561
     MainFormDividerLoc = 9562
     MainFormHeightDuringLastSave = 9563
@@ -1477,7 +1476,6 @@ Public Enum genmFTO
     Preference_Override_Height = 9579
     Preference_Override_Maximize_On_Start = 9580
     Preference_Override_Width = 9581
-    RunSpeed = 9582
     ShowSideBars = 9583
     StartupView = 9584
     TestLanguageSetup = 9585
@@ -1515,6 +1513,8 @@ Public Enum genmFTO
     fdcfgDefaultResizeWindowSize = DefaultResizeWindowSize
     fdcfgDefaultResizeWindowPixelWidth = DefaultResizeWindowWidth
     genmFTO_RunSpeed = DefaultRunSpeed
+    RunSpeed = DefaultRunSpeed
+    genmFTO_Breakpoints = DefaultIgnoreBreakpoints
     fdcfgDefaultGoToRecSkipRec = DefaultSkipRec
     ftoEmailDisplayName = DefaultSMTPDisplayName
     ftoEmailEnableSsl = DefaultSMTPEnableSSL

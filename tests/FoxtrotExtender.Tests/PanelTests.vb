@@ -42,7 +42,7 @@ Public Class PanelTests
             Throw New TimeoutException("the listener window did not come")
         End If
         'The listener registers for new windows as it loads, right after its window is made.
-        Threading.Thread.Sleep(3000)
+        Threading.Thread.Sleep(4000)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
