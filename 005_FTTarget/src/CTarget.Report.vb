@@ -3,7 +3,6 @@ Option Explicit On
 
 Imports System.IO
 Imports System.Text
-Imports System.Drawing.Printing
 Imports GalvoTra
 Imports JalriRel
 Imports FTScriptProject
@@ -17,9 +16,9 @@ Partial Public Class CTarget
 #Region "Reports"
 
     ''' <summary>
-    ''' Builds the report of the type and shows it in a window; with blnPrintReport it is printed
-    ''' instead, and with a file path it is written to that file. False when there is nothing to
-    ''' report on (no project, or an unknown report type) or the output fails.
+    ''' Builds the report of the type and shows it in a window, or with a file path writes it to
+    ''' that file. False when there is nothing to report on (no project, or an unknown report type)
+    ''' or the output fails. The menu never asks for print (blnPrintReport False).
     ''' </summary>
     Public Function DisplayReport(ByVal venmReportType As genmReportType, ByVal blnPrintReport As Boolean, ByVal strFilePath As String) As Boolean
         Dim strTitle As String = ""
@@ -29,10 +28,9 @@ Partial Public Class CTarget
             strReport = BuildReport(venmReportType, strTitle)
             If strReport = "" Then Return False
 
-            If strFilePath <> "" Then File.WriteAllText(strFilePath, strReport)
-            If blnPrintReport Then
-                PrintReport(strTitle, strReport)
-            ElseIf strFilePath = "" Then
+            If strFilePath <> "" Then
+                File.WriteAllText(strFilePath, strReport)
+            Else
                 ShowReport(strTitle, strReport)
             End If
             Return True
@@ -68,16 +66,13 @@ Partial Public Class CTarget
                     Next
                 Next
 
-            Case genmReportType.VariablesReport, genmReportType.VariableDetailsReport
+            Case genmReportType.VariablesReport
                 strTitle = "Variable Report"
                 sbReport.AppendLine(strTitle & ": " & mobjScriptProject.ScriptProjectName)
                 sbReport.AppendLine()
                 If mobjScriptProject.Variables IsNot Nothing Then
                     For Each objVariable As CVariable In mobjScriptProject.Variables
                         sbReport.AppendLine(objVariable.Name & " = " & CStr(objVariable.Value & ""))
-                        If venmReportType = genmReportType.VariableDetailsReport AndAlso objVariable.Description <> "" Then
-                            sbReport.AppendLine("    " & objVariable.Description)
-                        End If
                     Next
                 End If
 
@@ -125,28 +120,6 @@ Partial Public Class CTarget
             frmReport.Controls.Add(txtReport)
             AddHandler frmReport.Shown, Sub() txtReport.Select(0, 0)
             frmReport.ShowDialog()
-        End Using
-    End Sub
-
-    Private Shared Sub PrintReport(ByVal strTitle As String, ByVal strReport As String)
-        Dim aryLines() As String = strReport.Replace(vbCrLf, vbLf).Split(CChar(vbLf))
-        Dim intNext As Integer = 0
-
-        Using objDocument As New PrintDocument
-            objDocument.DocumentName = strTitle
-            AddHandler objDocument.PrintPage,
-                Sub(sender As Object, e As PrintPageEventArgs)
-                    Using objFont As New Font(FontFamily.GenericMonospace, 9.0F)
-                        Dim sngY As Single = e.MarginBounds.Top
-                        Do While intNext < aryLines.Length AndAlso sngY + objFont.Height <= e.MarginBounds.Bottom
-                            e.Graphics.DrawString(aryLines(intNext), objFont, Brushes.Black, e.MarginBounds.Left, sngY)
-                            sngY += objFont.Height
-                            intNext += 1
-                        Loop
-                    End Using
-                    e.HasMorePages = intNext < aryLines.Length
-                End Sub
-            objDocument.Print()
         End Using
     End Sub
 

@@ -22,7 +22,6 @@ Partial Public Class CTarget
 
 #Region "Private Declarations"
 
-    Private mobjOwner As Object
     Private mobjDiagnostics As CDiag
     Private mobjRunSettings As CRunSettings
     Private mobjSessionSettings As CSessionSettings
@@ -81,10 +80,9 @@ Partial Public Class CTarget
         Me.New(Nothing)
     End Sub
 
-    ''' <summary>objOwner is the session that holds this object (kept for the caller, not used here).</summary>
+    ''' <summary>objOwner is the session that holds this object (the targets need nothing of it).</summary>
     Public Sub New(ByVal objOwner As Object)
         MyBase.New()
-        mobjOwner = objOwner
 
         mobjFTWin32 = New CWin32Helper
         mobjTargetHelper = New CTarget_Helper
@@ -132,7 +130,6 @@ Partial Public Class CTarget
         mobjTarget_HLLAPI = Nothing
         mobjTarget_Slack = Nothing
         mobjTarget_SAP = Nothing
-        mobjOwner = Nothing
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -225,12 +222,6 @@ Partial Public Class CTarget
 #End Region
 
 #Region "Session services handed to every target"
-
-    Public ReadOnly Property Owner() As Object
-        Get
-            Return mobjOwner
-        End Get
-    End Property
 
     Public Property Diagnostics() As CDiag
         Get

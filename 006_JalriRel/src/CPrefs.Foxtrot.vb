@@ -17,7 +17,11 @@ Partial Public Class CPrefs
         AddFTOPref(genmFTO.UserExperienceLevelIDE, genmPrefDataType.pldtInteger, CInt(genmExperienceLevel.eelDefault), genmFTOPrefCategory.General)
         AddFTOPref(genmFTO.Startup_View_Mode, genmPrefDataType.pldtInteger, CInt(genmStartupView.Options), genmFTOPrefCategory.General)
         AddFTOPref(genmFTO.ShowSideBars, genmPrefDataType.pldtBoolean, True, genmFTOPrefCategory.General)
-        AddFTOPref(genmFTO.RunSpeed, genmPrefDataType.pldtInteger, 2, genmFTOPrefCategory.RunSettings)
+        ' The run settings a closed project goes back to (CScriptProject.CloseScriptProject): run speed
+        ' 0-10 (11 = full speed), ignore breakpoints, hide the data while running.
+        AddFTOPref(genmFTO.DefaultRunSpeed, genmPrefDataType.pldtInteger, 5, genmFTOPrefCategory.RunSettings)
+        AddFTOPref(genmFTO.DefaultIgnoreBreakpoints, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.RunSettings)
+        AddFTOPref(genmFTO.genmFTO_DisplayMode, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.RunSettings)
         AddFTOPref(genmFTO.ftoGEN_ENCRYPTION_FOLDER, genmPrefDataType.Str, System.IO.Path.GetTempPath(), genmFTOPrefCategory.Folders)
         AddFTOPref(genmFTO.ShowFutureFeaturesDiag, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
         AddFTOPref(genmFTO.TestLanguageNumbered, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)

@@ -24,7 +24,7 @@ Partial Public Class CEngine_Tokens
         On Error GoTo err_
         ' Paired with AddTraceExit at L0. Every path ends at L0, including the no-parameter and
         ' error paths, so enter and exit traces always match.
-        If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceEnter(MethodBase.GetCurrentMethod(), 0, CType(201, GalvoTra.genmTraceLineColor))
+        If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceEnter(MethodBase.GetCurrentMethod(), 0, 201)
 
         ' Failure is the default. Only the success path at the end of the loop sets True, so any
         ' early exit or error reports False.
@@ -290,7 +290,7 @@ L0:
         ' From here on, errors are ignored, so a failure while writing the exit trace does not
         ' reach the caller or send control back to err_.
         On Error Resume Next
-        If Not mobjDiagnostics Is Nothing Then If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceExit(MethodBase.GetCurrentMethod(), 0, CType(201, GalvoTra.genmTraceLineColor))
+        If Not mobjDiagnostics Is Nothing Then If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceExit(MethodBase.GetCurrentMethod(), 0, 201)
         Exit Function
 
 ' The error number and description are copied into locals before any further call, so the trace

@@ -19,8 +19,6 @@ Partial Public Class CEngine_Tokens
 
         On Error GoTo ErrorHandler
 
-        If aryFunctionParams Is Nothing OrElse objFunctionDef Is Nothing Then Exit Sub
-
         If UCase(objFunctionDef.FunctionName) = "AND" Then
             strDefault = CStr(True)
         Else

@@ -5,7 +5,7 @@ Option Explicit On
 ''' The publishing state of a botflow project under the botflow licence model. It is kept in the
 ''' project's own properties (PUBLISH_*), so it is written and read with the project file.
 ''' </summary>
-<ComClass()> Public Class CPublish
+Public Class CPublish
 
     Private Const mstrBOTFLOWID As String = "PUBLISH_BOTFLOWID"
     Private Const mstrPROJECTPATH As String = "PUBLISH_PROJECTPATH"
@@ -18,11 +18,7 @@ Option Explicit On
 
     Private ReadOnly mobjProperties As JalriRel.CProperties
 
-    ''' <summary>A COM client gets a state of its own; a project hands in its properties.</summary>
-    Public Sub New()
-        Me.New(New JalriRel.CProperties)
-    End Sub
-
+    ''' <summary>A project hands in its properties.</summary>
     Friend Sub New(ByVal objProjectProperties As JalriRel.CProperties)
         mobjProperties = objProjectProperties
         CreateProperties()
@@ -94,7 +90,7 @@ Option Explicit On
     ''' Makes the PUBLISH_* properties exist, as the project's other properties are made before a
     ''' project is read (reading fills only properties that exist).
     ''' </summary>
-    Friend Sub CreateProperties()
+    Private Sub CreateProperties()
         For Each strName As String In PropertyNames
             If Not mobjProperties.PropertyExists(strName) Then
                 mobjProperties.CreateProperty(strName, GalvoTra.genmPropertyDataType.ptyDTString, GalvoTra.genmPropertyType.ptpNormal, Nothing, Nothing, False)
@@ -103,12 +99,10 @@ Option Explicit On
     End Sub
 
     Private Function GetValue(ByVal strName As String) As String
-        If Not mobjProperties.PropertyExists(strName) Then Return ""
         Return CStr(mobjProperties.Value(strName) & "")
     End Function
 
     Private Sub SetValue(ByVal strName As String, ByVal strValue As String)
-        CreateProperties()
         mobjProperties.SetValue(strName, If(strValue, ""), True)
     End Sub
 

@@ -30,7 +30,6 @@ Partial Public Class CScriptProject
     ''' <summary>The botflow publishing state, kept with the project's properties.</summary>
     Public ReadOnly Property Publish As CPublish
         Get
-            If mobjPublish Is Nothing Then mobjPublish = New CPublish(mobjProjectProperties)
             Return mobjPublish
         End Get
     End Property
@@ -43,7 +42,6 @@ Partial Public Class CScriptProject
         Dim blnVerifyTables As Boolean = True
 
         If mstrFullScriptProjectPath = "" OrElse Not System.IO.File.Exists(mstrFullScriptProjectPath) Then Return False
-        Publish.CreateProperties()
         For Each strName As String In CPublish.PropertyNames
             If Not WriteProjectProperty(mobjProjectProperties.ItemByPropertyName(strName), blnVerifyTables) Then Return False
             blnVerifyTables = False
@@ -69,9 +67,6 @@ Partial Public Class CScriptProject
         End If
         Try
             strName = System.IO.Path.GetFileNameWithoutExtension(If(objCore.ProjectName, String.Empty))
-            For Each chrInvalid As Char In System.IO.Path.GetInvalidFileNameChars()
-                strName = strName.Replace(chrInvalid, "_"c)
-            Next
             If strName.Length = 0 Then strName = "Received"
             strPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "FoxtrotReceivedProjects")
             System.IO.Directory.CreateDirectory(strPath)

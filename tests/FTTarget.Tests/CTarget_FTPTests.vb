@@ -15,13 +15,13 @@ Public Class CTarget_FTPTests
     Implements IDisposable
 
     Private ReadOnly mobjTarget As FTTarget.CTarget = NewTarget()
-    Private ReadOnly mobjServer As New FtpServer
+    Private ReadOnly mobjServer As New FtpServerFixture
     Private ReadOnly mstrLocal As String = Path.Combine(Path.GetTempPath(), "fttarget_ftp_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
         Directory.CreateDirectory(mstrLocal)
         Assert.True(mobjTarget.ScriptProject.FtpConnections.AddFtpConnection("A", "127.0.0.1", CStr(mobjServer.Port),
-            genmFtpLoginType.UsernameAndPassword, FtpServer.USER, FtpServer.PASSWORD, ""))
+            genmFtpLoginType.UsernameAndPassword, FtpServerFixture.USER, FtpServerFixture.PASSWORD, ""))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -1,15 +1,14 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.IO
 Imports FTScriptProject
 Imports GalvoTra
 Imports JalriRel
 
 ''' <summary>
 ''' The session's target object built as the main program builds it (New CTarget, then the session's
-''' services and the open project), pages the tests make in browser windows of the Internet
-''' Explorer stand-in, and actions recorded against them.
+''' services and the open project), and actions recorded against pages (TestPages of the FTBrowser
+''' tests) in browser windows of the Internet Explorer stand-in.
 ''' </summary>
 Friend Module TargetFixture
 
@@ -47,7 +46,6 @@ Friend Module TargetFixture
             .Stack = objProject.Stack
             .Engine_Database = objDataEng
         End With
-        objRunSettings.Core.TokenEngine = objTokens
         With objTarget
             .RunSettings = objRunSettings
             .SessionSettings = objProject.SessionSettings
@@ -132,30 +130,5 @@ Friend Module TargetFixture
         objAction.ParentTables.AddTable(objRecorded)
         Return objAction
     End Function
-
-    Friend Function WritePage(ByVal strName As String, ByVal strHtml As String) As String
-        Dim strFolder As String = Path.Combine(Path.GetTempPath(), "fttarget_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(strFolder)
-        Dim strPath As String = Path.Combine(strFolder, strName)
-        File.WriteAllText(strPath, strHtml)
-        Return strPath
-    End Function
-
-    Friend Function OpenBrowser(ByVal strPath As String) As SHDocVw.InternetExplorer
-        Dim objIE As New SHDocVw.InternetExplorer
-        objIE.Visible = True
-        objIE.Navigate2(strPath)
-        Pump(300)
-        Return objIE
-    End Function
-
-    ''' <summary>Handles window messages for a while, as the program's UI thread does.</summary>
-    Friend Sub Pump(ByVal intMilliseconds As Integer)
-        Dim dtEnd As Date = Now.AddMilliseconds(intMilliseconds)
-        Do While Now < dtEnd
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
 
 End Module

@@ -32,12 +32,8 @@ Public Class BotRunTests
     ''' <summary>A botflow saved in strFolder: its startup task waits intSeconds, then sets a variable.</summary>
     Private Shared Function SaveBotflow(ByVal objHarness As FoxtrotHarness, ByVal intSeconds As Integer) As String
         Dim objProject As FOXProject.CProject = objHarness.Session.Project
-        Dim objU = objHarness.Session.CurrentUser
-        Console.WriteLine("DBG user " & (objU Is Nothing) & " " & (objProject.CurrentUser Is objU))
-        Console.WriteLine("DBG prefs " & (objProject.CurrentUser.FTOPrefs Is Nothing))
-        Console.WriteLine("DBG pref " & (objProject.CurrentUser.FTOPrefs.PrefByType(genmFTO.genmFTO_RunSpeed) Is Nothing) & " count " & objProject.CurrentUser.FTOPrefs.Count & " name " & objProject.CurrentUser.UserName)
-        Assert.True(objProject.StartNewProject(False, False), "new")
-        Assert.True(objProject.Variables.AddVariableByName("Done", genmVariableDataType.Str, "no"), "var")
+        Assert.True(objProject.StartNewProject(False, False))
+        Assert.True(objProject.Variables.AddVariableByName("Done", genmVariableDataType.Str, "no"))
         Dim objDelay As New FTScriptProject.CAction With {.ActionType = genmAction.genmActionDelay}
         objDelay.ExtProp.CreateProperty("SECONDS", genmPropertyDataType.genmStrType, genmPropertyType.genmPropTypeExternal)
         objDelay.ExtProp.SetValue("SECONDS", CStr(intSeconds))
@@ -53,8 +49,8 @@ Public Class BotRunTests
             Next
         End With
         objProject.FullPath = IO.Path.Combine(objHarness.Folder, "Bot.fsp")
-        Assert.True(objProject.WriteScriptProject(False), "write")
-        Assert.True(objProject.StartNewProject(False, False), "new2")
+        Assert.True(objProject.WriteScriptProject(False))
+        Assert.True(objProject.StartNewProject(False, False))
         Return IO.Path.Combine(objHarness.Folder, "Bot.fsp")
     End Function
 
@@ -75,13 +71,16 @@ Public Class BotRunTests
                 Assert.Equal(2, objHarness.Session.Project.StartupTask.ActionCount - 1)
 
                 ' The manager runs it; during its delay the hub pauses it: the run answers paused.
-                Dim objRun As Task(Of String()) = Task.Run(Function() objManager.RunProject())
-                Dim datEnd As Date = Now.AddSeconds(30)
-                Do Until objHarness.Session.Run.IsRunning OrElse Now > datEnd
-                    FoxtrotHarness.Pump(20)
-                Loop
-                Assert.Equal({"OK", genmRunState.Pause.ToString()}, Await(Task.Run(Function() objHub.PauseBot(Environment.MachineName))))
-                Assert.Equal({"OK", genmRunState.Pause.ToString()}, Await(objRun))
+                Dim objRunEngine As FOXSession.CRun = objHarness.Session.Run
+                Dim objPause As Task(Of String()) = Task.Run(Function()
+                                                                 Dim datEnd As Date = Now.AddSeconds(30)
+                                                                 Do Until objRunEngine.IsRunning OrElse Now > datEnd
+                                                                     Threading.Thread.Sleep(20)
+                                                                 Loop
+                                                                 Return objHub.PauseBot(Environment.MachineName)
+                                                             End Function)
+                Assert.Equal({"OK", genmRunState.Pause.ToString()}, Await(Task.Run(Function() objManager.RunProject())))
+                Assert.Equal({"OK", genmRunState.Pause.ToString()}, Await(objPause))
                 Assert.Equal("no", objHarness.Session.Project.Variables.RetrieveVariableValue("Done"))
 
                 ' The bot reports its state; the hub resumes the run, which goes to its end.

@@ -79,7 +79,11 @@ Public Class BuilderFixture
         For intIndex As Integer = 0 To aryProperties.Length - 2 Step 2
             Dim strName As String = CStr(aryProperties(intIndex))
             If Not aryActions(0).ExtProp.PropertyExists(strName) Then
-                aryActions(0).ExtProp.CreateProperty(strName, genmPropertyDataType.genmStrType, genmPropertyType.genmPropTypeExternal)
+                ' Typed as the value is: a number (kinds are enums), a flag or a text.
+                Dim venmDataType As genmPropertyDataType = genmPropertyDataType.genmStrType
+                If TypeOf aryProperties(intIndex + 1) Is Integer Then venmDataType = genmPropertyDataType.genmEnmType
+                If TypeOf aryProperties(intIndex + 1) Is Boolean Then venmDataType = genmPropertyDataType.dtypBool
+                aryActions(0).ExtProp.CreateProperty(strName, venmDataType, genmPropertyType.genmPropTypeExternal)
             End If
             aryActions(0).ExtProp.SetValue(strName, aryProperties(intIndex + 1))
         Next
@@ -107,6 +111,10 @@ Public Class BuilderFixture
     Public Function VariableValue(ByVal strName As String) As String
         Return CStr(Session.Project.Variables.RetrieveVariableValue(strName))
     End Function
+
+    Public Sub SetVariableValue(ByVal strName As String, ByVal strValue As String)
+        Session.Project.Variables.SetVariableValue(strName, strValue)
+    End Sub
 
     Public Function Types() As genmAction()
         Return Enumerable.Range(1, MainTask.ActionCount).Select(Function(i) MainTask.Action(i).ActionType).ToArray()

@@ -16,7 +16,7 @@ Public Class BuilderTests
     <Fact>
     Public Sub BuiltBotflow_RunsToItsEnd_LoopRanThreeTimes_PageSawTheClicks()
         Dim strPage As String = Path.Combine(BuilderFixture.TempFolder(), "click.html")
-        File.WriteAllText(strPage, "<html><head><title>Click</title></head><body><button id='btnSave' name='btnSave'>Save</button></body></html>")
+        File.WriteAllText(strPage, "<html><head><title>Click</title></head><body><input type='button' id='btnSave' name='btnSave' value='Save'></body></html>")
         Dim objIE As New SHDocVw.InternetExplorer
         objIE.Visible = True
         objIE.Navigate2(strPage)
@@ -33,9 +33,14 @@ Public Class BuilderTests
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Flag", "VALUE", "yes"))
                 .Insert(1, BuilderFixture.NewActions(genmAction.actLoop, "LOOPENDVALUE", "3"))
                 .Insert(2, BuilderFixture.NewActions(genmAction.actIf, "ITEMA", "[%Flag]", "OPERATOR", "Is Equal To", "ITEMB", "yes"))
-                Dim aryClick() As CAction = BuilderFixture.NewActions(genmAction.enmAction_Click, "TIMING", CInt(genmTiming.tmgNoWait))
+                ' The click as the recorder makes it on the page's button.
+                Dim aryClick() As CAction = BuilderFixture.NewActions(genmAction.enmAction_Click,
+                    "ELEM_ID_VALIDATION", CInt(genmElemIDValidation.CompleteMatch), "ELEM_NAME_VALIDATION", CInt(genmElemNameValidation.CompleteMatch),
+                    "ELEM_CAPTION_VALIDATION", CInt(genmElemCaptionValidation.CompleteMatch), "TIMING", CInt(genmTiming.NoWait),
+                    "BYPASSMOUSE", False)
                 With aryClick(0)
-                    .ElemTagName = "BUTTON"
+                    .TargetTechnology = genmTechnology.Browser
+                    .ElemTagName = "INPUT"
                     .ElemID = "btnSave"
                     .ElemName = "btnSave"
                     .Caption = "Save"
@@ -71,8 +76,8 @@ Public Class BuilderTests
                     Sub(a, t, l)
                         If a.ActionType <> genmAction.actSetVariable Then Exit Sub
                         intPasses += 1
-                        If intPasses = 2 Then BuilderFixture.ClickButton(.RunBar, "btnPause")
-                        If intPasses = 4 Then BuilderFixture.ClickButton(.RunBar, "btnStop")
+                        If intPasses = 2 Then .RunBar.PauseScript()
+                        If intPasses = 4 Then .RunBar.StopScript()
                     End Sub
 
                 .RunBar.ExecuteScript()
@@ -259,6 +264,61 @@ Public Class BuilderTests
                 End With
                 .RunBar.ExecuteScript()
                 Assert.Equal("AnnCid", .VariableValue("Names"))
+            End With
+        End Using
+    End Sub
+
+    ''' <summary>Tasks marked "run before" and "run after" in the items view run around the startup task.</summary>
+    <Fact>
+    Public Sub TasksMarkedBeforeAndAfter_RunAroundThePass()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .AddVariable("Log")
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Log", "VALUE", "[%Log]main;"))
+                Dim strGroup As String = .Session.Project.CurrentTaskGroup.TaskGroupName
+                For Each strTask In {"Prepare", "Finish"}
+                    .Session.Project.AddTask(strTask, genmTaskType.Secondary, "", strGroup, "", True, False)
+                    ucTaskEditorInsert(.Session.Project.Task(strTask),
+                                       BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Log", "VALUE", "[%Log]" & strTask.ToLower & ";"))
+                Next
+
+                .ItemsView.SwitchView(genmViewCenterView.Tasks, False)
+                .ItemsView.Grid.ActiveRow = .ItemsView.Grid.GetRowIndexByCellText("Prepare", 1)
+                .ItemsView.DoCmd_Tasks_SetBeforeTask(True)
+                .ItemsView.Grid.ActiveRow = .ItemsView.Grid.GetRowIndexByCellText("Finish", 1)
+                .ItemsView.DoCmd_Tasks_SetAfterTask(True)
+
+                .RunBar.ExecuteScript()
+                Assert.Equal("", .Session.Run.LastError)
+                Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
+                Assert.Equal("prepare;main;finish;", .VariableValue("Log"))
+                Assert.Equal(1, .Session.Run.PassesCompleted)
+
+                ' No longer "after": the next run leaves it out.
+                .ItemsView.DoCmd_Tasks_SetAfterTask(False)
+                .SetVariableValue("Log", "")
+                .RunBar.ExecuteScript()
+                Assert.Equal("prepare;main;", .VariableValue("Log"))
+            End With
+        End Using
+    End Sub
+
+    ''' <summary>The session asks for an action to be edited (frmMain's mouse-sequence search): the task editor opens it.</summary>
+    <Fact>
+    Public Sub EditActionRequested_OpensTheActionEditorOnThatLine()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .AddVariable("Flag")
+                .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Flag", "VALUE", "yes"))
+                Using objDriver As New BuilderDialogDriver(Of FOXControls.frmActionProperties)(
+                        Sub(f)
+                            BuilderDialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", "Raise the flag")
+                            BuilderDialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
+                        End Sub)
+                    .Session.RequestEditAction(.MainTask.TaskName, 1)
+                End Using
+                Assert.Equal("Raise the flag", .MainTask.Action(1).Caption)
+                Assert.Equal(1, .MainTask.ActionPointer)
             End With
         End Using
     End Sub

@@ -16,7 +16,6 @@ Public Class TokenTests
     Public Sub New()
         Directory.CreateDirectory(mstrFolder)
         mobjRunSettings.Core = New CCore
-        mobjRunSettings.Core.TokenEngine = mobjTokens
         Dim objVariables As New CVariables
         objVariables.AddVariableByName("Total", genmVariableDataType.Lng, 42)
         With mobjTokens

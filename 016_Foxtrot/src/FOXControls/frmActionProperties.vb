@@ -33,6 +33,7 @@ Namespace Global.FOXControls
             lblTitle.Font = New Font(Me.Font, FontStyle.Bold)
             lblCaption.SetBounds(10, 34, 60, 20)
             lblCaption.Text = "Caption"
+            txtCaption.Name = "txtCaption"
             txtCaption.SetBounds(74, 32, 376, 22)
             txtCaption.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
             With grdProperties
@@ -46,9 +47,11 @@ Namespace Global.FOXControls
                 .RowHeadersVisible = False
                 .AllowUserToDeleteRows = False
             End With
+            btnOK.Name = "btnOK"
             btnOK.Text = "OK"
             btnOK.SetBounds(294, 324, 75, 25)
             btnOK.Anchor = AnchorStyles.Right Or AnchorStyles.Bottom
+            btnCancel.Name = "btnCancel"
             btnCancel.Text = "Cancel"
             btnCancel.DialogResult = DialogResult.Cancel
             btnCancel.SetBounds(375, 324, 75, 25)

@@ -62,7 +62,7 @@ Namespace Global.FOXControls
             Me.CancelButton = btnCancel
         End Sub
 
-        Private Shared Function TypeName(ByVal venmType As FOXEnum.genmVariableDataType) As String
+        Friend Shared Function TypeName(ByVal venmType As FOXEnum.genmVariableDataType) As String
             Select Case venmType
                 Case FOXEnum.genmVariableDataType.Lng : Return "Whole number"
                 Case FOXEnum.genmVariableDataType.Dbl : Return "Number"

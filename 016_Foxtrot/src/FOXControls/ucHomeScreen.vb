@@ -158,7 +158,7 @@ Namespace Global.FOXControls
             If mobjSession IsNot Nothing AndAlso mobjSession.CurrentUser IsNot Nothing AndAlso mobjSession.CurrentUser.FTOPrefs IsNot Nothing Then
                 With mobjSession.CurrentUser.FTOPrefs.FTO_RecentDocs
                     For intIndex As Integer = 1 To .Count
-                        Dim strPath As String = CStr(.PrefByKey(intIndex).Value)
+                        Dim strPath As String = CStr(.Item(intIndex).Value)
                         If String.IsNullOrEmpty(strPath) Then Continue For
                         Dim objItem As New ListViewItem(Path.GetFileNameWithoutExtension(strPath)) With {.Tag = strPath,
                                                         .ImageKey = Path.GetExtension(strPath).ToLower()}
@@ -203,7 +203,7 @@ Namespace Global.FOXControls
             With mobjSession.CurrentUser.FTOPrefs
                 Dim intRemoved As Integer = 0
                 For intIndex As Integer = 1 To .FTO_RecentDocs.Count
-                    Dim objPref As JalriRel.CPref = .FTO_RecentDocs.PrefByKey(intIndex - intRemoved)
+                    Dim objPref As JalriRel.CPref = .FTO_RecentDocs.Item(intIndex - intRemoved)
                     If String.Equals(CStr(objPref.Value), strPath, StringComparison.OrdinalIgnoreCase) Then
                         .FTO_RecentDocs.RemoveAt(intIndex - intRemoved)
                         intRemoved += 1

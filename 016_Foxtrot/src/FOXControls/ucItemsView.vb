@@ -297,7 +297,7 @@ Namespace Global.FOXControls
                     strValue = CStr(objVariable.Value)
                 Catch ex As Exception
                 End Try
-                grdItems.Rows.Add(objVariable.Name, objVariable.DataType.ToString, strValue, objVariable.Description)
+                grdItems.Rows.Add(objVariable.Name, frmVariable.TypeName(objVariable.DataType), strValue, objVariable.Description)
             Next
         End Sub
 

@@ -69,6 +69,9 @@ Namespace Global.FOXControls
                 mobjSession = value
                 mobjRun = If(value Is Nothing, Nothing, value.Run)
                 mobjDataEng = If(value Is Nothing, Nothing, value.DataEng)
+                ' The run joins its project, token engine and target to each other now, not only at its
+                ' first play (the tasks report and the tokens of the builder use the target's project).
+                If mobjRun IsNot Nothing AndAlso value.Target IsNot Nothing AndAlso value.Project IsNot Nothing Then mobjRun.JoinSession()
                 If mobjRun IsNot Nothing Then trkSpeed.Value = Math.Max(0, Math.Min(10, mobjRun.RunSpeed))
                 Call UpdateButtons()
             End Set
@@ -143,13 +146,7 @@ Namespace Global.FOXControls
 
         ''' <summary>True while a run is paused or halted (a breakpoint, a step): play resumes it.</summary>
         Private Function IsHalted() As Boolean
-            If mobjRun Is Nothing Then Return False
-            Select Case mobjRun.RunState
-                Case FOXEnum.genmRunState.genmRunState_Pause, FOXEnum.genmRunState.genRunStateHaltedUserClickedSingleStep
-                    Return True
-                Case Else
-                    Return False
-            End Select
+            Return mobjRun IsNot Nothing AndAlso mobjRun.IsHalted()
         End Function
 
         ''' <summary>The run speed (0 slowest .. 10 no pause between actions).</summary>

@@ -32,7 +32,7 @@ Namespace Global.FOXControls
 
         Private WithEvents lvwActions As ListView
         Private WithEvents btnMenu As Button
-        Private mobjSession As CSession
+        Private WithEvents mobjSession As CSession
         Private WithEvents mobjProject As CScriptProject
         Private WithEvents mobjTask As CTask
         Private WithEvents mobjStack As CStack
@@ -75,6 +75,15 @@ Namespace Global.FOXControls
             Me.Controls.Add(btnMenu)
             Me.Controls.Add(lvwActions)
             Me.BackColor = Color.White
+            AddHandler lvwActions.Resize, AddressOf FitDetailsColumn
+        End Sub
+
+        ''' <summary>The Details column takes the width left over, so the list needs no sideways scrolling.</summary>
+        Private Sub FitDetailsColumn(sender As Object, e As EventArgs)
+            If lvwActions.Columns.Count < 4 Then Exit Sub
+            Dim intOthers As Integer = lvwActions.Columns(0).Width + lvwActions.Columns(1).Width + lvwActions.Columns(2).Width
+            Dim intWidth As Integer = lvwActions.ClientSize.Width - intOthers - SystemInformation.VerticalScrollBarWidth
+            lvwActions.Columns(3).Width = Math.Max(120, intWidth)
         End Sub
 
 #Region "Properties"
@@ -258,6 +267,18 @@ Namespace Global.FOXControls
             If objFoxProject Is Nothing Then Return Nothing
             Return objFoxProject.Command
         End Function
+
+        ''' <summary>The session asks for a task's action to be edited (frmMain's search of mouse sequences): show the
+        ''' task, select the line and open the action editor.</summary>
+        Private Sub mobjSession_EditActionRequested(ByVal strTaskName As String, ByVal intActionIndex As Integer) Handles mobjSession.EditActionRequested
+            If mobjProject Is Nothing OrElse Not mobjProject.TaskExists(strTaskName) Then Exit Sub
+            Dim objTask As CTask = mobjProject.Task(strTaskName)
+            If objTask Is Nothing Then Exit Sub
+            If mobjTask IsNot objTask Then TaskToDisplay = objTask
+            If intActionIndex < 1 OrElse intActionIndex > objTask.ActionCount Then Exit Sub
+            If Not PrepareSelection(intActionIndex) Then Exit Sub
+            Call DoCmd_EditAction()
+        End Sub
 
         Private Sub mobjProject_AfterSetCurrentTask(objTask As CTask) Handles mobjProject.AfterSetCurrentTask
             TaskToDisplay = objTask

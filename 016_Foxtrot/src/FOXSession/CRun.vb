@@ -49,6 +49,8 @@ Namespace Global.FOXSession
         Private mobjEngine_Tokens As MeltaRia.CEngine_Tokens
         Private mblnRunning As Boolean
         Private mintPassesCompleted As Integer
+        Private mblnBeginPassPending As Boolean
+        Private mblnAfterTaskDone As Boolean
         Private mobjRunClock As New Stopwatch
         Private mstrLastError As String = String.Empty
         Private mblnDisposed As Boolean
@@ -148,13 +150,20 @@ Namespace Global.FOXSession
 
             mblnRunning = True
             Try
-                Call PrepareRun()
+                Call JoinSession()
 
                 If blnRestartFromTop OrElse mobjStack.IsEmpty OrElse
                    RunState = FOXEnum.genmRunState.genRunStateFinished OrElse
-                   RunState = FOXEnum.genmRunState.genmRunStateStopped Then
+                   RunState = FOXEnum.genmRunState.genmRunStateStopped OrElse
+                   RunState = FOXEnum.genmRunState.GenError Then
                     Call StartFromTop()
+                ElseIf Not IsHalted() Then
+                    ' A new run from where the stack stands (a new botflow's top, or "go here").
+                    Call StartCounting()
+                    mblnBeginPassPending = True
                 End If
+
+                If mblnBeginPassPending Then Call BeginPass()
 
                 mobjRunSettings.Error_Action.ClearError()
                 mobjRunSettings.BreakButtonClicked = False
@@ -242,6 +251,7 @@ Namespace Global.FOXSession
             Call AttachProject()
             If mobjSession.Project Is Nothing OrElse mobjSession.Project.StartupTask Is Nothing Then Exit Sub
             mobjStack.ResetToTopOfStartupTask()
+            mblnBeginPassPending = True
         End Sub
 
         ''' <summary>Turns "ignore breakpoints" on or off (the project keeps the setting).</summary>
@@ -271,9 +281,13 @@ Namespace Global.FOXSession
             mobjLoopTrackers.Diagnostics = mobjSession.Diag
         End Sub
 
-        ''' <summary>Joins the run settings, token engine and targets to the session before a run.</summary>
-        Private Sub PrepareRun()
+        ''' <summary>
+        ''' Joins the run settings, the token engine and the session's targets to the session's
+        ''' project and services (each run does it first; the session calls it once its target exists).
+        ''' </summary>
+        Public Sub JoinSession()
             Dim objProject As FTScriptProject.CScriptProject = mobjSession.Project
+            If objProject Is Nothing Then Exit Sub
 
             Call AttachProject()
             mobjRunSettings.Core = mobjSession.Core
@@ -319,11 +333,58 @@ Namespace Global.FOXSession
         ''' <summary>Starts a new run: the stack at the top of the startup task, the counters at zero, the first record to run on.</summary>
         Private Sub StartFromTop()
             Call ResetToTopOfStartupTask()
+            Call StartCounting()
+        End Sub
+
+        ''' <summary>
+        ''' A pass begins at the top of the startup task: the task marked "before" in the items view
+        ''' (project property PROJECTBEFORETASK) runs first, as a level on top of the startup task.
+        ''' </summary>
+        Private Sub BeginPass()
+            mblnBeginPassPending = False
+            mblnAfterTaskDone = False
+            Dim objTask As FTScriptProject.CTask = FlaggedTask(FOXControls.ucItemsView.PROJECT_PROPERTY_BEFORETASK)
+            If objTask Is Nothing Then Exit Sub
+            Dim objTop As FTScriptProject.CStackItem = mobjStack.GetTopStackItem()
+            ' Only a run from the top of the startup task (not "go here" elsewhere) starts with the before task.
+            If objTop Is Nothing OrElse objTop.ActionPointer <> 1 OrElse mobjStack.StackItems.Count <> 1 Then Exit Sub
+            If Not String.Equals(objTop.TaskName, mobjSession.Project.StartupTask.TaskName, StringComparison.OrdinalIgnoreCase) Then Exit Sub
+            ' The startup level waits before its first line; when the before task ends the stack moves it to line 1.
+            objTop.ActionPointer = 0
+            mobjStack.AddTopStackItem(objTask.TaskName, 1, True)
+        End Sub
+
+        ''' <summary>The task a project property names as before/after task, when it exists, has actions and is not the startup task.</summary>
+        Private Function FlaggedTask(ByVal strProperty As String) As FTScriptProject.CTask
+            Dim objProject As FTScriptProject.CScriptProject = mobjSession.Project
+            If objProject Is Nothing OrElse objProject.ProjectProperties Is Nothing Then Return Nothing
+            If Not objProject.ProjectProperties.PropertyExists(strProperty) Then Return Nothing
+            Dim objValue As Object = objProject.ProjectProperties.Value(strProperty)
+            Dim strName As String = If(objValue Is Nothing OrElse IsDBNull(objValue), String.Empty, CStr(objValue))
+            If strName = String.Empty OrElse Not objProject.TaskExists(strName) Then Return Nothing
+            Dim objTask As FTScriptProject.CTask = objProject.Task(strName)
+            If objTask Is Nothing OrElse objTask.ActionCount = 0 Then Return Nothing
+            If objProject.StartupTask IsNot Nothing AndAlso objTask Is objProject.StartupTask Then Return Nothing
+            Return objTask
+        End Function
+
+        ''' <summary>A new run: the counters at zero and, for a run per record, the first record that is turned on.</summary>
+        Private Sub StartCounting()
             mintPassesCompleted = 0
             mobjRunClock.Reset()
             Call RaiseStats()
             If RunsPerRecord() Then Call MoveToFirstRecordToRun()
         End Sub
+
+        ''' <summary>True while a run is paused or halted (pause, breakpoint, a step): the next run goes on from there.</summary>
+        Public Function IsHalted() As Boolean
+            Select Case RunState
+                Case FOXEnum.genmRunState.genmRunState_Pause, FOXEnum.genmRunState.genRunStateHaltedUserClickedSingleStep
+                    Return True
+                Case Else
+                    Return False
+            End Select
+        End Function
 #End Region
 
 #Region "Passes and records"
@@ -355,6 +416,17 @@ Namespace Global.FOXSession
             Dim blnAnotherPass As Boolean = False
             Dim objData As JalriRel.CEngine_Database = mobjSession.DataEng
 
+            ' The startup task is done: the task marked "after" (PROJECTAFTERTASK) runs before the pass counts.
+            If Not mblnAfterTaskDone Then
+                mblnAfterTaskDone = True
+                Dim objAfterTask As FTScriptProject.CTask = FlaggedTask(FOXControls.ucItemsView.PROJECT_PROPERTY_AFTERTASK)
+                If objAfterTask IsNot Nothing Then
+                    mobjStack.ClearStack()
+                    mobjStack.AddTopStackItem(objAfterTask.TaskName, 1, True)
+                    Return True
+                End If
+            End If
+
             mintPassesCompleted += 1
 
             If mobjRunSettings.Repeat Then
@@ -377,6 +449,7 @@ Namespace Global.FOXSession
 
             If blnAnotherPass Then
                 mobjStack.ResetToTopOfStartupTask()
+                Call BeginPass()
                 Return True
             End If
 

@@ -152,6 +152,8 @@ Namespace Global.FOXSession
             End Get
             Set(value As JalriRel.CUser)
                 mobjCurrentUser = value
+                ' The project writes the user's recent botflows and reads its preferences.
+                If mobjProject IsNot Nothing Then mobjProject.CurrentUser = value
             End Set
         End Property
 

@@ -318,11 +318,17 @@ Namespace Global.FOXSession
             mobjLicActivationHelper.LicenseActivation.ReadSettings(mobjFTWin32Helper, mstrFTSessionControlPath)
         End Sub
 
-        ''' <summary>Opens this start's record in the history log.</summary>
+        ''' <summary>Opens this start's record in the history log (with the system session the program runs in).</summary>
         Public Sub StartSessionHistoryRecord()
             Dim strUser As String = If(mobjUsers.CurrentUser Is Nothing, String.Empty, mobjUsers.CurrentUser.UserName)
+            Dim strSystemSessionID As String
+            Try
+                strSystemSessionID = Process.GetCurrentProcess().SessionId.ToString()
+            Catch ex As Exception
+                strSystemSessionID = "0"
+            End Try
             Dim intID As Integer = mobjCore.HistoryLogger.StartSessionHistoryRecord(mobjCore.HistoryLogger.HistoryLogPath, mstrAppExeName,
-                                                                                    VersionOfProgram(), Guid.NewGuid().ToString(),
+                                                                                    VersionOfProgram(), strSystemSessionID,
                                                                                     mobjWorkstation.LicenseType, strUser)
             mobjSessionSettings.SessionHistoryID = intID
         End Sub
