@@ -919,7 +919,7 @@ hErr:
             End With
 
             ' The panel is refreshed after the settings change so it shows the values just set.
-            mobjRunSettingsPanel.UpdateRunSettingsPanel()
+            If mobjRunSettingsPanel IsNot Nothing Then mobjRunSettingsPanel.UpdateRunSettingsPanel()
 
             ' Only under the botflow license model. Publish data is cleared and the botflow
             ' prepared only when Publish exists. The publish-changed handler runs either way.

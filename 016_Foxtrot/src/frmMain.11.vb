@@ -155,7 +155,7 @@ Jump:
                             .RepeatLimit = 1
                             .Repeat = False
                         End With
-                        mobjRunSettingsPanel.UpdateRunSettingsPanel()
+                        If mobjRunSettingsPanel IsNot Nothing Then mobjRunSettingsPanel.UpdateRunSettingsPanel()
                     End If
                 End If
             End With

@@ -50,7 +50,11 @@ Display *ft_lock(void)
     }
     if (g_depth++ == 0) {
         g_xerr = 0;
-        g_prev = XSetErrorHandler(ft_error_handler);
+        /* Another thread that saved and restored the handler while ours was set (a library of
+           Mono's) may have left ours in place: the one before it stays the one to hand on to,
+           else an error of Mono's connection would be handed to this handler itself, forever. */
+        XErrorHandler prev = XSetErrorHandler(ft_error_handler);
+        if (prev != ft_error_handler) g_prev = prev;
     }
     return g_dpy;
 }

@@ -20,6 +20,11 @@ Public Class BuilderTests
         Dim objIE As New SHDocVw.InternetExplorer
         objIE.Visible = True
         objIE.Navigate2(strPage)
+        ' The page is complete before the test touches its document (the stand-in loads it on its own thread).
+        Dim dtmUntil As Date = Date.Now.AddSeconds(15)
+        Do While (objIE.Busy OrElse objIE.ReadyState <> SHDocVw.tagREADYSTATE.READYSTATE_COMPLETE) AndAlso Date.Now < dtmUntil
+            FoxtrotHarness.Pump(100)
+        Loop
         FoxtrotHarness.Pump(300)
         Dim intClicks As Integer = 0
         CType(CType(objIE.Document, Object).getElementById("btnSave"), mshtml.IHTMLElement).onclick =

@@ -14,6 +14,11 @@ Namespace Global.FOXCommonControls
             mobjDropDown = New ToolStripDropDownMenu
             If objToolbar IsNot Nothing Then mobjDropDown.ImageList = objToolbar.MainImageList
             mobjMenuItems = New CToolbarMenuItems(Me)
+            If objToolbar IsNot Nothing Then objToolbar.RegisterMenu(Me)
+        End Sub
+
+        Friend Sub DisposeDropDown()
+            mobjDropDown.Dispose()
         End Sub
 
         Friend ReadOnly Property DropDown As ToolStripDropDownMenu

@@ -80,12 +80,30 @@ Namespace Global.FOXCommonControls
 
         Private WithEvents mobjStrip As ToolStrip
         Private ReadOnly mobjItems As New List(Of CToolbarItem)
+        ' Every drop-down menu made for this toolbar: they are top-level windows the form's Dispose doesn't reach.
+        Private ReadOnly mobjMenus As New List(Of CToolbarMenu)
         Private mobjMainImageList As ImageList
         Private mobjTheme As FOXThemes.CTheme
         Private mobjSession As FOXSession.CSession
         Private mblnRedraw As Boolean = True
         Private mblnBlackedOut As Boolean
         Private mvenmColorStyle As genmToolbarColorStyle = genmToolbarColorStyle.Cooereate
+
+        Friend Sub RegisterMenu(ByVal objMenu As CToolbarMenu)
+            mobjMenus.Add(objMenu)
+        End Sub
+
+        ''' <summary>Disposes the toolbar's drop-down menus with it (builder, for the coordinator: each window
+        ''' left behind slowed every later start's window walk).</summary>
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then
+                For Each objMenu As CToolbarMenu In mobjMenus
+                    objMenu.DisposeDropDown()
+                Next
+                mobjMenus.Clear()
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
 
         Public Sub New()
             mobjStrip = New ToolStrip With {.Dock = DockStyle.Fill, .GripStyle = ToolStripGripStyle.Hidden, .CanOverflow = True,

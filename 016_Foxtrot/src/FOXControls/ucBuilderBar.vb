@@ -61,8 +61,12 @@ Namespace Global.FOXControls
                 Return mobjSession
             End Get
             Set(value As CSession)
+                Dim blnFirst As Boolean = mobjSession Is Nothing AndAlso value IsNot Nothing
                 mobjSession = value
                 Call FillActions()
+                ' The bar opens over the task editor (frmMain lays the editor out from the collapsed
+                ' edge), so it starts folded and the editor's lines are readable.
+                If blnFirst Then Call Collapse(True)
             End Set
         End Property
 

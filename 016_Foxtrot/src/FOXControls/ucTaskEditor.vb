@@ -60,7 +60,7 @@ Namespace Global.FOXControls
                 .MultiSelect = True
                 .GridLines = False
                 .Dock = DockStyle.Fill
-                .Columns.Add("#", 40, HorizontalAlignment.Right)
+                .Columns.Add("#", 40)
                 .Columns.Add("", 44)
                 .Columns.Add("Action", 150)
                 .Columns.Add("Details", 400)
@@ -359,6 +359,7 @@ Namespace Global.FOXControls
                 lvwActions.BeginUpdate()
                 lvwActions.Items.Clear()
                 If mobjTask IsNot Nothing Then
+                    Dim intDepth As Integer = 0
                     For intLine As Integer = 1 To mobjTask.ActionCount
                         Dim objItem As New ListViewItem(CStr(intLine))
                         objItem.SubItems.Add("")
@@ -366,6 +367,17 @@ Namespace Global.FOXControls
                         objItem.SubItems.Add("")
                         lvwActions.Items.Add(objItem)
                         Call FillLine(intLine)
+                        ' The lines inside an If or a loop are indented under it.
+                        Dim venmType As FOXEnum.genmAction = mobjTask.Action(intLine).ActionType
+                        Select Case venmType
+                            Case FOXEnum.genmAction.actEndIf, FOXEnum.genmAction.actEndLoop, FOXEnum.genmAction.ElseIf_, FOXEnum.genmAction.actElse
+                                intDepth = Math.Max(0, intDepth - 1)
+                        End Select
+                        If intDepth > 0 Then objItem.SubItems(mintCOL_ACTION).Text = New String(" "c, 4 * intDepth) & objItem.SubItems(mintCOL_ACTION).Text
+                        Select Case venmType
+                            Case FOXEnum.genmAction.actIf, FOXEnum.genmAction.actLoop, FOXEnum.genmAction.ElseIf_, FOXEnum.genmAction.actElse
+                                intDepth += 1
+                        End Select
                     Next
                 End If
                 lvwActions.EndUpdate()

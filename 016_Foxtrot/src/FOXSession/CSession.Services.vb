@@ -8,7 +8,6 @@ Namespace Global.FOXSession
         Private mobjEmailAccounts As New FOXTechEmail.CEmailAccounts
         Private mobjSQLConnections As New FOXTechSQL.CSQLConnections
         Private mobjNWCConnections As New FOXTechNWC.CNWCConnections
-        Private mobjSlackConnections As New FOXTechSlack.CSlackConnections
         Private mstrHelpFilePath As String = String.Empty
 
         ''' <summary>The emulator connections of the open project.</summary>
@@ -43,9 +42,10 @@ Namespace Global.FOXSession
             End Get
         End Property
 
+        ''' <summary>The Slack connections: the Slack target's (Target.Target_Slack.SlackConnections).</summary>
         Public ReadOnly Property SlackConnections As FOXTechSlack.CSlackConnections
             Get
-                Return mobjSlackConnections
+                Return If(mobjTarget Is Nothing, Nothing, mobjTarget.Target_Slack.SlackConnections)
             End Get
         End Property
 

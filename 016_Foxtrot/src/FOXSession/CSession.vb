@@ -76,7 +76,7 @@ Namespace Global.FOXSession
         Private mobjFTWin32Helper As FTWin32.CWin32Helper
         Private mobjScreenInfo As FTWin32.CScreenInfo
         Private mobjLookupLists As JalriRel.CLookupLists
-        Private mobjDataEng As JalriRel.CEngine_Database
+        Private WithEvents mobjDataEng As JalriRel.CEngine_Database
         Private mobjActionDefs As FTScriptProject.CActionDefs
         Private WithEvents mobjProject As FTScriptProject.CProject
         Private mobjRun As CRun
@@ -410,6 +410,7 @@ Namespace Global.FOXSession
 
             If mobjRun Is Nothing Then mobjRun = New CRun(Me)
             If mobjTarget Is Nothing Then mobjTarget = New CSessionTarget(Me)
+            mobjRun.JoinSession()
             If mobjEngineSearch Is Nothing Then mobjEngineSearch = New CEngine_Search(Me)
         End Sub
 
@@ -439,9 +440,25 @@ Namespace Global.FOXSession
             RaiseEvent PrefsSaved()
         End Sub
 
+        ''' <summary>The data source engine's open/close reach the main window as the session's events (builder).</summary>
+        Private Sub mobjDataEng_AfterOpenDatabase(ByVal strNewTableName As String) Handles mobjDataEng.AfterOpenDatabase
+            RaiseEvent AfterOpenDatabase(strNewTableName)
+        End Sub
+
+        Private Sub mobjDataEng_AfterCloseDatabase(ByVal strTableName As String) Handles mobjDataEng.AfterCloseDatabase
+            RaiseEvent AfterCloseDatabase(strTableName)
+        End Sub
+
         Public Sub Dispose() Implements IDisposable.Dispose
             If mblnDisposed Then Return
             mblnDisposed = True
+            ' The target ends its browser thread (and the thread's window) when disposed.
+            If mobjTarget IsNot Nothing Then
+                Try
+                    mobjTarget.Dispose()
+                Catch ex As Exception
+                End Try
+            End If
             mobjProject = Nothing
             mobjRun = Nothing
             mobjMainForm = Nothing

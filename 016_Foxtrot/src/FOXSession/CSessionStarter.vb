@@ -438,6 +438,7 @@ Namespace Global.FOXSession
             mblnDisposed = True
             On Error Resume Next
             If mobjCore IsNot Nothing Then mobjCore.HistoryLogger.StopSessionHistoryRecord()
+            If mobjSession IsNot Nothing Then mobjSession.Dispose()
             mobjSession = Nothing
         End Sub
 
