@@ -139,7 +139,7 @@ namespace SHDocVw
             mobjWindow = new HTMLWindowClass(null, null);
             mobjWindow.Browser = this;
             new HTMLDocumentClass(mobjWindow, "about:blank", HTMLDocumentClass.BlankPage);
-            mobjForm = IEHost.Invoke(() => new IEFrameForm(this));
+            mobjForm = IEHost.Create(() => new IEFrameForm(this));
             mvenmReadyState = tagREADYSTATE.READYSTATE_COMPLETE;
             ShellWindows.Register(this);
         }
@@ -323,7 +323,7 @@ namespace SHDocVw
         public void Quit()
         {
             Live();
-            IEHost.Invoke(() => { mobjForm.Close(); return true; });
+            IEHost.On(mobjForm, () => { mobjForm.Close(); return true; });
         }
 
         /// <summary>Called once the frame window is gone, whether by Quit or by the user closing it.</summary>
@@ -359,7 +359,7 @@ namespace SHDocVw
 
         private void SetBounds(Func<Rectangle, Rectangle> f)
         {
-            IEHost.Invoke(() => { mobjForm.Bounds = f(mobjForm.Bounds); return true; });
+            IEHost.On(mobjForm, () => { mobjForm.Bounds = f(mobjForm.Bounds); return true; });
         }
 
         /// <summary>The page's title, or its URL when it has none.</summary>
@@ -380,14 +380,14 @@ namespace SHDocVw
             {
                 Live();
                 if (value == mobjForm.FrameVisible) return;
-                IEHost.Invoke(() => { mobjForm.Visible = value; return true; });
+                IEHost.On(mobjForm, () => { mobjForm.Visible = value; return true; });
             }
         }
 
         public bool AddressBar
         {
             get { Live(); return mblnAddressBar; }
-            set { Live(); mblnAddressBar = value; IEHost.Invoke(() => { mobjForm.ShowAddressBar(value); return true; }); }
+            set { Live(); mblnAddressBar = value; IEHost.On(mobjForm, () => { mobjForm.ShowAddressBar(value); return true; }); }
         }
 
         public bool FullScreen
@@ -397,7 +397,7 @@ namespace SHDocVw
             {
                 Live();
                 mblnFullScreen = value;
-                IEHost.Invoke(() => { mobjForm.SetFullScreen(value); return true; });
+                IEHost.On(mobjForm, () => { mobjForm.SetFullScreen(value); return true; });
             }
         }
 

@@ -17,22 +17,23 @@ Public Class BuilderTests
     Public Sub BuiltBotflow_RunsToItsEnd_LoopRanThreeTimes_PageSawTheClicks()
         Dim strPage As String = Path.Combine(BuilderFixture.TempFolder(), "click.html")
         File.WriteAllText(strPage, "<html><head><title>Click</title></head><body><input type='button' id='btnSave' name='btnSave' value='Save'></body></html>")
-        Dim objIE As New SHDocVw.InternetExplorer
-        objIE.Visible = True
-        objIE.Navigate2(strPage)
-        ' The page is complete before the test touches its document (the stand-in loads it on its own thread).
-        Dim dtmUntil As Date = Date.Now.AddSeconds(15)
-        Do While (objIE.Busy OrElse objIE.ReadyState <> SHDocVw.tagREADYSTATE.READYSTATE_COMPLETE) AndAlso Date.Now < dtmUntil
-            FoxtrotHarness.Pump(100)
-        Loop
-        FoxtrotHarness.Pump(300)
+        Dim objIE As SHDocVw.InternetExplorer
         Dim intClicks As Integer = 0
-        CType(CType(objIE.Document, Object).getElementById("btnSave"), mshtml.IHTMLElement).onclick =
-            New Func(Of Boolean)(Function()
-                                     intClicks += 1
-                                     Return True
-                                 End Function)
         Using objFixture As New BuilderFixture
+            ' The page is opened while Foxtrot runs, as a user would, and is complete before the test touches its document.
+            objIE = New SHDocVw.InternetExplorer
+            objIE.Visible = True
+            objIE.Navigate2(strPage)
+            Dim dtmUntil As Date = Date.Now.AddSeconds(15)
+            Do While (objIE.Busy OrElse objIE.ReadyState <> SHDocVw.tagREADYSTATE.READYSTATE_COMPLETE) AndAlso Date.Now < dtmUntil
+                FoxtrotHarness.Pump(100)
+            Loop
+            FoxtrotHarness.Pump(300)
+            CType(CType(objIE.Document, Object).getElementById("btnSave"), mshtml.IHTMLElement).onclick =
+                New Func(Of Boolean)(Function()
+                                         intClicks += 1
+                                         Return True
+                                     End Function)
             With objFixture
                 .AddVariable("Flag")
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Flag", "VALUE", "yes"))
