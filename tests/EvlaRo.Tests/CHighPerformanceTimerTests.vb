@@ -16,7 +16,7 @@ Public Class CHighPerformanceTimerTests
       Dim dblElapsed As Double = objTimer.CalculateElapsedTime(True, strElapsed)
 
       Assert.InRange(dblElapsed, 150.0, 5000.0)
-      Assert.Equal(dblElapsed, Double.Parse(strElapsed, Globalization.CultureInfo.InvariantCulture), 3)
+      Assert.Equal(dblElapsed, Double.Parse(strElapsed, Globalization.CultureInfo.InvariantCulture), 0.0006)
 
       objTimer.StopTimer()
       Dim dblStopped As Double = objTimer.CalculateElapsedTime()
