@@ -98,11 +98,11 @@ Public Class BuilderFixture
 
     ''' <summary>A variable of the botflow, made as the items view's "add variable" makes it.</summary>
     Public Sub AddVariable(ByVal strName As String, Optional ByVal strValue As String = "")
-        Using objDriver As New BuilderDialogDriver(Of FOXControls.frmVariable)(
+        Using objDriver As New DialogDriver(Of FOXControls.frmVariable)(
                 Sub(f)
-                    BuilderDialogDriver(Of FOXControls.frmVariable).SetText(f, "txtName", strName)
-                    BuilderDialogDriver(Of FOXControls.frmVariable).SetText(f, "txtValue", strValue)
-                    BuilderDialogDriver(Of FOXControls.frmVariable).Click(f, "btnOK")
+                    DialogDriver(Of FOXControls.frmVariable).SetText(f, "txtName", strName)
+                    DialogDriver(Of FOXControls.frmVariable).SetText(f, "txtValue", strValue)
+                    DialogDriver(Of FOXControls.frmVariable).Click(f, "btnOK")
                 End Sub)
             ItemsView.DoCmd_AddVariable()
         End Using
@@ -137,63 +137,6 @@ Public Class BuilderFixture
         Catch
         End Try
         Harness.Dispose()
-    End Sub
-
-End Class
-
-''' <summary>
-''' Drives a modal dialog as a user would: a timer ticking inside the dialog's message loop hands
-''' the visible dialog of type T to the next step (message boxes are closed and their captions kept).
-''' </summary>
-Public Class BuilderDialogDriver(Of T As Form)
-    Implements IDisposable
-
-    Public ReadOnly MessageCaptions As New List(Of String)
-    Private ReadOnly mobjSteps As New Queue(Of Action(Of T))
-    Private ReadOnly mobjTimer As New Timer With {.Interval = 100}
-    Private mblnStepRunning As Boolean
-
-    Public Sub New(ParamArray objSteps As Action(Of T)())
-        For Each objStep In objSteps
-            mobjSteps.Enqueue(objStep)
-        Next
-        AddHandler mobjTimer.Tick, AddressOf OnTick
-        mobjTimer.Start()
-    End Sub
-
-    Private Sub OnTick(sender As Object, e As EventArgs)
-        For Each objForm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If Not TypeOf objForm Is T AndAlso objForm.Visible AndAlso objForm.GetType().FullName.Contains("MessageBox") Then
-                MessageCaptions.Add(objForm.Text)
-                objForm.Close()
-                Return
-            End If
-        Next
-        If mblnStepRunning OrElse mobjSteps.Count = 0 Then Return
-        Dim objDialog As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
-        If objDialog Is Nothing Then Return
-        Dim objStep As Action(Of T) = mobjSteps.Dequeue()
-        mblnStepRunning = True
-        objDialog.BeginInvoke(New Action(Sub()
-                                             Try
-                                                 objStep(objDialog)
-                                             Finally
-                                                 mblnStepRunning = False
-                                             End Try
-                                         End Sub))
-    End Sub
-
-    Public Shared Sub SetText(ByVal objForm As Form, ByVal strControlName As String, ByVal strText As String)
-        objForm.Controls.Find(strControlName, True)(0).Text = strText
-    End Sub
-
-    Public Shared Sub Click(ByVal objForm As Form, ByVal strButtonName As String)
-        DirectCast(objForm.Controls.Find(strButtonName, True)(0), Button).PerformClick()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        mobjTimer.Stop()
-        mobjTimer.Dispose()
     End Sub
 
 End Class

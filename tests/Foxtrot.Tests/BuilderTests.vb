@@ -250,10 +250,10 @@ Public Class BuilderTests
                 Assert.Equal(genmViewCenterView.Data, .ItemsView.CurrentView)
                 Assert.Equal(3, .Session.DataEng.RecordCount)
 
-                Using objDriver As New BuilderDialogDriver(Of FOXControls.frmGoToRecord)(
+                Using objDriver As New DialogDriver(Of FOXControls.frmGoToRecord)(
                         Sub(f)
                             CType(f.Controls.Find("numRecord", True)(0), Windows.Forms.NumericUpDown).Value = 2
-                            BuilderDialogDriver(Of FOXControls.frmGoToRecord).Click(f, "btnOK")
+                            DialogDriver(Of FOXControls.frmGoToRecord).Click(f, "btnOK")
                         End Sub)
                     .Harness.Invoke("ShowGoToRecordForm")
                 End Using
@@ -316,10 +316,10 @@ Public Class BuilderTests
             With objFixture
                 .AddVariable("Flag")
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Flag", "VALUE", "yes"))
-                Using objDriver As New BuilderDialogDriver(Of FOXControls.frmActionProperties)(
+                Using objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
                         Sub(f)
-                            BuilderDialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", "Raise the flag")
-                            BuilderDialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
+                            DialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", "Raise the flag")
+                            DialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
                         End Sub)
                     .Session.RequestEditAction(.MainTask.TaskName, 1)
                 End Using
