@@ -16,7 +16,7 @@ Namespace Global.FOXSession
     ''' run bar's Pause and Stop (which set RunState) are seen before the next action. RunScriptProject
     ''' returns when the run finished, paused, stopped, halted on a breakpoint or on an error.
     ''' </summary>
-    Public Class CRun
+    Partial Public Class CRun
         Implements IDisposable
 
 #Region "Events"
@@ -593,7 +593,6 @@ Namespace Global.FOXSession
         Private Function DispatchAction(ByVal objAction As FTScriptProject.CAction, ByVal objTask As FTScriptProject.CTask, ByVal intLine As Integer,
                                         ByRef intJumpTo As Integer, ByRef blnStackChanged As Boolean, ByRef strError As String) As Boolean
             Dim objTarget As FTTarget.CTarget = mobjSession.Target
-            Dim hwndFound As IntPtr = IntPtr.Zero
 
             Select Case objAction.ActionType
                 ' ---- Flow ----
@@ -701,76 +700,12 @@ Namespace Global.FOXSession
                     Return objTarget.Target_Prompts.Execute_Question(objAction, strAnswer, strError)
             End Select
 
-            ' ---- Targets ----
-            Select Case TechnologyOf(objAction)
-                Case FOXEnum.genmTechnology.Browser
-                    If objTarget Is Nothing OrElse objTarget.Target_Browser Is Nothing Then Return NoExecutor(objAction, strError)
-                    With objTarget.Target_Browser
-                        Select Case objAction.ActionType
-                            Case FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick,
-                                 FOXEnum.genmAction.actSuperClick
-                                Return .Execute_Click(objAction, FOXEnum.genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction, hwndFound)
-                            Case FOXEnum.genmAction.genmActionNavigateURL, FOXEnum.genmAction.genmActionNavigate
-                                Return .Execute_NavigateWeb(objAction)
-                            Case FOXEnum.genmAction.actSendData
-                                Return .Execute_SendData(objAction)
-                            Case FOXEnum.genmAction.actCopyData
-                                Return .Execute_CopyData(objAction) <> 0
-                            Case FOXEnum.genmAction.genmActionGetTargetInfo
-                                Return .Execute_GetTargetInfo(objAction)
-                            Case FOXEnum.genmAction.genmActionSearchText
-                                Return .Execute_Search(objAction)
-                            Case FOXEnum.genmAction.actSelectItem
-                                Return .Execute_SelectItem(objAction)
-                            Case FOXEnum.genmAction.actMoveHighlight
-                                Return .Execute_MoveHighlight(objAction)
-                            Case FOXEnum.genmAction.actStartHighlight
-                                Return .Execute_StartHighlight(objAction)
-                            Case FOXEnum.genmAction.actClearHighlight
-                                Return .Execute_ClearHighlight(objAction)
-                            Case FOXEnum.genmAction.actZoomBrowser
-                                Return .Execute_ZoomBrowser(objAction)
-                            Case FOXEnum.genmAction.genmActionIfDetected
-                                Return .Execute_PixelExists(objAction)
-                        End Select
-                    End With
-
-                Case FOXEnum.genmTechnology.FTP
-                    If objTarget Is Nothing OrElse objTarget.Target_FTP Is Nothing Then Return NoExecutor(objAction, strError)
-                    With objTarget.Target_FTP
-                        Select Case objAction.ActionType
-                            Case FOXEnum.genmAction.genmActionFtpLogon
-                                Return .Execute_FtpLogOn(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpLogoff
-                                Return .Execute_FtpLogOff(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpGoToFolder, FOXEnum.genmAction.genmActionFtpChangeFolder
-                                Return .Execute_FtpGoToFolder(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpCreateFolder
-                                Return .Execute_FtpCreateFolder(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpDeleteFile
-                                Return .Execute_FtpDelete(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpDownloadFile
-                                Return .Execute_FtpDownload(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpRenameFile
-                                Return .Execute_FtpRename(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpUploadFile
-                                Return .Execute_FtpUpload(objAction, strError)
-                        End Select
-                    End With
-
-                Case FOXEnum.genmTechnology.Images
-                    If objTarget Is Nothing OrElse objTarget.Target_Images Is Nothing Then Return NoExecutor(objAction, strError)
-                    With objTarget.Target_Images
-                        Select Case objAction.ActionType
-                            Case FOXEnum.genmAction.genmActionOpenImage
-                                Return .OpenImage(Translate(PropText(objAction, "IMAGEFILEPATH")), 0, strError)
-                            Case FOXEnum.genmAction.genmActionSaveImage
-                                Return .SaveImage(FOXEnum.genmTargetImageType.genmTargetImageType_CURRENT, "", Translate(PropText(objAction, "SAVETOFILEPATH")), strError)
-                            Case FOXEnum.genmAction.genmActionCloseImage
-                                Return .CloseImage(False, CBool(PropValue(objAction, "SAVEIMAGEBEFORECLOSING", False)), strError)
-                        End Select
-                    End With
-            End Select
+            ' ---- The other groups, each in a file of its own (CRun.<group>.vb): Nothing when the kind is not theirs ----
+            Dim blnDispatched As Boolean? = DispatchTargetAction(objAction, objTask, intLine, intJumpTo, blnStackChanged, strError)
+            If Not blnDispatched.HasValue Then blnDispatched = DispatchWindowAction(objAction, objTask, intLine, intJumpTo, blnStackChanged, strError)
+            If Not blnDispatched.HasValue Then blnDispatched = DispatchGeneralAction(objAction, objTask, intLine, intJumpTo, blnStackChanged, strError)
+            If Not blnDispatched.HasValue Then blnDispatched = DispatchFeedbackAction(objAction, objTask, intLine, intJumpTo, blnStackChanged, strError)
+            If blnDispatched.HasValue Then Return blnDispatched.Value
 
             Return NoExecutor(objAction, strError)
         End Function
@@ -782,27 +717,6 @@ Namespace Global.FOXSession
             Return False
         End Function
 
-        ''' <summary>The technology an action works on: its own, or the one its kind belongs to.</summary>
-        Private Function TechnologyOf(ByVal objAction As FTScriptProject.CAction) As FOXEnum.genmTechnology
-            Select Case objAction.TargetTechnology
-                Case FOXEnum.genmTechnology.Unknown, FOXEnum.genmTechnology.NoTarget, FOXEnum.genmTechnology.TechnologyDefault, FOXEnum.genmTechnology.None
-                Case Else
-                    Return objAction.TargetTechnology
-            End Select
-            Select Case objAction.ActionType
-                Case FOXEnum.genmAction.genmActionFtpLogon, FOXEnum.genmAction.genmActionFtpLogoff, FOXEnum.genmAction.genmActionFtpGoToFolder,
-                     FOXEnum.genmAction.genmActionFtpChangeFolder, FOXEnum.genmAction.genmActionFtpCreateFolder, FOXEnum.genmAction.genmActionFtpDeleteFile,
-                     FOXEnum.genmAction.genmActionFtpDownloadFile, FOXEnum.genmAction.genmActionFtpRenameFile, FOXEnum.genmAction.genmActionFtpUploadFile
-                    Return FOXEnum.genmTechnology.FTP
-                Case FOXEnum.genmAction.genmActionOpenImage, FOXEnum.genmAction.genmActionSaveImage, FOXEnum.genmAction.genmActionCloseImage
-                    Return FOXEnum.genmTechnology.Images
-                Case FOXEnum.genmAction.genmActionNavigateURL, FOXEnum.genmAction.genmActionNavigate, FOXEnum.genmAction.actZoomBrowser
-                    Return FOXEnum.genmTechnology.Browser
-            End Select
-            ' A target recorded on a page carries the element it was recorded on.
-            If objAction.ElemTagName <> "" OrElse objAction.HTMLDocURL <> "" Then Return FOXEnum.genmTechnology.Browser
-            Return objAction.TargetTechnology
-        End Function
 #End Region
 
 #Region "Flow: If"
