@@ -200,7 +200,8 @@ ErrorHandler:
         End Get
     End Property
 
-    Public ReadOnly Property Value(ByVal strPropertyName As String) As Object
+    ''' <summary>The value of the named property; a keyed read of the collection (ExtProp("NAME")) reaches it.</summary>
+    Default Public ReadOnly Property Value(ByVal strPropertyName As String) As Object
         'Return the property value based on the property name.
         Get
             On Error GoTo ErrorHandler

@@ -499,9 +499,14 @@ ProcError:
 					If blnReplaceDoubleQuotes Then strValue = ConvertLiteralStringToFormulaStringParam(strValue, True, False)
 					TranslateStringToken = strValue
 				Else
-					' Any other "[?" token yields its inner text as-is.
-					strTemp = Mid(strToken, 3, Len(strToken) - 3)
-					TranslateStringToken = strTemp
+					' Any other "[?" token is a formula: it yields its evaluated value. One that
+					' does not evaluate is reported as an unrecognized token.
+					If Not EvaluateFormula(strToken, strValue) AndAlso Not mobjRunSettings.Error_Action.ErrorOccurred Then
+						mobjRunSettings.Error_Action.SetError(genmActionErrorType.genmActionErrorTypeUNRECOGNIZED_TOKEN, System.Reflection.MethodBase.GetCurrentMethod, strToken)
+					End If
+					If mobjRunSettings.Error_Action.ErrorOccurred Then GoTo ExitProc
+					If blnReplaceDoubleQuotes Then strValue = ConvertLiteralStringToFormulaStringParam(strValue, True, False)
+					TranslateStringToken = strValue
 				End If
 		End Select
 

@@ -55,8 +55,28 @@ Partial Public Class CEngine_Tokens
 		End If
 
 		'--- Look for any String Tokens "[" in the given string to translate.
-		If InStr(strStringToTranslate, "[" & "?", vbTextCompare) > 0 Then
-		End If
+		' A formula token "[?...]" is evaluated whole first, so the tokens inside it are
+		' translated as its parameters (EvaluateFormula), not as plain text.
+		intFirstTokenCharIndex = InStr(strStringToTranslate, "[" & "?", vbTextCompare)
+		Do While intFirstTokenCharIndex > 0
+			intLastTokenCharIndex = 0
+			lngCounter = 0
+			For intCharIndex As Integer = intFirstTokenCharIndex To Len(strStringToTranslate)
+				Select Case Mid(strStringToTranslate, intCharIndex, 1)
+					Case "[" : lngCounter += 1
+					Case "]" : lngCounter -= 1
+				End Select
+				If lngCounter = 0 Then
+					intLastTokenCharIndex = intCharIndex
+					Exit For
+				End If
+			Next
+			If intLastTokenCharIndex = 0 Then Exit Do
+			strStartTokenText = TranslateStringToken(Mid(strStringToTranslate, intFirstTokenCharIndex, intLastTokenCharIndex - intFirstTokenCharIndex + 1), blnReplaceDoubleQuotes)
+			If mobjRunSettings.Error_Action.ErrorOccurred Then GoTo TranslateEntireString_Exit
+			strStringToTranslate = Left(strStringToTranslate, intFirstTokenCharIndex - 1) & strStartTokenText & Mid(strStringToTranslate, intLastTokenCharIndex + 1)
+			intFirstTokenCharIndex = InStr(intFirstTokenCharIndex + Len(strStartTokenText), strStringToTranslate, "[" & "?", vbTextCompare)
+		Loop
 
 		' Keep processing the String Tokens until there are no more to process.
 		Do While True

@@ -471,7 +471,8 @@ ErrorHandler:
         strOriginalString = strFormula
 
         'Translating the entire string inside of the scope of a [?...] formula token.
-        strFormula = TranslateEntireString(strOriginalString, True)
+        If Left(strFormula, 2) = "[?" And Right(strFormula, 1) = "]" Then strFormula = Mid(strFormula, 3, Len(strFormula) - 3)
+        strFormula = TranslateEntireString(strFormula, True)
 
         ' This is checked after the translation, so an error flag set by TranslateEntireString
         ' stops evaluation with an empty result and False. A flag already set before this call

@@ -247,6 +247,11 @@ Namespace Global.FOXControls
                     Call SetProperties(objAction, "VARIABLE", "", "VALUE", "")
                 Case FOXEnum.genmAction.actRunTask
                     Call SetProperties(objAction, "TASKNAME", "")
+                Case FOXEnum.genmAction.actShowPrompt
+                    ' The main window's prompt reads each of these (flags as flags, the format as its number).
+                    Call SetProperties(objAction, "PROMPTTITLE", "", "PROMPTMESSAGE", "", "PROMPTHIDECANCELBUTTON", "False", "PROMPTREQUIRECONFIRMATION", "False",
+                                       "PROMPTMASKINPUT", "False", "PROMPTSHOWDEFAULTVALUE", "False", "PROMPTDEFAULTVALUE", "", "PROMPTSENDINPUTTO", "", "PROMPTSENDRESPONSETO", "")
+                    Call SetNumber(objAction, "PROMPTFORMAT", CInt(FOXEnum.genmShowPromptFormat.Text))
             End Select
             Return {objAction}
         End Function

@@ -166,6 +166,7 @@ Namespace Global.FOXSession
                 If mblnBeginPassPending Then Call BeginPass()
 
                 mobjRunSettings.Error_Action.ClearError()
+                mstrLastError = String.Empty
                 mobjRunSettings.BreakButtonClicked = False
                 If blnSingleStep Then
                     RunState = FOXEnum.genmRunState.genmRunStateStep
@@ -303,11 +304,16 @@ Namespace Global.FOXSession
                 .Variables = objProject.Variables
                 .LookupLists = objProject.LookupLists
                 .Engine_Database = mobjSession.DataEng
+                .Engine_ScriptControl = mobjSession.Engine_ScriptControl
                 .Stack = mobjStack
                 .LoopTrackers = mobjLoopTrackers
                 ' Setting the core makes this engine the one CCore.TranslateEntireString uses.
                 If mobjSession.Core IsNot Nothing AndAlso mobjSession.Core.TokenEngine IsNot mobjEngine_Tokens Then .Core = mobjSession.Core
             End With
+
+            ' Run VBScript goes through the same script control, its scripts seeing the project's variables.
+            mobjEngine_ScriptControl = mobjSession.Engine_ScriptControl
+            If mobjEngine_ScriptControl IsNot Nothing Then mobjEngine_ScriptControl.Variables = objProject.Variables
 
             If mobjSession.DataEng IsNot Nothing Then
                 mobjSession.DataEng.RunSettings = mobjRunSettings
@@ -977,7 +983,8 @@ Namespace Global.FOXSession
             objTop = mobjStack.GetTopStackItem()
             If objErrorTask IsNot Nothing AndAlso objErrorTask.ActionCount > 0 AndAlso
                Not String.Equals(objTop.TaskName, objErrorTask.TaskName, StringComparison.OrdinalIgnoreCase) Then
-                ' The error task runs in place of the rest of the botflow.
+                ' The error task runs in place of the rest of the botflow (Resume Script can go back).
+                Call KeepErrorPosition()
                 mobjStack.ClearStack()
                 mobjStack.AddTopStackItem(objErrorTask.TaskName, 1, True)
                 Call UpdateStatus("Running the error task " & objErrorTask.TaskName)

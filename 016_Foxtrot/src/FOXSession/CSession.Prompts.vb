@@ -40,6 +40,16 @@ Namespace Global.FOXSession
             Return blnSuccess
         End Function
 
+        ''' <summary>The run asks the main form to switch its items view (frmMain handles RequestViewChangeEvent).</summary>
+        Public Sub RequestViewChange(ByVal venmView As FOXEnum.genmViewCenterView)
+            RaiseEvent RequestViewChangeEvent(venmView)
+        End Sub
+
+        ''' <summary>The run asks the main form to close, saving the botflow as asked (frmMain handles SessionTerminate).</summary>
+        Public Sub RequestTerminate(ByVal blnPromptForDirtySave As Boolean, ByVal blnAutoSave As Boolean)
+            RaiseEvent SessionTerminate(blnPromptForDirtySave, blnAutoSave)
+        End Sub
+
     End Class
 
 End Namespace

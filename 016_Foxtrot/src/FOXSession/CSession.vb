@@ -194,6 +194,9 @@ Namespace Global.FOXSession
             End Set
         End Property
 
+        ''' <summary>The script control (VBScript) that formulas and Run VBScript go through.</summary>
+        Public ReadOnly Property Engine_ScriptControl As JalriRel.CEngine_ScriptControl
+
         Public Property ActionDefs As FTScriptProject.CActionDefs
             Get
                 Return mobjActionDefs
@@ -396,6 +399,7 @@ Namespace Global.FOXSession
             If mobjDataEng Is Nothing Then mobjDataEng = New JalriRel.CEngine_Database
             If mobjActionDefs Is Nothing Then mobjActionDefs = New FTScriptProject.CActionDefs
             If mobjScreenInfo Is Nothing Then mobjScreenInfo = New FTWin32.CScreenInfo
+            If _Engine_ScriptControl Is Nothing Then _Engine_ScriptControl = New JalriRel.CEngine_ScriptControl
 
             If mobjProject Is Nothing Then mobjProject = New FTScriptProject.CProject
             With mobjProject
