@@ -198,20 +198,20 @@ Public Class RunFeedbackTests
     End Sub
 
     <Fact>
-    Public Sub AGoodRunAfterAFailedOne_HasNoError_InfoPanelCountsItsRunAndTime()
+    Public Sub AFailedRunShowsItsTime_AGoodRunAfterItHasNoError_AndCountsItsRun()
         Using objFixture As New BuilderFixture
             With objFixture
+                Dim objPanel As FOXCommonControls.ccInfoPanel = .Member(Of FOXCommonControls.ccInfoPanel)("ccInfoPanel1")
+                Add(objFixture, genmAction.genmActionDelay, "SECONDS", "1.2")
                 Add(objFixture, genmAction.actSetVariable, "VARIABLE", "Missing", "VALUE", "x")
-                Play(objFixture)
-                Assert.NotEqual("", .Session.Run.LastError)
+                PlayFails(objFixture, "Missing")
+                Assert.Equal("0", objPanel.RunsCompleted)
+                Assert.NotEqual("00:00:00", objPanel.TimeElapsed)
 
-                .MainTask.Action(1).ActionType = genmAction.genmActionDelay
-                .MainTask.Action(1).ExtProp.CreateProperty("SECONDS", genmPropertyDataType.genmStrType, genmPropertyType.genmPropTypeExternal)
-                .MainTask.Action(1).ExtProp.SetValue("SECONDS", "1.2")
+                .AddVariable("Missing")
                 Play(objFixture)
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal("", .Session.Run.LastError)
-                Dim objPanel As FOXCommonControls.ccInfoPanel = .Member(Of FOXCommonControls.ccInfoPanel)("ccInfoPanel1")
                 Assert.Equal("1", objPanel.RunsCompleted)
                 Assert.NotEqual("00:00:00", objPanel.TimeElapsed)
             End With

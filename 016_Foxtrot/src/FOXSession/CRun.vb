@@ -220,6 +220,8 @@ Namespace Global.FOXSession
                     mobjRunClock.Stop()
                     If mobjRunSettings.BreakButtonClicked Then Call UpdateStatus("Paused.")
                 End If
+                ' The info panel shows where the run stands, however it ended (an error too).
+                Call RaiseStats()
             Finally
                 mblnRunning = False
                 If blnSingleStep Then RaiseEvent ProcessSingleAction(False)
