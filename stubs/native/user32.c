@@ -1438,6 +1438,8 @@ API BOOL CloseDesktop(HANDLE h) { return h == 0x00E00001; }
 
 /* Logging off, restarting or shutting down the host is not done: the privilege is not held. */
 API BOOL ExitWindowsEx(UINT flags, DWORD reason) { (void)flags; (void)reason; ft_set_error(ERROR_PRIVILEGE_NOT_HELD); return FALSE; }
+/* This host's desktop has no lock screen: locking asks nothing of the session and leaves it as it is. */
+API BOOL LockWorkStation(void) { return TRUE; }
 
 /* ---- keyboard and mouse input --------------------------------------------------------------------- */
 

@@ -115,6 +115,23 @@ Public Class CWin32HelperTests
         Assert.Equal("second file", File.ReadAllText(Path.Combine(strTarget, "source", "sub", "b.txt")))
     End Sub
 
+    ''' <summary>A path rooted at "/" (either separator after it) is a valid local path here; copy and rename work on it.</summary>
+    <Fact>
+    Public Sub RootedPathsOfThisMachine_AreValidLocalPaths_CopyAndRenameTakeThem()
+        Dim objWin32 As New CWin32Helper
+        Dim strRoot As String = NewTempFolder()
+        Dim strPathRoot As String = ""
+        File.WriteAllText(Path.Combine(strRoot, "a.txt"), "first file")
+
+        Assert.True(objWin32.IsValidPath(strRoot & "\sub/a.txt", strPathRoot))
+        Assert.Equal("/", strPathRoot)
+        Assert.False(objWin32.IsValidPath(strRoot & "//a.txt"))
+        Assert.True(objWin32.IsLocalPath(strRoot))
+        Assert.True(objWin32.CopyFile(strRoot & "/a.txt", strRoot & "/b.txt"))
+        Assert.True(objWin32.RenameFile(strRoot & "/b.txt", "c.txt"))
+        Assert.Equal("first file", File.ReadAllText(Path.Combine(strRoot, "c.txt")))
+    End Sub
+
     <Fact>
     Public Sub MatchesStringsWithWildcards()
         Dim objWin32 As New CWin32Helper

@@ -493,7 +493,7 @@ Err_Handler:
 
 			'Get Just the Folder Name of the Destination to verify that
 			'it exists so that we can copy the Passed File to the new folder...
-			intIndex = InStrRev(strDestPath, "\")
+			intIndex = InStrRev(Replace(strDestPath, "/", "\"), "\")
 
 			strDestinationFolder = Left(strDestPath, intIndex - 1)
 

@@ -785,6 +785,12 @@ ErrorHandler:
                 ' "\\" test above and ends up here.
                 strPath = Trim(strPath)
 
+                ' A path rooted at "/" is on this machine's own disks.
+                If Left(strPath, 1) = "/" Then
+                    blnIsLocalFixedDrive = True
+                    Return True
+                End If
+
                 '####################################
                 'Checks the 2nd character is a colon
                 '####################################

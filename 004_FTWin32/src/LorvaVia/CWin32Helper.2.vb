@@ -665,7 +665,7 @@ PROC_ERR:
         If IsValidPath(strFilePath, "", "", False) = False Then GoTo PROC_EXIT
         If IsValidFileName(strNewFileName) = False Then GoTo PROC_EXIT
 
-        intPos = InStrRev(strFilePath, "\")
+        intPos = InStrRev(Replace(strFilePath, "/", "\"), "\")
         ' The folder keeps its trailing backslash, so the new name can be appended directly.
         strPath = Left(strFilePath, intPos)
         strNewPath = strPath & strNewFileName

@@ -462,7 +462,14 @@ ErrorHandler:
         strTemp = Left(strPath, 1)
 
         '// Determine if Path is either a standard DOS or UNC format, quit if neither
-        If InStr(strTemp, "\") = 0 Then
+        If strTemp = "/" Then
+
+            ' A rooted path of this machine: its root is "/", and either separator parts its names.
+            strMachineDir = strTemp
+
+            strRemainder = Replace(Mid(strPath, 2), "/", "\")
+
+        ElseIf InStr(strTemp, "\") = 0 Then
 
             If IsAlpha(strTemp) = False Then Exit Function
 

@@ -20,10 +20,9 @@ Namespace Global.FOXControls
         Public Property DemoMode As Boolean
         Public Property StayOnTop As Boolean
 
-        ''' <summary>Opens the file's table (asking which when there are several). False when nothing was opened.</summary>
-        Public Function OpenDatabase(ByVal strFullPath As String, ByVal objOwner As IWin32Window) As Boolean
+        ''' <summary>Opens the file's table (strTable, or asking which when there are several). False when nothing was opened.</summary>
+        Public Function OpenDatabase(ByVal strFullPath As String, ByVal objOwner As IWin32Window, Optional ByVal strTable As String = "") As Boolean
             Dim lstTables As New List(Of String)
-            Dim strTable As String = String.Empty
 
             If DataEng Is Nothing AndAlso Session IsNot Nothing Then DataEng = Session.DataEng
             If DataEng Is Nothing Then Return False
@@ -53,6 +52,8 @@ Namespace Global.FOXControls
             If lstTables.Count = 0 Then
                 Call ReportError("The data file holds no table.")
                 Return False
+            ElseIf strTable <> "" Then
+                ' The caller names the table (an Open Data action).
             ElseIf lstTables.Count = 1 Then
                 strTable = lstTables(0)
             ElseIf Not ChooseFrom(objOwner, "Open data", "Which table?", lstTables, strTable) Then

@@ -680,15 +680,6 @@ Namespace Global.FOXSession
                 Case FOXEnum.genmAction.actSetVariable
                     Return SetVariable(objAction, strError)
 
-                Case FOXEnum.genmAction.actCreateVariable
-                    Dim strName As String = VariableName(PropText(objAction, "VARIABLENAME"))
-                    With mobjSession.Project.Variables
-                        If Not .VariableExists(strName) Then
-                            .AddVariableByName(strName, FOXEnum.genmVariableDataType.Str, "")
-                        End If
-                    End With
-                    Return True
-
                 Case FOXEnum.genmAction.genmActionDelay
                     Dim dblSeconds As Double = Val(Translate(PropText(objAction, "SECONDS")))
                     Dim dblMilliseconds As Double = Val(Translate(PropText(objAction, "MILLISECONDS")))
@@ -914,10 +905,10 @@ Namespace Global.FOXSession
 #End Region
 
 #Region "Data and prompts"
-        ''' <summary>A variable's name as an action holds it: bare, or as its token [%Name].</summary>
-        Private Shared Function VariableName(ByVal strName As String) As String
+        ''' <summary>A variable's name as an action holds it: bare, or as its token [%Name] (a field's: [!Name]).</summary>
+        Private Shared Function VariableName(ByVal strName As String, Optional ByVal strTokenStart As String = "[%") As String
             strName = strName.Trim
-            If strName.StartsWith("[%") AndAlso strName.EndsWith("]") Then strName = strName.Substring(2, strName.Length - 3)
+            If strName.StartsWith(strTokenStart) AndAlso strName.EndsWith("]") Then strName = strName.Substring(2, strName.Length - 3)
             Return strName
         End Function
 

@@ -408,6 +408,7 @@ Namespace Global.FOXSession
                 .SessionSettings = mobjSessionSettings
                 .Engine_Database = mobjDataEng
                 .LookupLists = mobjLookupLists
+                If .FileTemplates Is Nothing Then .FileTemplates = New JalriRel.CFileTemplates
                 .EmailAccounts = mobjEmailAccounts
             End With
             WireProjectCommand()
