@@ -16,9 +16,6 @@ Namespace Global.FOXSession
         Private Function DispatchGeneralAction(ByVal objAction As FTScriptProject.CAction, ByVal objTask As FTScriptProject.CTask, ByVal intLine As Integer,
                                               ByRef intJumpTo As Integer, ByRef blnStackChanged As Boolean, ByRef strError As String) As Boolean?
             Dim objHelper As FTWin32.CWin32Helper = mobjSession.FTWin32Helper
-            Dim strFile As String = Translate(PropText(objAction, "FILENAME"))
-            Dim strDestination As String = Translate(PropText(objAction, "FILEDESTINATION"))
-            Dim blnOverwrite As Boolean = PropFlag(objAction, "FILEOVERWRITE")
 
             Select Case objAction.ActionType
                 ' ---- Data ----
@@ -46,53 +43,13 @@ Namespace Global.FOXSession
                     Return WriteOrClearDataFiles(objAction, strError)
 
                 ' ---- Files & Folders ----
-                Case FOXEnum.genmAction.actCopyFile, FOXEnum.genmAction.actMoveFile, FOXEnum.genmAction.actRenameFile, FOXEnum.genmAction.actFileExists
-                    If Not objHelper.FileExists(strFile, True, False) Then Return Missing("file", strFile, strError)
-                    Select Case objAction.ActionType
-                        Case FOXEnum.genmAction.actCopyFile
-                            strDestination = DestinationPath(strFile, strDestination)
-                            If objHelper.CopyFile(strFile, strDestination, blnOverwrite) Then Return True
-                        Case FOXEnum.genmAction.actMoveFile
-                            strDestination = DestinationPath(strFile, strDestination)
-                            If blnOverwrite OrElse Not File.Exists(strDestination) Then
-                                If blnOverwrite Then objHelper.DeleteFile(strDestination)
-                                File.Move(strFile, strDestination)
-                                Return True
-                            End If
-                        Case FOXEnum.genmAction.actRenameFile
-                            strDestination = Path.GetFileName(strDestination)
-                            If objHelper.RenameFile(strFile, strDestination) Then Return True
-                        Case Else
-                            Return True
-                    End Select
-                    strError = "The file could not be written:" & vbCrLf & vbCrLf & strDestination
-                    Return False
-
-                Case FOXEnum.genmAction.actCopyFolder, FOXEnum.genmAction.actMoveFolder, FOXEnum.genmAction.actRenameFolder, FOXEnum.genmAction.actFolderExists
-                    If Not objHelper.DirectoryExists(strFile) Then Return Missing("folder", strFile, strError)
-                    Select Case objAction.ActionType
-                        Case FOXEnum.genmAction.actCopyFolder
-                            FileIO.FileSystem.CopyDirectory(strFile, DestinationPath(strFile, strDestination), blnOverwrite)
-                        Case FOXEnum.genmAction.actMoveFolder
-                            FileIO.FileSystem.MoveDirectory(strFile, DestinationPath(strFile, strDestination), blnOverwrite)
-                        Case FOXEnum.genmAction.actRenameFolder
-                            FileIO.FileSystem.RenameDirectory(strFile, Path.GetFileName(strDestination.TrimEnd("/"c, "\"c)))
-                    End Select
-                    Return True
-
-                Case FOXEnum.genmAction.actCreateFolder
-                    If objHelper.CreateFolderPath(strFile, strError) Then Return True
-                    If strError = "" Then strError = "The folder could not be created:" & vbCrLf & vbCrLf & strFile
-                    Return False
-
-                Case FOXEnum.genmAction.actDeleteFile, FOXEnum.genmAction.actDeleteFolder
-                    If objAction.ActionType = FOXEnum.genmAction.actDeleteFile AndAlso objHelper.DeleteFile(strFile) Then Return True
-                    If objAction.ActionType = FOXEnum.genmAction.actDeleteFolder AndAlso objHelper.DeleteFolder(strFile) Then Return True
-                    strError = "The item could not be deleted:" & vbCrLf & vbCrLf & strFile
-                    Return False
+                Case FOXEnum.genmAction.actCopyFile, FOXEnum.genmAction.actMoveFile, FOXEnum.genmAction.actRenameFile, FOXEnum.genmAction.actFileExists,
+                     FOXEnum.genmAction.actCopyFolder, FOXEnum.genmAction.actMoveFolder, FOXEnum.genmAction.actRenameFolder, FOXEnum.genmAction.actFolderExists,
+                     FOXEnum.genmAction.actCreateFolder, FOXEnum.genmAction.actDeleteFile, FOXEnum.genmAction.actDeleteFolder
+                    Return FileAction(objAction, strError)
 
                 Case FOXEnum.genmAction.actOpenFile, FOXEnum.genmAction.actOpenFolder
-                    strFile = Translate(PropText(objAction, If(objAction.ActionType = FOXEnum.genmAction.actOpenFile, "FILETOOPEN", "FOLDER")))
+                    Dim strFile As String = Translate(PropText(objAction, If(objAction.ActionType = FOXEnum.genmAction.actOpenFile, "FILETOOPEN", "FOLDER")))
                     If Not File.Exists(strFile) AndAlso Not Directory.Exists(strFile) Then Return Missing(If(objAction.ActionType = FOXEnum.genmAction.actOpenFile, "file", "folder"), strFile, strError)
                     Process.Start(strFile)
                     Return True
@@ -393,6 +350,61 @@ Namespace Global.FOXSession
 #End Region
 
 #Region "Files and folders"
+        ''' <summary>The actions on a file or folder (FILENAME), to a destination (FILEDESTINATION, FILEOVERWRITE) where they have one.</summary>
+        Private Function FileAction(ByVal objAction As FTScriptProject.CAction, ByRef strError As String) As Boolean
+            Dim objHelper As FTWin32.CWin32Helper = mobjSession.FTWin32Helper
+            Dim strFile As String = Translate(PropText(objAction, "FILENAME"))
+            Dim strDestination As String = Translate(PropText(objAction, "FILEDESTINATION"))
+            Dim blnOverwrite As Boolean = PropFlag(objAction, "FILEOVERWRITE")
+
+            Select Case objAction.ActionType
+                Case FOXEnum.genmAction.actCopyFile, FOXEnum.genmAction.actMoveFile, FOXEnum.genmAction.actRenameFile, FOXEnum.genmAction.actFileExists
+                    If Not objHelper.FileExists(strFile, True, False) Then Return Missing("file", strFile, strError)
+                    Select Case objAction.ActionType
+                        Case FOXEnum.genmAction.actCopyFile
+                            strDestination = DestinationPath(strFile, strDestination)
+                            If objHelper.CopyFile(strFile, strDestination, blnOverwrite) Then Return True
+                        Case FOXEnum.genmAction.actMoveFile
+                            strDestination = DestinationPath(strFile, strDestination)
+                            If blnOverwrite OrElse Not File.Exists(strDestination) Then
+                                If blnOverwrite Then objHelper.DeleteFile(strDestination)
+                                File.Move(strFile, strDestination)
+                                Return True
+                            End If
+                        Case FOXEnum.genmAction.actRenameFile
+                            strDestination = Path.GetFileName(strDestination)
+                            If objHelper.RenameFile(strFile, strDestination) Then Return True
+                        Case Else
+                            Return True
+                    End Select
+                    strError = "The file could not be written:" & vbCrLf & vbCrLf & strDestination
+                    Return False
+
+                Case FOXEnum.genmAction.actCopyFolder, FOXEnum.genmAction.actMoveFolder, FOXEnum.genmAction.actRenameFolder, FOXEnum.genmAction.actFolderExists
+                    If Not objHelper.DirectoryExists(strFile) Then Return Missing("folder", strFile, strError)
+                    Select Case objAction.ActionType
+                        Case FOXEnum.genmAction.actCopyFolder
+                            FileIO.FileSystem.CopyDirectory(strFile, DestinationPath(strFile, strDestination), blnOverwrite)
+                        Case FOXEnum.genmAction.actMoveFolder
+                            FileIO.FileSystem.MoveDirectory(strFile, DestinationPath(strFile, strDestination), blnOverwrite)
+                        Case FOXEnum.genmAction.actRenameFolder
+                            FileIO.FileSystem.RenameDirectory(strFile, Path.GetFileName(strDestination.TrimEnd("/"c, "\"c)))
+                    End Select
+                    Return True
+
+                Case FOXEnum.genmAction.actCreateFolder
+                    If objHelper.CreateFolderPath(strFile, strError) Then Return True
+                    If strError = "" Then strError = "The folder could not be created:" & vbCrLf & vbCrLf & strFile
+                    Return False
+
+                Case FOXEnum.genmAction.actDeleteFile, FOXEnum.genmAction.actDeleteFolder
+                    If objAction.ActionType = FOXEnum.genmAction.actDeleteFile AndAlso objHelper.DeleteFile(strFile) Then Return True
+                    If objAction.ActionType = FOXEnum.genmAction.actDeleteFolder AndAlso objHelper.DeleteFolder(strFile) Then Return True
+                    strError = "The item could not be deleted:" & vbCrLf & vbCrLf & strFile
+                    Return False
+            End Select
+        End Function
+
         Private Shared Function Missing(ByVal strKind As String, ByVal strPath As String, ByRef strError As String) As Boolean
             strError = "The specified " & strKind & " does not exist or is inaccessible:" & vbCrLf & vbCrLf & strPath
             Return False
