@@ -24,8 +24,9 @@ Public Class RunGeneralTests
         objFixture.Insert(intLine, BuilderFixture.NewActions(venmType, aryProperties))
     End Sub
 
+    ''' <summary>The run bar's Play (what its button runs).</summary>
     Private Shared Sub Play(ByVal objFixture As BuilderFixture)
-        objFixture.RunBar.ExecuteScript() ' TEMP until the run bar is enabled after New (i16)
+        objFixture.RunBar.ExecuteScript()
         FoxtrotHarness.Pump(100)
     End Sub
 
