@@ -561,11 +561,6 @@ Namespace Global.FOXSession
 #End Region
 
 #Region "Properties"
-        Private Shared Function PropFlag(ByVal objAction As FTScriptProject.CAction, ByVal strName As String) As Boolean
-            Dim objValue As Object = PropValue(objAction, strName, False)
-            Return If(TypeOf objValue Is String, CStr(objValue).Trim.ToUpper = "TRUE" OrElse Val(objValue) <> 0, CBool(objValue))
-        End Function
-
         Private Shared Function PropNumber(ByVal objAction As FTScriptProject.CAction, ByVal strName As String, ByVal intDefault As Integer) As Integer
             Dim strValue As String = CStr(PropValue(objAction, strName, intDefault))
             Return If(IsNumeric(strValue), CInt(Val(strValue)), intDefault)
