@@ -11,21 +11,24 @@ Public Enum genmUserAccessLevel
    ' Meanings the parts name that the members above did not hold.
    CodeX = 5
    menmBotLicensee = 6
-   WriteNoEditFlow = 7
+   ' Full access: builds and runs botflows (the default user; the legacy "Admin" level, whose
+   ' "Master" level is the administrator account).
+   AccessFull = 8
    ' Other names the parts use for the members above; each reads back as that member.
+   ' The administrator: manages the accounts (the "admin" account), does not modify botflows.
    AccessAdministrator = FoxtrotAdmin
-   AccessFull = FoxtrotAdmin
    Admin = FoxtrotAdmin
    constADMINISTRATOR = FoxtrotAdmin
-   genmUserFullAccess = FoxtrotAdmin
    SysAdmin = FoxtrotAdmin
-   ualAdmin = FoxtrotAdmin
    ualMaster = FoxtrotAdmin
+   genmUserFullAccess = AccessFull
+   ualAdmin = AccessFull
    [Operator] = FoxtrotOperator
    AccessDeveloper = FoxtrotScripter
    genmUserCreateEditAccess = FoxtrotScripter
    Scripter = FoxtrotScripter
    ualPowerUser = FoxtrotScripter
+   ' The read-only user: runs botflows, may not modify one.
    AccessBasic = FoxtrotUser
    genmUserAccessLevel_User_ReadOnly = FoxtrotUser
    genmUserReadOnlyAccess = FoxtrotUser
@@ -36,6 +39,7 @@ Public Enum genmUserAccessLevel
    ualGuest = FoxtrotUser
    ualReadOnly = FoxtrotUser
    User = FoxtrotUser
+   WriteNoEditFlow = FoxtrotUser
    AccessUnknown = Unknown
    enmAccessLevel_None = Unknown
    None = Unknown

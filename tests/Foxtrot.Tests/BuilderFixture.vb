@@ -24,7 +24,12 @@ Public Class BuilderFixture
         Harness.StartSessionBehindLicence("builder")
         Harness.Form.Show()
         FoxtrotHarness.Pump(300)
-        Harness.Invoke("DoCmd_NewProject")
+        Assert.Empty(Harness.Click("mnuProjectNewProject"))
+    End Sub
+
+    ''' <summary>The run bar's Play (a disabled Play fails the test).</summary>
+    Public Sub Play()
+        FoxtrotHarness.ClickButton(RunBar, "btnPlay")
         FoxtrotHarness.Pump(100)
     End Sub
 
@@ -122,7 +127,7 @@ Public Class BuilderFixture
 
     ''' <summary>Clicks a button of a control as the user does.</summary>
     Public Shared Sub ClickButton(ByVal objParent As Control, ByVal strName As String)
-        DirectCast(objParent.Controls.Find(strName, True)(0), Button).PerformClick()
+        FoxtrotHarness.ClickButton(objParent, strName)
     End Sub
 
     Public Shared Function TempFolder() As String

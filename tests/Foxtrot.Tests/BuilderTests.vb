@@ -12,6 +12,52 @@ Imports Xunit
 ''' </summary>
 Public Class BuilderTests
 
+    ''' <summary>Botflow > New (the fixture clicks it) opens the builder; Botflow > Close shuts it again.</summary>
+    <Fact>
+    Public Sub NewBotflowFromTheMenu_EnablesTheBuilder_CloseDisablesIt()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                Dim objBuilder() As Windows.Forms.Control = {.TaskEditor, .Member(Of Windows.Forms.Control)("ucBuilderBar1"), .RunBar,
+                                                             .RunBar.Controls.Find("btnPlay", True)(0), .RunBar.Controls.Find("btnStep", True)(0)}
+                Dim aryKeys() As String = {"mnuProjectCloseProject", "mnuProjectSaveAs", "mnuDataOpenData", "mnuToolsRecordMouse", "SEARCH"}
+                Assert.All(objBuilder, Sub(c) Assert.True(c.Enabled, c.Name))
+                Assert.All(aryKeys, Sub(k) Assert.True(.Harness.ToolbarItem(k).Enabled, k))
+                Assert.True(.Harness.ToolbarItem("SAVE").Enabled)   ' a new botflow is not saved yet
+
+                Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
+                Assert.All(objBuilder.Take(3), Sub(c) Assert.False(c.Enabled, c.Name))
+                Assert.All(aryKeys, Sub(k) Assert.False(.Harness.ToolbarItem(k).Enabled, k))
+            End With
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Botflow > New as the default user (full access) and a scripter builds; an administrator is
+    ''' refused with the code's warning; a read-only user finds it disabled.
+    ''' </summary>
+    <Theory>
+    <InlineData(Nothing, "builds")>
+    <InlineData(genmUserAccessLevel.Scripter, "builds")>
+    <InlineData(genmUserAccessLevel.SysAdmin, "Warning")>
+    <InlineData(genmUserAccessLevel.ReadOnlyUser, "disabled")>
+    Public Sub NewBotflow_BuildersMayAdministratorsAndReadersMayNot(ByVal objLevel As Object, ByVal strOutcome As String)
+        Using objHarness As New FoxtrotHarness
+            If objLevel Is Nothing Then
+                objHarness.StartBehindLicence()
+            Else
+                objHarness.AddUser("someone", "Someone#1", CType(objLevel, genmUserAccessLevel))
+                objHarness.StartSessionBehindLicence("someone")
+                Assert.Equal("someone", objHarness.Session.CurrentUser.UserName)
+            End If
+            If strOutcome = "disabled" Then
+                Assert.False(objHarness.ToolbarItem("mnuProjectNewProject").Enabled)
+            Else
+                Assert.Equal(If(strOutcome = "builds", {}, {strOutcome}), objHarness.Click("mnuProjectNewProject"))
+            End If
+            Assert.Equal(strOutcome = "builds", objHarness.Session.Project.IsProjectOpen)
+        End Using
+    End Sub
+
     ''' <summary>Set Flag; loop 3 times: if Flag is yes, click the page's button.</summary>
     <Fact>
     Public Sub BuiltBotflow_RunsToItsEnd_LoopRanThreeTimes_PageSawTheClicks()

@@ -95,11 +95,12 @@ Public Class FoxtrotHarness
         End Get
     End Property
 
-    ''' <summary>Makes a user in the configuration database (as the administrator's user list does).</summary>
-    Public Sub AddUser(ByVal strUserName As String, ByVal strPassword As String)
+    ''' <summary>Makes a user in the configuration database (as the administrator's user list does); full access unless a level is given.</summary>
+    Public Sub AddUser(ByVal strUserName As String, ByVal strPassword As String,
+                       Optional ByVal venmLevel As genmUserAccessLevel = genmUserAccessLevel.AccessFull)
         Dim blnExists As Boolean
         Dim blnAdded As Boolean = Starter.Core.AppSecurity.AddUser(genmProfileType.App_User, strUserName, strPassword,
-                                                                     genmUserAccessLevel.Admin, False, False, False, False, False, blnExists)
+                                                                     venmLevel, False, False, False, False, False, blnExists)
         If Not blnAdded Then Throw New InvalidOperationException("The user '" & strUserName & "' was not added (exists: " & blnExists & ").")
     End Sub
 
@@ -145,9 +146,15 @@ Public Class FoxtrotHarness
         Pump(300)
     End Sub
 
-    ''' <summary>StartBehindLicence with strUserName (a user of the configuration database) signed in.</summary>
+    ''' <summary>
+    ''' StartBehindLicence with strUserName (a user of the configuration database) signed in, as
+    ''' the login signs a user in: with a login demanded, the steps after the licence keep that user.
+    ''' </summary>
     Public Sub StartSessionBehindLicence(ByVal strUserName As String)
-        StartBehindLicence(Sub() Starter.Users.SetCurrentUser(strUserName))
+        StartBehindLicence(Sub()
+                               If Not Starter.Users.SetCurrentUser(strUserName) Then Throw New InvalidOperationException("No user '" & strUserName & "'.")
+                               Starter.RequireLogin = True
+                           End Sub)
     End Sub
 
     ''' <summary>The home screen of the main window.</summary>
@@ -170,6 +177,53 @@ Public Class FoxtrotHarness
         Next
         Return strText
     End Function
+
+#Region "The window's own controls"
+    ''' <summary>A toolbar item of the window (tbrMain, tbrDiag...) or an item of one of its menus, by its key.</summary>
+    Public Function ToolbarItem(ByVal strKey As String, Optional ByVal strToolbar As String = "tbrMain") As ToolStripItem
+        Dim objStrip As ToolStrip = Field(Of Control)(strToolbar).Controls.OfType(Of ToolStrip)().First()
+        Dim objItem As ToolStripItem = FindItem(objStrip.Items, strKey)
+        If objItem Is Nothing Then Throw New ArgumentException("No item '" & strKey & "' in " & strToolbar & ".")
+        Return objItem
+    End Function
+
+    Private Shared Function FindItem(ByVal objItems As ToolStripItemCollection, ByVal strKey As String) As ToolStripItem
+        For Each objItem As ToolStripItem In objItems
+            If objItem.Name = strKey Then Return objItem
+            If TypeOf objItem Is ToolStripDropDownItem Then
+                Dim objFound As ToolStripItem = FindItem(DirectCast(objItem, ToolStripDropDownItem).DropDownItems, strKey)
+                If objFound IsNot Nothing Then Return objFound
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Clicks a toolbar or menu item of the window as a user does (a disabled or hidden one fails).
+    ''' The message boxes it shows are closed; their captions are returned.
+    ''' </summary>
+    Public Function Click(ByVal strKey As String, Optional ByVal strToolbar As String = "tbrMain") As List(Of String)
+        Dim objItem As ToolStripItem = ToolbarItem(strKey, strToolbar)
+        If Not objItem.Enabled OrElse Not objItem.Available Then Throw New InvalidOperationException("'" & strKey & "' is not enabled.")
+        Using objMessages As New DialogDriver(Of NoDialog)
+            objItem.PerformClick()
+            Pump(100)
+            Return objMessages.MessageCaptions
+        End Using
+    End Function
+
+    ''' <summary>Clicks a button of a control as a user does (a disabled or hidden one fails).</summary>
+    Public Shared Sub ClickButton(ByVal objParent As Control, ByVal strName As String)
+        Dim objButton As Button = DirectCast(objParent.Controls.Find(strName, True)(0), Button)
+        If Not objButton.Enabled OrElse Not objButton.Visible Then Throw New InvalidOperationException("'" & strName & "' is not enabled.")
+        objButton.PerformClick()
+    End Sub
+
+    ''' <summary>No dialog: a DialogDriver of it only closes message boxes.</summary>
+    Private Class NoDialog
+        Inherits Form
+    End Class
+#End Region
 
 #Region "Modal windows"
     ''' <summary>

@@ -28,6 +28,9 @@ Namespace Global.FTScriptProject
         Private mobjEmailAccounts As New FOXTechEmail.CEmailAccounts
         Private mobjCommand As FOXControls.CCommand
 
+        ''' <summary>The project was written to its file (Save, Save As).</summary>
+        Public Event AfterSaveProject()
+
 #Region "Properties"
         ''' <summary>The project's name (the file name without its extension; "" when none is open).</summary>
         Public Property ProjectName As String
@@ -211,12 +214,13 @@ Namespace Global.FTScriptProject
             ScriptProjectName = mstrNEW_PROJECT_NAME
             SetCurrentTask(mstrNEW_TASK_NAME, True)
             If Stack IsNot Nothing Then Stack.ResetToTopOfStartupTask()
-            Ready = True
             If Dirty IsNot Nothing Then Dirty.Dirty = False
 
             mblnIsProjectOpen = True
             mblnIsVirginNew = True
             mstrRemoteProjectID = String.Empty
+            ' Ready last: the project is open, as new, when its listeners hear of it.
+            Ready = True
             Return True
         End Function
 #End Region
@@ -314,6 +318,7 @@ Namespace Global.FTScriptProject
                 If CurrentUser IsNot Nothing Then CurrentUser.FTOPrefs.FTO_AddRecentDoc(FullPath, True)
             Catch
             End Try
+            RaiseEvent AfterSaveProject()
         End Sub
 #End Region
 
@@ -324,6 +329,7 @@ Namespace Global.FTScriptProject
 
         Private Sub CProject_AfterCloseProject() Handles MyBase.AfterCloseProject
             mblnIsProjectOpen = False
+            mblnIsVirginNew = False
         End Sub
 #End Region
 

@@ -430,9 +430,31 @@ Namespace Global.FOXSession
                                            blnCalledFromExternalAppOrMail:=False, blnBotFlowModelLicense:=False) Then
                 Return False
             End If
-            RaiseEvent AfterOpenProject(mobjProject.ProjectName)
             Return True
         End Function
+
+        ''' <summary>
+        ''' The project's own open, new, close, save and dirty changes reach the main window as the
+        ''' session's events, whichever way they were asked (the session, the main window's commands,
+        ''' the command line). A project is open once it is Ready: a new one counts as unsaved.
+        ''' </summary>
+        Private Sub mobjProject_ReadyChange() Handles mobjProject.ReadyChange
+            If Not mobjProject.Ready Then Exit Sub
+            RaiseEvent AfterOpenProject(mobjProject.ProjectName)
+            RaiseEvent DirtyChanged()
+        End Sub
+
+        Private Sub mobjProject_DirtyChanged(ByVal blnDirty As Boolean) Handles mobjProject.DirtyChanged
+            RaiseEvent DirtyChanged()
+        End Sub
+
+        Private Sub mobjProject_AfterCloseProject() Handles mobjProject.AfterCloseProject
+            RaiseEvent AfterCloseProject(False)
+        End Sub
+
+        Private Sub mobjProject_AfterSaveProject() Handles mobjProject.AfterSaveProject
+            RaiseEvent AfterSaveProject()
+        End Sub
 
         ''' <summary>Text of a language key in the session's language (the key itself when none is set).</summary>
         Public Function Lang(ByVal strKey As String, Optional ByVal venmLanguage As genmLanguage = genmLanguage.Current) As String
