@@ -14,14 +14,9 @@ Imports Xunit
 ''' </summary>
 Public Class RunFeedbackTests
 
-    Private Shared Sub Play(ByVal objFixture As BuilderFixture)
-        objFixture.RunBar.ExecuteScript() ' TODO i17b: btnPlay once issue 16 item 1 lands
-        FoxtrotHarness.Pump(200)
-    End Sub
-
     ''' <summary>Play, and the run ends on an error whose message holds strMessage.</summary>
     Private Shared Sub PlayFails(ByVal objFixture As BuilderFixture, ByVal strMessage As String)
-        Play(objFixture)
+        objFixture.Play()
         Assert.Equal(genmRunState.GenError, objFixture.Session.Run.RunState)
         Assert.Contains(strMessage, objFixture.Session.Run.LastError)
     End Sub
@@ -40,7 +35,7 @@ Public Class RunFeedbackTests
                 Add(objFixture, genmAction.actFormula, "FORMULA", "ADD([%N],1)", "SENDRESULTSTO", "Sum")
                 Add(objFixture, genmAction.actCalculation, "EQUATION", "[%Sum] * 2 + 1", "DESTINATION", "Calc")
                 Add(objFixture, genmAction.actSetVariable, "VARIABLE", "Text", "VALUE", "n+1=[?ADD([%N],1)]")
-                Play(objFixture)
+                objFixture.Play()
 
                 Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal("5", .VariableValue("Sum"))
@@ -68,7 +63,7 @@ Public Class RunFeedbackTests
                             DialogDriver(Of FOXControls.frmPrompt).SetText(f, "txtInput", "Grace")
                             DialogDriver(Of FOXControls.frmPrompt).Click(f, "btnOK")
                         End Sub)
-                    Play(objFixture)
+                    objFixture.Play()
                     Assert.Equal({"Hello Ada"}, objDriver.MessageCaptions)
                 End Using
                 Assert.Equal("", .Session.Run.LastError)
@@ -99,7 +94,7 @@ Public Class RunFeedbackTests
                 Add(objFixture, genmAction.actBox, "BOXCOLOR", CStr(CInt(genmBoxColor.genmBoxColor_GREEN)), "BOXDISPLAYTIME", "200",
                     "BOXDISPLAYTIMETYPE", CStr(CInt(genmBoxDisplayTimeType.BOXDISPLAYTIMETYPE_MILLISECONDS)))
                 SoundDevice.CSoundDevice.Requests.Clear()
-                Play(objFixture)
+                objFixture.Play()
 
                 Assert.Equal("", .Session.Run.LastError)
                 Dim strMails() As String = objServer.Mails()
@@ -125,7 +120,7 @@ Public Class RunFeedbackTests
                 .AddVariable("N", "6")
                 .AddVariable("Result")
                 Add(objFixture, genmAction.actRunVBScript, "CODE", "x = [%N] * 7" & vbCrLf & "FTO.SetVariableValue ""Result"", ""got "" & x")
-                Play(objFixture)
+                objFixture.Play()
                 Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal("got 42", .VariableValue("Result"))
 
@@ -157,7 +152,7 @@ Public Class RunFeedbackTests
                 Add(objFixture, genmAction.actSetVariable, "VARIABLE", "NoSuchVariable", "VALUE", "x")
                 Add(objFixture, genmAction.actSetVariable, "VARIABLE", "Seen", "VALUE", "[%Seen]after,")
                 Add(objFixture, genmAction.actClearErrorTask)
-                Play(objFixture)
+                objFixture.Play()
 
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal("recovered,after,", .VariableValue("Seen"))
@@ -177,7 +172,7 @@ Public Class RunFeedbackTests
                 Add(objFixture, genmAction.actCollectGarbage)
                 Add(objFixture, genmAction.actSwitchView, "SWITCHVIEW", CStr(CInt(genmViewCenterView.Variables)))
                 Add(objFixture, genmAction.actSaveProject)
-                Play(objFixture)
+                objFixture.Play()
 
                 Assert.Equal("", .Session.Run.LastError)
                 Assert.Contains(.Session.Diag.TraceItems.Cast(Of Object)(), Function(i) CStr(CallByName(i, "Detail", CallType.Get)).Contains("checkpoint " & CStr(Today)))
@@ -191,7 +186,7 @@ Public Class RunFeedbackTests
                 .MainTask.Action(.MainTask.ActionCount - 1).ActionType = genmAction.actCloseApp
                 .MainTask.Action(.MainTask.ActionCount - 1).ExtProp.CreateProperty("SAVEOPTION", genmPropertyDataType.genmStrType, genmPropertyType.genmPropTypeExternal)
                 .MainTask.Action(.MainTask.ActionCount - 1).ExtProp.SetValue("SAVEOPTION", CStr(CInt(genmCloseAppSaveOptions.Discard)))
-                Play(objFixture)
+                objFixture.Play()
                 Assert.False(.Harness.Form.Visible)
             End With
         End Using
@@ -209,7 +204,7 @@ Public Class RunFeedbackTests
                 Assert.NotEqual("00:00:00", objPanel.TimeElapsed)
 
                 .AddVariable("Missing")
-                Play(objFixture)
+                objFixture.Play()
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal("1", objPanel.RunsCompleted)
