@@ -24,12 +24,6 @@ Public Class RunGeneralTests
         objFixture.Insert(intLine, BuilderFixture.NewActions(venmType, aryProperties))
     End Sub
 
-    ''' <summary>The run bar's Play (what its button runs).</summary>
-    Private Shared Sub Play(ByVal objFixture As BuilderFixture)
-        objFixture.RunBar.ExecuteScript()
-        FoxtrotHarness.Pump(100)
-    End Sub
-
     Private Shared Sub AssertFinished(ByVal objFixture As BuilderFixture)
         Assert.Equal("", objFixture.Session.Run.LastError)
         Assert.Equal(genmRunState.genRunStateFinished, objFixture.Session.Run.RunState)
@@ -37,7 +31,7 @@ Public Class RunGeneralTests
 
     ''' <summary>Plays the botflow, which ends on an error whose text holds strText.</summary>
     Private Shared Sub PlayEndsWithError(ByVal objFixture As BuilderFixture, ByVal strText As String)
-        Play(objFixture)
+        objFixture.Play()
         Assert.Equal(genmRunState.GenError, objFixture.Session.Run.RunState)
         Assert.Contains(strText, objFixture.Session.Run.LastError)
     End Sub
@@ -90,7 +84,7 @@ Public Class RunGeneralTests
                        "TARGETFIELD", CInt(genmClearFieldTargetRecord.cfrCurrentRecord))
                 Append(objFixture, genmAction.actClearVariable, "CLEARVARIABLETYPE", CInt(genmClearVariableClearType.genmClearVariableClearType_THESE_VARIABLES), "VARIABLE_1", "Keep")
                 Append(objFixture, genmAction.actDeleteVariable, "DELETEVARIABLETYPE", CInt(genmDeleteVariableDeleteType.genmDeleteVariableDeleteType_THESE_VARIABLES), "VARIABLE_1", "[%Gone]")
-                Play(objFixture)
+                objFixture.Play()
 
                 AssertFinished(objFixture)
                 Dim objData As JalriRel.CEngine_Database = .Session.DataEng
@@ -135,7 +129,7 @@ Public Class RunGeneralTests
                 Append(objFixture, genmAction.actFolderExists, "FILENAME", strRoot & "/copied/work")
                 Append(objFixture, genmAction.actDeleteFile, "FILENAME", Path.Combine(strRoot, "a.txt"))
                 Append(objFixture, genmAction.actDeleteFolder, "FILENAME", strWork & "/in")
-                Play(objFixture)
+                objFixture.Play()
 
                 AssertFinished(objFixture)
                 Assert.Equal("alpha", File.ReadAllText(Path.Combine(strWork, "b.txt")))
@@ -167,7 +161,7 @@ Public Class RunGeneralTests
                        "ITEMSTORETRIEVE", CInt(genmFileFolderItemListType.FilesOnly))
                 Append(objFixture, genmAction.actCreateList, "LISTTYPE", CInt(genmListType.TextFile), "LISTNAME", "Lines", "TEXTFILEPATH", strCsv)
                 Append(objFixture, genmAction.actDeleteList, "LISTNAME", "Lines")
-                Play(objFixture)
+                objFixture.Play()
 
                 AssertFinished(objFixture)
                 Dim objLists As JalriRel.CLookupLists = .Session.Project.LookupLists
@@ -202,7 +196,7 @@ Public Class RunGeneralTests
                 Append(objFixture, genmAction.actStartProcess, "PROCESS", strProgram)
                 Append(objFixture, genmAction.actWaitForFile, "TARGETFILEPATH", strStarted, "TIMING", CInt(genmTiming.CustomWait), "CUSTOMWAITTIME", "15")
                 Append(objFixture, genmAction.actKillProcess, "PROCESS", "ftsleeper.exe")
-                Play(objFixture)
+                objFixture.Play()
 
                 AssertFinished(objFixture)
                 Assert.True(File.Exists(strStarted))
@@ -221,7 +215,7 @@ Public Class RunGeneralTests
                 Append(objFixture, genmAction.actLogOff)
                 Append(objFixture, genmAction.actReboot)
                 Append(objFixture, genmAction.actShutDown, "FORCE", True)
-                Play(objFixture)
+                objFixture.Play()
                 AssertFinished(objFixture)
 
                 Append(objFixture, genmAction.actUnlock, "UNLOCK_PASSWORD", "secret")
@@ -257,7 +251,7 @@ Public Class RunGeneralTests
                 InsertAfter(objFixture, Append(objFixture, genmAction.actIf, "ITEMA", "[%Stop]", "ITEMB", "yes"), genmAction.actStopTask)
                 Append(objFixture, genmAction.actSkipToEnd)
                 Append(objFixture, genmAction.actSetVariable, "VARIABLE", "Log", "VALUE", "[%Log]BAD")
-                Play(objFixture)
+                objFixture.Play()
 
                 AssertFinished(objFixture)
                 Assert.Equal("ssppr" & "r" & "r", .VariableValue("Log"))
@@ -265,7 +259,7 @@ Public Class RunGeneralTests
 
                 .SetVariableValue("Log", "")
                 .SetVariableValue("Stop", "yes")
-                Play(objFixture)
+                objFixture.Play()
                 Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal(genmRunState.genRunStateReadyToRunNoError, .Session.Run.RunState)
                 Assert.Equal("ssppr" & "r" & "r", .VariableValue("Log"))
