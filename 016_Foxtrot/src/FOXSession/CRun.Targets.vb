@@ -20,7 +20,7 @@ Namespace Global.FOXSession
                             Case FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick,
                                  FOXEnum.genmAction.actSuperClick
                                 Return .Execute_Click(objAction, FOXEnum.genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction, hwndFound)
-                            Case FOXEnum.genmAction.genmActionNavigateURL, FOXEnum.genmAction.genmActionNavigate
+                            Case FOXEnum.genmAction.actNavigateWeb
                                 Return .Execute_NavigateWeb(objAction)
                             Case FOXEnum.genmAction.actSendData
                                 Return .Execute_SendData(objAction)
@@ -53,7 +53,7 @@ Namespace Global.FOXSession
                                 Return .Execute_FtpLogOn(objAction, strError)
                             Case FOXEnum.genmAction.genmActionFtpLogoff
                                 Return .Execute_FtpLogOff(objAction, strError)
-                            Case FOXEnum.genmAction.genmActionFtpGoToFolder, FOXEnum.genmAction.genmActionFtpChangeFolder
+                            Case FOXEnum.genmAction.genmActionFtpGoToFolder
                                 Return .Execute_FtpGoToFolder(objAction, strError)
                             Case FOXEnum.genmAction.genmActionFtpCreateFolder
                                 Return .Execute_FtpCreateFolder(objAction, strError)
@@ -71,22 +71,29 @@ Namespace Global.FOXSession
             Return Nothing
         End Function
 
-        ''' <summary>The technology an action works on: its own, or the one its kind belongs to.</summary>
+        ''' <summary>
+        ''' The technology an action works on: the one its kind belongs to (FTP, the browser's own
+        ''' kinds, the emulator's own kinds, images), else the one its target was recorded on.
+        ''' </summary>
         Private Function TechnologyOf(ByVal objAction As FTScriptProject.CAction) As FOXEnum.genmTechnology
+            Select Case objAction.ActionType
+                Case FOXEnum.genmAction.actFtpLogOn, FOXEnum.genmAction.actFtpLogOff, FOXEnum.genmAction.actFtpGoToFolder,
+                     FOXEnum.genmAction.actFtpCreateFolder, FOXEnum.genmAction.actFtpDeleteFile, FOXEnum.genmAction.actFtpDownloadFile,
+                     FOXEnum.genmAction.actFtpRenameFile, FOXEnum.genmAction.actFtpUploadFile
+                    Return FOXEnum.genmTechnology.FTP
+                Case FOXEnum.genmAction.genmActionOpenImage, FOXEnum.genmAction.genmActionSaveImage, FOXEnum.genmAction.genmActionCloseImage
+                    Return FOXEnum.genmTechnology.Images
+                Case FOXEnum.genmAction.actNavigateWeb, FOXEnum.genmAction.actZoomBrowser, FOXEnum.genmAction.actDetectBrowsers
+                    Return FOXEnum.genmTechnology.Browser
+                Case FOXEnum.genmAction.actConnect, FOXEnum.genmAction.actDisconnect, FOXEnum.genmAction.actEmulatorKeys,
+                     FOXEnum.genmAction.actSearchScreen, FOXEnum.genmAction.actDetectEmulators, FOXEnum.genmAction.actMnemonicKey,
+                     FOXEnum.genmAction.actAsciiGoldKey, FOXEnum.genmAction.actUnlockScreen
+                    Return FOXEnum.genmTechnology.HLLAPI
+            End Select
             Select Case objAction.TargetTechnology
                 Case FOXEnum.genmTechnology.Unknown, FOXEnum.genmTechnology.NoTarget, FOXEnum.genmTechnology.TechnologyDefault, FOXEnum.genmTechnology.None
                 Case Else
                     Return objAction.TargetTechnology
-            End Select
-            Select Case objAction.ActionType
-                Case FOXEnum.genmAction.genmActionFtpLogon, FOXEnum.genmAction.genmActionFtpLogoff, FOXEnum.genmAction.genmActionFtpGoToFolder,
-                     FOXEnum.genmAction.genmActionFtpChangeFolder, FOXEnum.genmAction.genmActionFtpCreateFolder, FOXEnum.genmAction.genmActionFtpDeleteFile,
-                     FOXEnum.genmAction.genmActionFtpDownloadFile, FOXEnum.genmAction.genmActionFtpRenameFile, FOXEnum.genmAction.genmActionFtpUploadFile
-                    Return FOXEnum.genmTechnology.FTP
-                Case FOXEnum.genmAction.genmActionOpenImage, FOXEnum.genmAction.genmActionSaveImage, FOXEnum.genmAction.genmActionCloseImage
-                    Return FOXEnum.genmTechnology.Images
-                Case FOXEnum.genmAction.genmActionNavigateURL, FOXEnum.genmAction.genmActionNavigate, FOXEnum.genmAction.actZoomBrowser
-                    Return FOXEnum.genmTechnology.Browser
             End Select
             ' A target recorded on a page carries the element it was recorded on.
             If objAction.ElemTagName <> "" OrElse objAction.HTMLDocURL <> "" Then Return FOXEnum.genmTechnology.Browser

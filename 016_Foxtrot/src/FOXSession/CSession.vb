@@ -410,6 +410,7 @@ Namespace Global.FOXSession
                 .LookupLists = mobjLookupLists
                 If .FileTemplates Is Nothing Then .FileTemplates = New JalriRel.CFileTemplates
                 .EmailAccounts = mobjEmailAccounts
+                If .FtpConnections Is Nothing Then .FtpConnections = New ZenviZa.CFtpConnections With {.Core = mobjCore, .Diagnostics = mobjDiag}
             End With
             WireProjectCommand()
 
