@@ -133,10 +133,8 @@ Public Enum genmHtmlElemType
   hetHTMLDOCREF = 122
   hetNonBreakingSpace = 123
   hetPARMTEXT = 124
-  hetRectangle = 125
   hetSAPTextImageBefore = 126
   hetSAPTextImageNext = 127
-  hplWORDHYPERLINK = 128
   htFANCYTILE = 129
   HTMLInput = 130
   LabelOnly = 131
@@ -151,6 +149,7 @@ Public Enum genmHtmlElemType
   genmHTMLE_ACRONYM = Acronym
   genmHTMLE_ADDRESS = Address
   genmHTMLE_A = Anchor
+  hplWORDHYPERLINK = Anchor
   HTMLAnchor = Anchor
   Link = Anchor
   PDHTE_ANCHOR = Anchor
@@ -184,6 +183,7 @@ Public Enum genmHtmlElemType
   genmHTMLE_DIR = DirList
   FormatElem_DivElem = DivContainer
   genmHTMLE_DIV = DivContainer
+  hetRectangle = DivContainer
   HTMLDiv = DivContainer
   genmHTMLE_EMBED = Embed
   genmHTMLE_EM = Emphasize

@@ -88,4 +88,90 @@ Public Class RunTargetsTests
         End Using
     End Sub
 
+    ''' <summary>An action recorded on a page element: what the targeting keeps of it, with the properties given.</summary>
+    Private Shared Function OnElement(ByVal venmType As genmAction, ByVal strTagName As String, ByVal strID As String, ByVal strCaption As String,
+                                      ByVal ParamArray aryProperties() As Object) As CAction()
+        Dim aryActions() As CAction = BuilderFixture.NewActions(venmType, New Object() {
+            "ELEM_ID_VALIDATION", CInt(genmElemIDValidation.CompleteMatch), "ELEM_NAME_VALIDATION", CInt(genmElemNameValidation.CompleteMatch),
+            "ELEM_CAPTION_VALIDATION", CInt(genmElemCaptionValidation.CompleteMatch), "TIMING", CInt(genmTiming.NoWait),
+            "ERRORHANDLING", CInt(genmActionErrorHandlingOptions.Stop)}.Concat(aryProperties).ToArray())
+        With aryActions(0)
+            .TargetTechnology = genmTechnology.Browser
+            .ElemTagName = strTagName
+            .ElemID = strID
+            .ElemName = strID
+            .Caption = strCaption
+        End With
+        Return aryActions
+    End Function
+
+    Private Shared Function CopyTo(ByVal strTagName As String, ByVal strID As String, ByVal strCaption As String, ByVal strItem As String, ByVal strVariable As String) As CAction()
+        Return OnElement(genmAction.actCopyData, strTagName, strID, strCaption, "ITEMTOCOPY", strItem, "DESTINATION", "[%" & strVariable & "]",
+                         "TRIM", CInt(genmTrim.NoChange), "CAPITALIZE", CInt(genmCaseAdjustment.None))
+    End Function
+
+    <Fact>
+    Public Sub BrowserBotflow_NavigatesFillsTheFormCopiesFollowsALinkAndQuits_AMissingElementStopsWithTheCodesMessage()
+        Dim strFolder As String = BuilderFixture.TempFolder()
+        Dim strPage As String = Path.Combine(strFolder, "order.html")
+        File.WriteAllText(strPage, "<html><head><title>Order</title></head><body>" &
+            "<a id='lnkNext' href='next.html'>Next page</a> <a id='lnkHelp' href='help.html'>Help</a>" &
+            "<form id='frmOrder'><input type='text' id='txtName' name='txtName' value=''>" &
+            "<select id='selCity' name='selCity'><option>Oslo</option><option>Paris</option><option>Rome</option></select>" &
+            "<input type='button' id='btnSave' name='btnSave' value='Save'></form><div id='divNote'>Free delivery</div>" &
+            "<table id='tblPeople'><tr><th>Name</th><th>City</th></tr><tr><td>Ann</td><td id='tdCity'>Oslo</td></tr></table></body></html>")
+        File.WriteAllText(Path.Combine(strFolder, "next.html"), "<html><head><title>Next</title></head><body><p id='pDone'>Arrived</p></body></html>")
+        Using objFixture As New BuilderFixture
+            ' The browser a user has open, on its start page.
+            Dim objIE As New SHDocVw.InternetExplorer With {.Visible = True}
+            Try
+                objIE.Navigate2("about:blank")
+                FoxtrotHarness.Pump(500)
+                With objFixture
+                    For Each strName In {"Name", "City", "Note", "Cell"}
+                        .AddVariable(strName)
+                    Next
+                    Botflow(objFixture, BuilderFixture.NewActions(genmAction.actDetectBrowsers),
+                            BuilderFixture.NewActions(genmAction.actNavigateWeb, "TYPE", CInt(genmNavigateWebType.SpecificURL), "URL", strPage),
+                            OnElement(genmAction.actSendData, "INPUT", "txtName", "", "DATA", "Ann Smith", "ENCRYPTED", False, "TRIM", CInt(genmTrim.NoChange),
+                                      "CAPITALIZE", CInt(genmCaseAdjustment.None), "BEHAVIOR", CInt(genmSendBehavior.Overwrite),
+                                      "KEYBOARDOVERRIDE", CInt(genmSendKeyboardOverride.Auto), "KEYBOARD", CInt(genmSendKeyboard.Medium)),
+                            OnElement(genmAction.actSelectItem, "SELECT", "selCity", "Oslo", "TYPE", CInt(genmSelectItem.SpecificItem), "SPECIFICITEM", "Rome", "SPECIFICITEMVALUE", ""),
+                            CopyTo("INPUT", "txtName", "Ann Smith", "VALUE", "Name"),
+                            CopyTo("SELECT", "selCity", "Rome", "SELECTED_ITEM_TEXT", "City"),
+                            CopyTo("DIV", "divNote", "Free delivery", "TEXT", "Note"),
+                            CopyTo("TD", "tdCity", "Oslo", "TEXT", "Cell"),
+                            OnElement(genmAction.actClick, "A", "lnkNext", "Next page", "BYPASSMOUSE", False))
+                    Play(objFixture)
+                    Assert.Equal("", .Session.Run.LastError)
+                    Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
+                    Assert.Equal({"Ann Smith", "Rome", "Free delivery", "Oslo"}, {"Name", "City", "Note", "Cell"}.Select(Function(s) .VariableValue(s)).ToArray())
+                    Assert.Equal("Next", CType(objIE.Document, mshtml.IHTMLDocument2).title)
+
+                    ' Diagnostics > Browsers lists the open browser.
+                    .Harness.Invoke("tbrDiag_MenuItemClicked", "mnuTechnology_IE_ViewIEs", "", False)
+                    Using frmView As FOXControls.frmDiag_View = .Member(Of FOXControls.frmDiag_View)("mobjViewBrowsersForm")
+                        FoxtrotHarness.Pump(200)
+                        Assert.Equal({"Next"}, frmView.Rows.Items.Cast(Of Windows.Forms.ListViewItem)().Select(Function(r) r.Text).ToArray())
+                    End Using
+
+                    Botflow(objFixture, OnElement(genmAction.actClick, "INPUT", "btnGone", "Gone", "BYPASSMOUSE", False))
+                    Play(objFixture)
+                    Assert.Equal(genmRunState.GenError, .Session.Run.RunState)
+                    Assert.StartsWith("The script has been stopped.  The target was not found.", .Session.Run.LastError)
+
+                    Dim aryQuit() As CAction = BuilderFixture.NewActions(genmAction.genmActionQuitBrowser)
+                    aryQuit(0).TargetTechnology = genmTechnology.Browser
+                    Botflow(objFixture, aryQuit, BuilderFixture.NewActions(genmAction.actDetectBrowsers))
+                    Play(objFixture)
+                    Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
+                    Assert.Equal(0, .Session.Target.Target_Browser.Browsers.Count)
+                    Assert.Equal(0, New SHDocVw.ShellWindows().Count)
+                End With
+            Finally
+                If New SHDocVw.ShellWindows().Count > 0 Then objIE.Quit()
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -208,8 +208,8 @@ Namespace Global.FOXControls
             Dim objItems As Object = Nothing
             If objTarget IsNot Nothing Then
                 Select Case mvenmDisplayType
-                    Case genmDiagnosticViewDisplayType.Browsers : objItems = objTarget.Target_Browser
-                    Case genmDiagnosticViewDisplayType.Emulators : objItems = objTarget.Target_HLLAPI
+                    Case genmDiagnosticViewDisplayType.Browsers : objItems = objTarget.Target_Browser.Browsers
+                    Case genmDiagnosticViewDisplayType.Emulators : objItems = objTarget.Target_HLLAPI.Emulators
                     Case genmDiagnosticViewDisplayType.Workbooks : objItems = objTarget.Target_Excel
                     Case genmDiagnosticViewDisplayType.PDFs : objItems = objTarget.Target_PDF
                     Case Else : objItems = objTarget.Target_SAP
@@ -217,7 +217,17 @@ Namespace Global.FOXControls
             End If
             If TypeOf objItems Is IEnumerable Then
                 For Each objItem As Object In DirectCast(objItems, IEnumerable)
-                    objRows.Add(New String() {CStr(objItem?.ToString()), String.Empty})
+                    If TypeOf objItem Is FTBrowser.CBrowser Then
+                        With DirectCast(objItem, FTBrowser.CBrowser)
+                            objRows.Add(New String() {.IEControl.LocationName, Hex(.HwndMainIEFrame.ToInt64)})
+                        End With
+                    ElseIf TypeOf objItem Is LansaVik.CEmulator Then
+                        With DirectCast(objItem, LansaVik.CEmulator)
+                            objRows.Add(New String() {"Session " & .HllapiConnection.ShortName, Hex(.WindowHandle.ToInt64)})
+                        End With
+                    Else
+                        objRows.Add(New String() {CStr(objItem?.ToString()), String.Empty})
+                    End If
                 Next
             End If
             Return objRows

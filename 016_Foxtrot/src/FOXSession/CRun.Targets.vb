@@ -10,40 +10,11 @@ Namespace Global.FOXSession
         Private Function DispatchTargetAction(ByVal objAction As FTScriptProject.CAction, ByVal objTask As FTScriptProject.CTask, ByVal intLine As Integer,
                                               ByRef intJumpTo As Integer, ByRef blnStackChanged As Boolean, ByRef strError As String) As Boolean?
             Dim objTarget As FTTarget.CTarget = mobjSession.Target
-            Dim hwndFound As IntPtr = IntPtr.Zero
 
             Select Case TechnologyOf(objAction)
                 Case FOXEnum.genmTechnology.Browser
                     If objTarget Is Nothing OrElse objTarget.Target_Browser Is Nothing Then Return NoExecutor(objAction, strError)
-                    With objTarget.Target_Browser
-                        Select Case objAction.ActionType
-                            Case FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick,
-                                 FOXEnum.genmAction.actSuperClick
-                                Return .Execute_Click(objAction, FOXEnum.genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction, hwndFound)
-                            Case FOXEnum.genmAction.actNavigateWeb
-                                Return .Execute_NavigateWeb(objAction)
-                            Case FOXEnum.genmAction.actSendData
-                                Return .Execute_SendData(objAction)
-                            Case FOXEnum.genmAction.actCopyData
-                                Return .Execute_CopyData(objAction) <> 0
-                            Case FOXEnum.genmAction.genmActionGetTargetInfo
-                                Return .Execute_GetTargetInfo(objAction)
-                            Case FOXEnum.genmAction.genmActionSearchText
-                                Return .Execute_Search(objAction)
-                            Case FOXEnum.genmAction.actSelectItem
-                                Return .Execute_SelectItem(objAction)
-                            Case FOXEnum.genmAction.actMoveHighlight
-                                Return .Execute_MoveHighlight(objAction)
-                            Case FOXEnum.genmAction.actStartHighlight
-                                Return .Execute_StartHighlight(objAction)
-                            Case FOXEnum.genmAction.actClearHighlight
-                                Return .Execute_ClearHighlight(objAction)
-                            Case FOXEnum.genmAction.actZoomBrowser
-                                Return .Execute_ZoomBrowser(objAction)
-                            Case FOXEnum.genmAction.genmActionIfDetected
-                                Return .Execute_PixelExists(objAction)
-                        End Select
-                    End With
+                    Return RunOnBrowser(objAction, objTarget, strError)
 
                 Case FOXEnum.genmTechnology.FTP
                     If objTarget Is Nothing OrElse objTarget.Target_FTP Is Nothing Then Return NoExecutor(objAction, strError)
@@ -69,6 +40,71 @@ Namespace Global.FOXSession
                     End With
             End Select
             Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' Runs a browser action. The browser target reports a failure as the action's error
+        ''' handling asks (SetSLI): a stop aborts the run with its message (FTError), so an action
+        ''' fails when the target says so or the run was aborted; the message is the target's own.
+        ''' </summary>
+        Private Function RunOnBrowser(ByVal objAction As FTScriptProject.CAction, ByVal objTarget As FTTarget.CTarget, ByRef strError As String) As Boolean?
+            Dim objAbort As New JalriRel.CAbort
+            Dim strMessage As String = String.Empty
+            Dim objOnError As FTTarget.CTarget.FTErrorEventHandler = Sub(strMsg, strTitle, intErr, intFlags) strMessage = strMsg
+            Dim blnOk As Boolean
+            Dim objBrowser As FTBrowser.CBrowser
+
+            objTarget.Abort = objAbort
+            AddHandler objTarget.FTError, objOnError
+            Try
+                With objTarget.Target_Browser
+                    Select Case objAction.ActionType
+                        Case FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick,
+                             FOXEnum.genmAction.actSuperClick
+                            blnOk = .Execute_Click(objAction, FOXEnum.genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction, IntPtr.Zero)
+                        Case FOXEnum.genmAction.actNavigateWeb
+                            ' Navigate answers nothing: it reports a browser it could not find through SetSLI only.
+                            Call .Execute_NavigateWeb(objAction)
+                            blnOk = True
+                        Case FOXEnum.genmAction.actSendData
+                            blnOk = .Execute_SendData(objAction)
+                        Case FOXEnum.genmAction.actCopyData
+                            ' 1 when the item was copied, -1000 otherwise.
+                            blnOk = .Execute_CopyData(objAction) = 1
+                        Case FOXEnum.genmAction.genmActionGetTargetInfo
+                            blnOk = .Execute_GetTargetInfo(objAction)
+                        Case FOXEnum.genmAction.genmActionSearchText
+                            blnOk = .Execute_Search(objAction)
+                        Case FOXEnum.genmAction.actSelectItem
+                            blnOk = .Execute_SelectItem(objAction)
+                        Case FOXEnum.genmAction.actMoveHighlight
+                            blnOk = .Execute_MoveHighlight(objAction)
+                        Case FOXEnum.genmAction.actStartHighlight
+                            blnOk = .Execute_StartHighlight(objAction)
+                        Case FOXEnum.genmAction.actClearHighlight
+                            blnOk = .Execute_ClearHighlight(objAction)
+                        Case FOXEnum.genmAction.actZoomBrowser
+                            blnOk = .Execute_ZoomBrowser(objAction)
+                        Case FOXEnum.genmAction.genmActionIfDetected
+                            blnOk = .Execute_PixelExists(objAction)
+                        Case FOXEnum.genmAction.actDetectBrowsers
+                            .RefreshBrowsers()
+                            blnOk = True
+                        Case FOXEnum.genmAction.genmActionQuitBrowser
+                            ' The browser on top quits; none is reported as a missing target.
+                            objBrowser = .Browsers.GetTopmostIETabsCBrowserObj(IntPtr.Zero)
+                            blnOk = .SetSLI_Wnd(If(objBrowser Is Nothing, IntPtr.Zero, objBrowser.HwndMainIEFrame))
+                            If objBrowser IsNot Nothing Then objBrowser.IEControl.Quit()
+                        Case Else
+                            Return Nothing
+                    End Select
+                End With
+            Finally
+                RemoveHandler objTarget.FTError, objOnError
+            End Try
+            If blnOk AndAlso Not objAbort.Aborted Then Return True
+            strError = strMessage
+            Return False
         End Function
 
         ''' <summary>
