@@ -329,8 +329,9 @@ Partial Public Class CTarget
     End Property
 
     ''' <summary>
-    ''' The open project. Its variables, lists and stack go to the targets, and its FTP, Excel and
-    ''' PDF connections are joined to the FTP target, the Excel applications and the PDF documents.
+    ''' The open project. Its variables, lists and stack go to the targets, its FTP, Excel and PDF
+    ''' connections are joined to the FTP target, the Excel applications and the PDF documents, and
+    ''' its emulator connections are the HLLAPI target's.
     ''' </summary>
     Public Property ScriptProject() As CScriptProject
         Get
@@ -356,6 +357,8 @@ Partial Public Class CTarget
                 mobjTarget_Excel.ExcelConnections = value.ExcelConnections
                 value.ExcelConnections.ExcelApps = mobjTarget_Excel
             End If
+            ' The project's emulator connections are the HLLAPI target's (it links them to the sessions).
+            If value.TargetHllapi IsNot mobjTarget_HLLAPI Then value.TargetHllapi = mobjTarget_HLLAPI
             If value.PdfConnections IsNot Nothing Then
                 mobjTarget_PDF.PdfConnections = value.PdfConnections
                 value.PdfConnections.PdfDocs = mobjTarget_PDF

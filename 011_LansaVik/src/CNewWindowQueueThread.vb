@@ -81,6 +81,13 @@ Public Class CNewWindowQueueThread
     ''' Replacing this reference does not stop or restart the worker already started in the
     ''' constructor.
     ''' </summary>
+    ''' <summary>True once every queued window has been examined and the worker waits for more.</summary>
+    Public ReadOnly Property IsIdle() As Boolean
+        Get
+            Return mobjNewWindows.Count = 0 AndAlso mblnWorkerEnteredWaitState
+        End Get
+    End Property
+
     Public Property ThreadQueue() As System.Threading.Thread
         Get
             Dim objReturnVal As System.Threading.Thread

@@ -86,7 +86,8 @@ Public Class CTarget_Hllapi
 
     ''' <summary>
     ''' Drops (and disconnects) the emulators whose window is gone, then queues every window on the
-    ''' desktop, so the emulators already running are detected; those already held are kept.
+    ''' desktop and waits for the queue, so the emulators already running are detected; those
+    ''' already held are kept.
     ''' </summary>
     Public Sub RefreshEmulatorCollection()
         Dim intIndex As Integer
@@ -106,6 +107,11 @@ Public Class CTarget_Hllapi
         Next intIndex
 
         QueueWindowAndChildren(mobjFTWin32.GetDesktopWindowHandle())
+        ' The queue's thread examines the windows; the emulators it finds are there on return.
+        Dim dtmUntil As Date = Now.AddSeconds(30)
+        Do Until mobjNewWindowQueueThread.IsIdle OrElse Now > dtmUntil
+            Threading.Thread.Sleep(20)
+        Loop
 
 ExitRoutine:
         On Error Resume Next

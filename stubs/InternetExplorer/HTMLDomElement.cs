@@ -328,6 +328,8 @@ namespace mshtml
         {
             Live();
             HTMLEvents.Focus(Doc, this);
+            // As in IE, the page area of the element's browser then has the keyboard focus.
+            if (Doc.Window.TopWin.Browser != null) Doc.Window.TopWin.Browser.FocusPage();
         }
 
         private int Border

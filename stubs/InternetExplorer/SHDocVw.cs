@@ -171,6 +171,11 @@ namespace SHDocVw
             mobjForm.RefreshPage();
         }
 
+        internal void FocusPage()
+        {
+            IEHost.On(mobjForm, () => mobjForm.FocusPage());
+        }
+
         internal void OnTitleChanged()
         {
             mobjForm.ShowPage();

@@ -115,6 +115,14 @@ static void put32(unsigned char *p, unsigned v) { put16(p, v & 0xFFFF); put16(p 
 
 static void long_name(int i, unsigned char *p) { memcpy(p, "Session", 7); p[7] = (unsigned char)('A' + i); }
 
+/* Where session i's window stands on the screen: the windows cascade by session. */
+static void session_window(int i, unsigned *left, unsigned *top, unsigned *right, unsigned *bottom)
+{
+    *left = *top = 40 + 30 * (unsigned)i;
+    *right = *left + 9 * (unsigned)sessions[i].cols + 16;
+    *bottom = *top + 18 * (unsigned)sessions[i].rows + 80;
+}
+
 /* ---- keys -------------------------------------------------------------------------------- */
 
 static void row_shift_right(session_t *s)
@@ -312,8 +320,8 @@ static unsigned call(unsigned func, unsigned char *data, unsigned *len, unsigned
     case 103: {                                               /* query window coordinates */
         if (!data) return RC_PARAMETER;
         if ((i = session_of(data)) < 0) return RC_NOT_CONNECTED;
-        unsigned left = 40 + 30 * (unsigned)i, top = left;    /* the windows cascade by session */
-        unsigned right = left + 9 * (unsigned)sessions[i].cols + 16, bottom = top + 18 * (unsigned)sessions[i].rows + 80;
+        unsigned left, top, right, bottom;
+        session_window(i, &left, &top, &right, &bottom);
         unsigned char *p = data + (*len == 17 ? 1 : 4);       /* 17-byte layout, else 20-byte with 3 reserved */
         put32(p, left); put32(p + 4, bottom); put32(p + 8, right); put32(p + 12, top);
         return RC_OK;
@@ -355,3 +363,75 @@ EXPORT uint32_t WinHLLAPIStartup(int16_t version, unsigned char *data)
     pthread_mutex_unlock(&lock);
     return RC_OK;
 }
+
+#ifdef HLLAPI_EMULATOR
+/* ---- the emulator program ------------------------------------------------------------------ */
+/*
+ * Built with HLLAPI_EMULATOR, this file is also the terminal emulator itself, a host program:
+ * a plain stand-in that shows each session of the same screen files in a window of its own,
+ * where the HLLAPI functions say the session's window stands (function 103). The windows carry
+ * the classes of the emulator definition the build names it after (Rumba 3270: a "WdEngineWindow"
+ * frame holding an "AfxOleControl42" display), and the program sits beside its HLLAPI library
+ * (ehlapi32.DLL), so the emulator detection finds it. It draws the screen as its files give it
+ * (each process holds its own screens) and ends when its standard input closes.
+ */
+#include <X11/Xatom.h>
+#include <X11/Xlib.h>
+#include <X11/Xutil.h>
+#include <poll.h>
+#include <unistd.h>
+
+int main(void)
+{
+    Display *d = XOpenDisplay(NULL);
+    if (!d) { fprintf(stderr, "no display\n"); return 1; }
+    load();
+    long pid = getpid();
+    Window views[26] = {0};
+    int screen = DefaultScreen(d);
+    unsigned long black = BlackPixel(d, screen), white = WhitePixel(d, screen);
+    for (int i = 0; i < 26; i++) {
+        if (!sessions[i].exists) continue;
+        unsigned left, top, right, bottom;
+        char title[32];
+        session_window(i, &left, &top, &right, &bottom);
+        Window frame = XCreateSimpleWindow(d, RootWindow(d, screen), (int)left, (int)top, right - left, bottom - top, 0, black, white);
+        XClassHint frameClass = { "emulator", "WdEngineWindow" }, viewClass = { "emulator", "AfxOleControl42" };
+        XSetClassHint(d, frame, &frameClass);
+        snprintf(title, sizeof title, "Session %c", 'A' + i);
+        XStoreName(d, frame, title);
+        XChangeProperty(d, frame, XInternAtom(d, "_NET_WM_PID", False), XA_CARDINAL, 32, PropModeReplace, (unsigned char *)&pid, 1);
+        views[i] = XCreateSimpleWindow(d, frame, 0, 0, right - left, bottom - top, 0, white, black);
+        XSetClassHint(d, views[i], &viewClass);
+        XSelectInput(d, views[i], ExposureMask);
+        XMapWindow(d, views[i]);
+        XMapWindow(d, frame);
+    }
+    XFlush(d);
+    printf("ready\n");
+    fflush(stdout);
+
+    GC gc = XCreateGC(d, RootWindow(d, screen), 0, NULL);
+    XSetForeground(d, gc, white);
+    struct pollfd fds[2] = { { ConnectionNumber(d), POLLIN, 0 }, { 0, POLLIN, 0 } };
+    for (;;) {
+        while (XPending(d)) {
+            XEvent e;
+            XNextEvent(d, &e);
+            if (e.type != Expose || e.xexpose.count) continue;
+            for (int i = 0; i < 26; i++) {
+                if (views[i] != e.xexpose.window) continue;
+                for (int r = 0; r < sessions[i].rows; r++)
+                    XDrawString(d, views[i], gc, 8, 18 * (r + 1), sessions[i].ps + (size_t)r * sessions[i].cols, sessions[i].cols);
+            }
+        }
+        if (poll(fds, 2, -1) < 0) break;
+        if (fds[1].revents) {
+            char buf[64];
+            if (read(0, buf, sizeof buf) <= 0) break;
+        }
+    }
+    XCloseDisplay(d);
+    return 0;
+}
+#endif

@@ -174,4 +174,63 @@ Public Class RunTargetsTests
         End Using
     End Sub
 
+    ''' <summary>An action recorded on the emulator's screen (connection A), with the properties given.</summary>
+    Private Shared Function OnScreen(ByVal venmType As genmAction, ByVal ParamArray aryProperties() As Object) As CAction()
+        Dim aryActions() As CAction = BuilderFixture.NewActions(venmType, New Object() {"HLLAPI_LETTER", "A"}.Concat(aryProperties).ToArray())
+        aryActions(0).TargetTechnology = genmTechnology.HLLAPI
+        Return aryActions
+    End Function
+
+    <Fact>
+    Public Sub EmulatorBotflow_DetectsConnectsSearchesTypesReadsBackAndDisconnects()
+        Dim strScreens As String = BuilderFixture.TempFolder()
+        File.WriteAllLines(Path.Combine(strScreens, "A.txt"), {"SIGN ON                                   SYSTEM  FOX1", "", " User  . . . . . .", " Password  . . . ."})
+        Environment.SetEnvironmentVariable("HLLAPI_SCREENS", strScreens)
+        ' The emulator a user has running: the stand-in shows session A of the screen files.
+        Dim objStart As New ProcessStartInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "emulator", "WDDspPag.Bin")) With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        objStart.EnvironmentVariables("HLLAPI_SCREENS") = strScreens
+        Using objEmulator As Process = Process.Start(objStart), objFixture As New BuilderFixture
+            Try
+                Assert.Equal("ready", objEmulator.StandardOutput.ReadLine())
+                With objFixture
+                    Using objDriver As New DialogDriver(Of FOXControls.frmAskFields)(
+                            Sub(f)
+                                DialogDriver(Of FOXControls.frmAskFields).SetText(f, "txtField1", "A")
+                                DialogDriver(Of FOXControls.frmAskFields).Click(f, "btnOK")
+                            End Sub)
+                        .ItemsView.DoCmd_AddEmulatorConnection()
+                    End Using
+                    .AddVariable("Found")
+                    .AddVariable("Line")
+                    Botflow(objFixture, BuilderFixture.NewActions(genmAction.actDetectEmulators),
+                            OnScreen(genmAction.actConnect),
+                            OnScreen(genmAction.actSearchScreen, "SEARCHSTRING", "User", "MOVECURSOR", True, "SUCCESSDESTINATION", "[%Found]"),
+                            OnScreen(genmAction.actSendData, "DATA", "FOXUSER", "HLLAPI_ADDRESS_TYPE", CInt(genmHllapiClickTargetAddressType.genmHllapiClickTargetAddressType_RowCol),
+                                     "HLLAPI_ROW", "3", "HLLAPI_COL", "20"),
+                            OnScreen(genmAction.actEmulatorKeys, "CTRLKEYTYPE", CInt(genmCtrlKeyType.ctkEnter)),
+                            OnScreen(genmAction.actCopyData, "HLLAPI_ADDRESS_TYPE", CInt(genmHllapiClickTargetAddressType.genmHllapiClickTargetAddressType_RowCol),
+                                     "HLLAPI_ROW", "3", "HLLAPI_COL", "1", "LENGTH", "30", "DESTINATION", "[%Line]", "TRIM", CInt(genmTrim.TrimAll)),
+                            OnScreen(genmAction.actDisconnect))
+                    Play(objFixture)
+                    Assert.Equal("", .Session.Run.LastError)
+                    Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
+                    Assert.Equal("True", .VariableValue("Found"))
+                    Assert.Equal("User  . . . . . . FOXUSER", .VariableValue("Line"))
+
+                    ' Diagnostics > Emulators lists the session.
+                    .Harness.Invoke("tbrDiag_MenuItemClicked", "mnuTechnology_Emulators_ViewEmulators", "", False)
+                    Using frmView As FOXControls.frmDiag_View = .Member(Of FOXControls.frmDiag_View)("mobjViewEmulatorsForm")
+                        FoxtrotHarness.Pump(200)
+                        Assert.Equal({"Session A"}, frmView.Rows.Items.Cast(Of Windows.Forms.ListViewItem)().Select(Function(r) r.Text).ToArray())
+                    End Using
+                End With
+            Finally
+                objEmulator.StandardInput.Close()
+                objEmulator.WaitForExit(5000)
+                Environment.SetEnvironmentVariable("HLLAPI_SCREENS", Nothing)
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -38,6 +38,10 @@ Namespace Global.FOXSession
                                 Return .Execute_FtpUpload(objAction, strError)
                         End Select
                     End With
+
+                Case FOXEnum.genmTechnology.HLLAPI
+                    If objTarget Is Nothing OrElse objTarget.Target_HLLAPI Is Nothing Then Return NoExecutor(objAction, strError)
+                    Return RunOnEmulator(objAction, objTarget.Target_HLLAPI, strError)
             End Select
             Return Nothing
         End Function
@@ -105,6 +109,100 @@ Namespace Global.FOXSession
             If blnOk AndAlso Not objAbort.Aborted Then Return True
             strError = strMessage
             Return False
+        End Function
+
+        ''' <summary>
+        ''' Runs a terminal emulator action on the session of its emulator connection (HLLAPI_LETTER).
+        ''' Each Execute_* of the session's HLLAPI connection answers with its own message.
+        ''' </summary>
+        Private Function RunOnEmulator(ByVal objAction As FTScriptProject.CAction, ByVal objHllapi As LansaVik.CTarget_Hllapi, ByRef strError As String) As Boolean?
+            Dim venmInhibit As FOXEnum.genmClearInputInhibitSettings = CType(CInt(PropValue(objAction, "CLEARINPUTINHIBIT", FOXEnum.genmClearInputInhibitSettings.WaitForUnlockState)), FOXEnum.genmClearInputInhibitSettings)
+            Dim intRow As Integer = CInt(Val(PropText(objAction, "HLLAPI_ROW")))
+            Dim intCol As Integer = CInt(Val(PropText(objAction, "HLLAPI_COL")))
+            ' A target recorded at a row and column moves the cursor there first.
+            Dim blnAtRowCol As Boolean = CInt(PropValue(objAction, "HLLAPI_ADDRESS_TYPE", 0)) = FOXEnum.genmHllapiClickTargetAddressType.genmHllapiClickTargetAddressType_RowCol
+            Dim strData As String = String.Empty
+            Dim blnFound As Boolean
+            Dim objEmulator As LansaVik.CEmulator
+
+            If objAction.ActionType = FOXEnum.genmAction.actDetectEmulators Then
+                objHllapi.RefreshEmulatorCollection()
+                Return True
+            End If
+            objEmulator = EmulatorOf(objAction, objHllapi, strError)
+            If objEmulator Is Nothing Then Return False
+
+            With objEmulator.HllapiConnection
+                Select Case objAction.ActionType
+                    Case FOXEnum.genmAction.actConnect
+                        If .FUNCT_ConnectPS_1(, .ShortName) Then Return True
+                        strError = "Unable to connect to the emulator session."
+                        Return False
+                    Case FOXEnum.genmAction.actDisconnect
+                        If .FUNCT_DisconnectPS_2(, .ShortName) Then Return True
+                        strError = "Unable to disconnect from the emulator session."
+                        Return False
+                    Case FOXEnum.genmAction.actSearchScreen
+                        If Not .Execute_SearchScreen(venmInhibit, Translate(PropText(objAction, "SEARCHSTRING")),
+                                                     CType(CInt(PropValue(objAction, "SEARCHDIRECTION", FOXEnum.genmSearchScreenSearchDirection.Forward)), FOXEnum.genmSearchScreenSearchDirection),
+                                                     CType(CInt(PropValue(objAction, "STARTFROM", FOXEnum.genmSearchScreenStartFrom.TopLeftCornerOfScreen)), FOXEnum.genmSearchScreenStartFrom),
+                                                     CBool(PropValue(objAction, "MATCHCASE", False)), CBool(PropValue(objAction, "MOVECURSOR", False)), blnFound, strError) Then Return False
+                        Call StoreIn(PropText(objAction, "SUCCESSDESTINATION"), CStr(blnFound))
+                        Return True
+                    Case FOXEnum.genmAction.actEmulatorKeys
+                        Return .Execute_SendCtrlKey(CType(CInt(PropValue(objAction, "CTRLKEYTYPE", 0)), FOXEnum.genmCtrlKeyType), strError)
+                    Case FOXEnum.genmAction.actMnemonicKey
+                        Return .Execute_MnemonicKey(venmInhibit, PropText(objAction, "MNEMONIC"), blnAtRowCol, intRow, intCol, strError)
+                    Case FOXEnum.genmAction.actAsciiGoldKey
+                        Return .Execute_AsciiGoldKey(venmInhibit, CInt(Val(PropText(objAction, "ASCIICODE"))), blnAtRowCol, intRow, intCol, strError)
+                    Case FOXEnum.genmAction.actUnlockScreen
+                        Return .Execute_UnlockScreen(strError)
+                    Case FOXEnum.genmAction.actEnterKey
+                        Return .Execute_Enter(strError)
+                    Case FOXEnum.genmAction.actSendData
+                        Return .Execute_SendData(venmInhibit, Translate(PropText(objAction, "DATA")),
+                                                 CInt(PropValue(objAction, "BEHAVIOR", FOXEnum.genmSendBehavior.Overwrite)) = FOXEnum.genmSendBehavior.Overwrite,
+                                                 blnAtRowCol, intRow, intCol, CBool(PropValue(objAction, "TAB_OUT_AFTER_SEND", False)), strError)
+                    Case FOXEnum.genmAction.actCopyData
+                        If Not .Execute_CopyData(venmInhibit, If(blnAtRowCol, 0, FOXEnum.genmEmulatorAddressType.Relative), intRow, intCol,
+                                                 CInt(Val(PropText(objAction, "LENGTH"))), strData, strError) Then Return False
+                        Call StoreIn(PropText(objAction, "DESTINATION"), mobjSession.FTWin32Helper.FormatText(strData,
+                                     CType(CInt(PropValue(objAction, "TRIM", 0)), FOXEnum.genmTrim), CType(CInt(PropValue(objAction, "CAPITALIZE", 0)), FOXEnum.genmCaseAdjustment)))
+                        Return True
+                    Case FOXEnum.genmAction.actMoveCursor
+                        Return .Execute_MoveCursor(venmInhibit, blnAtRowCol, intRow, intCol,
+                                                   CType(CInt(PropValue(objAction, "MOVETYPE", FOXEnum.genmMoveCursorMoveType.MoveToTarget)), FOXEnum.genmMoveCursorMoveType),
+                                                   CType(CInt(PropValue(objAction, "VERTICALCHANGE", 0)), FOXEnum.genmMoveCursorVerticalChange),
+                                                   CType(CInt(PropValue(objAction, "HORIZCHANGE", 0)), FOXEnum.genmMoveCursorHorizontalChange),
+                                                   CInt(Val(PropText(objAction, "VERTICALROWS"))), CInt(Val(PropText(objAction, "HORIZCOLS"))), strError)
+                End Select
+            End With
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' The emulator an action drives: the detected session (Target_HLLAPI.Emulators) that its
+        ''' emulator connection names by short name and emulator type; the connection keeps it.
+        ''' </summary>
+        Private Function EmulatorOf(ByVal objAction As FTScriptProject.CAction, ByVal objHllapi As LansaVik.CTarget_Hllapi, ByRef strError As String) As LansaVik.CEmulator
+            Dim strLetter As String = Translate(PropText(objAction, "HLLAPI_LETTER")).Trim.ToUpper
+            Dim objConnection As LansaVik.CEmulatorConnection = objHllapi.EmulatorConnections.EmulatorConnection(strLetter)
+            If objConnection Is Nothing Then
+                strError = "Emulator connection " & strLetter & " does not exist."
+                Return Nothing
+            End If
+            If objConnection.Emulator Is Nothing OrElse Not objHllapi.Emulators.ItemExistsByKey(objConnection.Emulator.WindowHandle.ToInt32.ToString) Then
+                objConnection.Emulator = Nothing
+                For Each objEmulator As LansaVik.CEmulator In objHllapi.Emulators
+                    If String.Equals(objEmulator.HllapiConnection.ShortName, objConnection.ShortName.Trim, StringComparison.OrdinalIgnoreCase) AndAlso
+                       (objConnection.EmulatorType = FOXEnum.genmEmulatorType.All OrElse objConnection.EmulatorType = objEmulator.HllapiConnection.EmulatorDef.EmulatorType) Then
+                        objConnection.Emulator = objEmulator
+                        Exit For
+                    End If
+                Next
+            End If
+            If objConnection.Emulator Is Nothing Then strError = "The emulator session of connection " & strLetter & " is not open."
+            Return objConnection.Emulator
         End Function
 
         ''' <summary>
