@@ -23,12 +23,6 @@ Public Class RunTargetsTests
         End With
     End Sub
 
-    ''' <summary>Clicks the run bar's Play (the run ends before the click returns).</summary>
-    Private Shared Sub Play(ByVal objFixture As BuilderFixture)
-        objFixture.RunBar.ExecuteScript() ' TODO: btnPlay once i16 lands
-        FoxtrotHarness.Pump(200)
-    End Sub
-
     ''' <summary>An FTP connection added through the items view's Add FTP Connection dialog.</summary>
     Private Shared Sub AddFtpConnection(ByVal objFixture As BuilderFixture, ByVal ParamArray aryFields() As String)
         Using objDriver As New DialogDriver(Of FOXControls.frmAskFields)(
@@ -58,7 +52,7 @@ Public Class RunTargetsTests
                 AddFtpConnection(objFixture, "B", "127.0.0.1", CStr(objServer.Port), FtpServerFixture.USER, "wrong", "")
 
                 Botflow(objFixture, BuilderFixture.NewActions(genmAction.actFtpLogOn, "FTP_LETTER", "B"))
-                Play(objFixture)
+                .Play()
                 Assert.Equal(genmRunState.GenError, .Session.Run.RunState)
                 Assert.Equal("Unable to log on to the FTP server:" & vbNewLine & "127.0.0.1", .Session.Run.LastError)
 
@@ -70,18 +64,18 @@ Public Class RunTargetsTests
                         Ftp(genmAction.actFtpDownloadFile, "FILETODOWNLOAD", "uno.txt", "TARGETFOLDER", strDown, "OVERWRITEFILE", False),
                         Ftp(genmAction.actFtpDeleteFile, "FILETODELETE", "two.txt"),
                         Ftp(genmAction.actFtpLogOff))
-                Play(objFixture)
+                .Play()
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal({"uno.txt"}, Directory.GetFiles(Path.Combine(objServer.Root, "inbox")).Select(Function(s) Path.GetFileName(s)).ToArray())
                 Assert.Equal("first", File.ReadAllText(Path.Combine(strDown, "uno.txt")))
 
                 Botflow(objFixture, Ftp(genmAction.actFtpLogOn), Ftp(genmAction.actFtpDeleteFile, "FILETODELETE", "two.txt"))
-                Play(objFixture)
+                .Play()
                 Assert.Equal(genmRunState.GenError, .Session.Run.RunState)
                 Assert.Equal("Unable to delete the file.", .Session.Run.LastError)
 
                 Botflow(objFixture, Ftp(genmAction.actFtpLogOn), Ftp(genmAction.actFtpLogOff), Ftp(genmAction.actFtpDeleteFile, "FILETODELETE", "/inbox/uno.txt"))
-                Play(objFixture)
+                .Play()
                 Assert.Equal("Unable to delete the file because the connection is closed.", .Session.Run.LastError)
                 Assert.True(File.Exists(Path.Combine(objServer.Root, "inbox", "uno.txt")))
             End With
@@ -142,7 +136,7 @@ Public Class RunTargetsTests
                             CopyTo("DIV", "divNote", "Free delivery", "TEXT", "Note"),
                             CopyTo("TD", "tdCity", "Oslo", "TEXT", "Cell"),
                             OnElement(genmAction.actClick, "A", "lnkNext", "Next page", "BYPASSMOUSE", False))
-                    Play(objFixture)
+                    .Play()
                     Assert.Equal("", .Session.Run.LastError)
                     Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                     Assert.Equal({"Ann Smith", "Rome", "Free delivery", "Oslo"}, {"Name", "City", "Note", "Cell"}.Select(Function(s) .VariableValue(s)).ToArray())
@@ -156,14 +150,14 @@ Public Class RunTargetsTests
                     End Using
 
                     Botflow(objFixture, OnElement(genmAction.actClick, "INPUT", "btnGone", "Gone", "BYPASSMOUSE", False))
-                    Play(objFixture)
+                    .Play()
                     Assert.Equal(genmRunState.GenError, .Session.Run.RunState)
                     Assert.StartsWith("The script has been stopped.  The target was not found.", .Session.Run.LastError)
 
                     Dim aryQuit() As CAction = BuilderFixture.NewActions(genmAction.genmActionQuitBrowser)
                     aryQuit(0).TargetTechnology = genmTechnology.Browser
                     Botflow(objFixture, aryQuit, BuilderFixture.NewActions(genmAction.actDetectBrowsers))
-                    Play(objFixture)
+                    .Play()
                     Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                     Assert.Equal(0, .Session.Target.Target_Browser.Browsers.Count)
                     Assert.Equal(0, New SHDocVw.ShellWindows().Count)
@@ -212,7 +206,7 @@ Public Class RunTargetsTests
                             OnScreen(genmAction.actCopyData, "HLLAPI_ADDRESS_TYPE", CInt(genmHllapiClickTargetAddressType.genmHllapiClickTargetAddressType_RowCol),
                                      "HLLAPI_ROW", "3", "HLLAPI_COL", "1", "LENGTH", "30", "DESTINATION", "[%Line]", "TRIM", CInt(genmTrim.TrimAll)),
                             OnScreen(genmAction.actDisconnect))
-                    Play(objFixture)
+                    .Play()
                     Assert.Equal("", .Session.Run.LastError)
                     Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                     Assert.Equal("True", .VariableValue("Found"))

@@ -116,11 +116,11 @@ Namespace Global.FOXSession
         ''' Each Execute_* of the session's HLLAPI connection answers with its own message.
         ''' </summary>
         Private Function RunOnEmulator(ByVal objAction As FTScriptProject.CAction, ByVal objHllapi As LansaVik.CTarget_Hllapi, ByRef strError As String) As Boolean?
-            Dim venmInhibit As FOXEnum.genmClearInputInhibitSettings = CType(CInt(PropValue(objAction, "CLEARINPUTINHIBIT", FOXEnum.genmClearInputInhibitSettings.WaitForUnlockState)), FOXEnum.genmClearInputInhibitSettings)
-            Dim intRow As Integer = CInt(Val(PropText(objAction, "HLLAPI_ROW")))
-            Dim intCol As Integer = CInt(Val(PropText(objAction, "HLLAPI_COL")))
+            Dim venmInhibit As FOXEnum.genmClearInputInhibitSettings = CType(PropNumber(objAction, "CLEARINPUTINHIBIT", FOXEnum.genmClearInputInhibitSettings.WaitForUnlockState), FOXEnum.genmClearInputInhibitSettings)
+            Dim intRow As Integer = PropNumber(objAction, "HLLAPI_ROW", 0)
+            Dim intCol As Integer = PropNumber(objAction, "HLLAPI_COL", 0)
             ' A target recorded at a row and column moves the cursor there first.
-            Dim blnAtRowCol As Boolean = CInt(PropValue(objAction, "HLLAPI_ADDRESS_TYPE", 0)) = FOXEnum.genmHllapiClickTargetAddressType.genmHllapiClickTargetAddressType_RowCol
+            Dim blnAtRowCol As Boolean = PropNumber(objAction, "HLLAPI_ADDRESS_TYPE", 0) = FOXEnum.genmHllapiClickTargetAddressType.genmHllapiClickTargetAddressType_RowCol
             Dim strData As String = String.Empty
             Dim blnFound As Boolean
             Dim objEmulator As LansaVik.CEmulator
@@ -144,37 +144,37 @@ Namespace Global.FOXSession
                         Return False
                     Case FOXEnum.genmAction.actSearchScreen
                         If Not .Execute_SearchScreen(venmInhibit, Translate(PropText(objAction, "SEARCHSTRING")),
-                                                     CType(CInt(PropValue(objAction, "SEARCHDIRECTION", FOXEnum.genmSearchScreenSearchDirection.Forward)), FOXEnum.genmSearchScreenSearchDirection),
-                                                     CType(CInt(PropValue(objAction, "STARTFROM", FOXEnum.genmSearchScreenStartFrom.TopLeftCornerOfScreen)), FOXEnum.genmSearchScreenStartFrom),
-                                                     CBool(PropValue(objAction, "MATCHCASE", False)), CBool(PropValue(objAction, "MOVECURSOR", False)), blnFound, strError) Then Return False
+                                                     CType(PropNumber(objAction, "SEARCHDIRECTION", FOXEnum.genmSearchScreenSearchDirection.Forward), FOXEnum.genmSearchScreenSearchDirection),
+                                                     CType(PropNumber(objAction, "STARTFROM", FOXEnum.genmSearchScreenStartFrom.TopLeftCornerOfScreen), FOXEnum.genmSearchScreenStartFrom),
+                                                     PropFlag(objAction, "MATCHCASE"), PropFlag(objAction, "MOVECURSOR"), blnFound, strError) Then Return False
                         Call StoreIn(PropText(objAction, "SUCCESSDESTINATION"), CStr(blnFound))
                         Return True
                     Case FOXEnum.genmAction.actEmulatorKeys
-                        Return .Execute_SendCtrlKey(CType(CInt(PropValue(objAction, "CTRLKEYTYPE", 0)), FOXEnum.genmCtrlKeyType), strError)
+                        Return .Execute_SendCtrlKey(CType(PropNumber(objAction, "CTRLKEYTYPE", 0), FOXEnum.genmCtrlKeyType), strError)
                     Case FOXEnum.genmAction.actMnemonicKey
                         Return .Execute_MnemonicKey(venmInhibit, PropText(objAction, "MNEMONIC"), blnAtRowCol, intRow, intCol, strError)
                     Case FOXEnum.genmAction.actAsciiGoldKey
-                        Return .Execute_AsciiGoldKey(venmInhibit, CInt(Val(PropText(objAction, "ASCIICODE"))), blnAtRowCol, intRow, intCol, strError)
+                        Return .Execute_AsciiGoldKey(venmInhibit, PropNumber(objAction, "ASCIICODE", 0), blnAtRowCol, intRow, intCol, strError)
                     Case FOXEnum.genmAction.actUnlockScreen
                         Return .Execute_UnlockScreen(strError)
                     Case FOXEnum.genmAction.actEnterKey
                         Return .Execute_Enter(strError)
                     Case FOXEnum.genmAction.actSendData
                         Return .Execute_SendData(venmInhibit, Translate(PropText(objAction, "DATA")),
-                                                 CInt(PropValue(objAction, "BEHAVIOR", FOXEnum.genmSendBehavior.Overwrite)) = FOXEnum.genmSendBehavior.Overwrite,
-                                                 blnAtRowCol, intRow, intCol, CBool(PropValue(objAction, "TAB_OUT_AFTER_SEND", False)), strError)
+                                                 PropNumber(objAction, "BEHAVIOR", FOXEnum.genmSendBehavior.Overwrite) = FOXEnum.genmSendBehavior.Overwrite,
+                                                 blnAtRowCol, intRow, intCol, PropFlag(objAction, "TAB_OUT_AFTER_SEND"), strError)
                     Case FOXEnum.genmAction.actCopyData
                         If Not .Execute_CopyData(venmInhibit, If(blnAtRowCol, 0, FOXEnum.genmEmulatorAddressType.Relative), intRow, intCol,
-                                                 CInt(Val(PropText(objAction, "LENGTH"))), strData, strError) Then Return False
+                                                 PropNumber(objAction, "LENGTH", 0), strData, strError) Then Return False
                         Call StoreIn(PropText(objAction, "DESTINATION"), mobjSession.FTWin32Helper.FormatText(strData,
-                                     CType(CInt(PropValue(objAction, "TRIM", 0)), FOXEnum.genmTrim), CType(CInt(PropValue(objAction, "CAPITALIZE", 0)), FOXEnum.genmCaseAdjustment)))
+                                     CType(PropNumber(objAction, "TRIM", 0), FOXEnum.genmTrim), CType(PropNumber(objAction, "CAPITALIZE", 0), FOXEnum.genmCaseAdjustment)))
                         Return True
                     Case FOXEnum.genmAction.actMoveCursor
                         Return .Execute_MoveCursor(venmInhibit, blnAtRowCol, intRow, intCol,
-                                                   CType(CInt(PropValue(objAction, "MOVETYPE", FOXEnum.genmMoveCursorMoveType.MoveToTarget)), FOXEnum.genmMoveCursorMoveType),
-                                                   CType(CInt(PropValue(objAction, "VERTICALCHANGE", 0)), FOXEnum.genmMoveCursorVerticalChange),
-                                                   CType(CInt(PropValue(objAction, "HORIZCHANGE", 0)), FOXEnum.genmMoveCursorHorizontalChange),
-                                                   CInt(Val(PropText(objAction, "VERTICALROWS"))), CInt(Val(PropText(objAction, "HORIZCOLS"))), strError)
+                                                   CType(PropNumber(objAction, "MOVETYPE", FOXEnum.genmMoveCursorMoveType.MoveToTarget), FOXEnum.genmMoveCursorMoveType),
+                                                   CType(PropNumber(objAction, "VERTICALCHANGE", 0), FOXEnum.genmMoveCursorVerticalChange),
+                                                   CType(PropNumber(objAction, "HORIZCHANGE", 0), FOXEnum.genmMoveCursorHorizontalChange),
+                                                   PropNumber(objAction, "VERTICALROWS", 0), PropNumber(objAction, "HORIZCOLS", 0), strError)
                 End Select
             End With
             Return Nothing
