@@ -590,7 +590,10 @@ static int window_rect(Window w, RECT *r)
                 top = parent;
             }
         }
-        ok = ft_root_rect(top, r);
+        XWindowAttributes a;
+        ok = ft_root_rect(top, r) && XGetWindowAttributes(d, top, &a);
+        /* X places a window's border outside its origin; Windows' rectangle holds the border */
+        if (ok) { r->left -= a.border_width; r->top -= a.border_width; r->right += a.border_width; r->bottom += a.border_width; }
     }
     ft_unlock();
     return ok;
@@ -633,9 +636,11 @@ static void move_resize(Window w, int x, int y, int cx, int cy, int move, int si
     Display *d = ft_lock();
     Window f = ft_frame(w);
     XWindowChanges c;
+    XWindowAttributes a;
     unsigned mask = 0;
+    int bw = XGetWindowAttributes(d, f, &a) ? 2 * a.border_width : 0;   /* cx, cy hold the border */
     if (move) { c.x = x; c.y = y; mask |= CWX | CWY; }
-    if (size) { c.width = cx > 0 ? cx : 1; c.height = cy > 0 ? cy : 1; mask |= CWWidth | CWHeight; }
+    if (size) { c.width = cx > bw ? cx - bw : 1; c.height = cy > bw ? cy - bw : 1; mask |= CWWidth | CWHeight; }
     if (mask) XConfigureWindow(d, f, mask, &c);
     ft_unlock();
 }
@@ -684,6 +689,22 @@ API BOOL SetWindowPos(HWND hwnd, HWND after, int x, int y, int cx, int cy, UINT 
 enum { SW_HIDE = 0, SW_SHOWNORMAL = 1, SW_SHOWMINIMIZED = 2, SW_MAXIMIZE = 3, SW_SHOWNOACTIVATE = 4, SW_SHOW = 5,
        SW_MINIMIZE = 6, SW_SHOWMINNOACTIVE = 7, SW_SHOWNA = 8, SW_RESTORE = 9, SW_SHOWDEFAULT = 10, SW_FORCEMINIMIZE = 11 };
 
+/* Back to the rectangle SW_MAXIMIZE kept (no window manager). */
+static void restore_normal_rect(Window w, Window f)
+{
+    Display *d = ft_lock();
+    Atom type;
+    int format;
+    unsigned long n, after;
+    unsigned char *data = NULL;
+    if (XGetWindowProperty(d, f, ft_atom("_FT_NORMAL_RECT"), 0, 4, True, XA_CARDINAL, &type, &format, &n, &after, &data) == Success && data && n == 4) {
+        long *v = (long *)data;
+        move_resize(w, (int)v[0], (int)v[1], (int)v[2], (int)v[3], 1, 1);
+    }
+    if (data) XFree(data);
+    ft_unlock();
+}
+
 static BOOL show_window(HWND hwnd, int cmd)
 {
     if (!ft_lock()) return FALSE;
@@ -711,7 +732,12 @@ static BOOL show_window(HWND hwnd, int cmd)
             break;
         case SW_MAXIMIZE:
             if (!wm && top) {
-                RECT wa;
+                RECT wa, r;
+                /* no window manager: this library keeps the normal rectangle for the restore */
+                if (!net_state_has(f, "_NET_WM_STATE_MAXIMIZED_VERT") && window_rect(w, &r)) {
+                    long v[4] = { r.left, r.top, r.right - r.left, r.bottom - r.top };
+                    XChangeProperty(d, f, ft_atom("_FT_NORMAL_RECT"), XA_CARDINAL, 32, PropModeReplace, (unsigned char *)v, 4);
+                }
                 work_area(&wa);
                 move_resize(w, wa.left, wa.top, wa.right - wa.left, wa.bottom - wa.top, 1, 1);
             }
@@ -720,8 +746,10 @@ static BOOL show_window(HWND hwnd, int cmd)
             break;
         default: /* the show/restore commands */
             if (cmd == SW_RESTORE || cmd == SW_SHOWNORMAL || cmd == SW_SHOWDEFAULT) {
-                if (net_state_has(f, "_NET_WM_STATE_MAXIMIZED_VERT"))
+                if (net_state_has(f, "_NET_WM_STATE_MAXIMIZED_VERT")) {
                     set_net_state(f, 0, "_NET_WM_STATE_MAXIMIZED_VERT", "_NET_WM_STATE_MAXIMIZED_HORZ");
+                    restore_normal_rect(w, f);
+                }
             }
             if (!wm && is_iconic(f)) {
                 XDeleteProperty(d, f, ft_atom("WM_STATE"));
