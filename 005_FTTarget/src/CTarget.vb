@@ -45,8 +45,8 @@ Partial Public Class CTarget
     Private mobjTarget_FTP As CTarget_FTP
     Private mobjTarget_Box As CTarget_Box
     Private mobjTarget_Images As QuaneRio.CTarget_Images
-    Private mobjTarget_PDF As ZallaVel.CPdfDocs
-    Private mobjTarget_Excel As ZenveRel.CExcelApps
+    Private WithEvents mobjTarget_PDF As ZallaVel.CPdfDocs
+    Private WithEvents mobjTarget_Excel As ZenveRel.CExcelApps
     Private mobjTarget_HLLAPI As LansaVik.CTarget_Hllapi
     ' Technologies whose classes live in the main program; it fills these itself.
     Private mobjTarget_Slack As Object

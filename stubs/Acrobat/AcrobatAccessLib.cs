@@ -1,7 +1,7 @@
 // Stand-in for AcrobatAccessLib, Acrobat's accessibility document model (a host program's library).
-// A plain stand-in: the tree of one open PDF (pages, their text blocks and words, and their form
-// fields) read from the real file by PdfPig, with each node's location on the screen as the host's
-// page view shows it (see Acrobat.AcroAVDoc). Only the members the parts call.
+// A plain stand-in: the tree of one open PDF (the document node, its pages, their text blocks and
+// words, and their form fields) read from the real file by PdfPig, with each node's location on the
+// screen as the host's page view shows it (see Acrobat.AcroAVDoc). Only the members the parts call.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -62,6 +62,7 @@ namespace AcrobatAccessLib
         private readonly Acrobat.AcroAVDoc mobjAVDoc;
         private readonly PdfDocument mobjPdf;
         private readonly PDDomNode[] maryPages;
+        private readonly PDDomNode mobjRoot;          // the document node, the pages' parent
         private AcroForm mobjForm;
         private int mintStatus = -1;
         internal readonly List<PDDomNode> Selection = new List<PDDomNode>();
@@ -72,6 +73,7 @@ namespace AcrobatAccessLib
             mobjAVDoc = objAVDoc;
             mobjPdf = objPdf;
             maryPages = new PDDomNode[objPdf.NumberOfPages];
+            mobjRoot = new PDDomNode(this, null, NodeType.Document, 0, default(PdfRectangle), "");
             if (!objPdf.TryGetForm(out mobjForm)) mobjForm = null;
         }
 
@@ -87,7 +89,7 @@ namespace AcrobatAccessLib
             if (maryPages[nChild] == null)
             {
                 Page objPage = mobjPdf.GetPage(nChild + 1);
-                maryPages[nChild] = new PDDomNode(this, null, NodeType.Page, nChild, objPage.CropBox.Bounds, "", objPage);
+                maryPages[nChild] = new PDDomNode(this, mobjRoot, NodeType.Page, nChild, objPage.CropBox.Bounds, "", objPage);
             }
             return maryPages[nChild];
         }
@@ -191,6 +193,7 @@ namespace AcrobatAccessLib
             {
                 if (mcolChildren != null) return mcolChildren;
                 mcolChildren = new List<PDDomNode>();
+                if (menmType == NodeType.Document) mcolChildren.AddRange(Enumerable.Range(0, mobjDoc.GetChildCount()).Select(i => (PDDomNode)mobjDoc.GetChild(i)));
                 if (menmType != NodeType.Page) return mcolChildren;
                 var colWords = mobjPage.GetWords(NearestNeighbourWordExtractor.Instance).ToList();
                 if (colWords.Count > 0)

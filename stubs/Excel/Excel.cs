@@ -1,8 +1,10 @@
 // Stand-in for Microsoft.Office.Interop.Excel, the automation library of Excel (a host program).
 // A plain stand-in: an Application holds its workbooks by name in memory; each workbook has one
 // window with a caption and a window handle. No cells, no file contents: the parts only track
-// workbooks by window and by name. The handles are the host's own numbers (not X windows);
-// NativeOM answers for them what Windows' AccessibleObjectFromWindow(hwnd, OBJID_NATIVEOM) gives.
+// workbooks by window and by name. As Excel does, a running Application shows a main window of
+// class XLMAIN on the display, and each workbook a window of class EXCEL7 inside it (X windows of
+// the stand-in's own connection; without a display, numbers of the stand-in's own); NativeOM
+// answers for them what Windows' AccessibleObjectFromWindow(hwnd, OBJID_NATIVEOM) gives.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -20,7 +22,7 @@ namespace Microsoft.Office.Interop.Excel
 
         public Application()
         {
-            Hwnd = NativeOM.NewHandle(null);
+            Hwnd = NativeOM.NewHandle(null, 0, "XLMAIN", "Microsoft Excel");
             Workbooks = new Workbooks(this);
         }
 
@@ -146,7 +148,7 @@ namespace Microsoft.Office.Interop.Excel
         internal Window(Workbook objBook)
         {
             mobjBook = objBook;
-            Hwnd = NativeOM.NewHandle(this);
+            Hwnd = NativeOM.NewHandle(this, objBook.Application.Hwnd, "EXCEL7", objBook.Name);
         }
 
         public int Hwnd { get; }
@@ -157,12 +159,24 @@ namespace Microsoft.Office.Interop.Excel
     /// <summary>
     /// The object model Excel hands out for one of its workbook windows, as Windows'
     /// AccessibleObjectFromWindow(hwnd, OBJID_NATIVEOM, IID_IDispatch) returns it: the Window.
-    /// Handles are numbered from &amp;H7E000000, above every X window id (those use 29 bits).
     /// </summary>
     public static class NativeOM
     {
         private static readonly Dictionary<long, Window> mcolWindows = new Dictionary<long, Window>();
         private static int mintLastHandle = 0x7E000000;
+        private static IntPtr mhDisplay;
+
+        [StructLayout(LayoutKind.Sequential)]
+        private struct XClassHint { public string res_name, res_class; }
+
+        [DllImport("libX11")] private static extern IntPtr XOpenDisplay(IntPtr name);
+        [DllImport("libX11")] private static extern IntPtr XDefaultRootWindow(IntPtr display);
+        [DllImport("libX11")] private static extern IntPtr XCreateSimpleWindow(IntPtr display, IntPtr parent, int x, int y, uint width, uint height, uint border, UIntPtr borderPixel, UIntPtr background);
+        [DllImport("libX11")] private static extern int XSetClassHint(IntPtr display, IntPtr w, ref XClassHint hint);
+        [DllImport("libX11")] private static extern int XStoreName(IntPtr display, IntPtr w, string name);
+        [DllImport("libX11")] private static extern int XMapWindow(IntPtr display, IntPtr w);
+        [DllImport("libX11")] private static extern int XDestroyWindow(IntPtr display, IntPtr w);
+        [DllImport("libX11")] private static extern int XFlush(IntPtr display);
 
         /// <summary>The workbook Window behind hwnd; Nothing for any other window.</summary>
         public static Window FromHwnd(IntPtr hwnd)
@@ -170,11 +184,31 @@ namespace Microsoft.Office.Interop.Excel
             lock (mcolWindows) return mcolWindows.TryGetValue(hwnd.ToInt64(), out Window objWindow) ? objWindow : null;
         }
 
-        internal static int NewHandle(Window objWindow)
+        /// <summary>A shown window of the class, inside parent (0: a top-level window).</summary>
+        internal static int NewHandle(Window objWindow, int intParent, string strClass, string strCaption)
         {
             lock (mcolWindows)
             {
-                int intHandle = ++mintLastHandle;
+                int intHandle;
+                try
+                {
+                    if (mhDisplay == IntPtr.Zero) mhDisplay = XOpenDisplay(IntPtr.Zero);
+                }
+                catch (DllNotFoundException) { }
+                if (mhDisplay == IntPtr.Zero) intHandle = ++mintLastHandle;
+                else
+                {
+                    int intCascade = 24 * (mcolWindows.Count % 10);
+                    IntPtr w = intParent == 0
+                        ? XCreateSimpleWindow(mhDisplay, XDefaultRootWindow(mhDisplay), 100 + intCascade, 80 + intCascade, 800, 600, 0, UIntPtr.Zero, new UIntPtr(0xFFFFFF))
+                        : XCreateSimpleWindow(mhDisplay, new IntPtr(intParent), 10 + intCascade, 70 + intCascade, 760, 500, 0, UIntPtr.Zero, new UIntPtr(0xFFFFFF));
+                    XClassHint objHint = new XClassHint { res_name = strClass, res_class = strClass };
+                    XSetClassHint(mhDisplay, w, ref objHint);
+                    XStoreName(mhDisplay, w, strCaption);
+                    XMapWindow(mhDisplay, w);
+                    XFlush(mhDisplay);
+                    intHandle = w.ToInt32();
+                }
                 if (objWindow != null) mcolWindows[intHandle] = objWindow;
                 return intHandle;
             }
@@ -182,7 +216,15 @@ namespace Microsoft.Office.Interop.Excel
 
         internal static void ReleaseHandle(int intHandle)
         {
-            lock (mcolWindows) mcolWindows.Remove(intHandle);
+            lock (mcolWindows)
+            {
+                mcolWindows.Remove(intHandle);
+                if (mhDisplay != IntPtr.Zero && intHandle < 0x7E000000)
+                {
+                    XDestroyWindow(mhDisplay, new IntPtr(intHandle));
+                    XFlush(mhDisplay);
+                }
+            }
         }
     }
 }
