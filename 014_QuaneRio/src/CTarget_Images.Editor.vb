@@ -14,25 +14,35 @@ Partial Public Class CTarget_Images
     Private mobjImagePreviewPictureBoxHelper As Object
     Private mobjPhotoEditorPictureBox As PictureBox
 
-    ''' <summary>The image editor form's picture box helper (frmImageEditor.EditorHelper), Nothing when the form is closed.</summary>
+    ''' <summary>
+    ''' The image editor form's picture box helper (frmImageEditor.EditorHelper), Nothing when the
+    ''' form is closed. The form handed in shows the image the botflow has open (ShowImage).
+    ''' </summary>
     Public Property ImageViewerPictureBoxHelper As Object
         Get
             Return mobjImageViewerPictureBoxHelper
         End Get
         Set(value As Object)
             mobjImageViewerPictureBoxHelper = value
+            Call ShowOpenImageIn(value)
         End Set
     End Property
 
-    ''' <summary>The image preview form's picture box helper, Nothing when the form is closed.</summary>
+    ''' <summary>The image preview form's picture box helper, Nothing when the form is closed; it shows the open image too.</summary>
     Public Property ImagePreviewPictureBoxHelper As Object
         Get
             Return mobjImagePreviewPictureBoxHelper
         End Get
         Set(value As Object)
             mobjImagePreviewPictureBoxHelper = value
+            Call ShowOpenImageIn(value)
         End Set
     End Property
+
+    Private Sub ShowOpenImageIn(ByVal objHelper As Object)
+        If objHelper Is Nothing Then Exit Sub
+        objHelper.ShowImage(If(mobjImageViewerPicturebox Is Nothing, Nothing, mobjImageViewerPicturebox.Image))
+    End Sub
 
     ''' <summary>The photo editor form's picture box, Nothing when the form is closed.</summary>
     Public Property PhotoEditorPictureBox As PictureBox

@@ -28,8 +28,8 @@ Namespace Global.FOXControls
 
     ''' <summary>
     ''' The image windows: the image editor and the image preview show the image the botflow has
-    ''' open (Session.Target.Target_Images); the photo editor takes a picture of the screen for the
-    ''' user to see.
+    ''' open (Session.Target.Target_Images hands it to their EditorHelper); the photo editor takes a
+    ''' picture of the screen for the user to see.
     ''' </summary>
     Public Class frmImageEditor
         Inherits Form
@@ -98,31 +98,19 @@ Namespace Global.FOXControls
             Call ShowCurrentImage()
         End Sub
 
-        ''' <summary>Shows the open image (editor, preview) or a picture of the screen (photo editor).</summary>
+        ''' <summary>
+        ''' The photo editor shows a picture of the screen; the editor and the preview show the image
+        ''' the botflow has open, which the image target hands their helper (Target_Images).
+        ''' </summary>
         Public Sub ShowCurrentImage()
-            If menmMode = menmImageEditorMode.TakeScreenShot Then
-                Dim rectScreen As Rectangle = Screen.PrimaryScreen.Bounds
-                Dim objShot As New Bitmap(rectScreen.Width, rectScreen.Height)
-                Using objGraphics As Graphics = Graphics.FromImage(objShot)
-                    objGraphics.CopyFromScreen(rectScreen.Location, Point.Empty, rectScreen.Size)
-                End Using
-                mobjHelper.ShowImage(objShot)
-                objShot.Dispose()
-                Exit Sub
-            End If
-            If mobjSession Is Nothing OrElse mobjSession.Target Is Nothing OrElse mobjSession.Target.Target_Images Is Nothing Then Exit Sub
-            With mobjSession.Target.Target_Images
-                If Not .IsImageOpen() Then
-                    mobjHelper.ShowImage(Nothing)
-                    Exit Sub
-                End If
-                Dim strPath As String = .GetImagePath()
-                If System.IO.File.Exists(strPath) Then
-                    Using objImage As Image = Image.FromFile(strPath)
-                        mobjHelper.ShowImage(objImage)
-                    End Using
-                End If
-            End With
+            If menmMode <> menmImageEditorMode.TakeScreenShot Then Exit Sub
+            Dim rectScreen As Rectangle = Screen.PrimaryScreen.Bounds
+            Dim objShot As New Bitmap(rectScreen.Width, rectScreen.Height)
+            Using objGraphics As Graphics = Graphics.FromImage(objShot)
+                objGraphics.CopyFromScreen(rectScreen.Location, Point.Empty, rectScreen.Size)
+            End Using
+            mobjHelper.ShowImage(objShot)
+            objShot.Dispose()
         End Sub
 
         Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click

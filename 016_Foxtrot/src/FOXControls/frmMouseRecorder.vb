@@ -7,8 +7,10 @@ Namespace Global.FOXControls
 
     ''' <summary>
     ''' The mouse recorder: a small window that stays on top while the user clicks elsewhere on the
-    ''' screen. Each click outside it becomes a "send mouse click" action (screen position, button)
-    ''' in the current task, after the current action. Stop (or closing the window) ends it.
+    ''' screen. Each click outside it becomes a "send mouse click" action in the current task, after
+    ''' the current action: on the top-level window under the click (its caption and class, the click
+    ''' as an offset from its corner), or on the screen when no window is there. Stop (or closing the
+    ''' window) ends it.
     ''' </summary>
     Public Class frmMouseRecorder
         Inherits Form
@@ -78,12 +80,18 @@ Namespace Global.FOXControls
         Public Sub RecordClick(ByVal pntScreen As Point, ByVal enmButton As MouseButtons)
             If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Exit Sub
             Dim objAction As New CAction
+            Dim rectWindow As FTWin32.modAPI_Windows.RECT
+            Dim hwndWindow As IntPtr = WindowAt(pntScreen, rectWindow)
             With objAction
                 .ActionType = If(enmButton = MouseButtons.Right, FOXEnum.genmAction.actRightClick, FOXEnum.genmAction.actSuperClick)
                 .TargetTechnology = FOXEnum.genmTechnology.Windows
-                .MouseX = pntScreen.X
-                .MouseY = pntScreen.Y
-                .Caption = "Click at " & CStr(pntScreen.X) & ", " & CStr(pntScreen.Y)
+                .MouseX = pntScreen.X - rectWindow.Left
+                .MouseY = pntScreen.Y - rectWindow.Top
+                If hwndWindow <> IntPtr.Zero Then
+                    .RootCaption = mobjSession.FTWin32Helper.GetWndCaption(hwndWindow)
+                    .RootClassName = mobjSession.FTWin32Helper.GetWndClassName(hwndWindow)
+                End If
+                .Caption = "Click at " & CStr(.MouseX) & ", " & CStr(.MouseY) & If(.RootCaption = "", "", " in " & .RootCaption)
             End With
             Dim objProject As CProject = TryCast(mobjSession.Project, CProject)
             If objProject IsNot Nothing Then objProject.Command.SaveState(mobjSession.Project.CurrentTask.TaskName, "Record")
@@ -92,6 +100,20 @@ Namespace Global.FOXControls
             mintRecorded += 1
             lblCount.Text = CStr(mintRecorded) & " click(s) recorded."
         End Sub
+
+        ''' <summary>The topmost visible top-level window (not this one) holding the screen point, with its rectangle; zero when none.</summary>
+        Private Function WindowAt(ByVal pntScreen As Point, ByRef rectWindow As FTWin32.modAPI_Windows.RECT) As IntPtr
+            With mobjSession.FTWin32Helper
+                Dim hwndWindow As IntPtr = .GetWindow(.GetDesktopWindowHandle(), FenreBex.genmGetWindowRelationship.GW_ChildFirst)
+                Do While hwndWindow <> IntPtr.Zero
+                    If hwndWindow <> Me.Handle AndAlso .IsWindowVisible(hwndWindow) AndAlso .GetWindowScreenRect(hwndWindow, rectWindow) AndAlso
+                       Rectangle.FromLTRB(rectWindow.Left, rectWindow.Top, rectWindow.Right, rectWindow.Bottom).Contains(pntScreen) Then Return hwndWindow
+                    hwndWindow = .GetWindow(hwndWindow, FenreBex.genmGetWindowRelationship.GW_HwndNext)
+                Loop
+            End With
+            rectWindow = Nothing
+            Return IntPtr.Zero
+        End Function
 
         Private Sub btnStop_Click(sender As Object, e As EventArgs) Handles btnStop.Click
             Call StopRecording()

@@ -272,7 +272,7 @@ Namespace Global.FOXSession
                     Dim objClock As Stopwatch = Stopwatch.StartNew()
                     Do
                         objPdfDocs.RefreshPdfDocs()
-                        objDoc = objPdfDocs.OfType(Of ZallaVel.CPdfDoc)().FirstOrDefault(Function(d) SamePath(d.GetFilePath(), strPath))
+                        objDoc = objPdfDocs.OfType(Of ZallaVel.CPdfDoc)().FirstOrDefault(Function(d) String.Equals(d.GetFileName(True), IO.Path.GetFileName(strPath), StringComparison.OrdinalIgnoreCase))
                         If objDoc IsNot Nothing OrElse objClock.ElapsedMilliseconds > mintDOCUMENT_WAIT_MS Then Exit Do
                         Call PumpFor(200)
                     Loop
@@ -302,10 +302,6 @@ Namespace Global.FOXSession
                 Case Else
                     Return objDoc.PrintPDF(PropNumber(objAction, "PRINTCOPIES", 1))
             End Select
-        End Function
-
-        Private Shared Function SamePath(ByVal strA As String, ByVal strB As String) As Boolean
-            Return String.Equals(strA.Replace("\"c, "/"c), strB.Replace("\"c, "/"c), StringComparison.OrdinalIgnoreCase)
         End Function
 
         ''' <summary>The open PDF of the action's connection (PDF_LETTER, or LETTERTOASSIGN of the actions that name one).</summary>
@@ -355,14 +351,8 @@ Namespace Global.FOXSession
                 Case Else : strValue = objNode.MyGetTextContent()
             End Select
             strValue = mobjSession.FTWin32Helper.FormatText(strValue, CType(PropNumber(objAction, "TRIM", 0), FOXEnum.genmTrim), CType(PropNumber(objAction, "CAPITALIZE", 0), FOXEnum.genmCaseAdjustment))
-
-            Dim strVariable As String = VariableName(PropText(objAction, "DESTINATION"))
-            If Not mobjSession.Project.Variables.VariableExists(strVariable) Then
-                mobjRunSettings.Error_Action.SetError(FOXEnum.genmActionErrorType.VariableNotExist, MethodBase.GetCurrentMethod(), strVariable)
-                strError = ActionErrorText()
-                Return False
-            End If
-            Return mobjSession.Project.Variables.SetVariableValue(strVariable, strValue, False)
+            Call StoreIn(PropText(objAction, "DESTINATION"), strValue)
+            Return True
         End Function
 #End Region
 

@@ -411,6 +411,8 @@ Namespace Global.FOXSession
                 If .FileTemplates Is Nothing Then .FileTemplates = New JalriRel.CFileTemplates
                 .EmailAccounts = mobjEmailAccounts
                 If .FtpConnections Is Nothing Then .FtpConnections = New ZenviZa.CFtpConnections With {.Core = mobjCore, .Diagnostics = mobjDiag}
+                If .PdfConnections Is Nothing Then .PdfConnections = New ZallaVel.CPdfConnections With {.Core = mobjCore, .Diagnostics = mobjDiag}
+                If .ExcelConnections Is Nothing Then .ExcelConnections = New ZenveRel.CExcelConnections With {.Core = mobjCore, .Diagnostics = mobjDiag}
             End With
             WireProjectCommand()
 
