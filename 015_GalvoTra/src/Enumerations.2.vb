@@ -501,12 +501,14 @@ Public Enum genmJoinImagesType
   JoinToRightSide = 3
   JoinToTop = 4
   ' Meanings the parts name that the members above did not hold.
-  Append = 5
   btyCopy = 6
-  Prepend = 7
-  PrependHorizontal = 8
-  PrependVertical = 9
   ' Other names the parts use for the members above; each reads back as that member.
+  ' QuaneRio's JoinImages: Append puts the joined image below, PrependHorizontal on the left,
+  ' PrependVertical on the right, Prepend on top.
+  Append = JoinToBottom
+  PrependHorizontal = JoinToLeftSide
+  PrependVertical = JoinToRightSide
+  Prepend = JoinToTop
   genmJoinImagesType_BELOW = JoinToBottom
   genmJoinImagesType_LEFT_SIDE = JoinToLeftSide
   genmJoinImagesType_RIGHT_SIDE = JoinToRightSide
@@ -1882,20 +1884,24 @@ Public Enum genmPadImageType
   PadAllSides = 114
   PadTopBottomLeftRight = 115
   ' Meanings the parts name that the members above did not hold.
-  Height = 116
-  HeightLeft = 117
-  HeightTop = 118
-  HeightWidthAnamorphic = 119
-  HeightWidthAspect = 120
   NinetyDegrees = 121
-  TopBottom = 122
-  TopLeft = 123
-  TopRight = 124
-  TopTop = 125
-  Width = 126
-  WidthLeft = 127
-  WidthRight = 128
   ' Other names the parts use for the members above; each reads back as that member.
+  ' QuaneRio's PadImage names its cases by what it pads: TopBottom pads bottom and left, TopRight
+  ' bottom and right, TopTop top and right, Width left and right, Height top and bottom,
+  ' WidthLeft top, bottom and left, WidthRight left, right and bottom, HeightLeft left, right and
+  ' top, HeightTop top, bottom and right, HeightWidthAspect and HeightWidthAnamorphic every side.
+  TopBottom = PadBottomAndLeft
+  TopRight = PadBottomAndRight
+  TopLeft = PadTopAndLeft
+  TopTop = PadTopAndRight
+  Width = PadLeftAndRight
+  Height = PadTopAndBottom
+  WidthLeft = PadTopBottomLeft
+  WidthRight = PadLeftRightBottom
+  HeightLeft = PadLeftRightTop
+  HeightTop = PadTopBottomRight
+  HeightWidthAspect = PadAllSides
+  HeightWidthAnamorphic = PadTopBottomLeftRight
   genmImageType_ALL = PadAllSides
   Bottom = PadBottom
   genmImageType_BOTTOM = PadBottom

@@ -50,9 +50,9 @@ Public Enum genmFlipImageType
     ''' 3 equals FlipHorizontally Or FlipVertically (1 Or 2).
     ''' </summary>
     FlipHorizontallyAndVertically = 3
-    ' Meanings the parts name that the members above did not hold.
-    RotateImage = 4
     ' Other names the parts use for the members above; each reads back as that member.
+    ' QuaneRio's FlipImage turns the image 180 degrees for both flips.
+    RotateImage = FlipHorizontallyAndVertically
     enmFlipImageType_Horizontally = FlipHorizontally
     genmFlipImageType_HORIZONTAL = FlipHorizontally
     HorizontalFlip = FlipHorizontally

@@ -2,7 +2,6 @@ Option Explicit On
 Option Strict Off
 
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports FTScriptProject
 Imports GalvoTra
@@ -23,17 +22,10 @@ Public Class RunWindowsTests
     Private Declare Function SetCursorPos Lib "user32.dll" (ByVal x As Integer, ByVal y As Integer) As Boolean
     Private Declare Sub mouse_event Lib "user32.dll" (ByVal dwFlags As Integer, ByVal dx As Integer, ByVal dy As Integer, ByVal dwData As Integer, ByVal dwExtraInfo As IntPtr)
 
-    ''' <summary>Clicks an item of the main window's menus (the toolbar's own menu entry).</summary>
-    Private Shared Sub ClickMenu(ByVal objFixture As BuilderFixture, ByVal strKey As String)
-        Dim objItem As FOXCommonControls.CToolbarMenuItem = objFixture.Member(Of FOXCommonControls.ccToolbar)("tbrMain").MenuItem(strKey)
-        'DEVTEMP Assert.True(objItem.Enabled, strKey & " is not enabled")
-        DirectCast(GetType(FOXCommonControls.CToolbarMenuItem).GetField("mobjStripItem", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(objItem), ToolStripItem).PerformClick()
-        FoxtrotHarness.Pump(300)
-    End Sub
-
+    ''' <summary>The run bar's Play; the botflow runs to its end.</summary>
     Private Shared Sub Play(ByVal objFixture As BuilderFixture)
-        objFixture.RunBar.ExecuteScript() 'DEVTEMP
-        FoxtrotHarness.Pump(300)
+        objFixture.Play()
+        FoxtrotHarness.Pump(200)
         Assert.Equal("", objFixture.Session.Run.LastError)
         Assert.Equal(genmRunState.genRunStateFinished, objFixture.Session.Run.RunState)
     End Sub
@@ -50,7 +42,7 @@ Public Class RunWindowsTests
             FoxtrotHarness.Pump(500)
 
             ' Tools > Record Mouse: a click into the note box becomes a click on the window of that title.
-            objFixture.Harness.Invoke("DoCmd_RecordMouse") 'DEVTEMP ClickMenu(objFixture, "mnuToolsRecordMouse")
+            Assert.Empty(objFixture.Harness.Click("mnuToolsRecordMouse"))
             Dim frmRecorder As FOXControls.frmMouseRecorder = Application.OpenForms.OfType(Of FOXControls.frmMouseRecorder)().Single()
             Dim pntBox As Point = txtNotes.PointToScreen(New Point(10, 5))
             SetCursorPos(pntBox.X, pntBox.Y)
@@ -112,7 +104,7 @@ Public Class RunWindowsTests
                 Using bmpSaved As New Bitmap(strSaved)
                     Assert.Equal(New Size(80, 180), bmpSaved.Size)
                 End Using
-                objFixture.Harness.Invoke("DoCmd_ShowImageEditorForm") 'DEVTEMP ClickMenu(objFixture, "mnuToolsImageEditor")
+                Assert.Empty(.Harness.Click("mnuToolsImageEditor"))
                 Dim frmEditor As FOXControls.frmImageEditor = Application.OpenForms.OfType(Of FOXControls.frmImageEditor)().Single()
                 Assert.Equal(New Size(80, 180), frmEditor.MyPicturebox.Image.Size)
                 frmEditor.Close()

@@ -108,7 +108,7 @@ Namespace Global.FOXSession
                     Return SendDataToWindow(objAction, objHelper, hwndTarget, pntScreen)
             End Select
             objHelper.Execute_MouseAction(hwndTarget, pntScreen.X, pntScreen.Y, venmClickType, FOXEnum.genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction, 400, 0,
-                                          venmButton, PropNumber(objAction, "CLICKCOUNT", 1), PropNumber(objAction, "CLICKREPEATSPEED", 0), PropNumber(objAction, "CLICKSPEED", 0),
+                                          venmButton, PropAmount(objAction, "CLICKCOUNT", 1), PropAmount(objAction, "CLICKREPEATSPEED", 0), PropAmount(objAction, "CLICKSPEED", 0),
                                           FOXEnum.genmTechnology.Windows)
             Return True
         End Function
@@ -119,17 +119,17 @@ Namespace Global.FOXSession
             Dim venmKeyboard As FOXEnum.genmSendKeyboard = CType(PropNumber(objAction, "KEYBOARD", FOXEnum.genmSendKeyboard.Medium), FOXEnum.genmSendKeyboard)
             Dim blnSlowest As Boolean = PropNumber(objAction, "KEYBOARDOVERRIDE", 0) = FOXEnum.genmSendKeyboardOverride.Slowest
 
-            If CBool(PropValue(objAction, "ENCRYPTED", False)) Then strText = mobjSession.Core.Encryption.Decrypt(strText)
+            If PropFlag(objAction, "ENCRYPTED") Then strText = mobjSession.Core.Encryption.Decrypt(strText)
             strText = mobjSession.FTWin32Helper.FormatText(Translate(strText), CType(PropNumber(objAction, "TRIM", 0), FOXEnum.genmTrim),
                                                            CType(PropNumber(objAction, "CAPITALIZE", 0), FOXEnum.genmCaseAdjustment))
-            If CBool(PropValue(objAction, "CLICK_TARGET_BEFORE_SEND", False)) Then
+            If PropFlag(objAction, "CLICK_TARGET_BEFORE_SEND") Then
                 objHelper.Execute_MouseAction(hwndTarget, pntScreen.X, pntScreen.Y, FOXEnum.genmClickType.SingleClick, FOXEnum.genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction)
             ElseIf hwndTarget <> IntPtr.Zero Then
                 mobjSession.FTWin32Helper.SetForegroundWindow(hwndTarget)
             End If
             objHelper.Execute_SendData_Behavior(CType(PropNumber(objAction, "BEHAVIOR", FOXEnum.genmSendBehavior.None), FOXEnum.genmSendBehavior), venmKeyboard, blnSlowest)
             objHelper.SendKeyboardChars(strText, venmKeyboard, blnSlowest)
-            If CBool(PropValue(objAction, "TAB_OUT_AFTER_SEND", False)) Then objHelper.SendKeyboardChars("[^TAB]", venmKeyboard, blnSlowest)
+            If PropFlag(objAction, "TAB_OUT_AFTER_SEND") Then objHelper.SendKeyboardChars("[^TAB]", venmKeyboard, blnSlowest)
             Return True
         End Function
 
@@ -140,18 +140,18 @@ Namespace Global.FOXSession
         Private Function Screenshot(ByVal objAction As FTScriptProject.CAction, ByVal objTarget As FTTarget.CTarget, ByRef strError As String) As Boolean
             Dim strPath As String = Translate(PropText(objAction, "DESTINATIONFILE"))
             Dim venmFormat As FOXEnum.genmScreenshotFileFormat = CType(PropNumber(objAction, "FILEFORMAT", FOXEnum.genmScreenshotFileFormat.PNG), FOXEnum.genmScreenshotFileFormat)
-            Dim intScale As Integer = PropNumber(objAction, "RESIZESCALE", 100)
-            Dim blnNotes As Boolean = CBool(PropValue(objAction, "ADDIMAGENOTES", False))
+            Dim intScale As Integer = PropAmount(objAction, "RESIZESCALE", 100)
+            Dim blnNotes As Boolean = PropFlag(objAction, "ADDIMAGENOTES")
             Dim strNotes As String = Translate(PropText(objAction, "IMAGENOTES"))
-            Dim blnMark As Boolean = CBool(PropValue(objAction, "ADDWATERMARK", False))
+            Dim blnMark As Boolean = PropFlag(objAction, "ADDWATERMARK")
             Dim strMark As String = Translate(PropText(objAction, "WATERMARKTEXT"))
             Dim venmMarkColor As FOXEnum.genmScreenshotWatermarkFontColor = CType(PropNumber(objAction, "WATERMARKFONTCOLOR", 0), FOXEnum.genmScreenshotWatermarkFontColor)
             Dim strMarkFont As String = If(PropText(objAction, "WATERMARKFONTNAME") = "", "Verdana", PropText(objAction, "WATERMARKFONTNAME"))
-            Dim intMarkSize As Integer = PropNumber(objAction, "WATERMARKFONTSIZE", 26)
-            Dim intMarkVisibility As Integer = PropNumber(objAction, "WATERMARKVISIBILITY", 18)
-            Dim intMarkRotation As Integer = PropNumber(objAction, "WATERMARKROTATION", -7)
-            Dim blnGray As Boolean = CBool(PropValue(objAction, "CONVERTTOGRAYSCALE", False))
-            Dim intDelay As Integer = PropNumber(objAction, "DELAYVALUE", 0)
+            Dim intMarkSize As Integer = PropAmount(objAction, "WATERMARKFONTSIZE", 26)
+            Dim intMarkVisibility As Integer = PropAmount(objAction, "WATERMARKVISIBILITY", 18)
+            Dim intMarkRotation As Integer = PropAmount(objAction, "WATERMARKROTATION", -7)
+            Dim blnGray As Boolean = PropFlag(objAction, "CONVERTTOGRAYSCALE")
+            Dim intDelay As Integer = PropAmount(objAction, "DELAYVALUE", 0)
             Dim blnViewer As Boolean = PropNumber(objAction, "IMAGETARGET", FOXEnum.genmScreenShotImageTarget.ImageViewer) = FOXEnum.genmScreenShotImageTarget.ImageViewer
             Dim hwndTarget As IntPtr
             Dim pntScreen As Point
@@ -193,9 +193,9 @@ Namespace Global.FOXSession
             Dim venmSpeed As FOXEnum.genmImagePreviewSpeed = CType(PropNumber(objAction, "IMAGEPREVIEWSPEED", FOXEnum.genmImagePreviewSpeed.None), FOXEnum.genmImagePreviewSpeed)
             Dim strSource As String = String.Empty
             Dim strSaveTo As String = Translate(PropText(objAction, "SAVETOFILEPATH"))
-            Dim intRed As Integer = PropNumber(objAction, "RGBRED", 0)
-            Dim intGreen As Integer = PropNumber(objAction, "RGBGREEN", 0)
-            Dim intBlue As Integer = PropNumber(objAction, "RGBBLUE", 0)
+            Dim intRed As Integer = PropAmount(objAction, "RGBRED", 0)
+            Dim intGreen As Integer = PropAmount(objAction, "RGBGREEN", 0)
+            Dim intBlue As Integer = PropAmount(objAction, "RGBBLUE", 0)
 
             If PropNumber(objAction, "TARGETIMAGETYPE", FOXEnum.genmTargetImageType.OpenImage) = FOXEnum.genmTargetImageType.ImageFile Then
                 venmTarget = FOXEnum.genmTargetImageType.ImageFile
@@ -209,47 +209,46 @@ Namespace Global.FOXSession
                     Case FOXEnum.genmAction.actSaveImage
                         Return .SaveImage(FOXEnum.genmTargetImageType.OpenImage, "", strSaveTo, strError)
                     Case FOXEnum.genmAction.actCloseImage
-                        Return .CloseImage(False, CBool(PropValue(objAction, "SAVEIMAGEBEFORECLOSING", False)), strError)
+                        Return .CloseImage(False, PropFlag(objAction, "SAVEIMAGEBEFORECLOSING"), strError)
                     Case FOXEnum.genmAction.actBorderImage
-                        Return .BorderImage(venmTarget, venmSpeed, PropNumber(objAction, "BORDERSIZE", 0), intRed, intGreen, intBlue, 0, strSource, strSaveTo, strError)
+                        Return .BorderImage(venmTarget, venmSpeed, PropAmount(objAction, "BORDERSIZE", 0), intRed, intGreen, intBlue, 0, strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actCropImage
                         ' A number for all sides stands for each side's own.
                         Dim strAll As String = PropText(objAction, "CROPPIXELSFROMALLSIDES")
                         Dim intSides() As Integer = (From strSide In {"RIGHT", "LEFT", "TOP", "BOTTOM"}
-                                                     Select PropNumber(objAction, If(strAll <> "", "CROPPIXELSFROMALLSIDES", "CROPPIXELSFROM" & strSide), 0)).ToArray()
+                                                     Select PropAmount(objAction, If(strAll <> "", "CROPPIXELSFROMALLSIDES", "CROPPIXELSFROM" & strSide), 0)).ToArray()
                         Return .CropImage(venmTarget, venmSpeed, intSides(0), intSides(1), intSides(2), intSides(3), 0, strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actFlipImage
                         Return .FlipImage(venmTarget, venmSpeed, CType(PropNumber(objAction, "FLIPIMAGETYPE", 0), FOXEnum.genmFlipImageType), 0, strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actGrayscaleImage
                         Return .GrayscaleImage(venmTarget, venmSpeed, 0, strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actJoinImages
-                        Return .JoinImages(venmTarget, venmSpeed, CType(PropNumber(objAction, "JOINIMAGETYPE", 0), FOXEnum.genmJoinImagesType), PropNumber(objAction, "SPACESIZE", 0),
+                        Return .JoinImages(venmTarget, venmSpeed, CType(PropNumber(objAction, "JOINIMAGETYPE", 0), FOXEnum.genmJoinImagesType), PropAmount(objAction, "SPACESIZE", 0),
                                            intRed, intGreen, intBlue, 0, Translate(PropText(objAction, "IMAGETOJOIN")), strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actLabelImage
                         Return .LabelImage(venmTarget, venmSpeed, 0, Translate(PropText(objAction, "LABELTEXT")), strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actPadImage
                         Return .PadImage(venmTarget, venmSpeed, CType(PropNumber(objAction, "PADIMAGETYPE", 0), FOXEnum.genmPadImageType), intRed, intGreen, intBlue,
-                                         PropNumber(objAction, "PADRIGHT", 0), PropNumber(objAction, "PADLEFT", 0), PropNumber(objAction, "PADTOP", 0),
-                                         PropNumber(objAction, "PADBOTTOM", 0), 0, strSource, strSaveTo, strError)
+                                         PropAmount(objAction, "PADRIGHT", 0), PropAmount(objAction, "PADLEFT", 0), PropAmount(objAction, "PADTOP", 0),
+                                         PropAmount(objAction, "PADBOTTOM", 0), 0, strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actResizeImage
                         Return .ResizeImage(venmTarget, venmSpeed, CType(PropNumber(objAction, "RESIZEIMAGETYPE", 0), FOXEnum.genmResizeImageType), intRed, intGreen, intBlue,
-                                            PropNumber(objAction, "RESIZEIMAGEWIDTH", 0), PropNumber(objAction, "RESIZEIMAGEHEIGHT", 0), 0, strSource, strSaveTo, strError)
+                                            PropAmount(objAction, "RESIZEIMAGEWIDTH", 0), PropAmount(objAction, "RESIZEIMAGEHEIGHT", 0), 0, strSource, strSaveTo, strError)
                     Case FOXEnum.genmAction.actRotateImage
                         Return .RotateImage(venmTarget, venmSpeed, CType(PropNumber(objAction, "ROTATEIMAGETYPE", 0), FOXEnum.genmRotateImageType), 0,
-                                            PropNumber(objAction, "CUSTOMANGLE", 0), strSource, strSaveTo, strError)
+                                            PropAmount(objAction, "CUSTOMANGLE", 0), strSource, strSaveTo, strError)
                     Case Else
                         Return .TrimImage(venmTarget, venmSpeed, CType(PropNumber(objAction, "TRIMBASEDON", 0), FOXEnum.genmTrimImageBasedOnType),
-                                          CBool(PropValue(objAction, "TRIMAWAYTOP", False)), CBool(PropValue(objAction, "TRIMAWAYBOTTOM", False)),
-                                          CBool(PropValue(objAction, "TRIMAWAYLEFT", False)), CBool(PropValue(objAction, "TRIMAWAYRIGHT", False)), 0, strSource, strSaveTo, strError)
+                                          PropFlag(objAction, "TRIMAWAYTOP"), PropFlag(objAction, "TRIMAWAYBOTTOM"),
+                                          PropFlag(objAction, "TRIMAWAYLEFT"), PropFlag(objAction, "TRIMAWAYRIGHT"), 0, strSource, strSaveTo, strError)
                 End Select
             End With
         End Function
 
-        ''' <summary>A number the action holds (an enum, or a text with tokens); the default when it holds none.</summary>
-        Private Function PropNumber(ByVal objAction As FTScriptProject.CAction, ByVal strName As String, ByVal intDefault As Integer) As Integer
-            Dim strValue As String = Translate(CStr(PropValue(objAction, strName, intDefault))).Trim
-            If strValue = "" OrElse Not IsNumeric(strValue) Then Return intDefault
-            Return CInt(Val(strValue))
+        ''' <summary>An amount the action holds, as a number or a text with tokens; the default when it holds none.</summary>
+        Private Function PropAmount(ByVal objAction As FTScriptProject.CAction, ByVal strName As String, ByVal intDefault As Integer) As Integer
+            Dim strValue As String = Translate(PropText(objAction, strName)).Trim
+            Return If(IsNumeric(strValue), CInt(Val(strValue)), intDefault)
         End Function
 #End Region
 
@@ -293,14 +292,14 @@ Namespace Global.FOXSession
             If objDoc Is Nothing Then Return False
             Select Case objAction.ActionType
                 Case FOXEnum.genmAction.actClosePdf
-                    If Not objDoc.ClosePdf(CBool(PropValue(objAction, "SAVECHANGES", False)), CBool(PropValue(objAction, "SAVEAS", False)),
-                                           Translate(PropText(objAction, "NEWFILEPATH")), CBool(PropValue(objAction, "OVERWRITE", False)), strError) Then Return False
+                    If Not objDoc.ClosePdf(PropFlag(objAction, "SAVECHANGES"), PropFlag(objAction, "SAVEAS"),
+                                           Translate(PropText(objAction, "NEWFILEPATH")), PropFlag(objAction, "OVERWRITE"), strError) Then Return False
                     objPdfDocs.RemovePdfDocByObject(objDoc.LiveIPDDomDoc)
                     Return True
                 Case FOXEnum.genmAction.actSavePdf
-                    Return objDoc.SavePdf(CBool(PropValue(objAction, "SAVEAS", False)), Translate(PropText(objAction, "NEWFILEPATH")), CBool(PropValue(objAction, "OVERWRITE", False)), strError)
+                    Return objDoc.SavePdf(PropFlag(objAction, "SAVEAS"), Translate(PropText(objAction, "NEWFILEPATH")), PropFlag(objAction, "OVERWRITE"), strError)
                 Case Else
-                    Return objDoc.PrintPDF(PropNumber(objAction, "PRINTCOPIES", 1))
+                    Return objDoc.PrintPDF(PropAmount(objAction, "PRINTCOPIES", 1))
             End Select
         End Function
 
