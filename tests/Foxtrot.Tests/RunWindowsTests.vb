@@ -15,7 +15,7 @@ Imports Xunit
 ''' and run through the run bar's Play: a real window found by its title clicked into and typed
 ''' into, screenshots of it and of the screen; an image cropped, rotated and saved, and shown in
 ''' Tools > Image Editor; a word of a PDF's second page read into a variable; the running Excel's
-''' workbooks detected.
+''' workbooks detected; Diagnostics lists the PDF and the workbooks.
 ''' </summary>
 Public Class RunWindowsTests
 
@@ -29,6 +29,14 @@ Public Class RunWindowsTests
         Assert.Equal("", objFixture.Session.Run.LastError)
         Assert.Equal(genmRunState.genRunStateFinished, objFixture.Session.Run.RunState)
     End Sub
+
+    ''' <summary>The items a Diagnostics > Technology view lists (Workbooks, PDFs).</summary>
+    Private Shared Function DiagnosticsList(ByVal objFixture As BuilderFixture, ByVal strMenuKey As String, ByVal strForm As String) As String()
+        objFixture.Harness.Invoke("tbrDiag_MenuItemClicked", strMenuKey, "", False)
+        Using frmView As FOXControls.frmDiag_View = objFixture.Member(Of FOXControls.frmDiag_View)(strForm)
+            Return frmView.Rows.Items.Cast(Of ListViewItem)().Select(Function(r) r.Text).OrderBy(Function(t) t).ToArray()
+        End Using
+    End Function
 
     <Fact>
     Public Sub RecordedClickAndTypingGoIntoAWindowFoundByItsTitle_ScreenshotsOfItAndOfTheScreen()
@@ -142,7 +150,7 @@ Public Class RunWindowsTests
                 Dim lstDetected As New List(Of String)
                 AddHandler .Session.Run.ActionExecuting,
                     Sub(a, t, l)
-                        If a.ActionType = genmAction.actClosePdf Then lstDetected.AddRange(.Session.Target.Target_PDF.OfType(Of ZallaVel.CPdfDoc)().Select(Function(d) d.GetFileName(True)))
+                        If a.ActionType = genmAction.actClosePdf Then lstDetected.AddRange(DiagnosticsList(objFixture, "mnuTechnology_PDF_ViewPDFs", "mobjViewPdfsForm"))
                     End Sub
 
                 Play(objFixture)
@@ -166,8 +174,7 @@ Public Class RunWindowsTests
 
                 Play(objFixture)
 
-                Dim objApp As ZenveRel.CExcelApp = objFixture.Session.Target.Target_Excel.ExcelApp(CStr(objExcel.Hwnd))
-                Assert.Equal({"Book1", "Book2"}, objApp.ExcelWorkbooks.OfType(Of ZenveRel.CExcelWorkbook)().Select(Function(b) b.WorkbookName).OrderBy(Function(n) n).ToArray())
+                Assert.Equal({"Book1", "Book2"}, DiagnosticsList(objFixture, "mnuTechnology_Excel_ViewWorkbooks", "mobjViewWorkbooksForm"))
             End Using
         Finally
             For Each objBook As Microsoft.Office.Interop.Excel.Workbook In aryBooks

@@ -225,6 +225,14 @@ Namespace Global.FOXControls
                         With DirectCast(objItem, LansaVik.CEmulator)
                             objRows.Add(New String() {"Session " & .HllapiConnection.ShortName, Hex(.WindowHandle.ToInt64)})
                         End With
+                    ElseIf TypeOf objItem Is ZenveRel.CExcelApp Then
+                        For Each objBook As ZenveRel.CExcelWorkbook In DirectCast(objItem, ZenveRel.CExcelApp).ExcelWorkbooks
+                            objRows.Add(New String() {objBook.WorkbookName, Hex(objBook.WorkbookHwnd)})
+                        Next
+                    ElseIf TypeOf objItem Is ZallaVel.CPdfDoc Then
+                        With DirectCast(objItem, ZallaVel.CPdfDoc)
+                            objRows.Add(New String() {.GetFileName(True), Hex(.AVPageViewHwnd.ToInt64)})
+                        End With
                     Else
                         objRows.Add(New String() {CStr(objItem?.ToString()), String.Empty})
                     End If
