@@ -39,6 +39,22 @@ Partial Public Class CPrefs
                                                genmFTO.Preference_Override_Width}
             AddFTOPref(venmWindowPref, genmPrefDataType.pldtInteger, 0, genmFTOPrefCategory.General)
         Next
+        ' The folder the Open and Save dialogs start in; the mail server a new project's email starts from.
+        AddFTOPref(genmFTO.DefaultProjectFolder, genmPrefDataType.pldtString, Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), genmFTOPrefCategory.Folders)
+        AddFTOPref(genmFTO.DefaultSMTPReqAuth, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.pfcEmail)
+        AddFTOPref(genmFTO.DefaultSMTPUsername, genmPrefDataType.pldtString, "", genmFTOPrefCategory.pfcEmail)
+        AddFTOPref(genmFTO.DefaultSMTPPassword, genmPrefDataType.pldtString, "", genmFTOPrefCategory.pfcEmail)
+        AddFTOPref(genmFTO.DefaultSMTPEnableSSL, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.pfcEmail)
+        AddFTOPref(genmFTO.DefaultSMTPDisplayName, genmPrefDataType.pldtString, "", genmFTOPrefCategory.pfcEmail)
+        ' The user's folders of the path tokens: the desktop, and the Foxtrot data folder that holds the user's files.
+        AddFTOPref(genmFTO.FTO_DESKTOPPATH, genmPrefDataType.pldtString, Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), genmFTOPrefCategory.Folders)
+        For Each venmPathPref As genmFTO In {genmFTO.FTO_FOXTROTPATH, genmFTO.FTO_USERACCESSFILEPATH, genmFTO.FTO_USERPREFERENCESPATH, genmFTO.FTO_USEROVERRIDEPATH}
+            AddFTOPref(venmPathPref, genmPrefDataType.pldtString, mobjFTWin32.GetDefaultPrefsPath("", False), genmFTOPrefCategory.Folders)
+        Next
+        ' How a web link waits and shows its window (the Extender's run settings set these values).
+        AddFTOPref(genmFTO.enmFTO_WebLinkWindowState, genmPrefDataType.pldtInteger, 5, genmFTOPrefCategory.RunSettings)
+        AddFTOPref(genmFTO.enmFTO_WaitForWebLinkCols, genmPrefDataType.pldtBoolean, True, genmFTOPrefCategory.RunSettings)
+        AddFTOPref(genmFTO.enmFTO_WaitForWebLinkNot, genmPrefDataType.pldtBoolean, True, genmFTOPrefCategory.RunSettings)
         AddFTOPref(genmFTO.MainFormIsMaximized, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
         AddFTOPref(genmFTO.Preference_Override_Maximize_On_Start, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.General)
     End Sub

@@ -1,16 +1,18 @@
 ''' <summary>
 ''' The feature permission type 2 values the parts use. Names that mean the same thing are aliases
-''' of one number, so a value set under one part's name reads back under another's.
+''' of one number, so a value set under one part's name reads back under another's. A feature's
+''' value is read both as this type and as genmFeaturePermissionType3: the meanings the two share
+''' (none, enabled, not available, trial only) have the same numbers in both.
 ''' </summary>
 Public Enum genmFeaturePermissionType2
     None = 0
-    Denied = 1
-    Disabled = 2
-    Enabled = 3
-    NotAvailable = 4
-    PreviewProd = 5
-    [ReadOnly] = 6
-    TrialOnly = 7
+    Enabled = 1
+    NotAvailable = 3
+    TrialOnly = 4
+    Denied = 5
+    Disabled = 6
+    PreviewProd = 7
+    [ReadOnly] = 8
     ' Other names the parts use for the members above; each reads back as that member.
     eType2Enabled = Enabled
     constNotAvailable = NotAvailable

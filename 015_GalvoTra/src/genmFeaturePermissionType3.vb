@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The feature permission type 3 values the parts use. Names that mean the same thing are aliases
-''' of one number, so a value set under one part's name reads back under another's.
+''' of one number, so a value set under one part's name reads back under another's. The meanings
+''' it shares with genmFeaturePermissionType2 have the same numbers there.
 ''' </summary>
 Public Enum genmFeaturePermissionType3
     None = 0

@@ -164,6 +164,8 @@ Partial Public Class frmMain
             .AddMenuItem(mstrMENUKEY_EDIT_COPY, ccToolbar.genmMenuItemType.Button, "Copy",,,, New KeyEventArgs(Keys.C Or Keys.Control))
             .AddMenuItem(mstrMENUKEY_EDIT_PASTE, ccToolbar.genmMenuItemType.Button, "Paste", , False, , New KeyEventArgs(Keys.V Or Keys.Control))
             .AddMenuItem(mstrMENUKEY_EDIT_DELETE, ccToolbar.genmMenuItemType.Button, "Delete",,,, New KeyEventArgs(Keys.Delete))
+            .AddMenuItem(mstrMENUKEY_EDIT_MOVEUP, ccToolbar.genmMenuItemType.Button, "Move Up")
+            .AddMenuItem(mstrMENUKEY_EDIT_MOVEDOWN, ccToolbar.genmMenuItemType.Button, "Move Down")
             .AddMenuItem(mstrMENUKEY_EDIT_DIV2, ccToolbar.genmMenuItemType.Divider)
             .AddMenuItem(mstrMENUKEY_EDIT_GOHERE, ccToolbar.genmMenuItemType.Button, "Go Here",,,, New KeyEventArgs(Keys.G Or Keys.Control))
             .AddMenuItem(mstrMENUKEY_EDIT_DIV3, ccToolbar.genmMenuItemType.Divider)

@@ -180,6 +180,13 @@ Partial Public Class frmMain
 					mblnNewSearch = True
 				End If
 
+			Case mstrMENUKEY_EDIT_MOVEUP, mstrMENUKEY_EDIT_MOVEDOWN
+				If ucTaskEditor1.HasFocus OrElse (mblnTaskEditorHasFocus AndAlso tbrMain.MenuItem(mstrMENUKEY_VIEW_STAYONTOP).Checked) Then
+					ucTaskEditor1.DoCmd_Move(strKey = mstrMENUKEY_EDIT_MOVEUP)
+					blnKeyHandled = True
+					mblnNewSearch = True
+				End If
+
 
 			' Commands in this group without a license block are gated by focus alone.
 			Case mstrMENUKEY_EDIT_GOHERE

@@ -173,6 +173,8 @@ Partial Public Class frmMain
    Private Const mstrMENUKEY_EDIT_COPY As String = "mnuEditCopy"
    Private Const mstrMENUKEY_EDIT_PASTE As String = "mnuEditPaste"
    Private Const mstrMENUKEY_EDIT_DELETE As String = "mnuEditDelete"
+   Private Const mstrMENUKEY_EDIT_MOVEUP As String = "mnuEditMoveUp"
+   Private Const mstrMENUKEY_EDIT_MOVEDOWN As String = "mnuEditMoveDown"
    Private Const mstrMENUKEY_EDIT_DIV2 As String = "mnuEditDiv2"
    Private Const mstrMENUKEY_EDIT_GOHERE As String = "mnuEditGoHere"
    Private Const mstrMENUKEY_EDIT_DIV3 As String = "mnuEditDiv3"

@@ -101,16 +101,52 @@ Public Class BuilderFixture
         Assert.True(TaskEditor.InsertActions(aryActions))
     End Sub
 
-    ''' <summary>A variable of the botflow, made as the items view's "add variable" makes it.</summary>
+    ''' <summary>Adds an action of a kind as the builder bar does (its list's double-click), captioned in the action's dialog.</summary>
+    Public Sub AddAction(ByVal venmType As genmAction, ByVal strCaption As String)
+        Using objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
+                Sub(f)
+                    DialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", strCaption)
+                    DialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
+                End Sub)
+            Assert.True(Member(Of FOXControls.ucBuilderBar)("ucBuilderBar1").AddAction(venmType))
+        End Using
+    End Sub
+
+    ''' <summary>The captions of the task editor's task, End Task left out.</summary>
+    Public Function Captions() As String()
+        Dim objTask As CTask = TaskEditor.TaskToDisplay
+        Return Enumerable.Range(1, objTask.ActionCount - 1).Select(Function(i) objTask.Action(i).Caption).ToArray()
+    End Function
+
+    ''' <summary>Selects a line of the task editor as a click does, then clicks a menu or toolbar item.</summary>
+    Public Function ClickOnLine(ByVal intLine As Integer, ByVal strKey As String) As List(Of String)
+        TaskEditor.ActionList.Focus()
+        TaskEditor.ActiveAction = intLine
+        Return Harness.Click(strKey)
+    End Function
+
+    ''' <summary>A variable of the botflow, made as a user does: Variables in the project bar, then the items view's Add.</summary>
     Public Sub AddVariable(ByVal strName As String, Optional ByVal strValue As String = "")
+        SelectView(genmViewCenterView.Variables)
+        ItemsView.Focus()
         Using objDriver As New DialogDriver(Of FOXControls.frmVariable)(
                 Sub(f)
                     DialogDriver(Of FOXControls.frmVariable).SetText(f, "txtName", strName)
                     DialogDriver(Of FOXControls.frmVariable).SetText(f, "txtValue", strValue)
                     DialogDriver(Of FOXControls.frmVariable).Click(f, "btnOK")
                 End Sub)
-            ItemsView.DoCmd_AddVariable()
+            Assert.Empty(Harness.Click("mnuPopupVariablesAdd"))
         End Using
+        Assert.Equal(strValue, VariableValue(strName))
+    End Sub
+
+    ''' <summary>Picks a view in the project bar's list, as a user does.</summary>
+    Public Sub SelectView(ByVal venmView As genmViewCenterView)
+        Dim objList As ListBox = DirectCast(Member(Of Control)("ucProjectBar1").Controls.Find("lstViews", True)(0), ListBox)
+        Assert.True(objList.Enabled AndAlso objList.Visible)
+        objList.SelectedItem = venmView
+        FoxtrotHarness.Pump(100)
+        Assert.Equal(venmView, ItemsView.CurrentView)
     End Sub
 
     Public Function VariableValue(ByVal strName As String) As String

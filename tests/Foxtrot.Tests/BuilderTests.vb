@@ -23,6 +23,8 @@ Public Class BuilderTests
                 Assert.All(objBuilder, Sub(c) Assert.True(c.Enabled, c.Name))
                 Assert.All(aryKeys, Sub(k) Assert.True(.Harness.ToolbarItem(k).Enabled, k))
                 Assert.True(.Harness.ToolbarItem("SAVE").Enabled)   ' a new botflow is not saved yet
+                Dim objViews As Windows.Forms.ListBox = DirectCast(.Member(Of Windows.Forms.Control)("ucProjectBar1").Controls.Find("lstViews", True)(0), Windows.Forms.ListBox)
+                Assert.Equal("Tasks", objViews.GetItemText(objViews.Items(0)))
 
                 Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
                 Assert.All(objBuilder.Take(3), Sub(c) Assert.False(c.Enabled, c.Name))
@@ -55,6 +57,99 @@ Public Class BuilderTests
                 Assert.Equal(If(strOutcome = "builds", {}, {strOutcome}), objHarness.Click("mnuProjectNewProject"))
             End If
             Assert.Equal(strOutcome = "builds", objHarness.Session.Project.IsProjectOpen)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A botflow built with the window's own commands: actions from the builder bar, cut, copy,
+    ''' paste, delete, move, disable and breakpoint from the Edit menu, undo and redo, a second task;
+    ''' saved as a file, closed, and opened again through Botflow > Open's dialog.
+    ''' </summary>
+    <Fact>
+    Public Sub BotflowBuiltWithTheWindowsCommands_SavedClosedAndOpenedAgain()
+        Dim strFile As String = Path.Combine(BuilderFixture.TempFolder(), "Orders.fsp")
+        Using objFixture As New BuilderFixture
+            With objFixture
+                For Each strCaption In {"A", "B", "C"}
+                    .AddAction(genmAction.actSetVariable, strCaption)
+                Next
+                Assert.Equal({"A", "B", "C"}, .Captions())
+                Assert.Empty(.ClickOnLine(1, "mnuEditCopy"))
+                Assert.Empty(.ClickOnLine(3, "mnuEditPaste"))
+                Assert.Equal({"A", "B", "C", "A"}, .Captions())
+                Assert.Empty(.ClickOnLine(2, "mnuEditCut"))
+                Assert.Empty(.ClickOnLine(3, "mnuEditPaste"))
+                Assert.Equal({"A", "C", "A", "B"}, .Captions())
+                Assert.Empty(.ClickOnLine(2, "mnuEditDelete"))
+                Assert.Equal({"A", "A", "B"}, .Captions())
+                .MainTask.Action(2).Caption = "A2"
+                Assert.Empty(.ClickOnLine(3, "mnuEditMoveUp"))
+                Assert.Equal({"A", "B", "A2"}, .Captions())
+                Assert.Empty(.ClickOnLine(1, "mnuEditMoveDown"))
+                Assert.Equal({"B", "A", "A2"}, .Captions())
+                Assert.Empty(.ClickOnLine(1, "mnuEditDisable"))
+                Assert.Empty(.Harness.Click("mnuHotkeysExpertMode"))   ' breakpoints are for experienced users
+                Assert.Empty(.ClickOnLine(2, "mnuEditBreakpoint"))
+                Assert.Empty(.Harness.Click("UNDO"))
+                Assert.False(.MainTask.Action(2).Breakpoint)
+                Assert.Empty(.Harness.Click("REDO"))
+                Assert.True(.MainTask.Action(1).Disabled AndAlso .MainTask.Action(2).Breakpoint)
+
+                ' A second task, from the items view's Tasks, with an action of its own.
+                .SelectView(genmViewCenterView.Tasks)
+                .ItemsView.Focus()
+                Using objDriver As New DialogDriver(Of FOXControls.frmAskText)(
+                        Sub(f)
+                            DialogDriver(Of FOXControls.frmAskText).SetText(f, "txtValue", "Invoices")
+                            DialogDriver(Of FOXControls.frmAskText).Click(f, "btnOK")
+                        End Sub)
+                    Assert.Empty(.Harness.Click("mnuPopupTasksAdd"))
+                End Using
+                Assert.Equal("Invoices", .TaskEditor.TaskToDisplay.TaskName)
+                .AddAction(genmAction.actSetVariable, "D")
+
+                Using objDialog As Windows.Forms.Timer = FoxtrotHarness.WhenFileDialogShown(strFile)
+                    Assert.Empty(.Harness.Click("mnuProjectSaveAs"))
+                End Using
+                Assert.True(File.Exists(strFile))
+                Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
+                Assert.False(.Session.Project.IsProjectOpen)
+
+                Using objDialog As Windows.Forms.Timer = FoxtrotHarness.WhenFileDialogShown(strFile)
+                    Assert.Empty(.Harness.Click("mnuProjectOpenProject"))
+                End Using
+                Assert.Equal("Orders", .Session.Project.ProjectName)
+                Assert.True(.TaskEditor.Enabled)
+                Assert.Equal("D", .Session.Project.Task("Invoices").Action(1).Caption)
+                Assert.Equal({"B", "A", "A2"}, .Captions())
+                Assert.True(.MainTask.Action(1).Disabled AndAlso .MainTask.Action(2).Breakpoint)
+            End With
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Files that are no botflow, picked in Botflow > Open's dialog: one of another kind gets the
+    ''' code's message and the botflow stays; an .fsp that does not read leaves no botflow open.
+    ''' </summary>
+    <Fact>
+    Public Sub OpeningAFileThatIsNoBotflow_GivesTheCodesMessage_OrLeavesNoBotflowOpen()
+        Dim strFolder As String = BuilderFixture.TempFolder()
+        File.WriteAllText(Path.Combine(strFolder, "Orders.txt"), "orders")
+        File.WriteAllText(Path.Combine(strFolder, "Broken.fsp"), "not a botflow")
+        Using objFixture As New BuilderFixture
+            With objFixture
+                Using objDialog As Windows.Forms.Timer = FoxtrotHarness.WhenFileDialogShown(Path.Combine(strFolder, "Orders.txt"))
+                    Assert.Equal({"Foxtrot"}, .Harness.Click("mnuProjectOpenProject"))
+                End Using
+                Assert.True(.TaskEditor.Enabled)
+
+                Using objDialog As Windows.Forms.Timer = FoxtrotHarness.WhenFileDialogShown(Path.Combine(strFolder, "Broken.fsp"))
+                    .Harness.Click("mnuProjectOpenProject")
+                End Using
+                Assert.False(.Session.Project.IsProjectOpen)
+                Assert.False(.TaskEditor.Enabled)
+                Assert.False(.Harness.ToolbarItem("mnuProjectCloseProject").Enabled)
+            End With
         End Using
     End Sub
 
@@ -177,15 +272,15 @@ Public Class BuilderTests
                 .Insert(1, BuilderFixture.NewActions(genmAction.actNote))
                 .Insert(2, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "B", "VALUE", "2"))
 
-                .TaskEditor.DoCmd_Delete(2)
+                Assert.Empty(.ClickOnLine(2, "mnuEditDelete"))
                 Assert.Equal({genmAction.actSetVariable, genmAction.actSetVariable, genmAction.actEndTask}, .Types())
 
-                .Harness.Invoke("tbrMain_ItemClicked", FOXCommonControls.ccToolbar.genmToolbarItemType.Button, "UNDO", Drawing.Rectangle.Empty)
+                Assert.Empty(.Harness.Click("UNDO"))
                 Assert.Equal({genmAction.actSetVariable, genmAction.actNote, genmAction.actSetVariable, genmAction.actEndTask}, .Types())
                 Assert.Equal("B", CStr(.MainTask.Action(3).ExtProp.Value("VARIABLE")))
                 Assert.Equal(.MainTask.ActionCount, .TaskEditor.ActionList.Items.Count)
 
-                .Harness.Invoke("tbrMain_ItemClicked", FOXCommonControls.ccToolbar.genmToolbarItemType.Button, "REDO", Drawing.Rectangle.Empty)
+                Assert.Empty(.Harness.Click("REDO"))
                 Assert.Equal({genmAction.actSetVariable, genmAction.actSetVariable, genmAction.actEndTask}, .Types())
             End With
         End Using

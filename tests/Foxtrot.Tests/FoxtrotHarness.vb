@@ -190,7 +190,8 @@ Public Class FoxtrotHarness
     Private Shared Function FindItem(ByVal objItems As ToolStripItemCollection, ByVal strKey As String) As ToolStripItem
         For Each objItem As ToolStripItem In objItems
             If objItem.Name = strKey Then Return objItem
-            If TypeOf objItem Is ToolStripDropDownItem Then
+            ' HasDropDownItems, as DropDownItems would make an empty drop-down (a window) for every item.
+            If TypeOf objItem Is ToolStripDropDownItem AndAlso DirectCast(objItem, ToolStripDropDownItem).HasDropDownItems Then
                 Dim objFound As ToolStripItem = FindItem(DirectCast(objItem, ToolStripDropDownItem).DropDownItems, strKey)
                 If objFound IsNot Nothing Then Return objFound
             End If
@@ -241,6 +242,34 @@ Public Class FoxtrotHarness
                                   End Sub
         objTimer.Start()
         Return objTimer
+    End Function
+
+    ''' <summary>
+    ''' Fills the next file dialog (Open, Save As) with a path and presses its Open or Save button,
+    ''' as a user does (the dialog is the platform's own: its file name box and its button).
+    ''' </summary>
+    Public Shared Function WhenFileDialogShown(ByVal strPath As String) As Timer
+        Dim objTimer As New Timer With {.Interval = 150}
+        AddHandler objTimer.Tick,
+            Sub(s, e)
+                Dim objDialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().FullName.Contains("CommonDialog"))
+                If objDialog Is Nothing Then Exit Sub
+                objTimer.Stop()
+                Dim lstControls As List(Of Control) = Descendants(objDialog)
+                lstControls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = strPath
+                lstControls.OfType(Of Button)().First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))).PerformClick()
+            End Sub
+        objTimer.Start()
+        Return objTimer
+    End Function
+
+    Private Shared Function Descendants(ByVal objParent As Control) As List(Of Control)
+        Dim lstControls As New List(Of Control)
+        For Each objChild As Control In objParent.Controls
+            lstControls.Add(objChild)
+            lstControls.AddRange(Descendants(objChild))
+        Next
+        Return lstControls
     End Function
 #End Region
 

@@ -240,7 +240,7 @@ Namespace Global.FOXControls
             If menmView = FOXEnum.genmViewCenterView.Data Then Call ShowCurrentRecord()
         End Sub
 
-        Private Shared Function ViewTitle(ByVal venmView As FOXEnum.genmViewCenterView) As String
+        Friend Shared Function ViewTitle(ByVal venmView As FOXEnum.genmViewCenterView) As String
             Select Case venmView
                 Case FOXEnum.genmViewCenterView.Tasks : Return "Tasks"
                 Case FOXEnum.genmViewCenterView.Variables : Return "Variables"

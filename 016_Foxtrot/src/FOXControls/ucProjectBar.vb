@@ -38,7 +38,9 @@ Namespace Global.FOXControls
         Private mblnSwitching As Boolean
 
         Public Sub New()
-            mlstViews = New ListBox With {.Name = "lstViews", .Dock = DockStyle.Fill, .IntegralHeight = False, .BorderStyle = BorderStyle.None}
+            mlstViews = New ListBox With {.Name = "lstViews", .Dock = DockStyle.Fill, .IntegralHeight = False, .BorderStyle = BorderStyle.None, .FormattingEnabled = True}
+            ' Each view is listed under the title the items view gives it.
+            AddHandler mlstViews.Format, Sub(s, e) e.Value = ucItemsView.ViewTitle(CType(e.ListItem, genmViewCenterView))
             For Each venmView As genmViewCenterView In Views
                 mlstViews.Items.Add(venmView)
             Next

@@ -683,6 +683,16 @@ Namespace Global.FOXControls
             Call AfterChange()
         End Sub
 
+        ''' <summary>Moves the selected actions up (blnUp) or down, past the action or the block beside them.</summary>
+        Public Sub DoCmd_Move(ByVal blnUp As Boolean)
+            If Not PrepareSelection() Then Exit Sub
+            Call DeselectEndTask()
+            If SelectedOnly().Count = 0 Then Exit Sub
+            Call SaveState(If(blnUp, "Move Up", "Move Down"))
+            mobjProject.ApplyMultiSelectAction(If(blnUp, FOXEnum.genmMultiSelectAction.MoveUp, FOXEnum.genmMultiSelectAction.MoveDown))
+            Call AfterChange()
+        End Sub
+
         Public Sub DoCmd_ToggleDisabled()
             If Not PrepareSelection() Then Exit Sub
             Call DeselectEndTask()

@@ -413,6 +413,8 @@ Namespace Global.FOXSession
                 If .FtpConnections Is Nothing Then .FtpConnections = New ZenviZa.CFtpConnections With {.Core = mobjCore, .Diagnostics = mobjDiag}
                 If .PdfConnections Is Nothing Then .PdfConnections = New ZallaVel.CPdfConnections With {.Core = mobjCore, .Diagnostics = mobjDiag}
                 If .ExcelConnections Is Nothing Then .ExcelConnections = New ZenveRel.CExcelConnections With {.Core = mobjCore, .Diagnostics = mobjDiag}
+                ' Cut, copy and paste of the task editor go through the project's own clipboards.
+                If Not .HasClipboard Then .HasClipboard = True
             End With
             WireProjectCommand()
 
@@ -457,6 +459,15 @@ Namespace Global.FOXSession
 
         Private Sub mobjProject_AfterSaveProject() Handles mobjProject.AfterSaveProject
             RaiseEvent AfterSaveProject()
+        End Sub
+
+        Private Sub mobjProject_ClipboardAvailable() Handles mobjProject.ClipboardAvailable
+            RaiseEvent ClipboardAvailable()
+        End Sub
+
+        ''' <summary>The project's errors (a file that does not read...) reach the user as the session's own do.</summary>
+        Private Sub mobjProject_FTError(ByVal strMsg As String, ByVal strMsgTitle As String, ByVal intErrNum As Integer, ByVal intFlags As Integer) Handles mobjProject.FTError
+            SessionError(strMsg, strMsgTitle, intErrNum, intFlags)
         End Sub
 
         ''' <summary>Text of a language key in the session's language (the key itself when none is set).</summary>
