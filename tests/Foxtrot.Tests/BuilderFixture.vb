@@ -18,9 +18,9 @@ Public Class BuilderFixture
 
     Public ReadOnly Harness As FoxtrotHarness
 
-    Public Sub New()
+    Public Sub New(Optional ByVal venmLevel As genmUserAccessLevel = genmUserAccessLevel.AccessFull)
         Harness = New FoxtrotHarness
-        Harness.AddUser("builder", "Builder#1")
+        Harness.AddUser("builder", "Builder#1", venmLevel)
         Harness.StartSessionBehindLicence("builder")
         Harness.Form.Show()
         FoxtrotHarness.Pump(300)

@@ -25,6 +25,11 @@ Public Class BuilderTests
                 Assert.True(.Harness.ToolbarItem("SAVE").Enabled)   ' a new botflow is not saved yet
                 Dim objViews As Windows.Forms.ListBox = DirectCast(.Member(Of Windows.Forms.Control)("ucProjectBar1").Controls.Find("lstViews", True)(0), Windows.Forms.ListBox)
                 Assert.Equal("Tasks", objViews.GetItemText(objViews.Items(0)))
+                ' Each toolbar button shows its icon: an image with pixels that can be seen.
+                For Each strKey In {"HOME", "SAVE", "UNDO", "REDO", "SEARCH"}
+                    Dim objIcon As New Drawing.Bitmap(.Harness.ToolbarItem(strKey).Image)
+                    Assert.True(Enumerable.Range(0, objIcon.Width * objIcon.Height).Any(Function(i) objIcon.GetPixel(i Mod objIcon.Width, i \ objIcon.Width).A > 0), strKey)
+                Next
 
                 Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
                 Assert.All(objBuilder.Take(3), Sub(c) Assert.False(c.Enabled, c.Name))
@@ -61,14 +66,14 @@ Public Class BuilderTests
     End Sub
 
     ''' <summary>
-    ''' A botflow built with the window's own commands: actions from the builder bar, cut, copy,
-    ''' paste, delete, move, disable and breakpoint from the Edit menu, undo and redo, a second task;
-    ''' saved as a file, closed, and opened again through Botflow > Open's dialog.
+    ''' A botflow built by a scripter with the window's own commands: actions from the builder bar,
+    ''' cut, copy, paste, delete, move, disable and breakpoint from the Edit menu, undo and redo, a
+    ''' second task; saved as a file, closed, and opened again through Botflow > Open's dialog.
     ''' </summary>
     <Fact>
     Public Sub BotflowBuiltWithTheWindowsCommands_SavedClosedAndOpenedAgain()
         Dim strFile As String = Path.Combine(BuilderFixture.TempFolder(), "Orders.fsp")
-        Using objFixture As New BuilderFixture
+        Using objFixture As New BuilderFixture(genmUserAccessLevel.Scripter)
             With objFixture
                 For Each strCaption In {"A", "B", "C"}
                     .AddAction(genmAction.actSetVariable, strCaption)
@@ -199,7 +204,7 @@ Public Class BuilderTests
                 .Harness.Invoke("DoCmd_DiagRefreshBrowsers", True)
                 Dim intLoopBody As Integer = 0
                 AddHandler .Session.Run.ActionExecuting, Sub(a, t, l) If a.ActionType = genmAction.actIf Then intLoopBody += 1
-                .RunBar.ExecuteScript()
+                .Play()
                 FoxtrotHarness.Pump(300)
 
                 Assert.Equal("", .Session.Run.LastError)
@@ -223,15 +228,15 @@ Public Class BuilderTests
                     Sub(a, t, l)
                         If a.ActionType <> genmAction.actSetVariable Then Exit Sub
                         intPasses += 1
-                        If intPasses = 2 Then .RunBar.PauseScript()
-                        If intPasses = 4 Then .RunBar.StopScript()
+                        If intPasses = 2 Then FoxtrotHarness.ClickButton(.RunBar, "btnPause")
+                        If intPasses = 4 Then FoxtrotHarness.ClickButton(.RunBar, "btnStop")
                     End Sub
 
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal(2, intPasses)
                 Assert.Equal(genmRunState.genmRunState_Pause, .Session.Run.RunState)
 
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal(4, intPasses)
                 Assert.Equal(genmRunState.genRunStateReadyToRunNoError, .Session.Run.RunState)
                 Assert.Equal(1, .Session.Run.Stack.GetTopStackItem().ActionPointer)
@@ -247,17 +252,17 @@ Public Class BuilderTests
                 .AddVariable("B")
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "A", "VALUE", "1"))
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "B", "VALUE", "2"))
-                .TaskEditor.ActiveAction = 2
-                .TaskEditor.DoCmd_ToggleBreakpoint()
+                Assert.Empty(.Harness.Click("mnuHotkeysExpertMode"))   ' breakpoints are for experienced users
+                Assert.Empty(.ClickOnLine(2, "mnuEditBreakpoint"))
                 Assert.True(.MainTask.Action(2).Breakpoint)
 
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal(genmRunState.genmRunState_Pause, .Session.Run.RunState)
                 Assert.Equal(2, .Session.Run.Stack.GetTopStackItem().ActionPointer)
                 Assert.Equal("1", .VariableValue("A"))
                 Assert.Equal("", .VariableValue("B"))
 
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal("2", .VariableValue("B"))
             End With
@@ -295,7 +300,7 @@ Public Class BuilderTests
                 Assert.Equal(1, .ItemsView.Grid.GetRowIndexByCellText("Customer", 1))
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Greeting", "VALUE", "Hello [%Customer]"))
 
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal("Hello Ann", .VariableValue("Greeting"))
             End With
         End Using
@@ -307,7 +312,7 @@ Public Class BuilderTests
             With objFixture
                 .AddVariable("Done")
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Nowhere", "VALUE", "x"))
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal(genmRunState.GenError, .Session.Run.RunState)
                 Assert.Contains("Nowhere", .Session.Run.LastError)
 
@@ -315,7 +320,7 @@ Public Class BuilderTests
                 .Session.Project.SetErrorTask("OnError", True, True)
                 Dim objErrorTask As CTask = .Session.Project.Task("OnError")
                 ucTaskEditorInsert(objErrorTask, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Done", "VALUE", "handled"))
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal("handled", .VariableValue("Done"))
             End With
@@ -409,13 +414,16 @@ Public Class BuilderTests
                     .Repeat = True
                     .RepeatOption = genmRunRepeatOpt.PerDatabaseRec
                 End With
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal("AnnCid", .VariableValue("Names"))
             End With
         End Using
     End Sub
 
-    ''' <summary>Tasks marked "run before" and "run after" in the items view run around the startup task.</summary>
+    ''' <summary>
+    ''' Tasks marked "run before" and "run after" in the items view's menu run around the startup
+    ''' task; marked "don't run after", one no longer does.
+    ''' </summary>
     <Fact>
     Public Sub TasksMarkedBeforeAndAfter_RunAroundThePass()
         Using objFixture As New BuilderFixture
@@ -428,23 +436,26 @@ Public Class BuilderTests
                     ucTaskEditorInsert(.Session.Project.Task(strTask),
                                        BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Log", "VALUE", "[%Log]" & strTask.ToLower & ";"))
                 Next
+                .SelectView(genmViewCenterView.Tasks)
+                Dim TaskMenu As Func(Of String, String, List(Of String)) =
+                    Function(strTask, strKey)
+                        objFixture.ItemsView.Focus()
+                        objFixture.ItemsView.Grid.ActiveRow = objFixture.ItemsView.Grid.GetRowIndexByCellText(strTask, 1)
+                        Return objFixture.Harness.Click(strKey)
+                    End Function
+                Assert.Empty(TaskMenu("Prepare", "mnuPopupTasksRunBefore"))
+                Assert.Empty(TaskMenu("Finish", "mnuPopupTasksRunAfter"))
 
-                .ItemsView.SwitchView(genmViewCenterView.Tasks, False)
-                .ItemsView.Grid.ActiveRow = .ItemsView.Grid.GetRowIndexByCellText("Prepare", 1)
-                .ItemsView.DoCmd_Tasks_SetBeforeTask(True)
-                .ItemsView.Grid.ActiveRow = .ItemsView.Grid.GetRowIndexByCellText("Finish", 1)
-                .ItemsView.DoCmd_Tasks_SetAfterTask(True)
-
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal("prepare;main;finish;", .VariableValue("Log"))
                 Assert.Equal(1, .Session.Run.PassesCompleted)
 
                 ' No longer "after": the next run leaves it out.
-                .ItemsView.DoCmd_Tasks_SetAfterTask(False)
+                Assert.Empty(TaskMenu("Finish", "mnuPopupTasksDontRunAfter"))
                 .SetVariableValue("Log", "")
-                .RunBar.ExecuteScript()
+                .Play()
                 Assert.Equal("prepare;main;", .VariableValue("Log"))
             End With
         End Using
