@@ -444,19 +444,19 @@ Public Class CHelper
         End If
 
 
-        strFoxtrotFullExePath = strLocalFoxtrotXExePath & "\Foxtrot.exe"
+        strFoxtrotFullExePath = Path.Combine(strLocalFoxtrotXExePath, "Foxtrot.exe")
         If mobjDiagnostics?.IsTraceOn = True Then
             mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "INITIALIZE strFoxtrotFullExePath to -> [" & strFoxtrotFullExePath & "]")
         End If
 
         'FIRST try to find Foxtrot.exe in the LOCAL PATH of FoxtrotX.exe
-        If mobjFTWin32.FileExists(strLocalFoxtrotXExePath & "\Foxtrot.exe") Then
+        If mobjFTWin32.FileExists(Path.Combine(strLocalFoxtrotXExePath, "Foxtrot.exe")) Then
 
             ' The quoted form is for command lines, where the path may contain spaces.
             If blnEncloseInDoubleQuotes Then
-                strFoxtrotFullExePath = """" & strLocalFoxtrotXExePath & "\Foxtrot.exe" & """"
+                strFoxtrotFullExePath = """" & Path.Combine(strLocalFoxtrotXExePath, "Foxtrot.exe") & """"
             Else
-                strFoxtrotFullExePath = strLocalFoxtrotXExePath & "\Foxtrot.exe"
+                strFoxtrotFullExePath = Path.Combine(strLocalFoxtrotXExePath, "Foxtrot.exe")
             End If
 
             If mobjDiagnostics?.IsTraceOn = True Then

@@ -542,6 +542,18 @@ Public Class frmDiagnostics
             Me.mobjFoxtrotXButtons = value
         End Set
     End Property
+    ''' <summary>
+    ''' The tray icon that Show Foxtrot marks busy while Foxtrot starts. It is passed on to
+    ''' mobjHelper, whose start of Foxtrot uses it.
+    ''' </summary>
+    Public Property NotifyIcon() As NotifyIcon
+        Get
+            Return Me.mobjHelper.NotifyIcon
+        End Get
+        Set(ByVal value As NotifyIcon)
+            Me.mobjHelper.NotifyIcon = value
+        End Set
+    End Property
 
 #End Region
 

@@ -281,6 +281,7 @@ Public Class frmMain
         Dim frmDiag As New frmDiagnostics
         frmDiag.Diagnostics = mobjDiagnostics
         frmDiag.FoxtrotXButtons = mobjPanels
+        frmDiag.NotifyIcon = mobjNotifyIcon
         frmDiag.Show()
     End Sub
 

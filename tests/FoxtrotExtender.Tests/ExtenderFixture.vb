@@ -95,13 +95,79 @@ Public Module ExtenderFixture
         Return FindWindowEx(IntPtr.Zero, IntPtr.Zero, Nothing, strTitle) <> IntPtr.Zero
     End Function
 
-    ''' <summary>A left click in the middle of the window, as a user's mouse gives it.</summary>
-    Public Sub ClickMiddleOf(ByVal hwnd As IntPtr)
+    ''' <summary>A left (or right) click in the middle of the window, as a user's mouse gives it.</summary>
+    Public Sub ClickMiddleOf(ByVal hwnd As IntPtr, Optional ByVal blnRight As Boolean = False)
         Dim rc As RECTL
         GetWindowRect(hwnd, rc)
         SetCursorPos((rc.Left + rc.Right) \ 2, (rc.Top + rc.Bottom) \ 2)
-        mouse_event(&H2, 0, 0, 0, IntPtr.Zero)
-        mouse_event(&H4, 0, 0, 0, IntPtr.Zero)
+        mouse_event(If(blnRight, &H8, &H2), 0, 0, 0, IntPtr.Zero)
+        mouse_event(If(blnRight, &H10, &H4), 0, 0, 0, IntPtr.Zero)
+    End Sub
+
+    <DllImport("user32")>
+    Private Sub keybd_event(ByVal bVk As Byte, ByVal bScan As Byte, ByVal dwFlags As Integer, ByVal dwExtraInfo As IntPtr)
+    End Sub
+    Private Delegate Function EnumWindowsProc(ByVal hwnd As IntPtr, ByVal lParam As IntPtr) As Boolean
+    <DllImport("user32")>
+    Private Function EnumChildWindows(ByVal hwndParent As IntPtr, ByVal lpEnumFunc As EnumWindowsProc, ByVal lParam As IntPtr) As Boolean
+    End Function
+    <DllImport("user32", EntryPoint:="GetWindowTextW", CharSet:=CharSet.Unicode)>
+    Private Function GetWindowText(ByVal hwnd As IntPtr, ByVal lpString As Text.StringBuilder, ByVal nMaxCount As Integer) As Integer
+    End Function
+
+    ''' <summary>Presses and lets go of the keys (virtual-key codes), as a user's keyboard gives them.</summary>
+    Public Sub PressKeys(ParamArray aryKeys() As Byte)
+        For Each bytKey As Byte In aryKeys
+            keybd_event(bytKey, 0, 0, IntPtr.Zero)
+            keybd_event(bytKey, 0, 2, IntPtr.Zero)
+            Threading.Thread.Sleep(300)
+        Next
+    End Sub
+
+    ''' <summary>The first window inside hwndParent whose text fits; IntPtr.Zero when none does.</summary>
+    Public Function FindDescendant(ByVal hwndParent As IntPtr, ByVal fnText As Func(Of String, Boolean)) As IntPtr
+        Dim hwndFound As IntPtr = IntPtr.Zero
+        If hwndParent = IntPtr.Zero Then Return hwndFound
+        EnumChildWindows(hwndParent, Function(hwnd, l)
+                                         Dim sbText As New Text.StringBuilder(1024)
+                                         GetWindowText(hwnd, sbText, sbText.Capacity)
+                                         If fnText(sbText.ToString()) Then hwndFound = hwnd
+                                         Return hwndFound = IntPtr.Zero
+                                     End Function, IntPtr.Zero)
+        Return hwndFound
+    End Function
+
+    Public Function FindTopWindow(ByVal strTitle As String) As IntPtr
+        Return FindWindowEx(IntPtr.Zero, IntPtr.Zero, Nothing, strTitle)
+    End Function
+
+    ''' <summary>A Foxtrot started by the Extender shows its licence refusal (its main window is titled FoxtrotX).</summary>
+    Public Function LicenceRefusalShown() As Boolean
+        Return FindDescendant(FindTopWindow("FoxtrotX"), Function(t) t.Contains("could not verify its licence")) <> IntPtr.Zero
+    End Function
+
+    ''' <summary>The command lines of the running processes of strFolder's Foxtrot.exe, by process id.</summary>
+    Public Function FoxtrotCommandLines(ByVal strFolder As String) As Dictionary(Of Integer, String)
+        Dim dicFound As New Dictionary(Of Integer, String)
+        For Each strProc As String In Directory.GetDirectories("/proc")
+            Dim intPid As Integer
+            If Not Integer.TryParse(Path.GetFileName(strProc), intPid) Then Continue For
+            Try
+                Dim strCmdLine As String = File.ReadAllText(Path.Combine(strProc, "cmdline")).Replace(ChrW(0), " ")
+                If strCmdLine.Contains(Path.Combine(strFolder, "Foxtrot.exe")) Then dicFound(intPid) = strCmdLine
+            Catch ex As IOException
+            End Try
+        Next
+        Return dicFound
+    End Function
+
+    Public Sub KillFoxtrots(ByVal strFolder As String)
+        For Each intPid As Integer In FoxtrotCommandLines(strFolder).Keys
+            Try
+                Process.GetProcessById(intPid).Kill()
+            Catch ex As ArgumentException
+            End Try
+        Next
     End Sub
 
     ''' <summary>Waits (pumping this thread's messages) until the condition holds or the time is up.</summary>

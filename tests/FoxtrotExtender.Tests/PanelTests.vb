@@ -6,8 +6,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Foxtrot Extender run as a user runs it (mono FoxtrotExtender.exe, its own process, from a copy
-''' of the build beside a stand-in Foxtrot.exe that records its command line), with a prefs file
-''' naming a script project whose package button targets windows of the class "FtxTestApp".
+''' of the build beside Foxtrot.exe, its tray icon in a tray (trayer)), with a prefs file naming a
+''' script project whose package button targets windows of the class "FtxTestApp".
 ''' </summary>
 Public Class PanelTests
     Implements IDisposable
@@ -16,17 +16,18 @@ Public Class PanelTests
 
     Private ReadOnly mstrFolder As String = NewTempFolder()
     Private ReadOnly mobjPrefs As SavedPrefs
+    Private ReadOnly mstrApp As String = Path.Combine(mstrFolder, "app")
+    Private ReadOnly mobjTray As Process
     Private ReadOnly mobjExtender As Process
     Private ReadOnly mcolWindows As New List(Of IntPtr)
 
     Public Sub New()
-        'The program beside a Foxtrot.exe that records what it is given
-        Dim strApp As String = Path.Combine(mstrFolder, "app")
-        Directory.CreateDirectory(strApp)
-        For Each strFile As String In Directory.GetFiles(AppContext.BaseDirectory)
-            File.Copy(strFile, Path.Combine(strApp, Path.GetFileName(strFile)))
+        'The program beside Foxtrot (and its languages), as they are installed
+        Dim strApp As String = mstrApp
+        Directory.CreateDirectory(Path.Combine(strApp, "Languages"))
+        For Each strFile As String In Directory.GetFiles(AppContext.BaseDirectory).Concat(Directory.GetFiles(Path.Combine(AppContext.BaseDirectory, "Languages")))
+            File.Copy(strFile, strFile.Replace(AppContext.BaseDirectory.TrimEnd("/"c), strApp))
         Next
-        NewRecorderScript(Path.Combine(strApp, "Foxtrot.exe"), Path.Combine(mstrFolder, "foxtrot.txt"))
 
         'The project: its package button's actions start commands that leave a file behind
         WriteProject(Path.Combine(mstrFolder, "Register.fsp"), TARGET_CLASS,
@@ -34,6 +35,7 @@ Public Class PanelTests
                      NewRecorderScript(Path.Combine(mstrFolder, "url.sh"), Path.Combine(mstrFolder, "url.txt")))
         mobjPrefs = New SavedPrefs("StartWithWindows: 0" & vbCrLf & "ScriptProjectPath: " & Path.Combine(mstrFolder, "Register.fsp") & vbCrLf & "ScriptProjectUpdatePath: " & vbCrLf)
 
+        mobjTray = Process.Start(New ProcessStartInfo("trayer", "--edge top --align right --widthtype request") With {.UseShellExecute = False})
         Dim objStart As New ProcessStartInfo("mono", """" & Path.Combine(strApp, "FoxtrotExtender.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = strApp}
         objStart.EnvironmentVariables("MONO_IOMAP") = "all"
         mobjExtender = Process.Start(objStart)
@@ -49,8 +51,11 @@ Public Class PanelTests
         For Each hwnd As IntPtr In mcolWindows
             CloseAppWindow(hwnd)
         Next
-        If Not mobjExtender.HasExited Then mobjExtender.Kill()
-        mobjExtender.WaitForExit(5000)
+        KillFoxtrots(mstrApp)
+        For Each objProcess As Process In {mobjExtender, mobjTray}
+            If Not objProcess.HasExited Then objProcess.Kill()
+            objProcess.WaitForExit(5000)
+        Next
         mobjPrefs.Dispose()
         Directory.Delete(mstrFolder, True)
         'The project's temporary database is made as "<folder>\Temp1.mdb" beside the folder
@@ -89,10 +94,38 @@ Public Class PanelTests
 
         Assert.True(WaitFor(Function() File.Exists(Path.Combine(mstrFolder, "app.txt")), 10000), "the application was not launched")
         Assert.True(WaitFor(Function() File.Exists(Path.Combine(mstrFolder, "url.txt")), 10000), "the URL was not launched")
-        Assert.True(WaitFor(Function() File.Exists(Path.Combine(mstrFolder, "foxtrot.txt")), 10000), "Foxtrot was not started")
-        Dim strArgs As String = File.ReadAllText(Path.Combine(mstrFolder, "foxtrot.txt")).Trim()
-        Assert.StartsWith("/FoxtrotX /Silent /Open ", strArgs)
-        Assert.EndsWith(".fsp, NORELOAD /SetStartup Ring Up /RunSpeed Full /Run", strArgs)
+        'Foxtrot opens the user's own project (not a copy), then stops at its licence
+        Assert.True(WaitFor(Function() LicenceRefusalShown(), 60000), "Foxtrot did not reach its licence refusal")
+        Assert.Contains("Foxtrot.exe /FoxtrotX /Silent /Open " & Path.Combine(mstrFolder, "Register.fsp") & ", NORELOAD /SetStartup Ring Up /RunSpeed Full /Run",
+                        FoxtrotCommandLines(mstrApp).Values.Single())
+    End Sub
+
+    <Fact>
+    Public Sub TrayDiagnosticsShowFoxtrotStartsFoxtrot()
+        'The tray icon's menu: Options..., Diagnostics..., ...
+        Assert.True(WaitFor(Function() FindTopWindow("panel") <> IntPtr.Zero, 10000), "no tray")
+        ClickMiddleOf(FindTopWindow("panel"), True)
+        Threading.Thread.Sleep(1000)
+        PressKeys(Keys.Down, Keys.Down, Keys.Enter)
+        Dim hwndShow As IntPtr
+        Assert.True(WaitFor(Function()
+                                hwndShow = FindDescendant(FindTopWindow("Diagnostics"), Function(t) t = "Show Foxtrot")
+                                Return hwndShow <> IntPtr.Zero
+                            End Function, 10000), "Diagnostics did not open")
+        Threading.Thread.Sleep(1000)
+        ClickMiddleOf(hwndShow)
+
+        'Foxtrot is not seen running, so Show Foxtrot asks first: the user answers Yes
+        Dim hwndYes As IntPtr
+        Assert.True(WaitFor(Function()
+                                hwndYes = FindDescendant(FindTopWindow("Foxtrot Extender"), Function(t) t.Replace("&", "") = "Yes")
+                                Return hwndYes <> IntPtr.Zero
+                            End Function, 10000), "Show Foxtrot asked nothing")
+        Threading.Thread.Sleep(500)
+        ClickMiddleOf(hwndYes)
+
+        Assert.True(WaitFor(Function() LicenceRefusalShown(), 60000), "Foxtrot did not reach its licence refusal")
+        Assert.Contains("Foxtrot.exe /FoxtrotX /Silent /OPMODE INTERACTIVE", FoxtrotCommandLines(mstrApp).Values.Single())
     End Sub
 
 End Class

@@ -297,8 +297,12 @@ ErrorHandler:
 
     Public Function GetWindowsStartupPath() As String
         Try
-            ' Returns the current user's Startup folder, or "" if the lookup throws.
-            Return System.Environment.GetFolderPath(Environment.SpecialFolder.Startup) 'Just the startup folder of the user
+            ' Returns the current user's Startup folder, or "" if the lookup throws. Where the system
+            ' names none (Mono on Linux), it is the desktop session's autostart folder, the folder
+            ' WScript.Shell's SpecialFolders("Startup") names.
+            Dim strStartupPath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.Startup) 'Just the startup folder of the user
+            If strStartupPath = "" Then strStartupPath = Path.Combine(System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "autostart")
+            Return strStartupPath
         Catch ex As Exception
             If mobjDiagnostics IsNot Nothing Then
                 If mobjDiagnostics.IsTraceOn Then

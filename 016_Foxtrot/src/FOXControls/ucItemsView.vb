@@ -231,6 +231,7 @@ Namespace Global.FOXControls
                     Case FOXEnum.genmViewCenterView.Slack : Call FillObjects(SessionCollection("SlackConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.SQL : Call FillObjects(SessionCollection("SQLConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.Credentials : Call FillObjects(ProjectCollection("Credentials"), {"Name", "Unlocked"}, {"Credential", "Unlocked"})
+                    Case FOXEnum.genmViewCenterView.TipOfTheDay : Call FillObjects(New FTHelp.CTips, {"TipText"}, {"Tip"})
                 End Select
                 grdItems.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
                 If intRow > 0 Then grdItems.ActiveRow = intRow
@@ -257,6 +258,7 @@ Namespace Global.FOXControls
                 Case FOXEnum.genmViewCenterView.Slack : Return "Slack connections"
                 Case FOXEnum.genmViewCenterView.SQL : Return "SQL connections"
                 Case FOXEnum.genmViewCenterView.Credentials : Return "Credentials"
+                Case FOXEnum.genmViewCenterView.TipOfTheDay : Return "Tip of the Day"
                 Case Else : Return String.Empty
             End Select
         End Function
