@@ -477,8 +477,6 @@ Public Enum genmItemsToSearch
   NWCs = 34
   Objects = 35
   Passwords = 36
-  SearchHandler_ScopeProjectOnly = 37
-  SearchHandler_ScopeTaskOnly = 38
   Slack = 39
   Sqls = 40
   ' Other names the parts use for the members above; each reads back as that member.
@@ -492,6 +490,9 @@ Public Enum genmItemsToSearch
   gintTASKS = Tasks
   genmItemsToSearch_Variables = Variables
   gintVARIABLES = Variables
+  ' The search bar's scopes: the current task's actions, the tasks of the whole botflow.
+  SearchHandler_ScopeTaskOnly = gintCURRENT_TASK
+  SearchHandler_ScopeProjectOnly = Tasks
 End Enum
 
 Public Enum genmJoinImagesType

@@ -12,7 +12,10 @@ Imports Xunit
 ''' </summary>
 Public Class BuilderTests
 
-    ''' <summary>Botflow > New (the fixture clicks it) opens the builder; Botflow > Close shuts it again.</summary>
+    ''' <summary>
+    ''' Botflow > New (the fixture clicks it) opens the builder, with the toolbar's icons and the
+    ''' views' titles; Botflow > Close shuts it again; the home screen's New Botflow opens it.
+    ''' </summary>
     <Fact>
     Public Sub NewBotflowFromTheMenu_EnablesTheBuilder_CloseDisablesIt()
         Using objFixture As New BuilderFixture
@@ -34,6 +37,13 @@ Public Class BuilderTests
                 Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
                 Assert.All(objBuilder.Take(3), Sub(c) Assert.False(c.Enabled, c.Name))
                 Assert.All(aryKeys, Sub(k) Assert.False(.Harness.ToolbarItem(k).Enabled, k))
+
+                ' The home screen's New Botflow opens the builder again.
+                Assert.Empty(.Harness.Click("HOME"))
+                FoxtrotHarness.ClickButton(.Member(Of Windows.Forms.Control)("ucHomeScreen1"), "btnNewProject")
+                FoxtrotHarness.Pump(100)
+                Assert.All(objBuilder, Sub(c) Assert.True(c.Enabled, c.Name))
+                Assert.True(.TaskEditor.Visible)
             End With
         End Using
     End Sub
@@ -128,6 +138,15 @@ Public Class BuilderTests
                 Assert.Equal("D", .Session.Project.Task("Invoices").Action(1).Caption)
                 Assert.Equal({"B", "A", "A2"}, .Captions())
                 Assert.True(.MainTask.Action(1).Disabled AndAlso .MainTask.Action(2).Breakpoint)
+
+                ' Closed again, and opened from the home screen's list of recent botflows.
+                Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
+                Assert.Empty(.Harness.Click("HOME"))
+                Dim objRecent As Windows.Forms.ListView = DirectCast(.Member(Of Windows.Forms.Control)("ucHomeScreen1").Controls.Find("lvwRecent", True)(0), Windows.Forms.ListView)
+                objRecent.Items.Cast(Of Windows.Forms.ListViewItem)().First(Function(i) CStr(i.Tag) = strFile).Selected = True
+                Assert.Empty(.Harness.Click("mnuPopupRecentItemOpen"))
+                Assert.True(.TaskEditor.Enabled)
+                Assert.Equal({"B", "A", "A2"}, .Captions())
             End With
         End Using
     End Sub
@@ -201,7 +220,7 @@ Public Class BuilderTests
                 Assert.Equal({genmAction.actSetVariable, genmAction.actLoop, genmAction.actIf, genmAction.enmAction_Click,
                               genmAction.actEndIf, genmAction.actEndLoop, genmAction.actEndTask}, .Types())
 
-                .Harness.Invoke("DoCmd_DiagRefreshBrowsers", True)
+                Assert.Empty(.Harness.Click("mnuTechnology_IE_Refresh", "tbrDiag"))
                 Dim intLoopBody As Integer = 0
                 AddHandler .Session.Run.ActionExecuting, Sub(a, t, l) If a.ActionType = genmAction.actIf Then intLoopBody += 1
                 .Play()
@@ -342,15 +361,14 @@ Public Class BuilderTests
                 .Insert(3, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "D", "VALUE", "cherry"))
                 .Insert(4, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "E", "VALUE", "apple tart"))
                 .TaskEditor.ActiveAction = 2
-                .SetMember("mstrStringToSearch", "apple")
-                .SetMember("mvenmItemsToSearch", genmItemsToSearch.gintCURRENT_TASK)
-                .SetMember("mblnNewSearch", True)
+                Assert.Empty(.Harness.Click("SEARCH"))
+                DirectCast(.Harness.ToolbarItem("txtSearch", "tbrSearch"), Windows.Forms.ToolStripControlHost).Control.Text = "apple"
 
-                .Harness.Invoke("DoCmd_Search", genmSearchOptions.genmSearchOptions_FindNext)
+                Assert.Empty(.Harness.Click("FINDNEXT", "tbrSearch"))
                 Assert.Equal(3, .TaskEditor.ActiveAction)
                 Assert.Equal(3, .Session.Engine_Search.SearchResults.Count)
 
-                .Harness.Invoke("DoCmd_Search", genmSearchOptions.genmSearchOptions_FindNext)
+                Assert.Empty(.Harness.Click("FINDNEXT", "tbrSearch"))
                 Assert.Equal(5, .TaskEditor.ActiveAction)
             End With
         End Using
@@ -361,12 +379,14 @@ Public Class BuilderTests
         Using objFixture As New BuilderFixture
             With objFixture
                 .Session.Project.AddTask("Invoices", genmTaskType.Secondary, "", .Session.Project.CurrentTaskGroup.TaskGroupName, "", True, False)
-                .ItemsView.SwitchView(genmViewCenterView.Tasks, False)
+                .SelectView(genmViewCenterView.Tasks)
                 Assert.True(.ItemsView.Grid.GetRowIndexByCellText("Invoices", 1) > 0)
 
-                Dim strReport As String = Path.Combine(BuilderFixture.TempFolder(), "tasks.txt")
-                Assert.True(.Session.Target.DisplayReport(genmReportType.constREPORT_TASK, False, strReport))
-                Dim strText As String = File.ReadAllText(strReport)
+                Dim strText As String = ""
+                Using objReport As Windows.Forms.Timer = FoxtrotHarness.WhenShown(Of Windows.Forms.Form)(Sub(f) strText = f.Text & ": " & f.Controls(0).Text)
+                    Assert.Empty(.Harness.Click("mnuReportsTasks"))
+                End Using
+                Assert.StartsWith("Task Report: ", strText)
                 Assert.Contains("Invoices", strText)
                 Assert.Contains(.MainTask.TaskName, strText)
             End With
@@ -392,7 +412,9 @@ Public Class BuilderTests
 
         Using objFixture As New BuilderFixture
             With objFixture
-                Assert.True(.ItemsView.DoCmd_OpenData(strData))
+                Using objDialog As Windows.Forms.Timer = FoxtrotHarness.WhenFileDialogShown(strData)
+                    Assert.Empty(.Harness.Click("mnuDataOpenData"))
+                End Using
                 Assert.Equal(genmViewCenterView.Data, .ItemsView.CurrentView)
                 Assert.Equal(3, .Session.DataEng.RecordCount)
 
@@ -401,10 +423,10 @@ Public Class BuilderTests
                             CType(f.Controls.Find("numRecord", True)(0), Windows.Forms.NumericUpDown).Value = 2
                             DialogDriver(Of FOXControls.frmGoToRecord).Click(f, "btnOK")
                         End Sub)
-                    .Harness.Invoke("ShowGoToRecordForm")
+                    Assert.Empty(.Harness.Click("mnuPopupDataFilterGoTo"))
                 End Using
                 Assert.Equal(2, .Session.DataEng.CurRecPtr)
-                .Harness.Invoke("DoCmd_MarkRecord")
+                Assert.Empty(.Harness.Click("mnuDataTurnOffCurrentRecord"))
                 Assert.Equal(1, .Session.DataEng.MarkedRecords())
                 Assert.Equal("Off", CStr(.ItemsView.Grid.Rows(1).Cells("colStatus").Value))
 

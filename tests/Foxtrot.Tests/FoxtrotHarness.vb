@@ -228,13 +228,13 @@ Public Class FoxtrotHarness
 
 #Region "Modal windows"
     ''' <summary>
-    ''' Runs objAction on the first open form of type T while a modal loop runs (a dialog the
+    ''' Runs objAction on the last open form of type T while a modal loop runs (a dialog the
     ''' step shows with ShowDialog), then closes it unless the action did.
     ''' </summary>
     Public Shared Function WhenShown(Of T As Form)(ByVal objAction As Action(Of T)) As Timer
         Dim objTimer As New Timer With {.Interval = 100}
         AddHandler objTimer.Tick, Sub(s, e)
-                                      Dim objForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                      Dim objForm As T = Application.OpenForms.OfType(Of T)().LastOrDefault()
                                       If objForm Is Nothing OrElse Not objForm.Visible Then Exit Sub
                                       objTimer.Stop()
                                       objAction(objForm)

@@ -427,7 +427,6 @@ Namespace Global.FOXSession
         ''' <summary>Opens a botflow file into the session's project. False when it does not open.</summary>
         Public Function OpenProject(ByVal strFullPath As String) As Boolean
             If mobjProject Is Nothing Then Return False
-            RaiseEvent BeforeOpenProject(System.IO.Path.GetFileNameWithoutExtension(strFullPath))
             If Not mobjProject.OpenProject(IntPtr.Zero, strFullPath,
                                            blnUpdateActiveUsers:=False, blnUpdateCursor:=False,
                                            blnResetDirtyFlags:=True, blnProcessEventsAfterActivation:=True,
@@ -447,6 +446,10 @@ Namespace Global.FOXSession
             If Not mobjProject.Ready Then Exit Sub
             RaiseEvent AfterOpenProject(mobjProject.ProjectName)
             RaiseEvent DirtyChanged()
+        End Sub
+
+        Private Sub mobjProject_BeforeOpenScriptProject(ByVal strScriptProjectName As String) Handles mobjProject.BeforeOpenScriptProject
+            RaiseEvent BeforeOpenProject(strScriptProjectName)
         End Sub
 
         Private Sub mobjProject_DirtyChanged(ByVal blnDirty As Boolean) Handles mobjProject.DirtyChanged
