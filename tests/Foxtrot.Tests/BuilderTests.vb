@@ -310,6 +310,20 @@ Public Class BuilderTests
         End Using
     End Sub
 
+    ''' <summary>A feature the edition does not make available is refused with the edition's message.</summary>
+    <Fact>
+    Public Sub FeatureNotAvailableInTheEdition_IsRefused()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                .Session.LicenseActivationHelper.Edition.Features.Add(genmFeatureID.constFID_VARIABLE, genmFeaturePermissionType2.constNotAvailable)
+                .SelectView(genmViewCenterView.Variables)
+                .ItemsView.Focus()
+                Assert.Equal({"Foxtrot RPA"}, .Harness.Click("mnuPopupVariablesAdd"))
+                Assert.Equal(0, .Session.Project.Variables.Count)
+            End With
+        End Using
+    End Sub
+
     <Fact>
     Public Sub VariableAddedInTheItemsView_IsUsedByATokenInAnAction()
         Using objFixture As New BuilderFixture
