@@ -586,10 +586,36 @@ Namespace Global.FOXControls
             RaiseEvent SessionError(strMsg, strMsgTitle, intErrNum, intFlags)
         End Sub
 
-        ''' <summary>Data from a database server: not held by this program (the data source must be a file).</summary>
+        ''' <summary>
+        ''' Data from a database server: the user picks one of the session's SQL connections and
+        ''' writes (or keeps) its SQL; the rows it returns become the run's data source, opened as a
+        ''' data file is. False when nothing was opened.
+        ''' </summary>
         Public Function DoCmd_OpenSQL() As Boolean
-            Call NotHeld("Opening data from a database server")
-            Return False
+            Dim strTitle As String = "Open SQL"
+            If mobjSession Is Nothing OrElse mobjSession.DataEng Is Nothing Then Return False
+            Dim lstConnections As New List(Of String)
+            For Each objItem As FOXTechSQL.CSQLConnection In mobjSession.SQLConnections
+                lstConnections.Add(objItem.Letter & ": " & objItem.Name)
+            Next
+            Dim strChosen As String = lstConnections.FirstOrDefault()
+            If strChosen Is Nothing Then
+                RaiseEvent SessionError("There is no SQL connection yet: add one in the SQL connections view.", strTitle, 0, 0)
+                Return False
+            End If
+            If lstConnections.Count > 1 AndAlso Not ChooseFrom(Me.FindForm(), strTitle, "Which SQL connection?", lstConnections, strChosen) Then Return False
+            Dim objConnection As FOXTechSQL.CSQLConnection = CType(mobjSession.SQLConnections.ItemByKey(strChosen.Substring(0, 1)), FOXTechSQL.CSQLConnection)
+            Dim strSQL As String = objConnection.SQL
+            If Not AskText(Me.FindForm(), strTitle, "SQL to run on " & objConnection.Name & ":", strSQL, True) OrElse strSQL.Trim = "" Then Return False
+            objConnection.SQL = strSQL
+            Dim strFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "FoxtrotSQL_" & Guid.NewGuid().ToString("N") & ".mdb")
+            Try
+                objConnection.CopyRecords(strSQL, strFile, mobjSession.FTWin32Helper.LegalizeName(objConnection.Name))
+            Catch ex As Exception
+                RaiseEvent SessionError("The SQL could not be run on " & objConnection.Name & ":" & vbCrLf & ex.Message, strTitle, 0, 0)
+                Return False
+            End Try
+            Return DoCmd_OpenData(strFile)
         End Function
 
         Public Sub CloseDatabase(ByVal blnAdjustRunMode As Boolean)
@@ -954,15 +980,75 @@ Namespace Global.FOXControls
         End Sub
 
         Public Sub DoCmd_AddNWCConnection()
-            Call NotHeld("NWC connections")
+            Call AddSessionConnection(FOXEnum.genmViewCenterView.NWC, New FOXTechNWC.CNWCConnection)
         End Sub
 
         Public Sub DoCmd_AddSlackConnection()
-            Call NotHeld("Slack connections")
+            Call AddSessionConnection(FOXEnum.genmViewCenterView.Slack, New FOXTechSlack.CSlackConnection)
         End Sub
 
         Public Sub DoCmd_AddSQLConnection()
-            Call NotHeld("SQL connections")
+            Call AddSessionConnection(FOXEnum.genmViewCenterView.SQL, New FOXTechSQL.CSQLConnection)
+        End Sub
+
+        ''' <summary>The session's list of the connections a view shows (SQL, NWC, Slack); Nothing for the other views.</summary>
+        Private Function SessionConnections(ByVal venmView As FOXEnum.genmViewCenterView) As FTCollection.CGeneric_Collection
+            If mobjSession Is Nothing Then Return Nothing
+            Select Case venmView
+                Case FOXEnum.genmViewCenterView.SQL : Return mobjSession.SQLConnections
+                Case FOXEnum.genmViewCenterView.NWC : Return mobjSession.NWCConnections
+                Case FOXEnum.genmViewCenterView.Slack : Return mobjSession.SlackConnections
+                Case Else : Return Nothing
+            End Select
+        End Function
+
+        ''' <summary>The properties a session connection's dialog asks for, the letter (its key) first.</summary>
+        Private Shared Function ConnectionProperties(ByVal venmView As FOXEnum.genmViewCenterView) As String()
+            Return If(venmView = FOXEnum.genmViewCenterView.SQL, {"Letter", "Name", "ConnectionString"}, {"Letter", "Name"})
+        End Function
+
+        ''' <summary>Asks for a session connection's fields from the one at intFirst on; False when cancelled or the name is left empty (said so).</summary>
+        Private Function AskConnection(ByVal venmView As FOXEnum.genmViewCenterView, ByVal strTitle As String, ByVal intFirst As Integer, ByVal aryValues() As String) As Boolean
+            Dim aryProperties() As String = ConnectionProperties(venmView).Skip(intFirst).ToArray()
+            If Not AskFields(Me.FindForm(), strTitle, aryProperties, aryValues) Then Return False
+            If aryValues(Array.IndexOf(aryProperties, "Name")).Trim <> "" Then Return True
+            MsgBox("A " & ViewTitle(venmView).TrimEnd("s"c) & " needs a name.", MsgBoxStyle.Exclamation, ViewTitle(venmView))
+            Return False
+        End Function
+
+        ''' <summary>Adds a connection to the session's list the view shows, under a letter A-Z not used yet.</summary>
+        Private Sub AddSessionConnection(ByVal venmView As FOXEnum.genmViewCenterView, ByVal objConnection As Object)
+            Dim objConnections As FTCollection.CGeneric_Collection = SessionConnections(venmView)
+            If objConnections Is Nothing Then Exit Sub
+            Dim aryProperties() As String = ConnectionProperties(venmView)
+            Dim aryValues(aryProperties.Length - 1) As String
+            If Not AskConnection(venmView, "New " & ViewTitle(venmView).TrimEnd("s"c), 0, aryValues) Then Exit Sub
+            aryValues(0) = aryValues(0).Trim.ToUpper
+            If Not aryValues(0) Like "[A-Z]" OrElse objConnections.ItemExists(aryValues(0)) Then
+                MsgBox("The " & ViewTitle(venmView).TrimEnd("s"c) & " could not be added (a letter A-Z not used yet is needed).", MsgBoxStyle.Exclamation, ViewTitle(venmView))
+                Exit Sub
+            End If
+            Call SetProperties(objConnection, aryProperties, aryValues)
+            objConnections.Add(objConnection, aryValues(0))
+            Call SwitchView(venmView, False)
+        End Sub
+
+        ''' <summary>Edits the session connection under the letter (all but its letter).</summary>
+        Private Sub EditSessionConnection(ByVal strLetter As String)
+            Dim objConnections As FTCollection.CGeneric_Collection = SessionConnections(menmView)
+            If objConnections Is Nothing OrElse Not objConnections.ItemExists(strLetter) Then Exit Sub
+            Dim objConnection As Object = objConnections.ItemByKey(strLetter)
+            Dim aryProperties() As String = ConnectionProperties(menmView).Skip(1).ToArray()
+            Dim aryValues() As String = aryProperties.Select(Function(s) PropertyText(objConnection, s)).ToArray()
+            If Not AskConnection(menmView, ViewTitle(menmView).TrimEnd("s"c) & " " & strLetter, 1, aryValues) Then Exit Sub
+            Call SetProperties(objConnection, aryProperties, aryValues)
+            Call RefreshView()
+        End Sub
+
+        Private Shared Sub SetProperties(ByVal objItem As Object, ByVal aryProperties() As String, ByVal aryValues() As String)
+            For intIndex As Integer = 0 To aryProperties.Length - 1
+                CallByName(objItem, aryProperties(intIndex), CallType.Let, aryValues(intIndex))
+            Next
         End Sub
 
         Public Sub DoCmd_EditEmailAccount(ByVal strLetter As String)
@@ -1033,6 +1119,10 @@ Namespace Global.FOXControls
                     Dim strValue As String = PropertyText(objItem, strProperty)
                     If Not AskText(Me.FindForm(), strKey, strProperty & ":", strValue) Then Exit Sub
                     CallByName(objItem, strProperty, CallType.Let, strValue)
+                Case FOXEnum.genmViewCenterView.SQL, FOXEnum.genmViewCenterView.NWC, FOXEnum.genmViewCenterView.Slack
+                    ' The session keeps these, not the botflow.
+                    Call EditSessionConnection(strKey)
+                    Exit Sub
                 Case Else
                     Call NotHeld(ViewTitle(menmView))
                     Exit Sub
@@ -1086,6 +1176,11 @@ Namespace Global.FOXControls
                 Case FOXEnum.genmViewCenterView.PDF : mobjProject.PdfConnections.DeletePDFConnection(strKey)
                 Case FOXEnum.genmViewCenterView.Excel : mobjProject.ExcelConnections.DeleteExcelConnection(strKey)
                 Case FOXEnum.genmViewCenterView.Emulators : mobjProject.EmulatorConnections.DeleteEmulatorConnection(strKey)
+                Case FOXEnum.genmViewCenterView.SQL, FOXEnum.genmViewCenterView.NWC, FOXEnum.genmViewCenterView.Slack
+                    ' The session keeps these, not the botflow.
+                    SessionConnections(menmView).Remove(strKey)
+                    Call RefreshView()
+                    Exit Sub
                 Case Else
                     Call NotHeld(ViewTitle(menmView))
                     Exit Sub

@@ -10,4 +10,10 @@ Namespace Global.FOXTechNWC
         Inherits FTCollection.CGeneric_Collection
     End Class
 
+    ''' <summary>A workflow (NWC) connection: its letter (the key in the list) and name.</summary>
+    Public Class CNWCConnection
+        Public Property Letter As String = String.Empty
+        Public Property Name As String = String.Empty
+    End Class
+
 End Namespace

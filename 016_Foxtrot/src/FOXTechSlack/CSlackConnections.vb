@@ -10,6 +10,12 @@ Namespace Global.FOXTechSlack
         Inherits FTCollection.CGeneric_Collection
     End Class
 
+    ''' <summary>A Slack connection: its letter (the key in the list) and name.</summary>
+    Public Class CSlackConnection
+        Public Property Letter As String = String.Empty
+        Public Property Name As String = String.Empty
+    End Class
+
     ''' <summary>
     ''' The Slack technology of the session's target (FTTarget.CTarget.Target_Slack): it holds the
     ''' Slack connections, which the session also offers as Session.SlackConnections.
