@@ -9,7 +9,7 @@ Imports FTScriptProject
 
 ''' <summary>
 ''' The reports of the Reports menu: the project's tasks with their actions, its variables, and
-''' the data source (fields and records) the project runs on.
+''' its credentials.
 ''' </summary>
 Partial Public Class CTarget
 
@@ -77,20 +77,14 @@ Partial Public Class CTarget
                 End If
 
             Case genmReportType.constREPORT_DATA
-                strTitle = "Data Report"
+                ' The Reports menu's Credentials: the botflow's stored credentials (the main
+                ' window's project keeps them, FOXProject.CProject.Credentials), never their secrets.
+                strTitle = "Credential Report"
                 sbReport.AppendLine(strTitle & ": " & mobjScriptProject.ScriptProjectName)
                 sbReport.AppendLine()
-                If mobjDataEng Is Nothing OrElse Not mobjDataEng.IsOpen Then
-                    sbReport.AppendLine("No data source is open.")
-                Else
-                    sbReport.AppendLine("Data source: " & Path.Combine(mobjDataEng.DatabasePath, mobjDataEng.DatabaseName))
-                    sbReport.AppendLine("Table: " & mobjDataEng.TableName)
-                    sbReport.AppendLine("Records: " & mobjDataEng.RecordCount)
-                    sbReport.AppendLine("Fields:")
-                    For intField As Integer = 0 To mobjDataEng.FieldCount() - 1
-                        sbReport.AppendLine("  " & mobjDataEng.FieldName(intField))
-                    Next
-                End If
+                For Each objCredential As Object In CObj(mobjScriptProject).Credentials
+                    sbReport.AppendLine(objCredential.Name & " (" & If(objCredential.Unlocked, "unlocked", "locked") & ")")
+                Next
 
             Case Else
                 Return ""

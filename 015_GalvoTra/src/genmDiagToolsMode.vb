@@ -3,30 +3,33 @@
 ''' </summary>
 Public Enum genmDiagToolsMode
     Off = 0
-    Hidden = 1
-    Shown = 2
-    Dialog = 3
     Minimal = 4
-    Basic = 5
     Advanced = 6
     AdminAdvanced = 7
     ErrorCondition = 8
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Other names the parts use for the members above; each reads back as that member. Off is the
+    ' toolbar hidden (the layout leaves its room only when the mode is not Off or Normal), Advanced
+    ' the toolbar with its start and close buttons (the builder bar's and the hot keys' first
+    ' step), AdminAdvanced every tool (Ctrl+Alt+Shift+D, the diagnostics hot key, ShowAll).
     genmDiagToolsModeAdminAdvanced = AdminAdvanced
+    constDIAG_TOOLS_ONALTDIAG = AdminAdvanced
+    menmDiagToolsModeDialog = AdminAdvanced
+    Dialog = AdminAdvanced
+    ShowAll = AdminAdvanced
     genmDiagToolsModeAdvanced = Advanced
-    genmDiagToolsModeBasic = Basic
-    constDIAG_TOOLS_ONALTDIAG = Dialog
-    menmDiagToolsModeDialog = Dialog
-    genmDiagToolsMode_ErrorCondition = ErrorCondition
-    menmDiagToolsModeHidden = Hidden
-    Minimized = Hidden
+    constDIAG_TOOLS_ONALTTAB = Advanced
+    menmDiagToolsModeVisible = Advanced
+    Shown = Advanced
+    genmDiagToolsModeBasic = Off
+    Basic = Off
+    menmDiagToolsModeHidden = Off
+    Hidden = Off
+    Minimized = Off
     constDIAG_TOOLS_OFF = Off
     enumOff = Off
     menmDiagToolsOff = Off
     None = Off
-    constDIAG_TOOLS_ONALTTAB = Shown
-    menmDiagToolsModeVisible = Shown
-    Normal = Shown
-    ShowAll = Shown
-    Standard = Shown
+    Normal = Off
+    Standard = Off
+    genmDiagToolsMode_ErrorCondition = ErrorCondition
 End Enum

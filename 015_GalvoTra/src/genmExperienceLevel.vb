@@ -14,12 +14,13 @@ Public Enum genmExperienceLevel
     ELExpert = Expert
     enumExpert = Expert
     ExpertXPLvl = Expert
-    Advanced = Intermediate
+    Advanced = Expert
     constEXPERIENCE_PROFESSIONAL = Intermediate
     eelIntermediate = Intermediate
     enumProfessional = Intermediate
+    ' The level of a user who has not chosen yet: the start shows the welcome page for it.
+    BeginnerXPLvl = [Default]
     Beginner = Novice
-    BeginnerXPLvl = Novice
     constEXPERIENCE_AMATEUR = Novice
     eelNovice = Novice
     enumBeginner = Novice

@@ -68,6 +68,7 @@ ErrorHandler:
         objPrefForm = New frmPreferences
         With objPrefForm
             .Session = mobjSession
+            .Theme = mobjTheme
             .ShowDialog(Me)
         End With
 

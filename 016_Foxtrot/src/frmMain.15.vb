@@ -872,14 +872,7 @@ LH:
 
 		tbrMain.Refresh()
 
-		If (mobjAccountPanel IsNot Nothing) Then
-			' Removed from pnlMain before it is disposed so the container no longer holds it.
-			pnlMain.Controls.Remove(mobjAccountPanel)
-
-			mobjAccountPanel.Dispose()
-			mobjAccountPanel = Nothing
-		End If
-
+		' The sub panels go first: losing the focus, each looks at the account panel.
 		If (mobjLanguagePanel IsNot Nothing) Then
 			HideLanguagePanel()
 		End If
@@ -890,6 +883,14 @@ LH:
 
 		If (mobjThemePanel IsNot Nothing) Then
 			HideThemePanel()
+		End If
+
+		If (mobjAccountPanel IsNot Nothing) Then
+			' Removed from pnlMain before it is disposed so the container no longer holds it.
+			pnlMain.Controls.Remove(mobjAccountPanel)
+
+			mobjAccountPanel.Dispose()
+			mobjAccountPanel = Nothing
 		End If
 
 		blnExecuting = False

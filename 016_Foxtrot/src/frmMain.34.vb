@@ -443,6 +443,22 @@ PROC_ERR:
         Resume Next
     End Sub
 
+    Private Sub mobjLanguage_LanguageChanged() Handles mobjLanguage.LanguageChanged
+        ' PURPOSE: Show the window in the language just loaded
+
+        On Error GoTo PROC_ERR
+
+        Call ApplyLang()
+
+PROC_EXIT:
+        On Error Resume Next
+
+        Exit Sub
+PROC_ERR:
+        Call MyPrintErr(System.Reflection.MethodBase.GetCurrentMethod, Err.Number, Err.Description)
+        Resume Next
+    End Sub
+
     Private Sub mobjThemePanel_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles mobjThemePanel.LostFocus
         ' PURPOSE: Hide the theme panel if the mouse has left focus
 

@@ -189,23 +189,22 @@ ErrorHandler:
         'based the assigned skill level
         Select Case venmExperienceLevel
             Case genmExperienceLevel.eelNovice
-                ' Two preferences are kept. UserExperienceLevelIDE gets the new level, and the
-                ' older ExperienceLevel gets an _OLD value. Novice and any unrecognised level map
-                ' to elNovice_OLD. Intermediate and expert both map to elIntermediate_OLD.
+                ' Both preferences get the level: UserExperienceLevelIDE and ExperienceLevel, which
+                ' the start, the preferences and the account panel read back.
                 mobjSession.CurrentUser.FTOPref(genmFTO.UserExperienceLevelIDE).SetValue(genmExperienceLevel.eelNovice, genmPrefDataType.eptNumber, True)
-                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel_OLD.elNovice_OLD, genmPrefDataType.eptNumber, True)
+                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel.eelNovice, genmPrefDataType.eptNumber, True)
             Case genmExperienceLevel.eelIntermediate
                 mobjSession.CurrentUser.FTOPref(genmFTO.UserExperienceLevelIDE).SetValue(genmExperienceLevel.eelIntermediate, genmPrefDataType.eptNumber, True)
-                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel_OLD.elIntermediate_OLD, genmPrefDataType.eptNumber, True)
+                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel.eelIntermediate, genmPrefDataType.eptNumber, True)
             Case genmExperienceLevel.eelExpert
                 mobjSession.CurrentUser.FTOPref(genmFTO.UserExperienceLevelIDE).SetValue(genmExperienceLevel.eelExpert, genmPrefDataType.eptNumber, True)
-                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel_OLD.elIntermediate_OLD, genmPrefDataType.eptNumber, True)
+                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel.eelExpert, genmPrefDataType.eptNumber, True)
             Case Else
                 ' An unrecognised level is saved as eelDefault. The menu code below hides items
                 ' only for eelNovice, so such a level leaves every advanced item shown and
                 ' enabled.
                 mobjSession.CurrentUser.FTOPref(genmFTO.UserExperienceLevelIDE).SetValue(genmExperienceLevel.eelDefault, genmPrefDataType.eptNumber, True)
-                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel_OLD.elNovice_OLD, genmPrefDataType.eptNumber, True)
+                mobjSession.CurrentUser.FTOPref(genmFTO.ExperienceLevel).SetValue(genmExperienceLevel.eelDefault, genmPrefDataType.eptNumber, True)
         End Select
 
         'Hide/show the toolbar menus according to the experience level

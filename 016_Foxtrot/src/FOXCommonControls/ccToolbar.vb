@@ -83,7 +83,7 @@ Namespace Global.FOXCommonControls
         ' Every drop-down menu made for this toolbar: they are top-level windows the form's Dispose doesn't reach.
         Private ReadOnly mobjMenus As New List(Of CToolbarMenu)
         Private mobjMainImageList As ImageList
-        Private mobjTheme As FOXThemes.CTheme
+        Private WithEvents mobjTheme As FOXThemes.CTheme
         Private mobjSession As FOXSession.CSession
         Private mblnRedraw As Boolean = True
         Private mblnBlackedOut As Boolean
@@ -317,8 +317,8 @@ Namespace Global.FOXCommonControls
             RaiseEvent TextboxKeyDown(sender, e)
         End Sub
 
-        ''' <summary>Applies the colours (theme header colours, or the toolbar's own).</summary>
-        Private Sub ApplyColors()
+        ''' <summary>Applies the colours (theme header colours, or the toolbar's own); again when the theme switches.</summary>
+        Private Sub ApplyColors() Handles mobjTheme.ThemeChanged
             Dim clrBack As Color = Me.BackColor
             Dim clrFore As Color = Me.ForeColor
             If mvenmColorStyle <> genmToolbarColorStyle.ByObjects AndAlso mobjTheme IsNot Nothing Then

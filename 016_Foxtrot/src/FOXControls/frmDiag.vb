@@ -175,9 +175,24 @@ Namespace Global.FOXControls
             End Get
             Set(value As genmDiagnosticViewDisplayType)
                 mvenmDisplayType = value
-                Me.Text = "Diagnostics - " & value.ToString()
+                Me.Text = "Diagnostics - " & DisplayTypeName(value)
             End Set
         End Property
+
+        ''' <summary>The display type as the main form's commands name it (DoCmd_DiagViewBrowsers, DoCmd_DiagOpenSapInspector...).</summary>
+        Private Shared Function DisplayTypeName(ByVal venmDisplayType As genmDiagnosticViewDisplayType) As String
+            Select Case venmDisplayType
+                Case genmDiagnosticViewDisplayType.Browsers : Return "Browsers"
+                Case genmDiagnosticViewDisplayType.Emulators : Return "Emulators"
+                Case genmDiagnosticViewDisplayType.Workbooks : Return "Workbooks"
+                Case genmDiagnosticViewDisplayType.Pdfs : Return "PDFs"
+                Case genmDiagnosticViewDisplayType.ftdvSAP_File : Return "SAP File"
+                Case genmDiagnosticViewDisplayType.ftdvSAP_Inspector : Return "SAP Inspector"
+                Case genmDiagnosticViewDisplayType.ftdvUIA_File : Return "UIA File"
+                Case genmDiagnosticViewDisplayType.ftdvUIA_DelayInspector : Return "UIA Delay Inspector"
+                Case Else : Return "UIA Inspector"
+            End Select
+        End Function
 
         Public Property DiagnosticView As genmDiagnosticViewDisplayType Implements IDiagViewWindow.DiagnosticView
             Get
@@ -256,7 +271,7 @@ Namespace Global.FOXControls
             End Get
             Set(value As genmStackType)
                 mvenmStackType = value
-                Me.Text = "Diagnostics - " & value.ToString() & " Stack"
+                Me.Text = "Diagnostics - " & If(value = genmStackType.Test, "Test", "Run") & " Stack"
             End Set
         End Property
 

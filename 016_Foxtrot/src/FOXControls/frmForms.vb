@@ -196,7 +196,8 @@ Namespace Global.FOXControls
         End Sub
 
         Private Shared Function NewCombo(ByVal strName As String, ByVal objValues As IEnumerable) As ComboBox
-            Dim objCombo As New ComboBox With {.Name = strName, .DropDownStyle = ComboBoxStyle.DropDownList, .Dock = DockStyle.Fill}
+            Dim objCombo As New ComboBox With {.Name = strName, .DropDownStyle = ComboBoxStyle.DropDownList, .Dock = DockStyle.Fill, .FormattingEnabled = True}
+            AddHandler objCombo.Format, Sub(s, e) e.Value = ucAccountSubPanel.ChoiceName(e.ListItem)
             For Each objValue As Object In objValues
                 objCombo.Items.Add(objValue)
             Next

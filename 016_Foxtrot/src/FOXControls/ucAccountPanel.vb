@@ -186,7 +186,7 @@ Namespace Global.FOXControls
             Select Case mvenmMenuType
                 Case genmAccountPanelMenuType.ExperienceLevel
                     For Each venm As genmExperienceLevel In {genmExperienceLevel.Beginner, genmExperienceLevel.Intermediate, genmExperienceLevel.Advanced}
-                        objChoices.Add(New KeyValuePair(Of String, Object)(venm.ToString(), venm))
+                        objChoices.Add(New KeyValuePair(Of String, Object)(ChoiceName(venm), venm))
                     Next
                     If mobjSession IsNot Nothing AndAlso mobjSession.CurrentUser IsNot Nothing Then objCurrent = mobjSession.CurrentUser.FTOPrefVal(genmFTO.Experience_Level)
                 Case genmAccountPanelMenuType.Languages
@@ -198,7 +198,7 @@ Namespace Global.FOXControls
                     End If
                 Case Else
                     For Each venm As genmAppThemes In {genmAppThemes.eAT_Blue, genmAppThemes.Dark, genmAppThemes.eThemeLight_Foxtrot, genmAppThemes.aptGrayOnGrayMono}
-                        objChoices.Add(New KeyValuePair(Of String, Object)(ThemeName(venm), venm))
+                        objChoices.Add(New KeyValuePair(Of String, Object)(ChoiceName(venm), venm))
                     Next
                     If mobjSessionStarter IsNot Nothing AndAlso mobjSessionStarter.Theme IsNot Nothing Then objCurrent = mobjSessionStarter.Theme.ThemeType
             End Select
@@ -239,13 +239,33 @@ Namespace Global.FOXControls
             Return IsNumeric(objCurrent) AndAlso CInt(objValue) = CInt(objCurrent)
         End Function
 
-        Private Shared Function ThemeName(ByVal venmTheme As genmAppThemes) As String
-            Select Case venmTheme
-                Case genmAppThemes.Dark : Return "Dark"
-                Case genmAppThemes.eThemeLight_Foxtrot : Return "Light"
-                Case genmAppThemes.aptGrayOnGrayMono : Return "Gray"
-                Case Else : Return "Blue"
-            End Select
+        ''' <summary>
+        ''' The name a theme, an experience level (as the welcome page offers them) or a start view
+        ''' is shown under in the account panel and the preferences.
+        ''' </summary>
+        Friend Shared Function ChoiceName(ByVal objChoice As Object) As String
+            If TypeOf objChoice Is genmExperienceLevel Then
+                Select Case CType(objChoice, genmExperienceLevel)
+                    Case genmExperienceLevel.Beginner : Return "Beginner"
+                    Case genmExperienceLevel.Intermediate : Return "Intermediate"
+                    Case genmExperienceLevel.Advanced : Return "Advanced"
+                End Select
+            ElseIf TypeOf objChoice Is genmStartupView Then
+                Select Case CType(objChoice, genmStartupView)
+                    Case genmStartupView.Options : Return "Home screen"
+                    Case genmStartupView.LastDoc : Return "Last botflow"
+                    Case genmStartupView.OpenWindow : Return "Open botflow dialog"
+                    Case genmStartupView.enumOpenNewBotflow : Return "New botflow"
+                End Select
+            ElseIf TypeOf objChoice Is genmAppThemes Then
+                Select Case CType(objChoice, genmAppThemes)
+                    Case genmAppThemes.Dark : Return "Dark"
+                    Case genmAppThemes.eThemeLight_Foxtrot : Return "Light"
+                    Case genmAppThemes.aptGrayOnGrayMono : Return "Gray"
+                    Case Else : Return "Blue"
+                End Select
+            End If
+            Return CStr(objChoice)
         End Function
 
     End Class

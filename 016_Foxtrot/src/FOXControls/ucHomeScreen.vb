@@ -32,7 +32,7 @@ Namespace Global.FOXControls
 
         Public Sub New()
             Me.BackColor = Color.FromArgb(54, 169, 224)
-            Dim objHeader As New Label With {.Text = "Recent Botflows", .Dock = DockStyle.Top, .Height = 36, .ForeColor = Color.White,
+            Dim objHeader As New Label With {.Name = "lblHeader", .Text = "Recent Botflows", .Dock = DockStyle.Top, .Height = 36, .ForeColor = Color.White,
                                              .Font = New Font("Segoe UI", 14, FontStyle.Bold), .TextAlign = ContentAlignment.MiddleLeft, .Padding = New Padding(12, 0, 0, 0)}
             Dim objButtons As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 48, .Padding = New Padding(8), .BackColor = Color.Transparent}
             mbtnNew = NewButton("btnNewProject", "New Botflow", Sub(s, e) RaiseEvent NewProjectButtonClicked())
@@ -56,6 +56,13 @@ Namespace Global.FOXControls
             AddHandler objButton.Click, objClick
             Return objButton
         End Function
+
+        ''' <summary>The home screen takes the colour the theme gives its panel (frmMain.ApplyTheme).</summary>
+        Protected Overrides Sub OnParentBackColorChanged(ByVal e As EventArgs)
+            MyBase.OnParentBackColorChanged(e)
+            Me.BackColor = Parent.BackColor
+            Me.Controls("lblHeader").ForeColor = If(Parent.BackColor.GetBrightness() > 0.6F, Color.Black, Color.White)
+        End Sub
 
 #Region "Properties"
         ''' <summary>The session whose user's recent botflows are listed.</summary>

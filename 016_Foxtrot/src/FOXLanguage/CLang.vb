@@ -14,6 +14,9 @@ Namespace Global.FOXLanguage
     Public Class CLang
         Implements IDisposable
 
+        ''' <summary>A language was loaded: the main form shows its texts (frmMain.ApplyLang).</summary>
+        Public Event LanguageChanged()
+
         Public Const DEFAULT_LANGUAGE As String = "English"
         Public Const LANGUAGE_FOLDER As String = "Languages"
         Public Const LANGUAGE_FILE_EXTENSION As String = ".lang"
@@ -112,6 +115,7 @@ Namespace Global.FOXLanguage
                     mobjFirstTexts(objPair.Key) = objPair.Value
                 Next
             End If
+            RaiseEvent LanguageChanged()
             Return True
         End Function
 
