@@ -1080,8 +1080,8 @@ GetSpecialFolderPath_DotNet_Err:
         '- Call the FenreBex.GetSystemManagementInfo(specified value)
         strSystemInfo = mobjFenreBex.GetSystemManagementInfo(venmSystemManagementInfo)
 
-        '- Successful - set the return value to 'True'
-        GetSystemManagementInfo = True
+        '- Successful - set the return value to 'True' (FenreBex answers a single space when its query failed)
+        GetSystemManagementInfo = (strSystemInfo <> " ")
 
 GetSystemManagementInfoExit:
         On Error Resume Next

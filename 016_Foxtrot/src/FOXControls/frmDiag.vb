@@ -276,16 +276,13 @@ Namespace Global.FOXControls
         End Property
 
         Protected Overrides Function GetRows() As List(Of String())
-            Dim objRows As New List(Of String()) From {New String() {"#", "Entry"}}
+            Dim objRows As New List(Of String()) From {New String() {"#", "Task", "Action"}}
             If Session Is Nothing OrElse Session.Project Is Nothing Then Return objRows
-            Dim objStack As Object = If(mvenmStackType = genmStackType.Test, CObj(Session.Project.TestStack), CObj(Session.Project.Stack))
-            If TypeOf objStack Is IEnumerable Then
-                Dim intIndex As Integer = 0
-                For Each objEntry As Object In DirectCast(objStack, IEnumerable)
-                    intIndex += 1
-                    objRows.Add(New String() {intIndex.ToString(), CStr(objEntry?.ToString())})
-                Next
-            End If
+            Dim objStack As FTScriptProject.CStack = If(mvenmStackType = genmStackType.Test, Session.Project.TestStack, Session.Project.Stack)
+            If objStack Is Nothing Then Return objRows
+            For intIndex As Integer = 1 To objStack.StackItems.Count
+                objRows.Add(New String() {intIndex.ToString(), objStack.StackItems(intIndex).TaskName, objStack.StackItems(intIndex).ActionPointer.ToString()})
+            Next
             Return objRows
         End Function
 
@@ -317,7 +314,7 @@ Namespace Global.FOXControls
                 If strSQL.Contains("[prmSessionHistoryID]") Then objQuery.Parameters("prmSessionHistoryID").Value = objLogger.SessionHistoryID
                 Dim objRecordset As Recordset = objQuery.OpenRecordset()
                 While objRecordset IsNot Nothing AndAlso Not objRecordset.EOF
-                    objRows.Add(strFields.Select(Function(f) CStr(If(objRecordset.Fields(f).Value, String.Empty))).ToArray())
+                    objRows.Add(strFields.Select(Function(f) CStr(objRecordset.Fields(f).Value & "")).ToArray())
                     objRecordset.MoveNext()
                 End While
             Finally
@@ -359,12 +356,12 @@ Namespace Global.FOXControls
         End Sub
 
         Protected Overrides Function GetRows() As List(Of String())
-            Dim objRows As New List(Of String()) From {New String() {"#", "Loop"}}
+            Dim objRows As New List(Of String()) From {New String() {"#", "Pass", "Passes", "Stack level"}}
             If Session Is Nothing OrElse Session.Project Is Nothing OrElse Session.Project.LoopTrackers Is Nothing Then Return objRows
             Dim intIndex As Integer = 0
-            For Each objTracker As Object In Session.Project.LoopTrackers
+            For Each objTracker As FTScriptProject.CLoopTracker In Session.Project.LoopTrackers
                 intIndex += 1
-                objRows.Add(New String() {intIndex.ToString(), CStr(objTracker?.ToString())})
+                objRows.Add(New String() {intIndex.ToString(), objTracker.Iteration.ToString(), If(objTracker.IsInfinite, "-", objTracker.TotalIterations.ToString()), objTracker.StackLevel.ToString()})
             Next
             Return objRows
         End Function
