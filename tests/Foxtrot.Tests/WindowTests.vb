@@ -247,7 +247,7 @@ Public Class WindowTests
                 .AddVariable("Total")
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Total", "VALUE", "1"))
                 .TaskEditor.ActiveAction = 1
-                .Harness.Click("SEARCH")
+                Assert.DoesNotContain("Error", ErrorLines(Sub() .Harness.Click("SEARCH")))
                 Dim tbrSearch As FOXCommonControls.ccToolbar = .Harness.Field(Of FOXCommonControls.ccToolbar)("tbrSearch")
                 Assert.True(tbrSearch.Visible)
                 tbrSearch.Item("txtSearch").TextBox.Text = "End Task"
