@@ -488,8 +488,6 @@ Public Enum genmItemsToSearch
   gintUNKNOWN_ITEM_TO_SEARCH = None
   PDF = PDFConnections
   gintTASKS = Tasks
-  SearchHandler_ScopeProjectOnly = Tasks
-  SearchHandler_ScopeTaskOnly = gintCURRENT_TASK
   genmItemsToSearch_Variables = Variables
   gintVARIABLES = Variables
   ' The search bar's scopes: the current task's actions, the tasks of the whole botflow.
