@@ -318,7 +318,7 @@ ErrHandler:  'Continue here
     CloseAndDisposeAllDiagForms()
 
     ' The account panel goes as it closes (its sub panels first: losing the focus, each looks at it).
-    HideAccountPanel()
+    If Not mobjAccountPanel Is Nothing Then HideAccountPanel()
     If Not mobjAccountPanel Is Nothing Then
       mobjAccountPanel.Dispose()
       mobjAccountPanel = Nothing

@@ -241,7 +241,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub SearchBar_FindsAnActionByItsText()
+    Public Sub SearchBar_OpensWithoutAnError_FindsTheEndTaskActionByItsName()
         Using objFixture As New BuilderFixture
             With objFixture
                 .AddVariable("Total")
