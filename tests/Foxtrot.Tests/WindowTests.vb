@@ -111,6 +111,9 @@ Public Class WindowTests
                 Assert.Equal("1 | " & .MainTask.TaskName & " | 2", RowsText(frmStack))
                 Assert.Equal("1 | 2 | 3 | 1", RowsText(OpenDiagWindow(Of FOXControls.frmDiag_LoopTrackers)()))
                 Assert.Contains("Application started | Path: Foxtrot.exe", RowsText(OpenDiagWindow(Of FOXControls.frmDiag_History)()))
+                ' Technology > Internet Explorer > View: its title names the view.
+                h.Click("mnuTechnology_IE_ViewIEs", "tbrDiag")
+                Assert.Equal("Diagnostics - Browsers", OpenDiagWindow(Of FOXControls.frmDiag_View)().Text)
                 For Each objWindow As Form In Application.OpenForms.OfType(Of FOXControls.frmDiag_Base)().ToList()
                     objWindow.Close()
                 Next
