@@ -17,11 +17,11 @@ Public Class BotPublishTests
             objHarness.AddUser("pub", "Pub#1")
             objHarness.StartSessionBehindLicence("pub")
             objHarness.SetField("mblnBotFlowLicenseModel", True)
-            objHarness.Invoke("DoCmd_NewProject")
-            FoxtrotHarness.Pump(100)
+            Assert.Empty(objHarness.Click("mnuProjectNewProject"))
             With objHarness.Session.Project
                 .FullPath = IO.Path.Combine(objHarness.Folder, "Flow.fsp")
-                Assert.Equal(MsgBoxResult.Yes, .SaveProject())
+                Assert.Empty(objHarness.Click("mnuProjectSave"))
+                Assert.True(IO.File.Exists(.FullPath))
                 Assert.True(.Publish.RequiresPublishing)
             End With
 
@@ -33,7 +33,9 @@ Public Class BotPublishTests
                         CType(objForm.Controls("btnDeclare"), Button).PerformClick()
                         strShown = objForm.Controls("lblMessage").Text
                     End Sub)
-                objHarness.Invoke("UcUnpublishedBar1_ClickedPublishLink")
+                Dim objLink As LinkLabel = objHarness.Field(Of Control)("UcUnpublishedBar1").Controls.OfType(Of LinkLabel)().Single()
+                Assert.True(objLink.Visible)
+                GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objLink, New Object() {New LinkLabelLinkClickedEventArgs(objLink.Links(0))})
             End Using
 
             Assert.Contains("'Flow' could not be declared.", strShown)

@@ -213,6 +213,15 @@ Public Class FoxtrotHarness
         End Using
     End Function
 
+    ''' <summary>Clicks an item of the diagnostics toolbar, shown first with its keys (Ctrl+Alt+Shift+D) when hidden.</summary>
+    Public Function ClickDiag(ByVal strKey As String) As List(Of String)
+        If Not Field(Of Control)("tbrDiag").Visible Then
+            GetType(Form).GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Form, New Object() {New Message(), Keys.Control Or Keys.Alt Or Keys.Shift Or Keys.D})
+            Pump(100)
+        End If
+        Return Click(strKey, "tbrDiag")
+    End Function
+
     ''' <summary>Clicks a button of a control as a user does (a disabled or hidden one fails).</summary>
     Public Shared Sub ClickButton(ByVal objParent As Control, ByVal strName As String)
         Dim objButton As Button = DirectCast(objParent.Controls.Find(strName, True)(0), Button)

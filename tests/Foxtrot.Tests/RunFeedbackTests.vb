@@ -166,7 +166,7 @@ Public Class RunFeedbackTests
         Dim strPath As String = Path.Combine(BuilderFixture.TempFolder(), "Saved.fsp")
         Using objFixture As New BuilderFixture
             With objFixture
-                .Harness.Invoke("DoCmd_DiagStartLog")
+                .Harness.ClickDiag("mnuLogStart")
                 .Session.Project.FullPath = strPath
                 Add(objFixture, genmAction.actDiagnosticLine, "DIAGNOSTICLINETEXT", "checkpoint [*Date]")
                 Add(objFixture, genmAction.actCollectGarbage)

@@ -143,7 +143,7 @@ Public Class RunTargetsTests
                     Assert.Equal("Next", CType(objIE.Document, mshtml.IHTMLDocument2).title)
 
                     ' Diagnostics > Browsers lists the open browser.
-                    .Harness.Invoke("tbrDiag_MenuItemClicked", "mnuTechnology_IE_ViewIEs", "", False)
+                    .Harness.ClickDiag("mnuTechnology_IE_ViewIEs")
                     Using frmView As FOXControls.frmDiag_View = .Member(Of FOXControls.frmDiag_View)("mobjViewBrowsersForm")
                         FoxtrotHarness.Pump(200)
                         Assert.Equal({"Next"}, frmView.Rows.Items.Cast(Of Windows.Forms.ListViewItem)().Select(Function(r) r.Text).ToArray())
@@ -213,7 +213,7 @@ Public Class RunTargetsTests
                     Assert.Equal("User  . . . . . . FOXUSER", .VariableValue("Line"))
 
                     ' Diagnostics > Emulators lists the session.
-                    .Harness.Invoke("tbrDiag_MenuItemClicked", "mnuTechnology_Emulators_ViewEmulators", "", False)
+                    .Harness.ClickDiag("mnuTechnology_Emulators_ViewEmulators")
                     Using frmView As FOXControls.frmDiag_View = .Member(Of FOXControls.frmDiag_View)("mobjViewEmulatorsForm")
                         FoxtrotHarness.Pump(200)
                         Assert.Equal({"Session A"}, frmView.Rows.Items.Cast(Of Windows.Forms.ListViewItem)().Select(Function(r) r.Text).ToArray())

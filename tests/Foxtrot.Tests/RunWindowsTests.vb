@@ -32,7 +32,7 @@ Public Class RunWindowsTests
 
     ''' <summary>The items a Diagnostics > Technology view lists (Workbooks, PDFs).</summary>
     Private Shared Function DiagnosticsList(ByVal objFixture As BuilderFixture, ByVal strMenuKey As String, ByVal strForm As String) As String()
-        objFixture.Harness.Invoke("tbrDiag_MenuItemClicked", strMenuKey, "", False)
+        objFixture.Harness.ClickDiag(strMenuKey)
         Using frmView As FOXControls.frmDiag_View = objFixture.Member(Of FOXControls.frmDiag_View)(strForm)
             Return frmView.Rows.Items.Cast(Of ListViewItem)().Select(Function(r) r.Text).OrderBy(Function(t) t).ToArray()
         End Using
