@@ -1450,6 +1450,8 @@ Public Enum genmObjectType
   Pkg_TargetAppInfo = 3
   Pkg_MenuItem = 4
   Pkg_Action = 5
+  ' A credential the main window's project keeps (FOXProject.CProject.Credentials).
+  Credential = 6
   ' Other names the parts use for the members above; each reads back as that member.
   genmObjectTypeIntegrationPackage = IntegrationPackage
   IntegrationPkg = IntegrationPackage

@@ -230,7 +230,7 @@ Namespace Global.FOXControls
                     Case FOXEnum.genmViewCenterView.NWC : Call FillObjects(SessionCollection("NWCConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.Slack : Call FillObjects(SessionCollection("SlackConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.SQL : Call FillObjects(SessionCollection("SQLConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
-                    Case FOXEnum.genmViewCenterView.Credentials : Call FillObjects(ProjectCollection("Credentials"), {"Name", "Unlocked"}, {"Credential", "Unlocked"})
+                    Case FOXEnum.genmViewCenterView.Credentials : Call FillCredentials()
                     Case FOXEnum.genmViewCenterView.TipOfTheDay : Call FillObjects(New FTHelp.CTips, {"TipText"}, {"Tip"})
                 End Select
                 grdItems.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
@@ -239,6 +239,7 @@ Namespace Global.FOXControls
                 mblnFilling = False
             End Try
             If menmView = FOXEnum.genmViewCenterView.Data Then Call ShowCurrentRecord()
+            If menmView = FOXEnum.genmViewCenterView.Credentials Then RaiseEvent ApplyCredentialSelectionToContextMenus(CurrentCredential())
         End Sub
 
         Friend Shared Function ViewTitle(ByVal venmView As FOXEnum.genmViewCenterView) As String
@@ -300,6 +301,16 @@ Namespace Global.FOXControls
                 Catch ex As Exception
                 End Try
                 grdItems.Rows.Add(objVariable.Name, frmVariable.TypeName(objVariable.DataType), strValue, objVariable.Description)
+            Next
+        End Sub
+
+        ''' <summary>The credentials: name, user name (of an unlocked one) and the password masked.</summary>
+        Private Sub FillCredentials()
+            Call AddColumns("Credential", "User name", "Password", "Status")
+            If mobjProject Is Nothing Then Exit Sub
+            For Each objCredential As JalriRel.CCredential In Credentials
+                grdItems.Rows.Add(objCredential.Name, If(objCredential.Unlocked, objCredential.UserName, ""),
+                                  If(objCredential.EncryptedPassword = "", "", "********"), If(objCredential.Unlocked, "Unlocked", "Locked"))
             Next
         End Sub
 
@@ -488,7 +499,7 @@ Namespace Global.FOXControls
                         mobjDataEng.MoveTo(intRecord, True, False)
                     End If
                 Case FOXEnum.genmViewCenterView.Credentials
-                    RaiseEvent ApplyCredentialSelectionToContextMenus(Nothing)
+                    RaiseEvent ApplyCredentialSelectionToContextMenus(CurrentCredential())
             End Select
         End Sub
 
@@ -959,16 +970,61 @@ Namespace Global.FOXControls
             Call SwitchView(FOXEnum.genmViewCenterView.Emulators, False)
         End Sub
 
+        ''' <summary>The credentials of the botflow (the main window's project keeps them).</summary>
+        Private ReadOnly Property Credentials As JalriRel.CCredentials
+            Get
+                Return DirectCast(mobjProject, CProject).Credentials
+            End Get
+        End Property
+
+        ''' <summary>The credential of the selected row (Nothing when none).</summary>
+        Private Function CurrentCredential() As JalriRel.CCredential
+            Dim strKey As String = CurrentKey()
+            If mobjProject Is Nothing OrElse strKey = "" OrElse Not Credentials.ItemExists(strKey) Then Return Nothing
+            Return DirectCast(Credentials.ItemByKey(strKey), JalriRel.CCredential)
+        End Function
+
+        Private Function CredentialNames() As List(Of String)
+            Return Credentials.Cast(Of JalriRel.CCredential)().Select(Function(c) c.Name).ToList()
+        End Function
+
+        ''' <summary>Adds a credential (name, user name, password); its password is kept encrypted.</summary>
         Public Sub DoCmd_AddCredential()
-            Call NotHeld("Credentials")
+            If mobjProject Is Nothing Then Exit Sub
+            Using frmAdd As New frmCredential
+                frmAdd.Text = "New credential"
+                frmAdd.SetExistingNames(CredentialNames())
+                If frmAdd.ShowDialog(Me.FindForm()) <> DialogResult.OK Then Exit Sub
+                Dim objCredential As New JalriRel.CCredential With {.Name = frmAdd.CredentialName, .UserName = frmAdd.UserName, .Password = frmAdd.Password}
+                Credentials.Add(objCredential, objCredential.Name)
+                If mobjProject.Dirty IsNot Nothing Then mobjProject.Dirty.Dirty = True
+                Call SwitchView(FOXEnum.genmViewCenterView.Credentials, False)
+                grdItems.ActiveRow = grdItems.GetRowIndexByCellText(objCredential.Name, 1)
+            End Using
         End Sub
 
+        ''' <summary>Locks the selected credential: its user name and password are no longer shown or changed.</summary>
         Public Sub DoCmd_Credential_Lock()
-            Call NotHeld("Credentials")
+            Dim objCredential As JalriRel.CCredential = CurrentCredential()
+            If objCredential Is Nothing OrElse Not objCredential.Unlocked Then Exit Sub
+            objCredential.Unlocked = False
+            If mobjProject.Dirty IsNot Nothing Then mobjProject.Dirty.Dirty = True
+            Call RefreshView()
         End Sub
 
+        ''' <summary>Unlocks the selected credential once the signed-in user's password is given.</summary>
         Public Sub DoCmd_Credential_Unlock()
-            Call NotHeld("Credentials")
+            Dim objCredential As JalriRel.CCredential = CurrentCredential()
+            If objCredential Is Nothing OrElse objCredential.Unlocked OrElse mobjSession Is Nothing Then Exit Sub
+            Dim aryValues() As String = {""}
+            If Not AskFields(Me.FindForm(), "Unlock " & objCredential.Name, {"Your password"}, aryValues) Then Exit Sub
+            If mobjSession.Engine_Encryption Is Nothing OrElse Not mobjSession.Engine_Encryption.VerifyUserPassword(aryValues(0)) Then
+                MsgBox("The password is not correct.", MsgBoxStyle.Exclamation, "Credential")
+                Exit Sub
+            End If
+            objCredential.Unlocked = True
+            If mobjProject.Dirty IsNot Nothing Then mobjProject.Dirty.Dirty = True
+            Call RefreshView()
         End Sub
 
         Public Sub DoCmd_AddButton()
@@ -1123,6 +1179,28 @@ Namespace Global.FOXControls
                     ' The session keeps these, not the botflow.
                     Call EditSessionConnection(strKey)
                     Exit Sub
+                Case FOXEnum.genmViewCenterView.Credentials
+                    Dim objCredential As JalriRel.CCredential = CurrentCredential()
+                    If objCredential Is Nothing Then Exit Sub
+                    Using frmEdit As New frmCredential
+                        frmEdit.SetExistingNames(CredentialNames().Where(Function(n) Not String.Equals(n, strKey, StringComparison.OrdinalIgnoreCase)))
+                        frmEdit.CredentialName = objCredential.Name
+                        frmEdit.Locked = Not objCredential.Unlocked
+                        If objCredential.Unlocked Then
+                            frmEdit.UserName = objCredential.UserName
+                            frmEdit.Password = objCredential.Password
+                        End If
+                        If frmEdit.ShowDialog(Me.FindForm()) <> DialogResult.OK Then Exit Sub
+                        If objCredential.Unlocked Then
+                            objCredential.UserName = frmEdit.UserName
+                            objCredential.Password = frmEdit.Password
+                        End If
+                        If frmEdit.CredentialName <> objCredential.Name Then
+                            Credentials.Remove(objCredential.Name)
+                            objCredential.Name = frmEdit.CredentialName
+                            Credentials.Add(objCredential, objCredential.Name)
+                        End If
+                    End Using
                 Case Else
                     Call NotHeld(ViewTitle(menmView))
                     Exit Sub
@@ -1181,6 +1259,7 @@ Namespace Global.FOXControls
                     SessionConnections(menmView).Remove(strKey)
                     Call RefreshView()
                     Exit Sub
+                Case FOXEnum.genmViewCenterView.Credentials : Credentials.Remove(strKey)
                 Case Else
                     Call NotHeld(ViewTitle(menmView))
                     Exit Sub

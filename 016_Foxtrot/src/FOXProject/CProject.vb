@@ -122,6 +122,7 @@ Namespace Global.FTScriptProject
             mblnIsProjectOpen = True
             mblnIsVirginNew = False
             mstrRemoteProjectID = String.Empty
+            ReadCredentials(FullPath)
             If blnOpenAsCopy Then
                 FullPath = String.Empty
                 mblnIsVirginNew = True
@@ -162,8 +163,9 @@ Namespace Global.FTScriptProject
         ''' Reads a project file into this project. The first fourteen flags are ReadScriptProject's
         ''' (prompt for dirty save, auto save, close open database, reset stack, then what to read:
         ''' task groups, integration package, variables, file templates, lookup lists, emulator,
-        ''' Excel, FTP, PDF connections, actions); blnReadEmailAccounts / blnReadCredentials name
-        ''' parts the project file does not hold yet. venmReadType says who reads it (the default bot
+        ''' Excel, FTP, PDF connections, actions); blnReadCredentials reads the project's
+        ''' credentials, blnReadEmailAccounts names a part the project file does not hold yet.
+        ''' venmReadType says who reads it (the default bot
         ''' project...); blnAddToRecentDocs puts the file on the user's recent list;
         ''' blnResetDirtyFlags leaves it clean.
         ''' </summary>
@@ -188,6 +190,7 @@ Namespace Global.FTScriptProject
             End If
             mblnIsProjectOpen = True
             mblnIsVirginNew = False
+            If blnReadCredentials Then ReadCredentials(strFullPath) Else mobjCredentials.Clear()
             If blnResetRunPosition AndAlso Stack IsNot Nothing Then Stack.ResetToTopOfStartupTask()
             If blnAddToRecentDocs AndAlso CurrentUser IsNot Nothing Then CurrentUser.FTOPrefs.FTO_AddRecentDoc(strFullPath, True)
             If blnResetDirtyFlags AndAlso Dirty IsNot Nothing Then Dirty.Dirty = False
@@ -319,6 +322,71 @@ Namespace Global.FTScriptProject
             Catch
             End Try
             RaiseEvent AfterSaveProject()
+        End Sub
+#End Region
+
+#Region "Credentials in the project file"
+        ' Each credential is an object of the project file (genmObjectType.Credential) whose
+        ' properties hold its name, user name, encrypted password and whether it is unlocked.
+        Private Const mstrCREDENTIAL_NAME As String = "CREDENTIAL_NAME"
+        Private Const mstrCREDENTIAL_USERNAME As String = "CREDENTIAL_USERNAME"
+        Private Const mstrCREDENTIAL_PASSWORD As String = "CREDENTIAL_PASSWORD"
+        Private Const mstrCREDENTIAL_UNLOCKED As String = "CREDENTIAL_UNLOCKED"
+
+        Private Sub ReadCredentials(ByVal strFullPath As String)
+            mobjCredentials.Clear()
+            Dim objHelper As New JalriRel.CGeneric_AccessDatabase
+            Dim objDb As DAO.Database = objHelper.OpenAccessDatabase(strFullPath, False, False, "", True)
+            If objDb Is Nothing Then Exit Sub
+            Try
+                Dim rsObjects As DAO.Recordset = objDb.OpenRecordset("SELECT GUID FROM Objects WHERE OBJECT_TYPE = " & CInt(genmObjectType.Credential), DAO.RecordsetTypeEnum.dbOpenDynaset)
+                Do While Not rsObjects.EOF
+                    Dim strGUID As String = CStr(rsObjects.Fields("GUID").Value)
+                    Dim objCredential As New JalriRel.CCredential With {
+                        .Name = CStr(objHelper.ReadObjectProperty(objDb, strGUID, genmObject_Property_Table.Str, mstrCREDENTIAL_NAME, "")),
+                        .UserName = CStr(objHelper.ReadObjectProperty(objDb, strGUID, genmObject_Property_Table.Str, mstrCREDENTIAL_USERNAME, "")),
+                        .EncryptedPassword = CStr(objHelper.ReadObjectProperty(objDb, strGUID, genmObject_Property_Table.Str, mstrCREDENTIAL_PASSWORD, "")),
+                        .Unlocked = CBool(objHelper.ReadObjectProperty(objDb, strGUID, genmObject_Property_Table.Bln, mstrCREDENTIAL_UNLOCKED, True))}
+                    mobjCredentials.Add(objCredential, objCredential.Name)
+                    rsObjects.MoveNext()
+                Loop
+                rsObjects.Close()
+            Catch ex As Exception
+                If Diagnostics IsNot Nothing AndAlso Diagnostics.IsTraceOn Then Diagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), Err.Number, ex.Message)
+            Finally
+                objDb.Close()
+            End Try
+        End Sub
+
+        ''' <summary>Every write of the project file (Save, Save As, the save on closing) writes the credentials into it.</summary>
+        Private Sub CProject_LogHistory(venmHistoryEventID As genmHistoryEventID, strDescriptionParam1 As String, strDescriptionParam2 As String, strDescriptionParam3 As String,
+                                        strDetail1Param1 As String, strDetail1Param2 As String, strDetail1Param3 As String, strDetail2Param1 As String,
+                                        strDetail2Param2 As String, strDetail2Param3 As String, blnVerifyFile As Boolean, strAlternatePath As String) Handles MyBase.LogHistory
+            If venmHistoryEventID <> genmHistoryEventID.hievScriptProjectSave OrElse mobjCredentials.Count = 0 Then Exit Sub
+            Dim objHelper As New JalriRel.CGeneric_AccessDatabase
+            Dim objDb As DAO.Database = objHelper.OpenAccessDatabase(strDetail1Param1, False, False, "", True)
+            If objDb Is Nothing Then Exit Sub
+            Try
+                Dim rsObjects As DAO.Recordset = objDb.OpenRecordset("Objects", DAO.RecordsetTypeEnum.dbOpenDynaset)
+                Dim rsStr As DAO.Recordset = objDb.OpenRecordset("Object_Property_Str", DAO.RecordsetTypeEnum.dbOpenDynaset)
+                Dim rsBln As DAO.Recordset = objDb.OpenRecordset("Object_Property_Bln", DAO.RecordsetTypeEnum.dbOpenDynaset)
+                For Each objCredential As JalriRel.CCredential In mobjCredentials
+                    Dim strGUID As String = System.Guid.NewGuid().ToString("B").ToUpper()
+                    rsObjects.AddNew()
+                    rsObjects.Fields("OBJECT_TYPE").Value = genmObjectType.Credential
+                    rsObjects.Fields("GUID").Value = strGUID
+                    rsObjects.Update()
+                    objHelper.WriteObjProperty(rsStr, strGUID, mstrCREDENTIAL_NAME, objCredential.Name)
+                    objHelper.WriteObjProperty(rsStr, strGUID, mstrCREDENTIAL_USERNAME, objCredential.UserName)
+                    objHelper.WriteObjProperty(rsStr, strGUID, mstrCREDENTIAL_PASSWORD, objCredential.EncryptedPassword)
+                    objHelper.WriteObjProperty(rsBln, strGUID, mstrCREDENTIAL_UNLOCKED, objCredential.Unlocked)
+                Next
+                rsObjects.Close() : rsStr.Close() : rsBln.Close()
+            Catch ex As Exception
+                If Diagnostics IsNot Nothing AndAlso Diagnostics.IsTraceOn Then Diagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), Err.Number, ex.Message)
+            Finally
+                objDb.Close()
+            End Try
         End Sub
 #End Region
 
