@@ -82,12 +82,14 @@ Public Class CredentialsTests
                 Assert.False(.Harness.ToolbarItem("mnuPopupCredentialsLock").Available)
                 Assert.True(.Harness.ToolbarItem("mnuPopupCredentialsUnlock").Available)
 
-                .Session.Project.FullPath = strPath
-                Assert.Empty(.Harness.Click("mnuProjectSave"))
-                Assert.Empty(.Harness.Click("mnuProjectNewProject"))
+                Using objDialog As Timer = FoxtrotHarness.WhenFileDialogShown(strPath)
+                    Assert.Empty(.Harness.Click("mnuProjectSaveAs"))
+                End Using
+                Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
                 Assert.Equal(0, .Session.Project.Credentials.Count)
-
-                Assert.True(.Session.Project.OpenProject(IntPtr.Zero, strPath))
+                Using objDialog As Timer = FoxtrotHarness.WhenFileDialogShown(strPath)
+                    Assert.Empty(.Harness.Click("mnuProjectOpenProject"))
+                End Using
                 ShowCredentials(objFixture)
                 Assert.Equal({"Bank", "Mail"}, .Session.Project.Credentials.Cast(Of JalriRel.CCredential)().Select(Function(c) c.Name))
                 Assert.Equal("Locked", Cell(objFixture, 0, 3))
