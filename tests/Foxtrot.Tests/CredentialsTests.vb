@@ -8,7 +8,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The botflow's credentials through the items view's own right-click menu (Add, Edit, Lock,
-''' Unlock, Delete), saved with the botflow and reopened.
+''' Unlock, Delete), saved with the botflow, reopened and listed by Reports > Credentials.
 ''' </summary>
 Public Class CredentialsTests
 
@@ -59,7 +59,7 @@ Public Class CredentialsTests
     End Function
 
     <Fact>
-    Public Sub TwoCredentialsAddedOneLocked_AreSavedWithTheBotflowAndReopened()
+    Public Sub TwoCredentialsAddedOneLocked_AreSavedWithTheBotflowReopenedAndReported()
         Dim strFolder As String = BuilderFixture.TempFolder()
         Dim strPath As String = Path.Combine(strFolder, "Signin.fsp")
         Using objFixture As New BuilderFixture
@@ -94,6 +94,17 @@ Public Class CredentialsTests
                 Assert.Equal({"Bank", "Mail"}, .Session.Project.Credentials.Cast(Of JalriRel.CCredential)().Select(Function(c) c.Name))
                 Assert.Equal("Locked", Cell(objFixture, 0, 3))
                 Assert.Equal({"clerk", "Letters#2"}, {.Session.Project.Credentials(2).UserName, .Session.Project.Credentials(2).Password})
+
+                ' Reports > Credentials lists them.
+                Dim strReport As String = Nothing
+                Using WindowTests.WhenTitled("Credential Report", Sub(f)
+                                                                       strReport = FoxtrotHarness.AllText(f)
+                                                                       f.Close()
+                                                                   End Sub)
+                    .Harness.Click("mnuReportsPasswords")
+                End Using
+                Assert.Contains("Bank (locked)", strReport)
+                Assert.Contains("Mail (unlocked)", strReport)
             End With
         End Using
         Directory.Delete(strFolder, True)

@@ -20,7 +20,7 @@ Public Class WindowTests
     End Sub
 
     ''' <summary>Runs objAction on the first shown form titled strTitle while a modal loop runs (a common dialog, a report).</summary>
-    Private Shared Function WhenTitled(ByVal strTitle As String, ByVal objAction As Action(Of Form)) As Timer
+    Friend Shared Function WhenTitled(ByVal strTitle As String, ByVal objAction As Action(Of Form)) As Timer
         Dim objTimer As New Timer With {.Interval = 100}
         AddHandler objTimer.Tick, Sub(s, e)
                                       Dim objForm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Text = strTitle)
