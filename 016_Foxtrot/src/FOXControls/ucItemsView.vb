@@ -995,7 +995,7 @@ Namespace Global.FOXControls
                 frmAdd.Text = "New credential"
                 frmAdd.SetExistingNames(CredentialNames())
                 If frmAdd.ShowDialog(Me.FindForm()) <> DialogResult.OK Then Exit Sub
-                Dim objCredential As New JalriRel.CCredential With {.Name = frmAdd.CredentialName, .UserName = frmAdd.UserName, .Password = frmAdd.Password}
+                Dim objCredential As New JalriRel.CCredential With {.Name = frmAdd.CredentialName, .UserName = frmAdd.UserName, .Password = frmAdd.Password, .Unlocked = True}
                 Credentials.Add(objCredential, objCredential.Name)
                 If mobjProject.Dirty IsNot Nothing Then mobjProject.Dirty.Dirty = True
                 Call SwitchView(FOXEnum.genmViewCenterView.Credentials, False)

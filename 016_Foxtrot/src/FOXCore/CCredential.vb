@@ -13,7 +13,7 @@ Namespace Global.JalriRel
         Private mstrName As String = String.Empty
         Private mstrUserName As String = String.Empty
         Private mstrEncryptedPassword As String = String.Empty
-        Private mblnUnlocked As Boolean = True
+        Private mblnUnlocked As Boolean
 
         Public Property Name As String
             Get
