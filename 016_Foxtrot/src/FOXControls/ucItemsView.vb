@@ -13,7 +13,7 @@ Namespace Global.FOXControls
     ''' window's menus give for them (add, edit, delete, duplicate; the task flags; records turned
     ''' on and off; go to record; the data filter).
     ''' </summary>
-    Public Class ucItemsView
+    Partial Public Class ucItemsView
         Inherits UserControl
 
         Public Enum menmItemsViewType
@@ -56,7 +56,7 @@ Namespace Global.FOXControls
         Private WithEvents grdItems As ucItemsGrid
         Private ReadOnly lblTitle As Label
         Private WithEvents btnMenu As Button
-        Private ReadOnly mobjEmailPanel As New CEmailPanel
+        Private WithEvents mobjEmailPanel As New CEmailPanel
         Private mobjSession As CSession
         Private WithEvents mobjProject As CScriptProject
         Private WithEvents mobjDataEng As JalriRel.CEngine_Database
@@ -79,6 +79,7 @@ Namespace Global.FOXControls
             Me.Controls.Add(grdItems)
             Me.Controls.Add(lblTitle)
             Me.Controls.Add(btnMenu)
+            Me.Controls.Add(mobjEmailPanel)
             Me.BackColor = Color.White
         End Sub
 
@@ -215,6 +216,7 @@ Namespace Global.FOXControls
                 grdItems.Rows.Clear()
                 grdItems.Columns.Clear()
                 lblTitle.Text = ViewTitle(menmView)
+                mobjEmailPanel.Visible = (menmView = FOXEnum.genmViewCenterView.Emails)
                 Select Case menmView
                     Case FOXEnum.genmViewCenterView.Tasks : Call FillTasks()
                     Case FOXEnum.genmViewCenterView.Variables : Call FillVariables()
@@ -226,7 +228,7 @@ Namespace Global.FOXControls
                     Case FOXEnum.genmViewCenterView.Excel : Call FillObjects(ProjectCollection("ExcelConnections"), {"Letter", "WorkbookName", "Note"}, {"Letter", "Workbook", "Note"})
                     Case FOXEnum.genmViewCenterView.Emulators : Call FillObjects(ProjectCollection("EmulatorConnections"), {"Letter", "ShortName", "Note"}, {"Letter", "Session", "Note"})
                     Case FOXEnum.genmViewCenterView.Buttons : Call FillObjects(ButtonsOf(), {"Caption", "Name"}, {"Button", "Name"})
-                    Case FOXEnum.genmViewCenterView.Emails : Call FillObjects(SessionCollection("EmailAccounts"), {"Letter", "Name"}, {"Letter", "Account"})
+                    Case FOXEnum.genmViewCenterView.Emails : Call FillEmailAccounts()
                     Case FOXEnum.genmViewCenterView.NWC : Call FillObjects(SessionCollection("NWCConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.Slack : Call FillObjects(SessionCollection("SlackConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.SQL : Call FillObjects(SessionCollection("SQLConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
@@ -240,6 +242,7 @@ Namespace Global.FOXControls
             End Try
             If menmView = FOXEnum.genmViewCenterView.Data Then Call ShowCurrentRecord()
             If menmView = FOXEnum.genmViewCenterView.Credentials Then RaiseEvent ApplyCredentialSelectionToContextMenus(CurrentCredential())
+            If menmView = FOXEnum.genmViewCenterView.Emails Then Call ShowEmailMessages()
         End Sub
 
         Friend Shared Function ViewTitle(ByVal venmView As FOXEnum.genmViewCenterView) As String
@@ -500,6 +503,8 @@ Namespace Global.FOXControls
                     End If
                 Case FOXEnum.genmViewCenterView.Credentials
                     RaiseEvent ApplyCredentialSelectionToContextMenus(CurrentCredential())
+                Case FOXEnum.genmViewCenterView.Emails
+                    Call ShowEmailMessages()
             End Select
         End Sub
 
@@ -528,6 +533,10 @@ Namespace Global.FOXControls
                 Exit Sub
             End If
             If e.RowIndex >= 0 Then grdItems.CurrentCell = grdItems.Rows(e.RowIndex).Cells(Math.Max(0, e.ColumnIndex))
+            If menmView = FOXEnum.genmViewCenterView.Emails Then
+                RaiseEvent ShowContextMenuByName(mstrMENUKEY_EMAILACCOUNT, pntScreen)
+                Exit Sub
+            End If
             RaiseEvent ShowContextMenu(pntScreen, menmView)
         End Sub
 
@@ -540,6 +549,7 @@ Namespace Global.FOXControls
             Select Case menmView
                 Case FOXEnum.genmViewCenterView.Data : Call DoCmd_DataEdit()
                 Case FOXEnum.genmViewCenterView.Tasks : Call DoCmd_EditTask()
+                Case FOXEnum.genmViewCenterView.Emails : Call DoCmd_EditEmailAccount("")
                 Case Else : Call DoCmd_Edit()
             End Select
         End Sub
@@ -1031,10 +1041,6 @@ Namespace Global.FOXControls
             Call NotHeld("Buttons")
         End Sub
 
-        Public Sub DoCmd_AddEmail()
-            Call NotHeld("Email accounts")
-        End Sub
-
         Public Sub DoCmd_AddNWCConnection()
             Call AddSessionConnection(FOXEnum.genmViewCenterView.NWC, New FOXTechNWC.CNWCConnection)
         End Sub
@@ -1105,34 +1111,6 @@ Namespace Global.FOXControls
             For intIndex As Integer = 0 To aryProperties.Length - 1
                 CallByName(objItem, aryProperties(intIndex), CallType.Let, aryValues(intIndex))
             Next
-        End Sub
-
-        Public Sub DoCmd_EditEmailAccount(ByVal strLetter As String)
-            Call NotHeld("Email accounts")
-        End Sub
-
-        Public Sub DoCmd_DeleteEmailAccount(ByVal strLetter As String, ByVal blnSilent As Boolean)
-            Call NotHeld("Email accounts")
-        End Sub
-
-        Public Sub DoCmd_ShowEmailAccountDetails()
-            Call NotHeld("Email accounts")
-        End Sub
-
-        Public Sub DoCmd_ShowEmailMessageDetails()
-            Call NotHeld("Email messages")
-        End Sub
-
-        Public Sub DoCmd_MarkSelectedEmailMessages(ByVal blnRead As Boolean)
-            Call NotHeld("Email messages")
-        End Sub
-
-        Public Sub DoCmd_DeleteSelectedEmailMessages(ByVal blnPermanently As Boolean)
-            Call NotHeld("Email messages")
-        End Sub
-
-        Public Sub DoCmd_DisableSelectedEmailMessages(ByVal blnDisable As Boolean)
-            Call NotHeld("Email messages")
         End Sub
 
         ''' <summary>A kind of item this program holds no model for: said so, nothing changes.</summary>
@@ -1302,11 +1280,6 @@ Namespace Global.FOXControls
         End Function
 #End Region
 
-    End Class
-
-    ''' <summary>The email part of the items view: the account it shows.</summary>
-    Public Class CEmailPanel
-        Public Property EmailAccountToDisplay As FOXTechEmail.CEmailAccount
     End Class
 
 End Namespace

@@ -195,8 +195,11 @@ Namespace Global.FOXSession
             Dim venmFormat As FOXEnum.genmEmailActionFormat = If(CInt(Val(PropText(objAction, "FORMAT"))) = FOXEnum.genmEmailActionFormat.HTML,
                                                                  FOXEnum.genmEmailActionFormat.HTML, FOXEnum.genmEmailActionFormat.Text)
 
-            If Not objMessage.InitializeEmail(EmailSetting("EMAILSMTPSERVERNAME"), EmailSetting("EMAILUSERNAME"), EmailSetting("EMAILPASSWORD"),
-                                              CInt(Val(EmailSetting("EMAILPORT"))), Val(EmailSetting("EMAILENABLESSL")) <> 0,
+            ' The email account whose sender the action names sends it; else the botflow's server does.
+            Dim objAccount As FOXTechEmail.CEmailAccount = mobjSession.EmailAccounts.ItemByLetter("", aryValues(0))
+            Dim arySmtp() As String = If(objAccount Is Nothing, Array.ConvertAll({"EMAILSMTPSERVERNAME", "EMAILUSERNAME", "EMAILPASSWORD", "EMAILPORT", "EMAILENABLESSL"}, AddressOf EmailSetting),
+                                         {objAccount.SmtpServer, objAccount.UserName, objAccount.Password, CStr(objAccount.SmtpPort), "0"})
+            If Not objMessage.InitializeEmail(arySmtp(0), arySmtp(1), arySmtp(2), CInt(Val(arySmtp(3))), Val(arySmtp(4)) <> 0,
                                               aryValues(0), aryValues(1), aryValues(2), aryValues(3), aryValues(4), aryValues(5),
                                               venmPriority, aryValues(6), aryValues(7), venmFormat, strError) Then Return False
             For Each strPath As String In aryValues(8).Split("|"c)
