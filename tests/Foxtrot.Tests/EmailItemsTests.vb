@@ -12,10 +12,7 @@ Imports Xunit
 Public Class EmailItemsTests
 
     Private Shared Sub ShowEmailView(ByVal objFixture As BuilderFixture)
-        Dim objList As ListBox = DirectCast(objFixture.Member(Of Control)("ucProjectBar1").Controls.Find("lstViews", True)(0), ListBox)
-        objList.SelectedItem = genmViewCenterView.Emails
-        FoxtrotHarness.Pump(100)
-        Assert.Equal(genmViewCenterView.Emails, objFixture.ItemsView.CurrentView)
+        objFixture.SelectView(genmViewCenterView.Emails)
         objFixture.ItemsView.Focus()
     End Sub
 
