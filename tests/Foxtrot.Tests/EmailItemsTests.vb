@@ -117,37 +117,40 @@ Public Class EmailItemsTests
                 ShowEmailView(objFixture)
                 AddAccount(objFixture, "Inbox", ImapServer.User, "", "25", objImap.Host, CStr(objImap.Port), ImapServer.User, ImapServer.Password)
                 SelectRow(.ItemsView.Grid, 1)
-                Dim objMessages As DataGridView = .ItemsView.EmailPanel
+                Dim objMessages As FOXControls.ucItemsGrid = .ItemsView.EmailPanel
                 Assert.True(objMessages.Visible)
-                Assert.Equal({"First", "Second"}, objMessages.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(2).Value)))
-                Assert.Equal({"Unread", "Unread"}, objMessages.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(4).Value)))
+                ' The server's order is its own: the messages are found by their subject.
+                Dim StatusOf As Func(Of String, String) = Function(strSubject) CStr(objMessages.Rows(objMessages.GetRowIndexByCellText(strSubject, 3) - 1).Cells(4).Value)
+                Dim SelectMessage As Action(Of String) = Sub(strSubject) SelectRow(objMessages, objMessages.GetRowIndexByCellText(strSubject, 3))
+                Assert.Equal(2, objMessages.Rows.Count)
+                Assert.Equal({"Unread", "Unread"}, {StatusOf("First"), StatusOf("Second")})
 
-                SelectRow(.ItemsView.EmailPanel, 1)
+                SelectMessage("First")
                 Assert.Empty(.Harness.Click("mnuPopupEmailMessageMarkRead"))
-                SelectRow(.ItemsView.EmailPanel, 2)
+                SelectMessage("Second")
                 Assert.Empty(.Harness.Click("mnuPopupEmailMessageDelete"))
                 ' The server lists both: one read, one deleted.
-                Assert.Equal({"Read", "Unread, deleted"}, objMessages.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(4).Value)))
+                Assert.Equal({"Read", "Unread, deleted"}, {StatusOf("First"), StatusOf("Second")})
                 Assert.Equal("S", objImap.Flags()("First"))
                 Assert.Equal("T", objImap.Flags()("Second"))
 
                 ' Disable toggles with the menu item's check.
-                SelectRow(.ItemsView.EmailPanel, 1)
+                SelectMessage("First")
                 Assert.Empty(.Harness.Click("mnuPopupEmailMessageDisable"))
-                Assert.Equal("Read, disabled", objMessages.Rows(0).Cells(4).Value)
+                Assert.Equal("Read, disabled", StatusOf("First"))
                 Assert.True(DirectCast(.Harness.ToolbarItem("mnuPopupEmailMessageDisable"), ToolStripMenuItem).Checked)
-                SelectRow(.ItemsView.EmailPanel, 1)
+                SelectMessage("First")
                 Assert.Empty(.Harness.Click("mnuPopupEmailMessageDisable"))
-                Assert.Equal("Read", objMessages.Rows(0).Cells(4).Value)
+                Assert.Equal("Read", StatusOf("First"))
 
                 .Session.Diag.DiagToolsMode = genmDiagToolsMode.AdminAdvanced
-                SelectRow(.ItemsView.EmailPanel, 1)
+                SelectMessage("First")
                 Dim strDetails As String = ShownText(objFixture, "mnuPopupEmailMessageDetails")
                 Assert.Contains("Subject: First", strDetails)
                 Assert.Contains("Hello one", strDetails)
 
                 ' Deleted for good, the message leaves the server.
-                SelectRow(.ItemsView.EmailPanel, 2)
+                SelectMessage("Second")
                 Assert.Empty(.Harness.Click("mnuHotkeysPermanentlyDeleteEmailMessage"))
                 Assert.Equal({"First"}, objMessages.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(2).Value)))
                 Assert.Equal({"First"}, objImap.Flags().Keys)
