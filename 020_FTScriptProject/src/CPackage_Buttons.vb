@@ -167,7 +167,7 @@ Failed:
 
     ''' <summary>
     ''' The key is built from the count before the add. For example, with 2 buttons already stored,
-    ''' the new one gets "BUTTON3". Passing True for blnUpdateDirtyFlag requires Dirty to have been
+    ''' the new one gets "BUTTON3", or the next number a button still holds none of (after a delete). Passing True for blnUpdateDirtyFlag requires Dirty to have been
     ''' set first.
     ''' </summary>
     Public Function AddButton(ByRef objPackageButton As CPackage_Button,
@@ -178,7 +178,11 @@ Failed:
 
         Dim strKey As String
 
-        strKey = "BUTTON" & CStr(Count + 1)
+        Dim intNumber As Integer = Count + 1
+        Do While ItemExists("BUTTON" & CStr(intNumber))
+            intNumber += 1
+        Loop
+        strKey = "BUTTON" & CStr(intNumber)
         ' The button's Diagnostics setter passes this on to its own children.
         objPackageButton.Diagnostics = mobjDiagnostics
         MyBase.Add(objPackageButton, strKey)

@@ -113,4 +113,15 @@ Public Class ProjectFileTests
         End With
     End Sub
 
+    <Fact>
+    Public Sub ButtonAddedAfterAnEarlierOneWasDeleted_IsKept()
+        Dim objButtons As New CPackage_Buttons
+        For Each strText As String In {"One", "Two"}
+            objButtons.AddButton(New CPackage_Button With {.ButtonText = strText})
+        Next
+        objButtons.DeleteItemByIndex(1)
+        objButtons.AddButton(New CPackage_Button With {.ButtonText = "Three"})
+        Assert.Equal({"Two", "Three"}, objButtons.Cast(Of CPackage_Button)().Select(Function(b) b.ButtonText))
+    End Sub
+
 End Class

@@ -227,7 +227,7 @@ Namespace Global.FOXControls
                     Case FOXEnum.genmViewCenterView.PDF : Call FillObjects(ProjectCollection("PdfConnections"), {"Letter", "PdfName", "Note"}, {"Letter", "PDF", "Note"})
                     Case FOXEnum.genmViewCenterView.Excel : Call FillObjects(ProjectCollection("ExcelConnections"), {"Letter", "WorkbookName", "Note"}, {"Letter", "Workbook", "Note"})
                     Case FOXEnum.genmViewCenterView.Emulators : Call FillObjects(ProjectCollection("EmulatorConnections"), {"Letter", "ShortName", "Note"}, {"Letter", "Session", "Note"})
-                    Case FOXEnum.genmViewCenterView.Buttons : Call FillObjects(ButtonsOf(), {"Caption", "Name"}, {"Button", "Name"})
+                    Case FOXEnum.genmViewCenterView.Buttons : Call FillButtons()
                     Case FOXEnum.genmViewCenterView.Emails : Call FillEmailAccounts()
                     Case FOXEnum.genmViewCenterView.NWC : Call FillObjects(SessionCollection("NWCConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.Slack : Call FillObjects(SessionCollection("SlackConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
@@ -432,14 +432,15 @@ Namespace Global.FOXControls
             End Try
         End Function
 
-        Private Function ButtonsOf() As Object
-            If mobjProject Is Nothing OrElse mobjProject.IntegrationPackage Is Nothing Then Return Nothing
-            Try
-                Return CallByName(mobjProject.IntegrationPackage, "Buttons", CallType.Get)
-            Catch ex As Exception
-                Return Nothing
-            End Try
-        End Function
+        ''' <summary>The integration package's buttons: text, the window they go on, their menu items.</summary>
+        Private Sub FillButtons()
+            Call AddColumns("Button", "Window", "Menu items")
+            If mobjProject Is Nothing OrElse mobjProject.IntegrationPackage Is Nothing Then Exit Sub
+            For Each objButton As CPackage_Button In mobjProject.IntegrationPackage.PackageButtons
+                grdItems.Rows.Add(objButton.ButtonText, objButton.TargetAppInfo.Caption,
+                                  String.Join(", ", objButton.MenuItems.Cast(Of CPackage_MenuItem)().Select(Function(m) m.ItemText)))
+            Next
+        End Sub
 
         ''' <summary>Puts the grid's selection on the data source's current record.</summary>
         Private Sub ShowCurrentRecord()
@@ -1037,8 +1038,95 @@ Namespace Global.FOXControls
             Call RefreshView()
         End Sub
 
+        ''' <summary>The button of the selected row (Nothing when none).</summary>
+        Private Function CurrentButton() As CPackage_Button
+            If mobjProject Is Nothing OrElse mobjProject.IntegrationPackage Is Nothing OrElse grdItems.CurrentRow Is Nothing Then Return Nothing
+            Return mobjProject.IntegrationPackage.PackageButtons(grdItems.CurrentRow.Index + 1)
+        End Function
+
+        ''' <summary>Adds a button for Foxtrot Extender to put on a program's window.</summary>
         Public Sub DoCmd_AddButton()
-            Call NotHeld("Buttons")
+            If mobjProject Is Nothing OrElse mobjProject.IntegrationPackage Is Nothing Then Exit Sub
+            Dim objButton As New CPackage_Button With {.ButtonStyle = FOXEnum.genmPackageButtonStyle.BtnStyle_IconAndText}
+            If Not EditButton(objButton) Then Exit Sub
+            mobjProject.IntegrationPackage.PackageButtons.AddButton(objButton)
+            If mobjProject.Dirty IsNot Nothing Then mobjProject.Dirty.Dirty = True
+            Call SwitchView(FOXEnum.genmViewCenterView.Buttons, False)
+        End Sub
+
+        ''' <summary>
+        ''' Asks for a button's text, window, menu item and task; the window chosen gives the target
+        ''' the Extender looks for (its class and its program), the task is run by the button's menu
+        ''' item, or by the button itself when it has no menu. False when cancelled.
+        ''' </summary>
+        Private Function EditButton(ByVal objButton As CPackage_Button) As Boolean
+            Dim dicWindows As New Dictionary(Of String, IntPtr)
+            With mobjSession.FTWin32Helper
+                Dim hwndWindow As IntPtr = .GetWindow(.GetDesktopWindowHandle(), FenreBex.genmGetWindowRelationship.GW_ChildFirst)
+                Do While hwndWindow <> IntPtr.Zero
+                    Dim strCaption As String = .GetWndCaption(hwndWindow)
+                    If .IsWindowVisible(hwndWindow) AndAlso strCaption <> "" AndAlso Not dicWindows.ContainsKey(strCaption) Then dicWindows.Add(strCaption, hwndWindow)
+                    hwndWindow = .GetWindow(hwndWindow, FenreBex.genmGetWindowRelationship.GW_HwndNext)
+                Loop
+            End With
+            Dim lstWindows As New List(Of String)(dicWindows.Keys)
+            If objButton.TargetAppInfo.Caption <> "" AndAlso Not lstWindows.Contains(objButton.TargetAppInfo.Caption) Then lstWindows.Insert(0, objButton.TargetAppInfo.Caption)
+            Dim lstTasks As New List(Of String)
+            For Each objGroup As CTaskGroup In mobjProject.TaskGroups
+                lstTasks.AddRange(objGroup.Tasks.Cast(Of CTask)().Where(Function(t) Not t.Hidden).Select(Function(t) t.TaskName))
+            Next
+            Dim objMenuItem As CPackage_MenuItem = If(objButton.MenuItems.Count > 0, objButton.MenuItems(1), Nothing)
+            Dim colActions As CPackage_Actions = If(objMenuItem Is Nothing, objButton.PackageActions, objMenuItem.PackageActions)
+            Using frmEdit As New frmPackageButton(lstWindows, lstTasks)
+                frmEdit.ButtonText = objButton.ButtonText
+                frmEdit.WindowCaption = objButton.TargetAppInfo.Caption
+                frmEdit.MenuItemText = If(objMenuItem Is Nothing, "", objMenuItem.ItemText)
+                For Each objAction As CPackage_Action In colActions
+                    If objAction.PackageActionType = FOXEnum.genmPackageActionTypes.RunTask Then frmEdit.TaskName = mobjProject.TaskByGUID(CStr(objAction.ExtProp.Value("TASKGUID")))?.TaskName
+                Next
+                If frmEdit.ShowDialog(Me.FindForm()) <> DialogResult.OK Then Return False
+                objButton.ButtonText = frmEdit.ButtonText
+                objButton.ButtonName = frmEdit.ButtonText
+                If dicWindows.ContainsKey(frmEdit.WindowCaption) Then
+                    Dim hwndTarget As IntPtr = dicWindows(frmEdit.WindowCaption)
+                    Dim strFolder As String = "", strFile As String = "", strDescription As String = ""
+                    mobjSession.FTWin32Helper.GetExeInfoFromHwnd(hwndTarget, strFolder, strFile, strDescription)
+                    With objButton.TargetAppInfo
+                        .Caption = frmEdit.WindowCaption
+                        .ClassName = mobjSession.FTWin32Helper.GetWndClassName(hwndTarget)
+                        SetExtProp(.ExtProp, "APPNAME", FOXEnum.genmPropertyDataType.Str, strDescription)
+                        SetExtProp(.ExtProp, "EXEPATH", FOXEnum.genmPropertyDataType.Str, IO.Path.Combine(strFolder, strFile))
+                        SetExtProp(.ExtProp, "USE_CAPTION_VALIDATION", FOXEnum.genmPropertyDataType.Bln, False)
+                        SetExtProp(.ExtProp, "CAPTION_VALIDATION", FOXEnum.genmPropertyDataType.Lng, FOXEnum.genmCaptionValidation.genmCaptionValidationBestMatch)
+                    End With
+                End If
+                If frmEdit.MenuItemText = "" Then
+                    objButton.MenuItems.Clear()
+                    colActions = objButton.PackageActions
+                Else
+                    If objMenuItem Is Nothing Then
+                        objMenuItem = New CPackage_MenuItem With {.MenuItemType = FOXEnum.genmPackageMenuItemType.MenuItemType_MenuItem}
+                        objButton.MenuItems.AddMenuItem(objMenuItem, True)
+                    End If
+                    objMenuItem.ItemText = frmEdit.MenuItemText
+                    colActions = objMenuItem.PackageActions
+                    objButton.PackageActions.Clear()
+                End If
+                objButton.ButtonType = If(objButton.MenuItems.Count > 0, FOXEnum.genmPackageButtonType.MenuButton, FOXEnum.genmPackageButtonType.HotButton)
+                colActions.Clear()
+                If frmEdit.TaskName <> "" Then
+                    Dim objAction As New CPackage_Action With {.PackageActionType = FOXEnum.genmPackageActionTypes.RunTask, .Order = 1}
+                    SetExtProp(objAction.ExtProp, "TASKGUID", FOXEnum.genmPropertyDataType.Str, mobjProject.Task(frmEdit.TaskName).TaskGUID)
+                    SetExtProp(objAction.ExtProp, "SAVESCRIPTPROJECT", FOXEnum.genmPropertyDataType.Str, "0")
+                    colActions.AddPackageAction(objAction)
+                End If
+            End Using
+            Return True
+        End Function
+
+        Private Shared Sub SetExtProp(ByVal objProperties As JalriRel.CProperties, ByVal strName As String, ByVal venmType As FOXEnum.genmPropertyDataType, ByVal objValue As Object)
+            If Not objProperties.PropertyExists(strName) Then objProperties.CreateProperty(strName, venmType, FOXEnum.genmPropertyType.genmPropTypeExternal)
+            objProperties.SetValue(strName, objValue)
         End Sub
 
         Public Sub DoCmd_AddNWCConnection()
@@ -1157,6 +1245,9 @@ Namespace Global.FOXControls
                     ' The session keeps these, not the botflow.
                     Call EditSessionConnection(strKey)
                     Exit Sub
+                Case FOXEnum.genmViewCenterView.Buttons
+                    Dim objButton As CPackage_Button = CurrentButton()
+                    If objButton Is Nothing OrElse Not EditButton(objButton) Then Exit Sub
                 Case FOXEnum.genmViewCenterView.Credentials
                     Dim objCredential As JalriRel.CCredential = CurrentCredential()
                     If objCredential Is Nothing Then Exit Sub
@@ -1238,6 +1329,7 @@ Namespace Global.FOXControls
                     Call RefreshView()
                     Exit Sub
                 Case FOXEnum.genmViewCenterView.Credentials : Credentials.Remove(strKey)
+                Case FOXEnum.genmViewCenterView.Buttons : mobjProject.IntegrationPackage.PackageButtons.DeleteItemByIndex(grdItems.CurrentRow.Index + 1)
                 Case Else
                     Call NotHeld(ViewTitle(menmView))
                     Exit Sub
