@@ -13,19 +13,16 @@ Imports Xunit
 ''' </summary>
 Public Class ButtonsTests
 
-    ''' <summary>A program a user has running: the terminal emulator stand-in, its window "Session A".</summary>
-    Private Shared Function StartEmulator(ByVal strScreens As String) As Process
-        Dim objStart As New ProcessStartInfo(Path.Combine(AppContext.BaseDirectory, "emulator", "WDDspPag.Bin")) With {
-            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
-        objStart.EnvironmentVariables("HLLAPI_SCREENS") = strScreens
-        Dim objEmulator As Process = Process.Start(objStart)
-        Assert.Equal("ready", objEmulator.StandardOutput.ReadLine())
-        Return objEmulator
+    ''' <summary>A program a user has running (another process): Debian's trayer, its window "panel".</summary>
+    Private Shared Function StartProgram() As Process
+        Dim objProgram As Process = Process.Start(New ProcessStartInfo("trayer", "--edge top --align right --widthtype request") With {.UseShellExecute = False})
+        Assert.True(WaitFor(Function() WindowExists("panel"), 10000), "the program's window did not come")
+        Return objProgram
     End Function
 
-    Private Shared Sub StopEmulator(ByVal objEmulator As Process)
-        objEmulator.StandardInput.Close()
-        If Not objEmulator.WaitForExit(5000) Then objEmulator.Kill()
+    Private Shared Sub StopProgram(ByVal objProgram As Process)
+        If Not objProgram.HasExited Then objProgram.Kill()
+        objProgram.WaitForExit(5000)
     End Sub
 
     ''' <summary>Right-click menu Add or Edit: fills the button dialog and presses OK (Cancel when it stays open); the message boxes shown are returned.</summary>
@@ -47,9 +44,8 @@ Public Class ButtonsTests
     <Fact>
     Public Sub ButtonWithAMenuItemMadeInFoxtrot_IsAPanelInFoxtrotExtender()
         Dim strFolder As String = NewTempFolder()
-        Dim strPath As String = Path.Combine(strFolder, "Session.fsp")
-        File.WriteAllText(Path.Combine(strFolder, "A.txt"), "SIGN ON")
-        Dim objEmulator As Process = StartEmulator(strFolder)
+        Dim strPath As String = Path.Combine(strFolder, "Tray.fsp")
+        Dim objProgram As Process = StartProgram()
         Using objFixture As New BuilderFixture
             With objFixture
                 FoxtrotHarness.Pump(300)
@@ -57,12 +53,12 @@ Public Class ButtonsTests
                 DirectCast(objBar.Controls.Find("lstViews", True)(0), ListBox).SelectedItem = genmViewCenterView.Buttons
                 FoxtrotHarness.Pump(100)
 
-                Assert.Equal({"Button"}, FillButton(objFixture, "mnuPopupButtonsAdd", "", "Session A", "", ""))
-                Assert.Empty(FillButton(objFixture, "mnuPopupButtonsAdd", "Ring", "Session A", "", "New Task"))
+                Assert.Equal({"Button"}, FillButton(objFixture, "mnuPopupButtonsAdd", "", "panel", "", ""))
+                Assert.Empty(FillButton(objFixture, "mnuPopupButtonsAdd", "Ring", "panel", "", "New Task"))
                 .ItemsView.Grid.ActiveRow = 1
-                Assert.Empty(FillButton(objFixture, "mnuPopupButtonsEdit", "Sales", "Session A", "Ring up sale", "New Task"))
+                Assert.Empty(FillButton(objFixture, "mnuPopupButtonsEdit", "Sales", "panel", "Ring up sale", "New Task"))
                 Dim objButton As FTScriptProject.CPackage_Button = .Session.Project.IntegrationPackage.PackageButtons(1)
-                Assert.Equal({"Sales", "Session A", "Ring up sale"}, Enumerable.Range(0, 3).Select(Function(i) CStr(.ItemsView.Grid.Rows(0).Cells(i).Value)))
+                Assert.Equal({"Sales", "panel", "Ring up sale"}, Enumerable.Range(0, 3).Select(Function(i) CStr(.ItemsView.Grid.Rows(0).Cells(i).Value)))
                 Assert.Equal(genmPackageButtonType.MenuButton, objButton.ButtonType)
                 Assert.Equal(0, objButton.PackageActions.Count)
 
@@ -83,7 +79,7 @@ Public Class ButtonsTests
                 Assert.Equal(0, .Session.Project.IntegrationPackage.PackageButtons.Count)
             End With
         End Using
-        StopEmulator(objEmulator)
+        StopProgram(objProgram)
 
         ' Foxtrot Extender with the saved botflow: the program started again, its new window gets the panel.
         Using objPrefs As New SavedPrefs("StartWithWindows: 0" & vbCrLf & "ScriptProjectPath: " & strPath & vbCrLf & "ScriptProjectUpdatePath: " & vbCrLf)
@@ -92,10 +88,10 @@ Public Class ButtonsTests
             Try
                 Assert.True(WaitFor(Function() WindowExists(LISTENER_TITLE), 30000), "the listener window did not come")
                 Threading.Thread.Sleep(4000)
-                objEmulator = StartEmulator(strFolder)
+                objProgram = StartProgram()
                 Assert.True(WaitFor(Function() VisibleWindows(PANEL_TITLE).Count = 1, 20000), "no panel came on the button's window")
             Finally
-                StopEmulator(objEmulator)
+                StopProgram(objProgram)
                 If Not objExtender.HasExited Then objExtender.Kill()
                 objExtender.WaitForExit(5000)
             End Try
