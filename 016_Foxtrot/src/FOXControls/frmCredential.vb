@@ -19,22 +19,7 @@ Namespace Global.FOXControls
 
         Public Sub New()
             Dim btnCancel As New Button With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel}
-            Me.Text = "Credential"
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MinimizeBox = False
-            Me.MaximizeBox = False
-            Me.ShowInTaskbar = False
-            Me.ClientSize = New Size(360, 150)
-            Dim intTop As Integer = 12
-            For Each objPair In {Tuple.Create("Name", txtName), Tuple.Create("User name", txtUserName), Tuple.Create("Password", txtPassword)}
-                Dim lblField As New Label With {.Text = objPair.Item1}
-                lblField.SetBounds(10, intTop + 3, 80, 20)
-                objPair.Item2.SetBounds(96, intTop, 250, 22)
-                Me.Controls.Add(lblField)
-                Me.Controls.Add(objPair.Item2)
-                intTop += 32
-            Next
+            frmVariable.LayOutFields(Me, "Credential", New Size(360, 150), {Tuple.Create("Name", CType(txtName, Control)), Tuple.Create("User name", CType(txtUserName, Control)), Tuple.Create("Password", CType(txtPassword, Control))})
             btnOK.SetBounds(190, 114, 75, 25)
             btnCancel.SetBounds(271, 114, 75, 25)
             Me.Controls.Add(btnOK)

@@ -20,23 +20,8 @@ Namespace Global.FOXControls
         ''' <summary>lstWindows: the captions of the windows the button may go on; lstTasks: the botflow's tasks.</summary>
         Public Sub New(ByVal lstWindows As IEnumerable(Of String), ByVal lstTasks As IEnumerable(Of String))
             Dim btnCancel As New Button With {.Name = "btnCancel", .Text = "Cancel", .DialogResult = DialogResult.Cancel}
-            Me.Text = "Button"
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MinimizeBox = False
-            Me.MaximizeBox = False
-            Me.ShowInTaskbar = False
-            Me.ClientSize = New Size(360, 182)
-            Dim intTop As Integer = 12
-            For Each objPair In {Tuple.Create("Text", CType(txtText, Control)), Tuple.Create("Window", CType(cboWindow, Control)),
-                                 Tuple.Create("Menu item", CType(txtMenuItem, Control)), Tuple.Create("Runs task", CType(cboTask, Control))}
-                Dim lblField As New Label With {.Text = objPair.Item1}
-                lblField.SetBounds(10, intTop + 3, 80, 20)
-                objPair.Item2.SetBounds(96, intTop, 250, 22)
-                Me.Controls.Add(lblField)
-                Me.Controls.Add(objPair.Item2)
-                intTop += 32
-            Next
+            frmVariable.LayOutFields(Me, "Button", New Size(360, 182), {Tuple.Create("Text", CType(txtText, Control)), Tuple.Create("Window", CType(cboWindow, Control)),
+                                                                             Tuple.Create("Menu item", CType(txtMenuItem, Control)), Tuple.Create("Runs task", CType(cboTask, Control))})
             cboWindow.Items.AddRange(lstWindows.Cast(Of Object)().ToArray())
             cboTask.Items.Add("")
             cboTask.Items.AddRange(lstTasks.Cast(Of Object)().ToArray())

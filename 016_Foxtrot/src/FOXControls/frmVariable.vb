@@ -21,25 +21,30 @@ Namespace Global.FOXControls
             FOXEnum.genmVariableDataType.Str, FOXEnum.genmVariableDataType.Lng, FOXEnum.genmVariableDataType.Dbl,
             FOXEnum.genmVariableDataType.Dat, FOXEnum.genmVariableDataType.Bln}
 
-        Public Sub New()
-            Dim btnCancel As New Button
-            Me.Text = "Variable"
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.MinimizeBox = False
-            Me.MaximizeBox = False
-            Me.ShowInTaskbar = False
-            Me.ClientSize = New Size(360, 190)
+        ''' <summary>The field dialogs' layout (variable, credential, button): a fixed dialog titled strTitle, each field under the last with its label beside it.</summary>
+        Friend Shared Sub LayOutFields(ByVal frmDialog As Form, ByVal strTitle As String, ByVal objSize As Size, ByVal aryFields() As Tuple(Of String, Control))
+            frmDialog.Text = strTitle
+            frmDialog.FormBorderStyle = FormBorderStyle.FixedDialog
+            frmDialog.StartPosition = FormStartPosition.CenterParent
+            frmDialog.MinimizeBox = False
+            frmDialog.MaximizeBox = False
+            frmDialog.ShowInTaskbar = False
+            frmDialog.ClientSize = objSize
             Dim intTop As Integer = 12
-            For Each objPair In {Tuple.Create("Name", CType(txtName, Control)), Tuple.Create("Kind", CType(cboType, Control)),
-                                 Tuple.Create("Value", CType(txtValue, Control)), Tuple.Create("Description", CType(txtDescription, Control))}
+            For Each objPair In aryFields
                 Dim lblField As New Label With {.Text = objPair.Item1}
                 lblField.SetBounds(10, intTop + 3, 80, 20)
                 objPair.Item2.SetBounds(96, intTop, 250, 22)
-                Me.Controls.Add(lblField)
-                Me.Controls.Add(objPair.Item2)
+                frmDialog.Controls.Add(lblField)
+                frmDialog.Controls.Add(objPair.Item2)
                 intTop += 32
             Next
+        End Sub
+
+        Public Sub New()
+            Dim btnCancel As New Button
+            LayOutFields(Me, "Variable", New Size(360, 190), {Tuple.Create("Name", CType(txtName, Control)), Tuple.Create("Kind", CType(cboType, Control)),
+                                                                                 Tuple.Create("Value", CType(txtValue, Control)), Tuple.Create("Description", CType(txtDescription, Control))})
             txtName.Name = "txtName"
             cboType.Name = "cboType"
             cboType.DropDownStyle = ComboBoxStyle.DropDownList
