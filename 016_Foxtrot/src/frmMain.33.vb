@@ -444,8 +444,8 @@ ErrHandler:
 
         objFileFolderPromptDialog = New frmFileFolderPromptDialog()
         ' The FILEFOLDERPROMPT_HIDECANCEL extended property controls the window's close button.
-        ' When it is True, the close button is disabled.
-        blnEnableCancelButton = Not CBool(objAction.ExtProp.Value("FILEFOLDERPROMPT_HIDECANCEL"))
+        ' When it is True, the close button is disabled; a prompt that never set it keeps the button.
+        blnEnableCancelButton = Not (objAction.ExtProp.PropertyExists("FILEFOLDERPROMPT_HIDECANCEL") AndAlso CBool(objAction.ExtProp.Value("FILEFOLDERPROMPT_HIDECANCEL")))
 
 
         With objFileFolderPromptDialog

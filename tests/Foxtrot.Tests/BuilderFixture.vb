@@ -101,11 +101,14 @@ Public Class BuilderFixture
         Assert.True(TaskEditor.InsertActions(aryActions))
     End Sub
 
-    ''' <summary>Adds an action of a kind as the builder bar does (its list's double-click), captioned in the action's dialog.</summary>
-    Public Sub AddAction(ByVal venmType As genmAction, ByVal strCaption As String)
+    ''' <summary>Adds an action of a kind as the builder bar does (its list's double-click), captioned in the action's dialog, the properties given as name/value pairs typed into its rows.</summary>
+    Public Sub AddAction(ByVal venmType As genmAction, ByVal strCaption As String, ByVal ParamArray aryProperties() As String)
         Using objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
                 Sub(f)
                     DialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", strCaption)
+                    For intIndex As Integer = 0 To aryProperties.Length - 2 Step 2
+                        DirectCast(f.Controls.Find("grdProperties", True)(0), DataGridView).Rows.Add(aryProperties(intIndex), aryProperties(intIndex + 1))
+                    Next
                     DialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
                 End Sub)
             Assert.True(Member(Of FOXControls.ucBuilderBar)("ucBuilderBar1").AddAction(venmType))

@@ -51,24 +51,43 @@ Public Class RunFeedbackTests
 
     <Fact>
     Public Sub ShowMessageAndPrompt_ShowTheirTexts()
+        Dim strFile As String = Path.Combine(BuilderFixture.TempFolder(), "picked.txt")
+        File.WriteAllText(strFile, "")
         Using objFixture As New BuilderFixture
             With objFixture
                 .AddVariable("Name", "Ada")
-                Add(objFixture, genmAction.actShowMessage, "TITLE", "Hello [%Name]", "MESSAGE", "Done")
+                ' A variable the botflow does not hold ends the message with the token engine's message (the title is translated after it).
+                .AddAction(genmAction.actShowMessage, "Greet", "TITLE", "Hello [%Name]", "MESSAGE", "before [%NoSuchVar] after")
+                Using New DialogDriver(Of FOXControls.frmPrompt)()
+                    PlayFails(objFixture, "NoSuchVar")
+                End Using
+                .MainTask.Action(1).ExtProp.SetValue("MESSAGE", "Done")
                 Add(objFixture, genmAction.actShowPrompt, "PROMPTTITLE", "Who, [%Name]?", "PROMPTMESSAGE", "Your name", "PROMPTSENDINPUTTO", "Answer")
+                .AddAction(genmAction.actQuestion, "Ask", "QUESTION", "{\rtf1 Which city?}", "ANSWERS", "Oslo, Paris", "DEFAULTANSWER", "Oslo", "CANCELANSWER", "Oslo", "SAVEANSWERTO", "City")
+                .AddAction(genmAction.actFilePrompt, "Pick", "FILEFOLDERPROMPT_SAVEPATHTO", "Picked")
                 Dim strPromptTitle As String = ""
+                Dim strErrors As String
                 Using objDriver As New DialogDriver(Of FOXControls.frmPrompt)(
                         Sub(f)
                             strPromptTitle = f.Text
                             DialogDriver(Of FOXControls.frmPrompt).SetText(f, "txtInput", "Grace")
                             DialogDriver(Of FOXControls.frmPrompt).Click(f, "btnOK")
+                        End Sub),
+                      tmrQuestion As Timer = FoxtrotHarness.WhenShown(Of FTTarget.frmPrompt_QuestionAction)(Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Paris").PerformClick()),
+                      tmrFilePrompt As Timer = FoxtrotHarness.WhenShown(Of FOXControls.frmFileFolderPromptDialog)(
+                        Sub(f)
+                            DialogDriver(Of FOXControls.frmFileFolderPromptDialog).SetText(f, "txtPath", strFile)
+                            DialogDriver(Of FOXControls.frmFileFolderPromptDialog).Click(f, "btnOK")
                         End Sub)
-                    objFixture.Play()
+                    strErrors = WindowTests.ErrorLines(AddressOf objFixture.Play)
                     Assert.Equal({"Hello Ada"}, objDriver.MessageCaptions)
                 End Using
                 Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal("Who, Ada?", strPromptTitle)
                 Assert.Equal("Grace", .VariableValue("Answer"))
+                Assert.Equal("Paris", .VariableValue("City"))
+                Assert.Equal(strFile, .VariableValue("Picked"))
+                Assert.DoesNotContain("Error", strErrors)
             End With
         End Using
     End Sub
@@ -89,7 +108,7 @@ Public Class RunFeedbackTests
                     "SUBJECT", "Total [%Total]", "MESSAGE", "See attached.", "ATTACHMENTS", strAttachment)
                 Add(objFixture, genmAction.actTextMessage, "PHONECARRIER", CStr(CInt(genmPhoneCarrier.Other)), "PHONENUMBER", "pager@example.test", "MESSAGE", "Total [%Total]")
                 Add(objFixture, genmAction.actMuteUnmute, "TYPE", CStr(CInt(genmMuteUnmuteType.Mute)))
-                Add(objFixture, genmAction.actPlaySound, "SOUND", CStr(CInt(genmSounds.Success)), "AUTOUNMUTE", "True")
+                .AddAction(genmAction.actPlaySound, "Ring", "SOUND", "Success", "AUTOUNMUTE", "True")
                 Add(objFixture, genmAction.actSpeak, "TEXTTOSPEAK", "Total is [%Total]")
                 Add(objFixture, genmAction.actBox, "BOXCOLOR", CStr(CInt(genmBoxColor.genmBoxColor_GREEN)), "BOXDISPLAYTIME", "200",
                     "BOXDISPLAYTIMETYPE", CStr(CInt(genmBoxDisplayTimeType.BOXDISPLAYTIMETYPE_MILLISECONDS)))

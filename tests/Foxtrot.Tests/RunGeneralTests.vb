@@ -73,7 +73,7 @@ Public Class RunGeneralTests
 
                 Append(objFixture, genmAction.actOpenData, "SOURCEPATH", strData, "TABLENAME", "People")
                 Append(objFixture, genmAction.actGoToRecord, "RECORD", CInt(genmGoToRecRecord.SpecificRec), "SPECIFICRECORD", "2")
-                Append(objFixture, genmAction.actSetField, "FIELD", "Name", "VALUE", "Bea")
+                Dim intSetField As Integer = Append(objFixture, genmAction.actSetField, "FIELD", "Name", "VALUE", "Bea")
                 Append(objFixture, genmAction.actMarkRecord, "TARGETRECORD", CInt(genmTargetRecord.CurrentRecord))
                 Append(objFixture, genmAction.actCreateVariable, "VARIABLENAME", "Copy", "VARIABLEVALUE", "[!Name]")
                 Append(objFixture, genmAction.actWriteDataFile, "TEMPLATENAMES", "Visits")
@@ -101,6 +101,11 @@ Public Class RunGeneralTests
                 Assert.False(.Session.Project.Variables.VariableExists("Gone"))
                 Assert.Equal("""Bea"",""Bea""", File.ReadAllText(strLog).Trim)
 
+                ' A field the data file does not have, and a record action with no data file open, end with their messages.
+                .MainTask.Action(intSetField).ExtProp.SetValue("FIELD", "Nope")
+                PlayEndsWithError(objFixture, "Nope")
+                InsertAfter(objFixture, 1, genmAction.actCloseData)
+                PlayEndsWithError(objFixture, "No data file is open.")
                 .MainTask.Action(1).ExtProp.SetValue("SOURCEPATH", Path.Combine(strFolder, "nowhere.mdb"))
                 PlayEndsWithError(objFixture, "The data file could not be found")
             End With

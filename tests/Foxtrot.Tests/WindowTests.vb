@@ -56,7 +56,7 @@ Public Class WindowTests
     End Function
 
     ''' <summary>Runs objAction with the program's error lines (modDiag.MyPrintErr) caught; returns them.</summary>
-    Private Shared Function ErrorLines(ByVal objAction As Action) As String
+    Friend Shared Function ErrorLines(ByVal objAction As Action) As String
         Dim objErrors As New StringWriter
         Dim objOldError As TextWriter = Console.Error
         Console.SetError(objErrors)

@@ -49,8 +49,9 @@ Namespace Global.FOXSession
 
                 Case FOXEnum.genmAction.actPlaySound
                     If PropFlag(objAction, "AUTOUNMUTE") AndAlso SoundDevice.CSoundDevice.Muted Then SoundDevice.CSoundDevice.SetMute(False)
-                    ' The sound's name as the action's description gives it ("Sound:  <name>").
-                    SoundDevice.CSoundDevice.PlaySound(objAction.GetDetailLineCaption(1).Substring("Sound:  ".Length))
+                    ' The sound the action's SOUND holds (its number or its name), played by its name.
+                    Dim venmSound As FOXEnum.genmSounds = CType([Enum].Parse(GetType(FOXEnum.genmSounds), PropText(objAction, "SOUND"), True), FOXEnum.genmSounds)
+                    SoundDevice.CSoundDevice.PlaySound([Enum].GetNames(GetType(FOXEnum.genmSounds)).First(Function(strName) Not strName.Contains("_") AndAlso [Enum].Parse(GetType(FOXEnum.genmSounds), strName).Equals(venmSound)))
                     Return True
 
                 Case FOXEnum.genmAction.actMuteUnmute

@@ -561,7 +561,7 @@ Namespace Global.FOXSession
                     blnOk = False
                     strError = ex.Message
                 End Try
-                If blnOk AndAlso mobjRunSettings.Error_Action.ErrorOccurred Then
+                If (blnOk OrElse strError = "") AndAlso mobjRunSettings.Error_Action.ErrorOccurred Then
                     blnOk = False
                     strError = ActionErrorText()
                 End If
@@ -696,7 +696,9 @@ Namespace Global.FOXSession
                 Case FOXEnum.genmAction.actQuestion
                     Dim strAnswer As String = String.Empty
                     If objTarget Is Nothing Then Return NoExecutor(objAction, strError)
-                    Return objTarget.Target_Prompts.Execute_Question(objAction, strAnswer, strError)
+                    If Not objTarget.Target_Prompts.Execute_Question(objAction, strAnswer, strError) Then Return False
+                    Call StoreIn(PropText(objAction, "SAVEANSWERTO"), strAnswer)
+                    Return True
             End Select
 
             ' ---- The other groups, each in a file of its own (CRun.<group>.vb): Nothing when the kind is not theirs ----
@@ -943,7 +945,7 @@ Namespace Global.FOXSession
             Dim strSelection As String = String.Empty
             ' A cancelled prompt hands back nothing, and the variable is emptied.
             Call mobjSession.RequestFileFolderPrompt(objAction, strSelection)
-            Call StoreIn(PropText(objAction, "FILEFOLDERPROMPT_SENDTO"), strSelection)
+            Call StoreIn(PropText(objAction, "FILEFOLDERPROMPT_SAVEPATHTO"), strSelection)
             Return True
         End Function
 
@@ -1010,6 +1012,8 @@ Namespace Global.FOXSession
 
 #Region "Helpers"
         Private Function Translate(ByVal strText As String) As String
+            ' A token error of the action's earlier text stands (the token engine clears it when it starts).
+            If mobjRunSettings.Error_Action.ErrorOccurred Then Return String.Empty
             If strText = "" OrElse mobjSession.Core Is Nothing Then Return strText
             Return mobjSession.Core.TranslateEntireString(strText)
         End Function
