@@ -1161,6 +1161,8 @@ ErrorHandler:
 				strUserAccessLevel = "Scripter"
 			Case GalvoTra.genmUserAccessLevel.User
 				strUserAccessLevel = "User"
+			Case GalvoTra.genmUserAccessLevel.AccessFull
+				strUserAccessLevel = "Full Access"
 			Case Else
 				strUserAccessLevel = "Unknown"
 		End Select

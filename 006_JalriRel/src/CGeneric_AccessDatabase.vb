@@ -291,7 +291,7 @@ Error_Handler:
 
         'Get the directory path
         strDirectoryPath = System.IO.Path.GetDirectoryName(strDatabasePath)
-        If (Not strDirectoryPath.EndsWith("\")) Then strDirectoryPath &= "\"
+        If (Not strDirectoryPath.EndsWith(IO.Path.DirectorySeparatorChar)) Then strDirectoryPath &= IO.Path.DirectorySeparatorChar
 
         ' Takes the first Temp<n>.mdb name that does not exist, starting at Temp1.mdb, because
         ' CompactDatabase will not write over an existing file. Example: with Temp1.mdb present,

@@ -1615,7 +1615,7 @@ database_error:
             ' The comparison ignores case, so a path that differs only in letter case replaces the
             ' old entry instead of adding a second one.
             If objTempPref.Value.ToString.ToLower = strValue.ToLower Then
-                mobjRecentDocs.Remove(objTempPref.PrefIndex.ToString)
+                mobjRecentDocs.RemoveAt(objTempPref.PrefIndex)
             End If
         Next
 

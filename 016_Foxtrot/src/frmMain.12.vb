@@ -683,7 +683,8 @@ ErrorHandler:
         ' statement, Idle is still set after an earlier step fails.
         Init_Main()
 
-        ApplyTheme()
+        ' Through the theme engine's change event, which the toolbars follow as well as ApplyTheme.
+        mobjTheme.SwitchTheme(mobjTheme.ThemeType, True)
 
         DoResize_FoxtrotStartup()
 

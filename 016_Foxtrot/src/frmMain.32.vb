@@ -600,6 +600,8 @@ PROC_ERR:
 
     Private Sub mobjSession_PrefsSaved() Handles mobjSession.PrefsSaved
         On Error GoTo PROC_ERR
+        ' The experience level chosen in Preferences shows in the menus at once.
+        Call ApplyExperienceLevel(mobjSession.CurrentUser.FTOPrefVal(genmFTO.Experience_Level))
         ucTaskEditor1.Invalidate()
 
 PROC_EXIT:

@@ -143,10 +143,17 @@ Public Class BuilderTests
                 Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
                 Assert.Empty(.Harness.Click("HOME"))
                 Dim objRecent As Windows.Forms.ListView = DirectCast(.Member(Of Windows.Forms.Control)("ucHomeScreen1").Controls.Find("lvwRecent", True)(0), Windows.Forms.ListView)
-                objRecent.Items.Cast(Of Windows.Forms.ListViewItem)().First(Function(i) CStr(i.Tag) = strFile).Selected = True
+                ' Saved as and opened: listed once.
+                objRecent.Items.Cast(Of Windows.Forms.ListViewItem)().Single(Function(i) CStr(i.Tag) = strFile).Selected = True
                 Assert.Empty(.Harness.Click("mnuPopupRecentItemOpen"))
                 Assert.True(.TaskEditor.Enabled)
                 Assert.Equal({"B", "A", "A2"}, .Captions())
+
+                ' Saved again into its folder: the save's compaction leaves the botflow alone in its folder, and no file beside it.
+                .AddAction(genmAction.actSetVariable, "E")
+                Assert.Empty(.Harness.Click("SAVE"))
+                Assert.Equal({strFile}, Directory.GetFiles(Path.GetDirectoryName(strFile)))
+                Assert.Empty(Directory.GetFiles(Path.GetTempPath(), Path.GetFileName(Path.GetDirectoryName(strFile)) & "*"))
             End With
         End Using
     End Sub

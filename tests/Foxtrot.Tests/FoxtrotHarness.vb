@@ -67,6 +67,7 @@ Public Class FoxtrotHarness
             .SilentMode = False
             .FoxtrotX = False
             .BotMode = False
+            .HelpFilePath = "https://help.rpa-vendor.example/en-US/rpa/"
             .FTAppHandle = Form.Handle
             .BuildDef = objBuildDef
             .AppExeName = "Foxtrot.exe"

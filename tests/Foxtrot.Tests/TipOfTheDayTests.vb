@@ -21,7 +21,10 @@ Public Class TipOfTheDayTests
                 Dim objTips As New FTHelp.CTips
                 Dim lstShown As List(Of String) = .ItemsView.Grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(0).Value)).ToList()
                 Assert.True(objTips.Count > 50)
-                Assert.Equal(Enumerable.Range(1, objTips.Count).Select(Function(i) objTips(i).TipText), lstShown)
+                Assert.Equal(objTips.Count, lstShown.Count)
+                ' The tips read as text: their bold and italic tags are not shown.
+                Assert.DoesNotContain(lstShown, Function(t) t.Contains("<b>") OrElse t.Contains("<i>") OrElse t.Contains("</"))
+                Assert.Contains("You can easily re-order the Actions in a Task by using the Move Up and Move Down buttons on the toolbar or Edit menu.", lstShown)
             End With
         End Using
     End Sub

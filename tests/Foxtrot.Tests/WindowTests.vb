@@ -151,6 +151,7 @@ Public Class WindowTests
         Return strCopy
     End Function
 
+    ''' <summary>Each level chosen in the account panel (which names the user's access level) reads back after a restart; one chosen in Preferences applies at once.</summary>
     <Fact>
     Public Sub ExperienceLevels_EachChosenInTheAccountPanel_ReadsBackAsChosenAfterARestart()
         Dim strFolder As String = Nothing
@@ -165,7 +166,18 @@ Public Class WindowTests
                 Dim objPanel As FOXControls.ucAccountSubPanel = OpenAccountSubPanel(h, genmAccountPanelMenuType.ExperienceLevel, "mobjExperienceLevelPanel")
                 Assert.Equal({"Beginner", "Intermediate", "Advanced"}, objPanel.Controls.Cast(Of Control)().Select(Function(c) c.Text.Substring(2).Trim()).ToArray())
                 If strChosen IsNot Nothing Then Assert.Equal("✓ " & strChosen, objPanel.Controls("opt" & strChosen).Text)
-                If strLevel Is Nothing Then Exit For
+                Assert.Equal("Full Access", h.Field(Of Control)("mobjAccountPanel").Controls("lblAccess").Text)
+                If strLevel Is Nothing Then
+                    Using objDriver As New DialogDriver(Of FOXControls.frmPreferences)(
+                            Sub(f)
+                                f.ExperienceLevelCombo.SelectedItem = genmExperienceLevel.Beginner
+                                DialogDriver(Of FOXControls.frmPreferences).Click(f, "btnOk")
+                            End Sub)
+                        ClickLabel(h.Field(Of Control)("mobjAccountPanel"), "lnkPreferences")
+                    End Using
+                    Assert.False(h.ToolbarItem("mnuEditLock").Available)
+                    Exit For
+                End If
                 ClickLabel(objPanel, "opt" & strLevel)
                 strChosen = strLevel
                 strFolder = CopyFolder(h.Folder)
@@ -174,7 +186,8 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Theme_ChosenInPreferencesOrTheAccountPanel_ColoursTheToolbarsAndHomeScreenAtOnce()
+    Public Sub Theme_ChosenInPreferencesOrTheAccountPanel_ColoursTheToolbarsAndHomeScreenAtOnce_AndAfterARestart()
+        Dim strFolder As String = Nothing
         Using h As New FoxtrotHarness
             h.StartBehindLicence()
             Dim objTheme As FOXThemes.CTheme = h.Field(Of FOXThemes.CTheme)("mobjTheme")
@@ -194,11 +207,20 @@ Public Class WindowTests
             Assert.Equal(genmAppThemes.Dark, objTheme.ThemeType)
             Assert.Equal(objTheme.HeaderBackcolor, objStrip.BackColor)
             Assert.Equal(objTheme.SecondaryHeaderBackcolor, h.HomeScreen.BackColor)
+            strFolder = CopyFolder(h.Folder)
 
             ClickLabel(OpenAccountSubPanel(h, genmAccountPanelMenuType.Theme, "mobjThemePanel"), "optLight")
             Assert.Equal(genmAppThemes.eThemeLight_Foxtrot, objTheme.ThemeType)
             Assert.Equal(objTheme.HeaderBackcolor, objStrip.BackColor)
             Assert.Equal(objTheme.SecondaryHeaderBackcolor, h.HomeScreen.BackColor)
+        End Using
+
+        ' Started again with Dark stored.
+        Using h As New FoxtrotHarness(strFolder)
+            h.StartBehindLicence()
+            Dim objTheme As FOXThemes.CTheme = h.Field(Of FOXThemes.CTheme)("mobjTheme")
+            Assert.Equal(genmAppThemes.Dark, objTheme.ThemeType)
+            Assert.Equal(objTheme.HeaderBackcolor, h.Field(Of Control)("tbrMain").Controls.OfType(Of ToolStrip)().First().BackColor)
         End Using
     End Sub
 
@@ -221,6 +243,20 @@ Public Class WindowTests
             Assert.Null(h.Field(Of Control)("mobjAccountPanel"))
             Assert.Null(h.Field(Of Control)("mobjLanguagePanel"))
             Assert.DoesNotContain("Error", strErrors)
+        End Using
+    End Sub
+
+    ''' <summary>Help > Help and Help > What's New ask for their pages (the log names the address: no browser opens one under Mono).</summary>
+    <Fact>
+    Public Sub HelpMenu_AsksForTheHelpPageAndWhatsNew()
+        Using h As New FoxtrotHarness
+            h.StartBehindLicence()
+            h.ClickDiag("mnuLogStart")
+            h.Click("mnuHelpHelp")
+            h.Click("mnuHelpNewFeatures")
+            Dim lstLog As List(Of String) = h.Session.Diag.TraceItems.Cast(Of EvlaRo.CDiagTraceItem)().Select(Function(i) i.Detail).ToList()
+            Assert.Contains(lstLog, Function(t) t.StartsWith("Help 'https://help.rpa-vendor.example/en-US/rpa/Overview/Foxtrot.htm' "))
+            Assert.Contains(lstLog, Function(t) t.StartsWith("Help 'https://community.vendor.example/t5/Release-Notes/tkb-p/Release_Notes' "))
         End Using
     End Sub
 

@@ -6,7 +6,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Foxtrot Extender run as a user runs it (mono FoxtrotExtender.exe, its own process, from a copy
-''' of the build beside Foxtrot.exe, its tray icon in a tray (trayer)), with a prefs file naming a
+''' of the folder the README starts it in, Foxtrot's build, its tray icon in a tray (trayer)), with a prefs file naming a
 ''' script project whose package button targets windows of the class "FtxTestApp".
 ''' </summary>
 Public Class PanelTests
@@ -22,11 +22,12 @@ Public Class PanelTests
     Private ReadOnly mcolWindows As New List(Of IntPtr)
 
     Public Sub New()
-        'The program beside Foxtrot (and its languages), as they are installed
+        'The folder the README starts it in (and its languages)
         Dim strApp As String = mstrApp
+        Dim strBuild As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../016_Foxtrot/src/bin/Debug"))
         Directory.CreateDirectory(Path.Combine(strApp, "Languages"))
-        For Each strFile As String In Directory.GetFiles(AppContext.BaseDirectory).Concat(Directory.GetFiles(Path.Combine(AppContext.BaseDirectory, "Languages")))
-            File.Copy(strFile, strFile.Replace(AppContext.BaseDirectory.TrimEnd("/"c), strApp))
+        For Each strFile As String In Directory.GetFiles(strBuild).Concat(Directory.GetFiles(Path.Combine(strBuild, "Languages")))
+            File.Copy(strFile, strFile.Replace(strBuild, strApp))
         Next
 
         'The project: its package button's actions start commands that leave a file behind
@@ -58,10 +59,6 @@ Public Class PanelTests
         Next
         mobjPrefs.Dispose()
         Directory.Delete(mstrFolder, True)
-        'The project's temporary database is made as "<folder>\Temp1.mdb" beside the folder
-        For Each strFile As String In Directory.GetFiles(Path.GetTempPath()).Where(Function(f) Path.GetFileName(f).StartsWith(Path.GetFileName(mstrFolder) & "\"))
-            File.Delete(strFile)
-        Next
     End Sub
 
     Private Function OpenWindow(ByVal strClass As String) As IntPtr

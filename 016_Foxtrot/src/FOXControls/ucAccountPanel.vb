@@ -96,7 +96,7 @@ Namespace Global.FOXControls
             Set(value As JalriRel.CUser)
                 mobjCurrentUser = value
                 mlblUser.Text = If(value Is Nothing, String.Empty, value.UserName)
-                mlblAccess.Text = If(value Is Nothing, String.Empty, value.UserAccessLevel.ToString())
+                mlblAccess.Text = If(value Is Nothing, String.Empty, mobjSession.Core.AppSecurity.UserAccessLevelNameFromType(value.UserAccessLevel))
             End Set
         End Property
 

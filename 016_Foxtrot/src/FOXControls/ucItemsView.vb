@@ -233,7 +233,7 @@ Namespace Global.FOXControls
                     Case FOXEnum.genmViewCenterView.Slack : Call FillObjects(SessionCollection("SlackConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.SQL : Call FillObjects(SessionCollection("SQLConnections"), {"Letter", "Name"}, {"Letter", "Connection"})
                     Case FOXEnum.genmViewCenterView.Credentials : Call FillCredentials()
-                    Case FOXEnum.genmViewCenterView.TipOfTheDay : Call FillObjects(New FTHelp.CTips, {"TipText"}, {"Tip"})
+                    Case FOXEnum.genmViewCenterView.TipOfTheDay : Call FillObjects(New FTHelp.CTips().Cast(Of FTHelp.CTip)().Select(Function(t) New With {.TipText = System.Text.RegularExpressions.Regex.Replace(t.TipText, "</?[bi]>", "")}), {"TipText"}, {"Tip"})   ' the tips' text, without their bold and italic tags
                 End Select
                 grdItems.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
                 If intRow > 0 Then grdItems.ActiveRow = intRow

@@ -59,10 +59,11 @@ Namespace Global.FOXSession
             End Set
         End Property
 
-        ''' <summary>Opens a help page (a path below HelpFilePath) in the browser.</summary>
+        ''' <summary>Opens a help page (a path below HelpFilePath, or a full address as it is) in the browser.</summary>
         Public Sub ShowHelp(ByVal strTopic As String)
-            If mstrHelpFilePath = String.Empty Then Exit Sub
-            Dim strUrl As String = mstrHelpFilePath.TrimEnd("/"c) & "/" & If(strTopic, String.Empty).TrimStart("/"c)
+            Dim blnFullUrl As Boolean = Uri.IsWellFormedUriString(strTopic, UriKind.Absolute)
+            If mstrHelpFilePath = String.Empty AndAlso Not blnFullUrl Then Exit Sub
+            Dim strUrl As String = If(blnFullUrl, strTopic, mstrHelpFilePath.TrimEnd("/"c) & "/" & If(strTopic, String.Empty).TrimStart("/"c))
             Try
                 Process.Start(strUrl)
             Catch ex As Exception
