@@ -247,6 +247,8 @@ PROC_ERR:
     Private Sub mobjSession_AfterSaveProject() Handles mobjSession.AfterSaveProject
         On Error GoTo PROC_ERR
         ccInfoPanel1.UpdateStatusText()
+        ' The title names the file the botflow was saved as.
+        UpdateAppTitleText()
 
 PROC_EXIT:
         On Error Resume Next

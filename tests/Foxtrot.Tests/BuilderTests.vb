@@ -26,6 +26,7 @@ Public Class BuilderTests
                 Assert.All(objBuilder, Sub(c) Assert.True(c.Enabled, c.Name))
                 Assert.All(aryKeys, Sub(k) Assert.True(.Harness.ToolbarItem(k).Enabled, k))
                 Assert.True(.Harness.ToolbarItem("SAVE").Enabled)   ' a new botflow is not saved yet
+                Assert.EndsWith("New Botflow", .Harness.Form.Text)
                 Dim objViews As Windows.Forms.ListBox = DirectCast(.Member(Of Windows.Forms.Control)("ucProjectBar1").Controls.Find("lstViews", True)(0), Windows.Forms.ListBox)
                 Assert.Equal("Tasks", objViews.GetItemText(objViews.Items(0)))
                 ' Each toolbar button shows its icon: an image with pixels that can be seen.
@@ -33,6 +34,12 @@ Public Class BuilderTests
                     Dim objIcon As New Drawing.Bitmap(.Harness.ToolbarItem(strKey).Image)
                     Assert.True(Enumerable.Range(0, objIcon.Width * objIcon.Height).Any(Function(i) objIcon.GetPixel(i Mod objIcon.Width, i \ objIcon.Width).A > 0), strKey)
                 Next
+                ' Saved as a file, the new botflow is saved: Save is off and the title names the file.
+                Using objDialog As Windows.Forms.Timer = FoxtrotHarness.WhenFileDialogShown(Path.Combine(BuilderFixture.TempFolder(), "Orders.fsp"))
+                    Assert.Empty(.Harness.Click("mnuProjectSaveAs"))
+                End Using
+                Assert.False(.Harness.ToolbarItem("SAVE").Enabled)
+                Assert.EndsWith("Orders", .Harness.Form.Text)
 
                 Assert.Empty(.Harness.Click("mnuProjectCloseProject"))
                 Assert.All(objBuilder.Take(3), Sub(c) Assert.False(c.Enabled, c.Name))
@@ -335,6 +342,8 @@ Public Class BuilderTests
 
                 .Play()
                 Assert.Equal("Hello Ann", .VariableValue("Greeting"))
+                ' The Variables view, still shown, has the value the run set.
+                Assert.Equal(2, .ItemsView.Grid.GetRowIndexByCellText("Hello Ann", 3))
             End With
         End Using
     End Sub
@@ -348,6 +357,7 @@ Public Class BuilderTests
                 .Play()
                 Assert.Equal(genmRunState.GenError, .Session.Run.RunState)
                 Assert.Contains("Nowhere", .Session.Run.LastError)
+                Assert.Equal("!", .TaskEditor.ActionList.Items(0).SubItems(1).Text)   ' the error line's mark
 
                 .Session.Project.AddTask("OnError", genmTaskType.Secondary, "", .Session.Project.CurrentTaskGroup.TaskGroupName, "", True, False)
                 .Session.Project.SetErrorTask("OnError", True, True)
@@ -497,22 +507,38 @@ Public Class BuilderTests
         End Using
     End Sub
 
-    ''' <summary>The session asks for an action to be edited (frmMain's mouse-sequence search): the task editor opens it.</summary>
+    '''
+    ''' The session asks for an action to be edited (frmMain's mouse-sequence search): the task editor
+    ''' opens it. Its text property's Expression... opens the expression builder on the value, whose
+    ''' expression OK puts in the property.
+    '''
     <Fact>
     Public Sub EditActionRequested_OpensTheActionEditorOnThatLine()
         Using objFixture As New BuilderFixture
             With objFixture
                 .AddVariable("Flag")
                 .Insert(1, BuilderFixture.NewActions(genmAction.actSetVariable, "VARIABLE", "Flag", "VALUE", "yes"))
-                Using objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
+                Dim strShown As String = Nothing
+                Using objBuilder As New DialogDriver(Of FOXControls.frmExpressionBuilder)(
+                        Sub(f)
+                            strShown = f.Controls.Find("txtExpression", True)(0).Text
+                            DialogDriver(Of FOXControls.frmExpressionBuilder).SetText(f, "txtExpression", "[%Flag] raised")
+                            DialogDriver(Of FOXControls.frmExpressionBuilder).Click(f, "btnOK")
+                        End Sub),
+                      objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
                         Sub(f)
                             DialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", "Raise the flag")
+                            Dim objGrid As Windows.Forms.DataGridView = DirectCast(f.Controls.Find("grdProperties", True)(0), Windows.Forms.DataGridView)
+                            objGrid.CurrentCell = objGrid.Rows.Cast(Of Windows.Forms.DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value) = "VALUE").Cells(1)
+                            DialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnExpression")
                             DialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
                         End Sub)
                     .Session.RequestEditAction(.MainTask.TaskName, 1)
                 End Using
                 Assert.Equal("Raise the flag", .MainTask.Action(1).Caption)
                 Assert.Equal(1, .MainTask.ActionPointer)
+                Assert.Equal("yes", strShown)
+                Assert.Equal("[%Flag] raised", CStr(.MainTask.Action(1).ExtProp.Value("VALUE")))
             End With
         End Using
     End Sub

@@ -61,15 +61,18 @@ Public Class RunGeneralTests
             With objFixture
                 .AddVariable("Keep", "k")
                 .AddVariable("Gone", "g")
+                ' The log, made in the Logs view with its fields.
+                .SelectView(genmViewCenterView.Logs)
+                .ItemsView.Focus()
                 Using objDriver As New DialogDriver(Of FOXControls.frmAskFields)(
                         Sub(f)
                             DialogDriver(Of FOXControls.frmAskFields).SetText(f, "txtField1", "Visits")
                             DialogDriver(Of FOXControls.frmAskFields).SetText(f, "txtField2", strLog)
+                            DialogDriver(Of FOXControls.frmAskFields).SetText(f, "txtField4", "[!Name]||[%Copy]")
                             DialogDriver(Of FOXControls.frmAskFields).Click(f, "btnOK")
                         End Sub)
-                    .ItemsView.DoCmd_AddFileTemplate()
+                    Assert.Empty(.Harness.Click("mnuPopupLogsAdd"))
                 End Using
-                .Session.Project.FileTemplates("Visits").LogItems = "[!Name]||[%Copy]"
 
                 Append(objFixture, genmAction.actOpenData, "SOURCEPATH", strData, "TABLENAME", "People")
                 Append(objFixture, genmAction.actGoToRecord, "RECORD", CInt(genmGoToRecRecord.SpecificRec), "SPECIFICRECORD", "2")

@@ -1,6 +1,7 @@
 Option Explicit On
 
 Imports FTScriptProject
+Imports FOXSession
 
 Namespace Global.FOXControls
 
@@ -8,7 +9,8 @@ Namespace Global.FOXControls
     ''' Edits an action: its caption and its extended properties (name / value), the values the run
     ''' reads (VARIABLE and VALUE of a Set Variable, ITEMA / OPERATOR / ITEMB of an If, LOOPTYPE and
     ''' LOOPENDVALUE of a loop ...). A new row adds a property. With ReadOnlyView the form only
-    ''' shows them (the task editor's "details").
+    ''' shows them (the task editor's "details"). A text property (text takes tokens) can be built in
+    ''' the expression builder (Expression...), which writes the expression back into its row.
     ''' </summary>
     Public Class frmActionProperties
         Inherits Form
@@ -17,6 +19,7 @@ Namespace Global.FOXControls
         Private WithEvents grdProperties As New DataGridView
         Private WithEvents btnOK As New Button
         Private WithEvents btnCancel As New Button
+        Private WithEvents btnExpression As New Button
         Private ReadOnly lblCaption As New Label
         Private ReadOnly lblTitle As New Label
         Private mobjAction As CAction
@@ -56,10 +59,18 @@ Namespace Global.FOXControls
             btnCancel.DialogResult = DialogResult.Cancel
             btnCancel.SetBounds(375, 324, 75, 25)
             btnCancel.Anchor = AnchorStyles.Right Or AnchorStyles.Bottom
-            Me.Controls.AddRange(New Control() {lblTitle, lblCaption, txtCaption, grdProperties, btnOK, btnCancel})
+            btnExpression.Name = "btnExpression"
+            btnExpression.Text = "Expression..."
+            btnExpression.Enabled = False
+            btnExpression.SetBounds(10, 324, 100, 25)
+            btnExpression.Anchor = AnchorStyles.Left Or AnchorStyles.Bottom
+            Me.Controls.AddRange(New Control() {lblTitle, lblCaption, txtCaption, grdProperties, btnOK, btnCancel, btnExpression})
             Me.AcceptButton = btnOK
             Me.CancelButton = btnCancel
         End Sub
+
+        ''' <summary>The session whose main window shows the expression builder (none: no Expression...).</summary>
+        Public Property Session As CSession
 
         ''' <summary>The action shown; set before ShowDialog (with its kind's name as the title).</summary>
         Public Sub SetAction(ByVal objAction As CAction, ByVal strActionName As String, Optional ByVal blnReadOnly As Boolean = False)
@@ -78,6 +89,7 @@ Namespace Global.FOXControls
             grdProperties.ReadOnly = blnReadOnly
             grdProperties.AllowUserToAddRows = Not blnReadOnly
             btnCancel.Visible = Not blnReadOnly
+            btnExpression.Visible = Not blnReadOnly
         End Sub
 
         ''' <summary>Writes the caption and the property rows back to the action (the caller does it after OK).</summary>
@@ -99,6 +111,27 @@ Namespace Global.FOXControls
         Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
             grdProperties.EndEdit()
             Me.DialogResult = DialogResult.OK
+        End Sub
+
+        ''' <summary>The property of the current row when it is one of the action's text properties (text takes tokens), else "".</summary>
+        Private Function TokenProperty() As String
+            If mblnReadOnly OrElse Session Is Nothing OrElse grdProperties.CurrentRow Is Nothing OrElse grdProperties.CurrentRow.IsNewRow Then Return String.Empty
+            Dim strName As String = If(CStr(grdProperties.CurrentRow.Cells(0).Value), String.Empty)
+            If Not mobjAction.ExtProp.PropertyExists(strName) OrElse mobjAction.ExtProp.ItemByPropertyName(strName).DataType <> FOXEnum.genmPropertyDataType.Str Then Return String.Empty
+            Return strName
+        End Function
+
+        Private Sub grdProperties_CurrentCellChanged(sender As Object, e As EventArgs) Handles grdProperties.CurrentCellChanged
+            btnExpression.Enabled = TokenProperty() <> ""
+        End Sub
+
+        ''' <summary>Builds the current row's value in the expression builder; OK there puts the expression in the row.</summary>
+        Private Sub btnExpression_Click(sender As Object, e As EventArgs) Handles btnExpression.Click
+            Dim strName As String = TokenProperty()
+            If strName = "" Then Exit Sub
+            grdProperties.EndEdit()
+            Dim objArgs As New CExpBldrArgs With {.Title = strName, .Expression = If(CStr(grdProperties.CurrentRow.Cells(1).Value), String.Empty)}
+            If Session.RequestExpressionBuilder(objArgs) Then grdProperties.CurrentRow.Cells(1).Value = objArgs.Expression
         End Sub
 
     End Class

@@ -212,6 +212,7 @@ Namespace Global.FOXControls
             Dim aryActions() As CAction = NewActions(venmActionType)
             Dim strName As String = mobjSession.ActionDefs.RetrieveActionNameFromActionType(venmActionType)
             Using frmEdit As New frmActionProperties
+                frmEdit.Session = mobjSession
                 frmEdit.SetAction(aryActions(0), strName)
                 If frmEdit.ShowDialog(Me.FindForm()) <> DialogResult.OK Then Return False
                 frmEdit.ApplyToAction()

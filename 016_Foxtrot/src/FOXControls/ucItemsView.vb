@@ -925,16 +925,17 @@ Namespace Global.FOXControls
             Call SwitchView(FOXEnum.genmViewCenterView.LookupLists, False)
         End Sub
 
-        ''' <summary>Adds a log (a file template the botflow writes lines to).</summary>
+        ''' <summary>Adds a log (a file template the botflow writes lines to: its fields, as tokens joined by ||, make each line).</summary>
         Public Sub DoCmd_AddFileTemplate()
             If mobjProject Is Nothing OrElse mobjProject.FileTemplates Is Nothing Then Exit Sub
-            Dim aryValues() As String = {"", "", ""}
-            If Not AskFields(Me.FindForm(), "New log", {"Name", "File", "Description"}, aryValues) OrElse aryValues(0).Trim = "" Then Exit Sub
+            Dim aryValues() As String = {"", "", "", ""}
+            If Not AskFields(Me.FindForm(), "New log", {"Name", "File", "Description", "Fields (a||b)"}, aryValues) OrElse aryValues(0).Trim = "" Then Exit Sub
             Dim objTemplate As New JalriRel.CFileTemplate
             With objTemplate
                 .Name = aryValues(0).Trim
                 .Location = aryValues(1)
                 .Description = aryValues(2)
+                .LogItems = aryValues(3)
             End With
             mobjProject.FileTemplates.AddFileTemplateByObject(objTemplate)
             Call SwitchView(FOXEnum.genmViewCenterView.Logs, False)

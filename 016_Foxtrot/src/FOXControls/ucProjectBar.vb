@@ -22,7 +22,7 @@ Namespace Global.FOXControls
         ''' <summary>The views the bar offers, in order.</summary>
         Public Shared ReadOnly Views As genmViewCenterView() = {
             genmViewCenterView.Tasks, genmViewCenterView.Variables, genmViewCenterView.Data, genmViewCenterView.Credentials,
-            genmViewCenterView.LookupLists, genmViewCenterView.FileTemplates, genmViewCenterView.Buttons, genmViewCenterView.Emails,
+            genmViewCenterView.LookupLists, genmViewCenterView.Logs, genmViewCenterView.Buttons, genmViewCenterView.Emails,
             genmViewCenterView.Emulators, genmViewCenterView.Excel, genmViewCenterView.FTP, genmViewCenterView.PDF,
             genmViewCenterView.SQL, genmViewCenterView.NWC, genmViewCenterView.Slack}
 

@@ -36,6 +36,7 @@ Namespace Global.FOXControls
         Private WithEvents mobjProject As CScriptProject
         Private WithEvents mobjTask As CTask
         Private WithEvents mobjStack As CStack
+        Private WithEvents mobjRun As CRun
         Private WithEvents mobjCommand As CCommand
         Private mobjDiag As CDiag
         Private mobjBookmarkIcon As Image
@@ -253,13 +254,15 @@ Namespace Global.FOXControls
             If mobjSession Is Nothing Then
                 mobjProject = Nothing
                 mobjStack = Nothing
+                mobjRun = Nothing
                 mobjCommand = Nothing
                 Exit Sub
             End If
             mobjDiag = mobjSession.Diag
             mobjProject = mobjSession.Project
             mobjCommand = CommandOf(mobjProject)
-            If mobjSession.Run IsNot Nothing Then mobjStack = mobjSession.Run.Stack
+            mobjRun = mobjSession.Run
+            If mobjRun IsNot Nothing Then mobjStack = mobjRun.Stack
         End Sub
 
         Private Shared Function CommandOf(ByVal objProject As CScriptProject) As CCommand
@@ -329,6 +332,13 @@ Namespace Global.FOXControls
             If blnCenterArrow AndAlso mintExecutionLine > 0 AndAlso mintExecutionLine <= lvwActions.Items.Count Then
                 lvwActions.Items(mintExecutionLine - 1).EnsureVisible()
             End If
+        End Sub
+
+        ''' <summary>The action that failed shows the error arrow on its line (the stack's next move puts the arrow back).</summary>
+        Private Sub mobjRun_ActionFailed(objAction As CAction, strMessage As String) Handles mobjRun.ActionFailed
+            Dim objTop As CStackItem = mobjStack.GetTopStackItem()
+            If objTop Is Nothing OrElse mobjTask Is Nothing OrElse Not String.Equals(objTop.TaskName, mobjTask.TaskName, StringComparison.OrdinalIgnoreCase) Then Exit Sub
+            Call mobjStack_UpdateExecutionPointer(FOXEnum.genmExecutionArrowType.ErrorLine, objTop.ActionPointer, True)
         End Sub
 
         Private Sub mobjStack_SetActionSelection(blnClearAllSelectedActions As Boolean, blnApplyRangeSelection As Boolean, lngRangeSelection_StartActionIndex As Integer,
@@ -620,6 +630,7 @@ Namespace Global.FOXControls
             If objAction Is Nothing Then Exit Sub
             If mobjSession.ActionDefs IsNot Nothing AndAlso Not mobjSession.ActionDefs.GetActionDefFromActionType(objAction.ActionType).Editable Then Exit Sub
             Using frmEdit As New frmActionProperties
+                frmEdit.Session = mobjSession
                 frmEdit.SetAction(objAction, ActionName(objAction))
                 If frmEdit.ShowDialog(Me.FindForm()) <> DialogResult.OK Then Exit Sub
                 Call SaveState("Edit")

@@ -316,7 +316,10 @@ Namespace Global.FTScriptProject
         Private Sub AfterWrite()
             mblnIsVirginNew = False
             mblnIsProjectOpen = True
-            If Dirty IsNot Nothing Then Dirty.Dirty = False
+            If Dirty IsNot Nothing Then
+                ' A new botflow counted as unsaved while clean: the window hears that it is saved now.
+                If Dirty.Dirty Then Dirty.Dirty = False Else Dirty.RaiseDirtyChangedEvent()
+            End If
             Try
                 If CurrentUser IsNot Nothing Then CurrentUser.FTOPrefs.FTO_AddRecentDoc(FullPath, True)
             Catch

@@ -222,6 +222,8 @@ Namespace Global.FOXSession
                 End If
                 ' The info panel shows where the run stands, however it ended (an error too).
                 Call RaiseStats()
+                ' The items view shows the values the run left (variables, the record).
+                mobjSession.RequestRefreshView()
             Finally
                 mblnRunning = False
                 If blnSingleStep Then RaiseEvent ProcessSingleAction(False)

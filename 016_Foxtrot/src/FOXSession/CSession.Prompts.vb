@@ -45,6 +45,18 @@ Namespace Global.FOXSession
             RaiseEvent RequestViewChangeEvent(venmView)
         End Sub
 
+        ''' <summary>The run asks the main form to show again what its items view shows (frmMain handles RefreshView).</summary>
+        Public Sub RequestRefreshView()
+            RaiseEvent RefreshView()
+        End Sub
+
+        ''' <summary>The action editor asks the main form for the expression builder (frmMain handles ShowExpressionBuilderEvent). True after OK.</summary>
+        Public Function RequestExpressionBuilder(ByRef objArgs As FOXControls.CExpBldrArgs) As Boolean
+            Dim blnResult As Boolean = False
+            RaiseEvent ShowExpressionBuilderEvent(objArgs, blnResult)
+            Return blnResult
+        End Function
+
         ''' <summary>The run asks the main form to close, saving the botflow as asked (frmMain handles SessionTerminate).</summary>
         Public Sub RequestTerminate(ByVal blnPromptForDirtySave As Boolean, ByVal blnAutoSave As Boolean)
             RaiseEvent SessionTerminate(blnPromptForDirtySave, blnAutoSave)
