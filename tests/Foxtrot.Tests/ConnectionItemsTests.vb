@@ -4,14 +4,16 @@ Imports System.Data.Odbc
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports GalvoTra
 Imports Xunit
 
 ''' <summary>
-''' The session's SQL, NWC and Slack connections, made, edited and deleted through the items view's
-''' own right-click menus (the project bar picks the view); an SQL connection's records opened with
-''' Data > Open SQL from a local MariaDB server and looped in a run.
+''' The items view's right-click menus (and the task editor's), opened as a right-click opens them;
+''' the session's SQL, NWC and Slack connections, made, edited and deleted through them (the project
+''' bar picks the view); each kind the menus offer Duplicate for, copied; an SQL connection's
+''' records opened with Data > Open SQL from a local MariaDB server and looped in a run.
 ''' </summary>
 Public Class ConnectionItemsTests
 
@@ -60,6 +62,33 @@ Public Class ConnectionItemsTests
         objTimer.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' A right-click at a point of a control, through the control's own mouse handling (the right
+    ''' button down and up there); the message loop then paints the menu it opened. The window stays
+    ''' open, says nothing, and the menu strMenu is shown.
+    ''' </summary>
+    Private Shared Sub RightClick(ByVal objFixture As BuilderFixture, ByVal objControl As Control, ByVal pntAt As Drawing.Point, ByVal strMenu As String)
+        Using objMessages As New DialogDriver(Of FOXControls.frmAskFields)
+            For Each strHandler As String In {"OnMouseDown", "OnMouseUp"}
+                GetType(Control).GetMethod(strHandler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(objControl, {New MouseEventArgs(MouseButtons.Right, 1, pntAt.X, pntAt.Y, 0)})
+            Next
+            FoxtrotHarness.Pump(300)
+            Assert.Empty(objMessages.MessageCaptions)
+        End Using
+        Assert.True(objFixture.Harness.Form.Visible AndAlso DirectCast(objFixture.Harness.ToolbarItem(strMenu), ToolStripDropDownItem).DropDown.Visible, strMenu)
+    End Sub
+
+    ''' <summary>A point in the items view's row whose key is strRow.</summary>
+    Private Shared Function RowPoint(ByVal objFixture As BuilderFixture, ByVal strRow As String) As Drawing.Point
+        Dim objGrid As FOXControls.ucItemsGrid = objFixture.ItemsView.Grid
+        Return objGrid.GetCellDisplayRectangle(0, objGrid.GetRowIndexByCellText(strRow, 1) - 1, False).Location + New Drawing.Size(5, 5)
+    End Function
+
+    ''' <summary>The cells of the items view's rows, a row a line.</summary>
+    Private Shared Function Rows(ByVal objFixture As BuilderFixture) As String()
+        Return objFixture.ItemsView.Grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToArray()
+    End Function
+
     Private Shared Function Names(ByVal objConnections As FTCollection.CGeneric_Collection) As String()
         Return objConnections.Cast(Of Object)().Select(Function(o) CStr(CallByName(o, "Letter", CallType.Get)) & "=" & CStr(CallByName(o, "Name", CallType.Get))).ToArray()
     End Function
@@ -87,6 +116,70 @@ Public Class ConnectionItemsTests
                 Assert.Equal({"B=Help desk"}, Names(objConnections))
                 Assert.Equal("Help desk", CStr(.ItemsView.Grid.Rows(0).Cells(1).Value))
             End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RightClickMenus_OpenOnALineOnAnEmptyViewAndOnARow_TheirEntriesActOnTheRowClicked()
+        Using objFixture As New BuilderFixture
+            With objFixture
+                ' The task editor's menu on the first of two lines: Disable disables that line.
+                .AddAction(genmAction.actSetVariable, "one")
+                .AddAction(genmAction.actSetVariable, "two")
+                .TaskEditor.ActiveAction = 1
+                RightClick(objFixture, .TaskEditor.ActionList, .TaskEditor.ActionList.GetItemRect(0).Location + New Drawing.Size(5, 5), "mnuEdit")
+                Assert.Empty(.Harness.Click("mnuEditDisable"))
+                Assert.Equal({True, False}, {.MainTask.Action(1).Disabled, .MainTask.Action(2).Disabled})
+
+                ' The empty Lists view: below the header, then on it; the first list is added from there.
+                ShowView(objFixture, genmViewCenterView.LookupLists)
+                RightClick(objFixture, .ItemsView.Grid, New Drawing.Point(20, .ItemsView.Grid.Height - 10), "mnuPopupLists")
+                Assert.Empty(ClickWithFields(objFixture, "mnuPopupListsAdd", "Prices", ""))
+                RightClick(objFixture, .ItemsView.Grid, New Drawing.Point(20, 5), "mnuPopupLists")
+                Assert.Empty(ClickWithFields(objFixture, "mnuPopupListsAdd", "Rates", ""))
+                ' On the row of Prices while Rates is the current one: Delete deletes Prices.
+                ShowView(objFixture, genmViewCenterView.LookupLists, "Rates")
+                RightClick(objFixture, .ItemsView.Grid, RowPoint(objFixture, "Prices"), "mnuPopupLists")
+                ClickDelete(objFixture, "mnuPopupListsDelete")
+                Assert.Equal({"Rates"}, .Session.Project.LookupLists.Cast(Of JalriRel.CLookupList)().Select(Function(l) l.Name))
+
+                ' The tasks' menu on the botflow's task; the email accounts' own menu on their empty view.
+                ShowView(objFixture, genmViewCenterView.Tasks)
+                RightClick(objFixture, .ItemsView.Grid, RowPoint(objFixture, .MainTask.TaskName), "mnuPopupTasks")
+                ShowView(objFixture, genmViewCenterView.Emails)
+                RightClick(objFixture, .ItemsView.Grid, New Drawing.Point(20, .ItemsView.Grid.Height - 10), "mnuPopupEmailAccount")
+            End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Duplicate_CopiesEachKindItIsOfferedForUnderAFreeName_AListNamedEmptyOrAsAnotherGetsAMessage()
+        Using objFixture As New BuilderFixture
+            ' Each kind: its view, its menu, the Add dialog's fields, the key of the copy.
+            For Each aryKind As Object() In {
+                    ({genmViewCenterView.LookupLists, "mnuPopupLists", New String() {"Prices", "Shop prices"}, "Prices (1)"}),
+                    ({genmViewCenterView.FTP, "mnuPopupFTP", New String() {"F", "127.0.0.1", "2121", "ann", "pw", "Files"}, "A"}),
+                    ({genmViewCenterView.PDF, "mnuPopupPDF", New String() {"P", "bill.pdf", "Bills"}, "A"}),
+                    ({genmViewCenterView.Excel, "mnuPopupExcel", New String() {"X", "book.xlsx", "Books"}, "A"}),
+                    ({genmViewCenterView.Emulators, "mnuPopupEmulators", New String() {"E", "B", "Host"}, "A"}),
+                    ({genmViewCenterView.Emails, "mnuPopupEmailAccount", New String() {"Sales", "sales@example.com", "127.0.0.1", "1", "127.0.0.1", "1", "ann", "pw"}, "B"}),
+                    ({genmViewCenterView.SQL, "mnuPopupSQL", New String() {"S", "Shop", "Driver={MariaDB Unicode};Server=127.0.0.1;Port=1"}, "A"}),
+                    ({genmViewCenterView.NWC, "mnuPopupNWC", New String() {"N", "Sales"}, "A"}),
+                    ({genmViewCenterView.Slack, "mnuPopupSlack", New String() {"K", "Support"}, "A"})}
+                Dim strMenu As String = CStr(aryKind(1))
+                ShowView(objFixture, CType(aryKind(0), genmViewCenterView))
+                Assert.Empty(ClickWithFields(objFixture, strMenu & "Add", CType(aryKind(2), String())))
+                Dim strRow As String = Rows(objFixture).Single()
+                RightClick(objFixture, objFixture.ItemsView.Grid, RowPoint(objFixture, strRow.Split("|"c)(0)), strMenu)
+                Assert.Empty(objFixture.Harness.Click(strMenu & "Duplicate"))
+                Dim strCopy As String = CStr(aryKind(3)) & strRow.Substring(strRow.IndexOf("|"c))
+                Assert.Equal({strRow, strCopy}.OrderBy(Function(r) r), Rows(objFixture).OrderBy(Function(r) r))
+            Next
+
+            ShowView(objFixture, genmViewCenterView.LookupLists)
+            Assert.Equal({"Lists"}, ClickWithFields(objFixture, "mnuPopupListsAdd", " ", "No name"))
+            Assert.Equal({"Lists"}, ClickWithFields(objFixture, "mnuPopupListsAdd", "Prices", "Used name"))
+            Assert.Equal(2, objFixture.Session.Project.LookupLists.Count)
         End Using
     End Sub
 

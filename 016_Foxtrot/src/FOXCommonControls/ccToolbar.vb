@@ -267,6 +267,9 @@ Namespace Global.FOXCommonControls
         Public Sub ShowContextMenu(ByVal strKey As String, ByVal pntScreenLoc As Point)
             Dim objItem As CToolbarItem = Item(strKey)
             If objItem Is Nothing OrElse Not objItem.HasMenu Then Exit Sub
+            ' Shown at a point, the menu hangs from no item of the strip (its item is mostly a hidden
+            ' one, where Mono finds no place to paint the drop-down from).
+            objItem.Menu.DropDown.OwnerItem = Nothing
             objItem.Menu.DropDown.Show(pntScreenLoc)
         End Sub
 

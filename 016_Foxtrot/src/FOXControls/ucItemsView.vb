@@ -526,14 +526,18 @@ Namespace Global.FOXControls
                                                         blnOther AndAlso Not blnAfter, blnOther AndAlso Not blnAfter, blnAfter, blnAfter)
         End Sub
 
-        Private Sub grdItems_CellMouseUp(sender As Object, e As DataGridViewCellMouseEventArgs) Handles grdItems.CellMouseUp
+        ''' <summary>A right-click on a row, on the header or below the rows (where an empty view has no cell) opens the view's menu.</summary>
+        Private Sub grdItems_MouseUp(sender As Object, e As MouseEventArgs) Handles grdItems.MouseUp
             If e.Button <> MouseButtons.Right Then Exit Sub
+            ' The menu's commands act on the view that has the focus: the right-click gives it.
+            grdItems.Focus()
             Dim pntScreen As Point = Control.MousePosition
-            If e.RowIndex < 0 AndAlso menmView = FOXEnum.genmViewCenterView.Data Then
+            Dim objHit As DataGridView.HitTestInfo = grdItems.HitTest(e.X, e.Y)
+            If objHit.RowIndex < 0 AndAlso menmView = FOXEnum.genmViewCenterView.Data Then
                 RaiseEvent ShowFilterMenu(pntScreen, menmDataFilter)
                 Exit Sub
             End If
-            If e.RowIndex >= 0 Then grdItems.CurrentCell = grdItems.Rows(e.RowIndex).Cells(Math.Max(0, e.ColumnIndex))
+            If objHit.RowIndex >= 0 Then grdItems.CurrentCell = grdItems.Rows(objHit.RowIndex).Cells(Math.Max(0, objHit.ColumnIndex))
             If menmView = FOXEnum.genmViewCenterView.Emails Then
                 RaiseEvent ShowContextMenuByName(mstrMENUKEY_EMAILACCOUNT, pntScreen)
                 Exit Sub
@@ -920,8 +924,13 @@ Namespace Global.FOXControls
         Public Sub DoCmd_AddLookupList()
             If mobjProject Is Nothing OrElse mobjProject.LookupLists Is Nothing Then Exit Sub
             Dim aryValues() As String = {"", ""}
-            If Not AskFields(Me.FindForm(), "New list", {"Name", "Description"}, aryValues) OrElse aryValues(0).Trim = "" Then Exit Sub
-            mobjProject.LookupLists.AddLookupListByName(aryValues(0).Trim, aryValues(1), FOXEnum.genmListType.Custom)
+            If Not AskFields(Me.FindForm(), "New list", {"Name", "Description"}, aryValues) Then Exit Sub
+            Dim strName As String = aryValues(0).Trim
+            If strName = "" OrElse mobjProject.LookupLists.LookupListExists(strName) Then
+                MsgBox(If(strName = "", "A list needs a name.", "There is already a list named """ & strName & """."), MsgBoxStyle.Exclamation, "Lists")
+                Exit Sub
+            End If
+            mobjProject.LookupLists.AddLookupListByName(strName, aryValues(1), FOXEnum.genmListType.Custom)
             Call SwitchView(FOXEnum.genmViewCenterView.LookupLists, False)
         End Sub
 
@@ -1339,7 +1348,7 @@ Namespace Global.FOXControls
             RaiseEvent RefreshProjectView()
         End Sub
 
-        ''' <summary>Copies the selected task or variable under a new name.</summary>
+        ''' <summary>Copies the selected item under a name not used yet (the connections and email accounts: a letter).</summary>
         Public Sub DoCmd_Duplicate()
             Dim strKey As String = CurrentKey()
             If mobjProject Is Nothing OrElse strKey = "" Then Exit Sub
@@ -1353,6 +1362,54 @@ Namespace Global.FOXControls
                     Dim objVariable As JalriRel.CVariable = mobjProject.Variables.Variable(strKey)
                     Dim strName As String = NewName(strKey, Function(s) mobjProject.Variables.VariableExists(s))
                     mobjProject.Variables.AddVariableByName(strName, objVariable.DataType, objVariable.Value)
+                Case FOXEnum.genmViewCenterView.LookupLists
+                    Dim objList As New JalriRel.CLookupList
+                    objList.CopyFromLookupList(mobjProject.LookupLists.LookupList(strKey))
+                    objList.Name = NewName(strKey, Function(s) mobjProject.LookupLists.LookupListExists(s))
+                    objList.GUID = Guid.NewGuid.ToString.ToUpper
+                    mobjProject.LookupLists.AddLookupListByObject(objList)
+                Case FOXEnum.genmViewCenterView.Logs, FOXEnum.genmViewCenterView.FileTemplates
+                    Dim objTemplate As JalriRel.CFileTemplate = mobjProject.FileTemplates.Duplicate(strKey)
+                    objTemplate.Name = NewName(strKey, Function(s) mobjProject.FileTemplates.Exists(s))
+                    mobjProject.FileTemplates.AddFileTemplateByObject(objTemplate)
+                Case FOXEnum.genmViewCenterView.FTP
+                    Dim objConnection As New ZenviZa.CFtpConnection
+                    objConnection.CopyFromFtpConnectionObject(mobjProject.FtpConnections.ItemByStrKey(strKey))
+                    objConnection.Letter = FreeLetter(Function(s) Not mobjProject.FtpConnections.LetterIsAvailable(s))
+                    If Not mobjProject.FtpConnections.AddFtpConnectionByObject(objConnection) Then Exit Sub
+                Case FOXEnum.genmViewCenterView.PDF
+                    Dim objConnection As New ZallaVel.CPdfConnection
+                    objConnection.CopyFromPdfConnectionObject(mobjProject.PdfConnections.ItemByStrKey(strKey))
+                    objConnection.Letter = FreeLetter(Function(s) Not mobjProject.PdfConnections.LetterIsAvailable(s))
+                    If Not mobjProject.PdfConnections.AddPdfConnectionByObject(objConnection) Then Exit Sub
+                Case FOXEnum.genmViewCenterView.Excel
+                    Dim objConnection As New ZenveRel.CExcelConnection
+                    objConnection.CopyFromExcelConnectionObject(mobjProject.ExcelConnections.ItemByStrKey(strKey))
+                    objConnection.Letter = FreeLetter(Function(s) Not mobjProject.ExcelConnections.LetterIsAvailable(s))
+                    If Not mobjProject.ExcelConnections.AddExcelConnectionByObject(objConnection) Then Exit Sub
+                Case FOXEnum.genmViewCenterView.Emulators
+                    Dim objConnection As New LansaVik.CEmulatorConnection
+                    objConnection.CopyFromEmulatorConnectionObject(mobjProject.EmulatorConnections.EmulatorConnection(strKey))
+                    objConnection.Letter = FreeLetter(Function(s) Not mobjProject.EmulatorConnections.LetterIsAvailable(s))
+                    If Not mobjProject.EmulatorConnections.AddEmulatorConnectionByObject(objConnection) Then Exit Sub
+                Case FOXEnum.genmViewCenterView.Emails
+                    Dim objAccount As FOXTechEmail.CEmailAccount = EmailAccountOf(strKey).Clone()
+                    objAccount.Letter = FreeLetter(Function(s) EmailAccounts().ItemByLetter(s) IsNot Nothing)
+                    If objAccount.Letter = "" Then Exit Sub
+                    EmailAccounts().Add(objAccount)
+                Case FOXEnum.genmViewCenterView.SQL, FOXEnum.genmViewCenterView.NWC, FOXEnum.genmViewCenterView.Slack
+                    ' The session keeps these, not the botflow.
+                    Dim objConnections As FTCollection.CGeneric_Collection = SessionConnections(menmView)
+                    Dim objSource As Object = objConnections.ItemByKey(strKey)
+                    Dim aryProperties() As String = ConnectionProperties(menmView)
+                    Dim aryValues() As String = aryProperties.Select(Function(s) PropertyText(objSource, s)).ToArray()
+                    aryValues(0) = FreeLetter(Function(s) objConnections.ItemExists(s))
+                    If aryValues(0) = "" Then Exit Sub
+                    Dim objConnection As Object = Activator.CreateInstance(objSource.GetType())
+                    Call SetProperties(objConnection, aryProperties, aryValues)
+                    objConnections.Add(objConnection, aryValues(0))
+                    Call RefreshView()
+                    Exit Sub
                 Case Else
                     Call NotHeld(ViewTitle(menmView))
                     Exit Sub
@@ -1361,6 +1418,15 @@ Namespace Global.FOXControls
             Call RefreshView()
             RaiseEvent RefreshProjectView()
         End Sub
+
+        ''' <summary>The first letter A-Z fnUsed does not hold; "" when all are held (said so).</summary>
+        Private Function FreeLetter(ByVal fnUsed As Func(Of String, Boolean)) As String
+            For intLetter As Integer = Asc("A") To Asc("Z")
+                If Not fnUsed(Chr(intLetter)) Then Return Chr(intLetter)
+            Next
+            MsgBox("The " & ViewTitle(menmView).TrimEnd("s"c) & " could not be duplicated (a letter A-Z not used yet is needed).", MsgBoxStyle.Exclamation, ViewTitle(menmView))
+            Return String.Empty
+        End Function
 
         Private Shared Function NewName(ByVal strName As String, ByVal fnExists As Func(Of String, Boolean)) As String
             Dim intCopy As Integer = 1

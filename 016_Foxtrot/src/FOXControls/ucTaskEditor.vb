@@ -532,7 +532,10 @@ Namespace Global.FOXControls
         End Sub
 
         Private Sub lvwActions_MouseUp(sender As Object, e As MouseEventArgs) Handles lvwActions.MouseUp
-            If e.Button = MouseButtons.Right Then RaiseEvent ShowContextMenu(Me.PointToClient(lvwActions.PointToScreen(e.Location)))
+            If e.Button <> MouseButtons.Right Then Exit Sub
+            ' The menu's commands act on the editor when it has the focus: the right-click gives it.
+            lvwActions.Focus()
+            RaiseEvent ShowContextMenu(Me.PointToClient(lvwActions.PointToScreen(e.Location)))
         End Sub
 
         Private Sub lvwActions_DoubleClick(sender As Object, e As EventArgs) Handles lvwActions.DoubleClick

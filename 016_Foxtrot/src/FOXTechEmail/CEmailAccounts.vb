@@ -37,6 +37,13 @@ Namespace Global.FOXTechEmail
             Return Letter & ": " & If(DisplayName <> "", DisplayName, EmailAddress)
         End Function
 
+        ''' <summary>A copy of the account under an AccountGUID of its own (and the same letter until the caller gives it another).</summary>
+        Public Function Clone() As CEmailAccount
+            Dim objCopy As CEmailAccount = DirectCast(MemberwiseClone(), CEmailAccount)
+            objCopy.AccountGUID = System.Guid.NewGuid().ToString("B").ToUpper()
+            Return objCopy
+        End Function
+
         ''' <summary>Runs fnWork on the inbox, opened on the account's IMAP server (read-write when blnWrite).</summary>
         Private Function WithInbox(Of T)(ByVal blnWrite As Boolean, ByVal fnWork As Func(Of IMailFolder, T)) As T
             Using objClient As New ImapClient
