@@ -158,6 +158,7 @@ Public Class ConnectionItemsTests
             ' Each kind: its view, its menu, the Add dialog's fields, the key of the copy.
             For Each aryKind As Object() In {
                     ({genmViewCenterView.LookupLists, "mnuPopupLists", New String() {"Prices", "Shop prices"}, "Prices (1)"}),
+                    ({genmViewCenterView.Logs, "mnuPopupLogs", New String() {"Visits", "visits.txt", "Visits log", "[!Name]"}, "Visits (1)"}),
                     ({genmViewCenterView.FTP, "mnuPopupFTP", New String() {"F", "127.0.0.1", "2121", "ann", "pw", "Files"}, "A"}),
                     ({genmViewCenterView.PDF, "mnuPopupPDF", New String() {"P", "bill.pdf", "Bills"}, "A"}),
                     ({genmViewCenterView.Excel, "mnuPopupExcel", New String() {"X", "book.xlsx", "Books"}, "A"}),
