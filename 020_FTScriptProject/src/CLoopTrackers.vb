@@ -182,7 +182,7 @@ PROC_ERR:
 		Dim intStart, intTotalIterations As Integer
 		Dim objLoopTracker As CLoopTracker = Nothing
 		Dim objIL As JalriRel.CLookupList = Nothing
-		Dim intStackLevel, intIncrement As Integer
+		Dim intStackLevel, intIncrement, intRowCount As Integer
 		Dim intLoopType As GalvoTra.genmLoopType
 		Dim intStartAtType As GalvoTra.genmLoopStartAt
 		Dim intEndAtType As GalvoTra.genmLoopEndAt
@@ -304,12 +304,18 @@ PROC_ERR:
                         End If
                     End If
 
-                Case GalvoTra.genmLoopType.genmLoopTypeList
+                Case GalvoTra.genmLoopType.genmLoopTypeList, GalvoTra.genmLoopType.lptRecords
                     ' Needs LookupLists to be set. If it is missing, the error handler resumes at
-                    ' the Nothing test, which rejects the loop.
-                    objIL = mobjLookupLists.LookupList(strListName)
-                    If objIL Is Nothing Then
-                        'List not found
+                    ' the Nothing test, which rejects the loop. A records loop goes through the
+                    ' open data file's records as a list loop goes through the list's rows.
+                    If intLoopType = GalvoTra.genmLoopType.lptRecords Then
+                        intRowCount = If(mobjScriptProject.Engine_Database.IsOpen, mobjScriptProject.Engine_Database.RecordCount, -1)
+                    Else
+                        objIL = mobjLookupLists.LookupList(strListName)
+                        intRowCount = If(objIL Is Nothing, -1, objIL.RowCount)
+                    End If
+                    If intRowCount < 0 Then
+                        'List (or open data file) not found
                         blnIsLoopTrackerCreatedAdded = False
                     Else
                         'List found
@@ -325,7 +331,7 @@ PROC_ERR:
                             End If
                         Else
                             '..start point is First
-                            If objIL.RowCount = 0 Then
+                            If intRowCount = 0 Then
                                 'No records ; start in the loop and end at once
                                 intStart = 0
                             Else
@@ -350,7 +356,7 @@ PROC_ERR:
                             End If
                         Else
                             '...Last item selected as Last
-                            intTotalIterations = objIL.RowCount
+                            intTotalIterations = intRowCount
                         End If
                     End If
             End Select
@@ -382,6 +388,11 @@ PROC_ERR:
                 ' A tracker that is not added raises no AddEvent and gets no change handler.
                 If Not blnCreateButDoNotAdd Then
                     Call Me.Add(objLoopTracker)
+                    ' Each pass of a records loop is on the record of its number.
+                    If intLoopType = GalvoTra.genmLoopType.lptRecords Then
+                        AddHandler objLoopTracker.ChangeLoopTracker, AddressOf Me.GoToLoopRecord
+                        Call GoToLoopRecord(objLoopTracker)
+                    End If
                 End If
             End If
 
@@ -490,6 +501,11 @@ PROC_ERR:
             End If
         End If
         Resume Next
+    End Sub
+
+    ''' <summary>Goes to the open data file's record of a records loop's pass.</summary>
+    Private Sub GoToLoopRecord(objLoopTracker As CLoopTracker)
+        mobjScriptProject.Engine_Database.MoveTo(objLoopTracker.Iteration, True, False)
     End Sub
 
     Public Sub ChangeLoopTrackerEvent(objLoopTracker As CLoopTracker)

@@ -446,8 +446,7 @@ namespace DAO
                 case "TIME": return DataTypeEnum.dbTime;
                 case "TIMESTAMP": return DataTypeEnum.dbTimeStamp;
                 case "CHAR": case "NCHAR": if (size <= 0) size = 255; return DataTypeEnum.dbChar;
-                case "VARCHAR": case "NVARCHAR": if (size <= 0) size = 255; return DataTypeEnum.dbText;
-                case "TEXT": if (size > 0) return DataTypeEnum.dbText; return DataTypeEnum.dbMemo;
+                case "VARCHAR": case "NVARCHAR": case "TEXT": if (size <= 0) size = 255; return DataTypeEnum.dbText;
                 case "LONGTEXT": case "MEMO": case "NOTE": case "CLOB": case "NTEXT": return DataTypeEnum.dbMemo;
                 case "BINARY": if (size <= 0) size = 255; return DataTypeEnum.dbBinary;
                 case "VARBINARY": if (size <= 0) size = 255; return DataTypeEnum.dbVarBinary;

@@ -36,7 +36,7 @@ Public Class RunGeneralTests
         Assert.Contains(strText, objFixture.Session.Run.LastError)
     End Sub
 
-    ''' <summary>A data file opened, a record gone to, a field set, records marked, variables made, cleared and deleted, a data file written.</summary>
+    ''' <summary>A data file opened, a record gone to, fields set (a TEXT one too), records marked, variables made, cleared and deleted, a data file written, a loop over the records.</summary>
     <Fact>
     Public Sub DataActions_OpenGoToSetMarkAndWrite_MissingDataFileEndsWithItsMessage()
         Dim strFolder As String = BuilderFixture.TempFolder()
@@ -56,6 +56,8 @@ Public Class RunGeneralTests
         Next
         objRs.Close()
         objDb.Close()
+        ' A column another program made as TEXT.
+        Process.Start("python3", "-c ""import sqlite3, sys; sqlite3.connect(sys.argv[1]).execute('ALTER TABLE People ADD COLUMN Note TEXT')"" """ & strData & """").WaitForExit()
 
         Using objFixture As New BuilderFixture
             With objFixture
@@ -74,6 +76,7 @@ Public Class RunGeneralTests
                 Append(objFixture, genmAction.actOpenData, "SOURCEPATH", strData, "TABLENAME", "People")
                 Append(objFixture, genmAction.actGoToRecord, "RECORD", CInt(genmGoToRecRecord.SpecificRec), "SPECIFICRECORD", "2")
                 Append(objFixture, genmAction.actSetField, "FIELD", "Name", "VALUE", "Bea")
+                Append(objFixture, genmAction.actSetField, "FIELD", "Note", "VALUE", "met")
                 Append(objFixture, genmAction.actMarkRecord, "TARGETRECORD", CInt(genmTargetRecord.CurrentRecord))
                 Append(objFixture, genmAction.actCreateVariable, "VARIABLENAME", "Copy", "VARIABLEVALUE", "[!Name]")
                 Append(objFixture, genmAction.actWriteDataFile, "TEMPLATENAMES", "Visits")
@@ -84,6 +87,11 @@ Public Class RunGeneralTests
                        "TARGETFIELD", CInt(genmClearFieldTargetRecord.cfrCurrentRecord))
                 Append(objFixture, genmAction.actClearVariable, "CLEARVARIABLETYPE", CInt(genmClearVariableClearType.genmClearVariableClearType_THESE_VARIABLES), "VARIABLE_1", "Keep")
                 Append(objFixture, genmAction.actDeleteVariable, "DELETEVARIABLETYPE", CInt(genmDeleteVariableDeleteType.genmDeleteVariableDeleteType_THESE_VARIABLES), "VARIABLE_1", "[%Gone]")
+                ' A new loop from the builder bar, of the default type: a pass on each record.
+                .AddVariable("Names")
+                .TaskEditor.ActiveAction = .MainTask.ActionCount - 1
+                .AddAction(genmAction.actLoop, "Each record")
+                InsertAfter(objFixture, .MainTask.ActionCount - 2, genmAction.actSetVariable, "VARIABLE", "Names", "VALUE", "[%Names][!Name]")
                 objFixture.Play()
 
                 AssertFinished(objFixture)
@@ -95,6 +103,8 @@ Public Class RunGeneralTests
                 objData.MoveTo(2, False, False)
                 Assert.Equal("Bea", CStr(objData.FieldVal("Name")))
                 Assert.Equal("Oslo", CStr(objData.FieldVal("City")))
+                Assert.Equal("met", CStr(objData.FieldVal("Note")))
+                Assert.Equal("AnnBeaCid", .VariableValue("Names"))
                 Assert.Equal("Bea", .VariableValue("Copy"))
                 Assert.Equal("Bea copied", Windows.Forms.Clipboard.GetText())
                 Assert.Equal("", .VariableValue("Keep"))

@@ -210,6 +210,8 @@ Namespace Global.FOXControls
         Public Function AddAction(ByVal venmActionType As FOXEnum.genmAction) As Boolean
             If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Return False
             Dim aryActions() As CAction = NewActions(venmActionType)
+            ' A new loop is of the user's default loop type (at first a loop over the data file's records).
+            If venmActionType = FOXEnum.genmAction.actLoop Then Call SetNumber(aryActions(0), "LOOPTYPE", CInt(mobjSession.CurrentUser.FTOPrefVal(FOXEnum.genmFTO.fdcfgDefaultLoopType)))
             Dim strName As String = mobjSession.ActionDefs.RetrieveActionNameFromActionType(venmActionType)
             Using frmEdit As New frmActionProperties
                 frmEdit.SetAction(aryActions(0), strName)
