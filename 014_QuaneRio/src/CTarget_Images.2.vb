@@ -393,7 +393,7 @@ HandleErr:
         '   Copy the image to the clipboard
         objImage = objPictureBox.Image
         ' The clone gives the clipboard its own copy of the image. Later in-place edits to the
-        ' picture box image, such as RotateFlip in FlipImage, therefore do not change what was
+        ' picture box image, such as RotateFlip in RotateImage, therefore do not change what was
         ' copied. Clipboard calls need the caller on an STA thread; on any other thread they raise
         ' an error, which HandleErr traces.
         objClipboardImage = CType(objImage.Clone(), System.Drawing.Image)
@@ -681,16 +681,15 @@ HandleErr:
             End If
         End If
 
-        '   Get the image in the box
-        objImage = objPictureBox.Image
+        '   Get a copy of the image in the box (a flip in place is lost once the box has painted it)
+        objImage = CType(objPictureBox.Image.Clone(), System.Drawing.Image)
 
         '   Flip the image
         Select Case venmFlipImageType
             ' A flip type that matches no case leaves the image unchanged. The method still saves
             ' it in preview mode and returns True.
             Case genmFlipImageType.HorizontalFlip
-                ' RotateNoneFlipX mirrors the image left to right. RotateFlip alters the image
-                ' object held by the picture box in place, so no new image is created.
+                ' RotateNoneFlipX mirrors the image left to right.
                 objImage.RotateFlip(RotateFlipType.RotateNoneFlipX)
             Case genmFlipImageType.VerticalFlip
                 ' Rotate180FlipX gives the same result as RotateNoneFlipY, a top-to-bottom mirror.

@@ -13,7 +13,7 @@ Imports Xunit
 ''' <summary>
 ''' Botflows on windows, images, PDF and Excel, built with the builder and the window's targeting
 ''' and run through the run bar's Play: a real window found by its title clicked into and typed
-''' into, screenshots of it and of the screen; an image cropped, rotated and saved, and shown in
+''' into, screenshots of it and of the screen; an image cropped, rotated, flipped and saved, and shown in
 ''' Tools > Image Editor; a word of a PDF's second page read into a variable; the running Excel's
 ''' workbooks detected; Diagnostics lists the PDF and the workbooks.
 ''' </summary>
@@ -93,11 +93,13 @@ Public Class RunWindowsTests
     End Sub
 
     <Fact>
-    Public Sub ImageIsCroppedRotatedAndSaved_TheImageEditorShowsIt()
+    Public Sub ImageIsCroppedRotatedFlippedAndSaved_TheImageEditorShowsIt()
         Dim strFolder As String = BuilderFixture.TempFolder()
         Dim strImage As String = Path.Combine(strFolder, "photo.png")
         Dim strSaved As String = Path.Combine(strFolder, "photo2.png")
-        Using bmpPhoto As New Bitmap(200, 100)
+        Using bmpPhoto As New Bitmap(200, 100), objGraphics As Graphics = Graphics.FromImage(bmpPhoto)
+            ' A red corner: turned right it is at the top right, then mirrored both ways at the bottom left.
+            objGraphics.FillRectangle(Brushes.Red, 0, 0, 60, 30)
             bmpPhoto.Save(strImage, Imaging.ImageFormat.Png)
         End Using
         Using objFixture As New BuilderFixture
@@ -105,12 +107,15 @@ Public Class RunWindowsTests
                 .Insert(1, BuilderFixture.NewActions(genmAction.actOpenImage, "IMAGEFILEPATH", strImage))
                 .Insert(1, BuilderFixture.NewActions(genmAction.actCropImage, "CROPPIXELSFROMALLSIDES", "10"))
                 .Insert(2, BuilderFixture.NewActions(genmAction.actRotateImage, "ROTATEIMAGETYPE", CInt(genmRotateImageType.Right90Degrees)))
-                .Insert(3, BuilderFixture.NewActions(genmAction.actSaveImage, "SAVETOFILEPATH", strSaved))
+                .Insert(3, BuilderFixture.NewActions(genmAction.actFlipImage, "FLIPIMAGETYPE", CInt(genmFlipImageType.FlipHorizontally)))
+                .Insert(4, BuilderFixture.NewActions(genmAction.actFlipImage, "FLIPIMAGETYPE", CInt(genmFlipImageType.FlipVertically)))
+                .Insert(5, BuilderFixture.NewActions(genmAction.actSaveImage, "SAVETOFILEPATH", strSaved))
 
                 Play(objFixture)
 
                 Using bmpSaved As New Bitmap(strSaved)
                     Assert.Equal(New Size(80, 180), bmpSaved.Size)
+                    Assert.Equal(Color.Red.ToArgb, bmpSaved.GetPixel(5, 175).ToArgb)
                 End Using
                 Assert.Empty(.Harness.Click("mnuToolsImageEditor"))
                 Dim frmEditor As FOXControls.frmImageEditor = Application.OpenForms.OfType(Of FOXControls.frmImageEditor)().Single()
