@@ -36,6 +36,27 @@ Public Class RunTargetsTests
         End Using
     End Sub
 
+    ''' <summary>Adds an action after a line through the builder bar, its property rows typed into the action dialog's grid as a user types them.</summary>
+    Private Shared Sub AddInEditor(ByVal objFixture As BuilderFixture, ByVal intAfterLine As Integer, ByVal venmType As genmAction, ByVal ParamArray aryRows() As String)
+        objFixture.TaskEditor.ActiveAction = intAfterLine
+        Using objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
+                Sub(f)
+                    Dim grdRows As Windows.Forms.DataGridView = DirectCast(f.Controls.Find("grdProperties", True)(0), Windows.Forms.DataGridView)
+                    For intIndex As Integer = 0 To aryRows.Length - 2 Step 2
+                        Dim intRow As Integer = grdRows.NewRowIndex
+                        For intColumn As Integer = 0 To 1
+                            grdRows.CurrentCell = grdRows.Rows(intRow).Cells(intColumn)
+                            grdRows.BeginEdit(True)
+                            grdRows.EditingControl.Text = aryRows(intIndex + intColumn)
+                            grdRows.EndEdit()
+                        Next
+                    Next
+                    DialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
+                End Sub)
+            Assert.True(objFixture.Member(Of FOXControls.ucBuilderBar)("ucBuilderBar1").AddAction(venmType))
+        End Using
+    End Sub
+
     Private Shared Function Ftp(ByVal venmType As genmAction, ByVal ParamArray aryProperties() As Object) As CAction()
         Return BuilderFixture.NewActions(venmType, New Object() {"FTP_LETTER", "A"}.Concat(aryProperties).ToArray())
     End Function
@@ -57,14 +78,15 @@ Public Class RunTargetsTests
                 Assert.Equal("Unable to log on to the FTP server:" & vbNewLine & "127.0.0.1", .Session.Run.LastError)
 
                 Botflow(objFixture, Ftp(genmAction.actFtpLogOn), Ftp(genmAction.actFtpCreateFolder, "NEWFOLDERNAME", "inbox"),
-                        Ftp(genmAction.actFtpGoToFolder, "NAVTYPE", CInt(genmFtpGoToFolderNavType.SpecificFolder), "FOLDERPATH", "/inbox"),
                         Ftp(genmAction.actFtpUploadFile, "FILETOUPLOAD", Path.Combine(strLocal, "one.txt"), "OVERWRITEFILE", False),
                         Ftp(genmAction.actFtpUploadFile, "FILETOUPLOAD", Path.Combine(strLocal, "two.txt"), "OVERWRITEFILE", False),
                         Ftp(genmAction.actFtpRenameFile, "FILETORENAME", "one.txt", "NEWFILENAME", "uno.txt"),
                         Ftp(genmAction.actFtpDownloadFile, "FILETODOWNLOAD", "uno.txt", "TARGETFOLDER", strDown, "OVERWRITEFILE", False),
                         Ftp(genmAction.actFtpDeleteFile, "FILETODELETE", "two.txt"),
                         Ftp(genmAction.actFtpLogOff))
+                AddInEditor(objFixture, 2, genmAction.actFtpGoToFolder, "FTP_LETTER", "A", "NAVTYPE", CStr(CInt(genmFtpGoToFolderNavType.SpecificFolder)), "FOLDERPATH", "/inbox")
                 .Play()
+                Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal({"uno.txt"}, Directory.GetFiles(Path.Combine(objServer.Root, "inbox")).Select(Function(s) Path.GetFileName(s)).ToArray())
                 Assert.Equal("first", File.ReadAllText(Path.Combine(strDown, "uno.txt")))

@@ -90,7 +90,10 @@ Namespace Global.FOXControls
                 strName = strName.Trim.ToUpper
                 Dim strValue As String = If(CStr(objRow.Cells(1).Value), String.Empty)
                 If Not mobjAction.ExtProp.PropertyExists(strName) Then
-                    mobjAction.ExtProp.CreateProperty(strName, FOXEnum.genmPropertyDataType.genmStrType, FOXEnum.genmPropertyType.genmPropTypeExternal)
+                    ' The run reads the kinds as their enums: a new whole number is a number, the rest text.
+                    Dim intNumber As Integer
+                    Dim blnNumber As Boolean = Integer.TryParse(strValue, intNumber) AndAlso CStr(intNumber) = strValue
+                    mobjAction.ExtProp.CreateProperty(strName, If(blnNumber, FOXEnum.genmPropertyDataType.genmEnmType, FOXEnum.genmPropertyDataType.genmStrType), FOXEnum.genmPropertyType.genmPropTypeExternal)
                 End If
                 mobjAction.ExtProp.SetValue(strName, strValue)
             Next
