@@ -106,8 +106,16 @@ Public Class BuilderFixture
         Using objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
                 Sub(f)
                     DialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", strCaption)
+                    ' Each property typed into a new row of the dialog's grid, its name then its value.
+                    Dim grdRows As DataGridView = DirectCast(f.Controls.Find("grdProperties", True)(0), DataGridView)
                     For intIndex As Integer = 0 To aryProperties.Length - 2 Step 2
-                        DirectCast(f.Controls.Find("grdProperties", True)(0), DataGridView).Rows.Add(aryProperties(intIndex), aryProperties(intIndex + 1))
+                        Dim intRow As Integer = grdRows.NewRowIndex
+                        For intColumn As Integer = 0 To 1
+                            grdRows.CurrentCell = grdRows.Rows(intRow).Cells(intColumn)
+                            grdRows.BeginEdit(True)
+                            grdRows.EditingControl.Text = aryProperties(intIndex + intColumn)
+                            grdRows.EndEdit()
+                        Next
                     Next
                     DialogDriver(Of FOXControls.frmActionProperties).Click(f, "btnOK")
                 End Sub)

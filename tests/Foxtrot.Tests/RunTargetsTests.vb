@@ -57,14 +57,16 @@ Public Class RunTargetsTests
                 Assert.Equal("Unable to log on to the FTP server:" & vbNewLine & "127.0.0.1", .Session.Run.LastError)
 
                 Botflow(objFixture, Ftp(genmAction.actFtpLogOn), Ftp(genmAction.actFtpCreateFolder, "NEWFOLDERNAME", "inbox"),
-                        Ftp(genmAction.actFtpGoToFolder, "NAVTYPE", CInt(genmFtpGoToFolderNavType.SpecificFolder), "FOLDERPATH", "/inbox"),
                         Ftp(genmAction.actFtpUploadFile, "FILETOUPLOAD", Path.Combine(strLocal, "one.txt"), "OVERWRITEFILE", False),
                         Ftp(genmAction.actFtpUploadFile, "FILETOUPLOAD", Path.Combine(strLocal, "two.txt"), "OVERWRITEFILE", False),
                         Ftp(genmAction.actFtpRenameFile, "FILETORENAME", "one.txt", "NEWFILENAME", "uno.txt"),
                         Ftp(genmAction.actFtpDownloadFile, "FILETODOWNLOAD", "uno.txt", "TARGETFOLDER", strDown, "OVERWRITEFILE", False),
                         Ftp(genmAction.actFtpDeleteFile, "FILETODELETE", "two.txt"),
                         Ftp(genmAction.actFtpLogOff))
+                .TaskEditor.ActiveAction = 2
+                .AddAction(genmAction.actFtpGoToFolder, "Go to inbox", "FTP_LETTER", "A", "NAVTYPE", CStr(CInt(genmFtpGoToFolderNavType.SpecificFolder)), "FOLDERPATH", "/inbox")
                 .Play()
+                Assert.Equal("", .Session.Run.LastError)
                 Assert.Equal(genmRunState.genRunStateFinished, .Session.Run.RunState)
                 Assert.Equal({"uno.txt"}, Directory.GetFiles(Path.Combine(objServer.Root, "inbox")).Select(Function(s) Path.GetFileName(s)).ToArray())
                 Assert.Equal("first", File.ReadAllText(Path.Combine(strDown, "uno.txt")))
