@@ -93,6 +93,7 @@ char *ft_local_path(const char *p);
 /* ---- xproto.c (lock held) ---- */
 uint32_t ft_xres_pid(Display *dpy, Window w);
 int ft_xtest_fake(Display *dpy, int type, int detail, int x, int y);
+int ft_xi_watch_presses(Display *dpy, void (*on_press)(int button, unsigned keycode)); /* own display, no lock */
 
 /* ---- user32.c, used by other files ---- */
 unsigned ft_vk_to_keysym(unsigned vk);

@@ -10,6 +10,7 @@
 #include <X11/keysym.h>
 #include <X11/XKBlib.h>
 #include <ctype.h>
+#include <pthread.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -1386,6 +1387,69 @@ API BOOL SetCursorPos(int x, int y)
     XWarpPointer(d, None, ft_root(), 0, 0, 0, 0, x, y);
     ft_unlock();
     return TRUE;
+}
+
+/* ---- key state ---------------------------------------------------------------------------------- */
+
+/* GetAsyncKeyState: the high bit while the key or mouse button is down (XQueryPointer's buttons,
+   XQueryKeymap), the low bit when it went down since the last call. X keeps no such memory: from
+   the first call on, a thread of the library notes every press of a button or key (XInput 2 raw
+   events, on a connection of its own), whichever program's window it went to. */
+static pthread_mutex_t g_keys_lock = PTHREAD_MUTEX_INITIALIZER;
+static unsigned char g_button_pressed[32], g_keycode_pressed[256];
+static int g_keys_watched;
+
+static void key_went_down(int button, unsigned keycode)
+{
+    pthread_mutex_lock(&g_keys_lock);
+    if (button > 0 && button < 32) g_button_pressed[button] = 1;
+    else if (keycode < 256) g_keycode_pressed[keycode] = 1;
+    pthread_mutex_unlock(&g_keys_lock);
+}
+
+static void *watch_keys(void *arg)
+{
+    for (;;) {
+        XEvent e;
+        XNextEvent((Display *)arg, &e);
+    }
+    return NULL;
+}
+
+API short GetAsyncKeyState(int vk)
+{
+    static const int buttons[] = { 0, Button1, Button3, 0, Button2 };   /* VK_LBUTTON, VK_RBUTTON, VK_MBUTTON */
+    static const unsigned masks[] = { 0, Button1Mask, Button3Mask, 0, Button2Mask };
+    if (vk <= 0 || vk > 255) return 0;
+    Display *d = ft_lock();
+    if (!d) return 0;
+    Window r, c;
+    int rx, ry, wx, wy, down, button = vk < 5 ? buttons[vk] : 0;
+    unsigned mask = 0;
+    char keys[32] = { 0 };
+    KeySym ks = ft_vk_to_keysym((unsigned)vk);
+    KeyCode kc = button || ks == NoSymbol ? 0 : XKeysymToKeycode(d, ks);
+    if (button) {
+        XQueryPointer(d, ft_root(), &r, &c, &rx, &ry, &wx, &wy, &mask);
+        down = (mask & masks[vk]) != 0;
+    } else {
+        XQueryKeymap(d, keys);
+        down = kc && (keys[kc / 8] & (1 << (kc % 8)));
+    }
+    ft_unlock();
+
+    pthread_mutex_lock(&g_keys_lock);
+    if (!g_keys_watched) {
+        Display *w = XOpenDisplay(NULL);
+        pthread_t t;
+        g_keys_watched = 1;
+        if (w && ft_xi_watch_presses(w, key_went_down) && pthread_create(&t, NULL, watch_keys, w) == 0) pthread_detach(t);
+    }
+    unsigned char *pressed = button ? &g_button_pressed[button] : kc ? &g_keycode_pressed[kc] : NULL;
+    short state = (short)((down ? 0x8000 : 0) | (pressed && *pressed ? 1 : 0));
+    if (pressed) *pressed = 0;
+    pthread_mutex_unlock(&g_keys_lock);
+    return state;
 }
 
 static UINT g_dblclick = 500;

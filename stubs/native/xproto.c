@@ -1,7 +1,7 @@
 /*
- * Stand-in for the Windows API DLLs (see ftwin32.h): the two X extension requests the library
- * sends itself, so that it needs nothing but libX11: X-Resource (the process id owning a window)
- * and XTEST (synthetic keyboard and mouse input).
+ * Stand-in for the Windows API DLLs (see ftwin32.h): the X extension requests the library sends
+ * itself, so that it needs nothing but libX11: X-Resource (the process id owning a window), XTEST
+ * (synthetic keyboard and mouse input) and XInput 2 (the presses of keys and mouse buttons).
  */
 #define _GNU_SOURCE
 #include <X11/Xlibint.h>
@@ -9,6 +9,7 @@
 #define API __attribute__((visibility("default")))
 #include <X11/extensions/XResproto.h>
 #include <X11/extensions/xtestproto.h>
+#include <X11/extensions/XI2proto.h>
 #include <stdlib.h>
 #include <string.h>
 
@@ -84,4 +85,61 @@ int ft_xtest_fake(Display *dpy, int type, int detail, int x, int y)
     UnlockDisplay(dpy);
     SyncHandle();
     return 1;
+}
+
+/* XInput 2 raw events: every press of a mouse button or key, whichever window it goes to. The
+   events reach the display's event queue (XNextEvent); each press calls on_press (button number,
+   or 0 and the keycode) from there. 0 when the server has no XInput 2. */
+static int xi_major = -1;
+static void (*xi_on_press)(int button, unsigned keycode);
+
+static Bool xi_wire_to_cookie(Display *dpy, XGenericEventCookie *cookie, xEvent *ev)
+{
+    const xXIRawEvent *raw = (const xXIRawEvent *)ev;
+    (void)dpy;
+    cookie->type = GenericEvent;
+    cookie->extension = xi_major;
+    cookie->evtype = raw->evtype;
+    cookie->data = NULL;
+    if (raw->evtype == XI_RawButtonPress) xi_on_press((int)raw->detail, 0);
+    else if (raw->evtype == XI_RawKeyPress) xi_on_press(0, raw->detail);
+    return True;
+}
+
+int ft_xi_watch_presses(Display *dpy, void (*on_press)(int button, unsigned keycode))
+{
+    int ev, err;
+    if (!XQueryExtension(dpy, "XInputExtension", &xi_major, &ev, &err)) return 0;
+    xi_on_press = on_press;
+    XESetWireToEventCookie(dpy, xi_major, xi_wire_to_cookie);
+
+    xXIQueryVersionReq *ver;
+    xXIQueryVersionReply rep;
+    xXISelectEventsReq *sel;
+    xXIEventMask mask = { XIAllMasterDevices, 1 };
+    unsigned char bits[4] = { 0 };
+    int ok;
+    LockDisplay(dpy);
+    GetReq(XIQueryVersion, ver);            /* XI 2 requests need the version asked first */
+    ver->reqType = (CARD8)xi_major;
+    ver->ReqType = X_XIQueryVersion;
+    ver->major_version = 2;
+    ver->minor_version = 0;
+    ok = _XReply(dpy, (xReply *)&rep, 0, xTrue) && rep.major_version >= 2;
+    if (ok) {
+        GetReq(XISelectEvents, sel);
+        sel->reqType = (CARD8)xi_major;
+        sel->ReqType = X_XISelectEvents;
+        sel->win = DefaultRootWindow(dpy);
+        sel->num_masks = 1;
+        sel->length += (sizeof mask + sizeof bits) >> 2;
+        bits[XI_RawButtonPress >> 3] |= 1 << (XI_RawButtonPress & 7);
+        bits[XI_RawKeyPress >> 3] |= 1 << (XI_RawKeyPress & 7);
+        Data(dpy, (char *)&mask, sizeof mask);
+        Data(dpy, (char *)bits, sizeof bits);
+    }
+    UnlockDisplay(dpy);
+    SyncHandle();
+    XSync(dpy, False);
+    return ok;
 }

@@ -66,6 +66,7 @@ Namespace FTWin32
 #Region "Declares"
 
         Public Declare Auto Function GetAncestor Lib "user32.dll" (ByVal hwnd As IntPtr, ByVal gaFlags As Integer) As IntPtr
+        Public Declare Auto Function GetAsyncKeyState Lib "user32.dll" (ByVal vKey As Integer) As Short
         Public Declare Auto Function GetClassName Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal lpClassName As StringBuilder, ByVal nMaxCount As Integer) As Integer
         Public Declare Auto Function GetDesktopWindow Lib "user32.dll" () As IntPtr
         Public Declare Auto Function GetWindowLong Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal nIndex As Integer) As Integer

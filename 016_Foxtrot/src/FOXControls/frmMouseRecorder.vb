@@ -19,7 +19,6 @@ Namespace Global.FOXControls
         Private WithEvents btnStop As New Button
         Private ReadOnly lblCount As New Label
         Private mobjSession As CSession
-        Private menmLastButtons As MouseButtons = MouseButtons.None
         Private mintRecorded As Integer
 
         Public Sub New()
@@ -56,7 +55,9 @@ Namespace Global.FOXControls
         End Property
 
         Public Sub StartRecording()
-            menmLastButtons = Control.MouseButtons
+            ' A press made before recording is no click to record.
+            Call ButtonPressed(Keys.LButton)
+            Call ButtonPressed(Keys.RButton)
             tmrPoll.Start()
         End Sub
 
@@ -65,32 +66,30 @@ Namespace Global.FOXControls
             Me.Close()
         End Sub
 
-        ''' <summary>A button that went down outside this window is a click to record.</summary>
+        ''' <summary>A button pressed outside this window, on whichever program's window, is a click to record.</summary>
         Private Sub tmrPoll_Tick(sender As Object, e As EventArgs) Handles tmrPoll.Tick
-            Dim enmButtons As MouseButtons = Control.MouseButtons
-            Dim enmPressed As MouseButtons = enmButtons And Not menmLastButtons
-            menmLastButtons = enmButtons
+            Dim enmPressed As MouseButtons = MouseButtons.None
+            If ButtonPressed(Keys.LButton) Then enmPressed = MouseButtons.Left
+            If ButtonPressed(Keys.RButton) Then enmPressed = MouseButtons.Right
             If enmPressed = MouseButtons.None Then Exit Sub
-            Dim pntScreen As Point = Control.MousePosition
+            Dim pntScreen As Point
+            mobjSession.FTWin32Helper.GetCursorPos(pntScreen.X, pntScreen.Y)
             If Me.Bounds.Contains(pntScreen) Then Exit Sub
             Call RecordClick(pntScreen, enmPressed)
         End Sub
+
+        ''' <summary>True when the button or key went down since the last look, as the Windows API tells it (GetAsyncKeyState's low bit).</summary>
+        Public Shared Function ButtonPressed(ByVal enmKey As Keys) As Boolean
+            Return (FTWin32.modAPI_Windows.GetAsyncKeyState(enmKey) And 1) <> 0
+        End Function
 
         ''' <summary>Adds a click at a screen position to the current task (undoable, as the task editor inserts).</summary>
         Public Sub RecordClick(ByVal pntScreen As Point, ByVal enmButton As MouseButtons)
             If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Exit Sub
             Dim objAction As New CAction
-            Dim rectWindow As FTWin32.modAPI_Windows.RECT
-            Dim hwndWindow As IntPtr = WindowAt(pntScreen, rectWindow)
+            mobjSession.Target.GetWindowInfoAtPoint(pntScreen.X, pntScreen.Y, objAction, Me.Handle)
             With objAction
                 .ActionType = If(enmButton = MouseButtons.Right, FOXEnum.genmAction.actRightClick, FOXEnum.genmAction.actSuperClick)
-                .TargetTechnology = FOXEnum.genmTechnology.Windows
-                .MouseX = pntScreen.X - rectWindow.Left
-                .MouseY = pntScreen.Y - rectWindow.Top
-                If hwndWindow <> IntPtr.Zero Then
-                    .RootCaption = mobjSession.FTWin32Helper.GetWndCaption(hwndWindow)
-                    .RootClassName = mobjSession.FTWin32Helper.GetWndClassName(hwndWindow)
-                End If
                 .Caption = "Click at " & CStr(.MouseX) & ", " & CStr(.MouseY) & If(.RootCaption = "", "", " in " & .RootCaption)
             End With
             Dim objProject As CProject = TryCast(mobjSession.Project, CProject)
@@ -100,20 +99,6 @@ Namespace Global.FOXControls
             mintRecorded += 1
             lblCount.Text = CStr(mintRecorded) & " click(s) recorded."
         End Sub
-
-        ''' <summary>The topmost visible top-level window (not this one) holding the screen point, with its rectangle; zero when none.</summary>
-        Private Function WindowAt(ByVal pntScreen As Point, ByRef rectWindow As FTWin32.modAPI_Windows.RECT) As IntPtr
-            With mobjSession.FTWin32Helper
-                Dim hwndWindow As IntPtr = .GetWindow(.GetDesktopWindowHandle(), FenreBex.genmGetWindowRelationship.GW_ChildFirst)
-                Do While hwndWindow <> IntPtr.Zero
-                    If hwndWindow <> Me.Handle AndAlso .IsWindowVisible(hwndWindow) AndAlso .GetWindowScreenRect(hwndWindow, rectWindow) AndAlso
-                       Rectangle.FromLTRB(rectWindow.Left, rectWindow.Top, rectWindow.Right, rectWindow.Bottom).Contains(pntScreen) Then Return hwndWindow
-                    hwndWindow = .GetWindow(hwndWindow, FenreBex.genmGetWindowRelationship.GW_HwndNext)
-                Loop
-            End With
-            rectWindow = Nothing
-            Return IntPtr.Zero
-        End Function
 
         Private Sub btnStop_Click(sender As Object, e As EventArgs) Handles btnStop.Click
             Call StopRecording()

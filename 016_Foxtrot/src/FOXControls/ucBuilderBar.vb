@@ -10,7 +10,9 @@ Namespace Global.FOXControls
     ''' The builder bar: the kinds of action a botflow can hold (the project's action definitions,
     ''' by group), searchable. Choosing one makes the new action (an If with its End If, a loop with
     ''' its end), lets the user fill it in and puts it into the current task after the current
-    ''' action, as the task editor inserts (undoable). It also starts the mouse recorder.
+    ''' action, as the task editor inserts (undoable). Its selector takes a target on another
+    ''' program's window and offers the kinds of action the target's technology takes. It also
+    ''' starts the mouse recorder.
     ''' </summary>
     Public Class ucBuilderBar
         Inherits UserControl
@@ -33,6 +35,9 @@ Namespace Global.FOXControls
         Private WithEvents txtSearch As TextBox
         Private WithEvents tvwActions As TreeView
         Private WithEvents btnCollapse As Button
+        Private WithEvents btnSelector As Button
+        Private WithEvents tmrTarget As New Timer With {.Interval = 30}
+        Private WithEvents mnuTargetKinds As New ContextMenuStrip With {.Name = "mnuTargetKinds"}
         Private mobjSession As CSession
         Private menmStyle As menmBuilderBarStyle = menmBuilderBarStyle.Simple
         Private mblnCollapsed As Boolean
@@ -47,10 +52,12 @@ Namespace Global.FOXControls
 
         Public Sub New()
             btnCollapse = New Button With {.Name = "btnCollapse", .Text = "<", .Dock = DockStyle.Top, .Height = 22}
+            btnSelector = New Button With {.Name = "btnSelector", .Dock = DockStyle.Top, .Height = 32, .BackgroundImageLayout = ImageLayout.Zoom}
             txtSearch = New TextBox With {.Name = "txtSearch", .Dock = DockStyle.Top}
             tvwActions = New TreeView With {.Name = "tvwActions", .Dock = DockStyle.Fill, .HideSelection = False}
             Me.Controls.Add(tvwActions)
             Me.Controls.Add(txtSearch)
+            Me.Controls.Add(btnSelector)
             Me.Controls.Add(btnCollapse)
         End Sub
 
@@ -114,6 +121,7 @@ Namespace Global.FOXControls
             End Get
             Set(value As Image)
                 mobjSelectorIcon = value
+                Call ShowSelectorImage()
             End Set
         End Property
 
@@ -124,6 +132,7 @@ Namespace Global.FOXControls
             End Get
             Set(value As Image)
                 mobjMiniSelectorIcon = value
+                Call ShowSelectorImage()
             End Set
         End Property
 
@@ -142,6 +151,14 @@ Namespace Global.FOXControls
         Public ReadOnly Property ActionTree As TreeView
             Get
                 Return tvwActions
+            End Get
+        End Property
+
+        ''' <summary>The kinds offered for the target the selector took (for the ones that drive the bar).</summary>
+        <Browsable(False)>
+        Public ReadOnly Property TargetKindsMenu As ContextMenuStrip
+            Get
+                Return mnuTargetKinds
             End Get
         End Property
 #End Region
@@ -207,9 +224,9 @@ Namespace Global.FOXControls
         ''' Makes a new action of a kind (with the actions that close it), lets the user fill it in and
         ''' puts it into the current task. False when the user cancelled or no task is open.
         ''' </summary>
-        Public Function AddAction(ByVal venmActionType As FOXEnum.genmAction) As Boolean
+        Public Function AddAction(ByVal venmActionType As FOXEnum.genmAction, Optional ByVal objTarget As CAction = Nothing) As Boolean
             If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Return False
-            Dim aryActions() As CAction = NewActions(venmActionType)
+            Dim aryActions() As CAction = NewActions(venmActionType, objTarget)
             Dim strName As String = mobjSession.ActionDefs.RetrieveActionNameFromActionType(venmActionType)
             Using frmEdit As New frmActionProperties
                 frmEdit.SetAction(aryActions(0), strName)
@@ -225,10 +242,15 @@ Namespace Global.FOXControls
 
         ''' <summary>
         ''' The new action(s) of a kind: an If with its End If and a loop with its end share a GUID;
-        ''' the properties the run reads are there, empty, for the user to fill in.
+        ''' the properties the run reads are there, empty, for the user to fill in. An action made on
+        ''' a target starts from what the selector took of it.
         ''' </summary>
-        Public Shared Function NewActions(ByVal venmActionType As FOXEnum.genmAction) As CAction()
+        Public Shared Function NewActions(ByVal venmActionType As FOXEnum.genmAction, Optional ByVal objTarget As CAction = Nothing) As CAction()
             Dim objAction As CAction = NewAction(venmActionType)
+            If objTarget IsNot Nothing Then
+                objAction.Copy(objTarget)
+                objAction.ActionType = venmActionType
+            End If
             Select Case venmActionType
                 Case FOXEnum.genmAction.actIf
                     Dim strGUID As String = Guid.NewGuid().ToString().ToUpper()
@@ -252,6 +274,27 @@ Namespace Global.FOXControls
                     Call SetProperties(objAction, "PROMPTTITLE", "", "PROMPTMESSAGE", "", "PROMPTHIDECANCELBUTTON", "False", "PROMPTREQUIRECONFIRMATION", "False",
                                        "PROMPTMASKINPUT", "False", "PROMPTSHOWDEFAULTVALUE", "False", "PROMPTDEFAULTVALUE", "", "PROMPTSENDINPUTTO", "", "PROMPTSENDRESPONSETO", "")
                     Call SetNumber(objAction, "PROMPTFORMAT", CInt(FOXEnum.genmShowPromptFormat.Text))
+                ' The kinds made on a target: what they do with it (the target's own details come from the selector).
+                Case FOXEnum.genmAction.actSendData
+                    Call SetProperties(objAction, "DATA", "")
+                Case FOXEnum.genmAction.actCopyData
+                    Call SetProperties(objAction, "ITEMTOCOPY", "TEXT", "DESTINATION", "")
+                Case FOXEnum.genmAction.actScreenshot
+                    Call SetProperties(objAction, "DESTINATIONFILE", "")
+                    Call SetNumber(objAction, "IMAGETARGET", CInt(FOXEnum.genmScreenShotImageTarget.ImageFile))
+                    Call SetNumber(objAction, "FILEFORMAT", CInt(FOXEnum.genmScreenshotFileFormat.PNG))
+                Case FOXEnum.genmAction.actNavigateWeb
+                    Call SetProperties(objAction, "URL", objAction.HTMLDocURL)
+                    Call SetNumber(objAction, "TYPE", CInt(FOXEnum.genmNavigateWebType.SpecificURL))
+                Case FOXEnum.genmAction.actSelectItem
+                    Call SetProperties(objAction, "SPECIFICITEM", "")
+                    Call SetNumber(objAction, "TYPE", CInt(FOXEnum.genmSelectItem.SpecificItem))
+                Case FOXEnum.genmAction.actSearchScreen
+                    Call SetProperties(objAction, "SEARCHSTRING", "", "SUCCESSDESTINATION", "")
+                Case FOXEnum.genmAction.actEmulatorKeys
+                    Call SetNumber(objAction, "CTRLKEYTYPE", CInt(FOXEnum.genmCtrlKeyType.ctkEnter))
+                Case FOXEnum.genmAction.actOpenPdf
+                    Call SetProperties(objAction, "FILEPATH", "", "LETTERTOASSIGN", "")
             End Select
             Return {objAction}
         End Function
@@ -295,10 +338,85 @@ Namespace Global.FOXControls
             End If
             txtSearch.Visible = Not blnCollapse
             tvwActions.Visible = Not blnCollapse
+            Call ShowSelectorImage()
         End Sub
 
         Private Sub btnCollapse_Click(sender As Object, e As EventArgs) Handles btnCollapse.Click
             Call Collapse(Not mblnCollapsed)
+        End Sub
+#End Region
+
+#Region "Selector"
+        ''' <summary>The selector shows the theme's selector image (the small one when the bar is folded).</summary>
+        Private Sub ShowSelectorImage()
+            btnSelector.BackgroundImage = If(mblnCollapsed, mobjMiniSelectorIcon, mobjSelectorIcon)
+        End Sub
+
+        Private Sub btnSelector_Click(sender As Object, e As EventArgs) Handles btnSelector.Click
+            Call StartTargeting()
+        End Sub
+
+        ''' <summary>
+        ''' Starts targeting: the main window steps aside and the next click, on whichever program's
+        ''' window, takes what lies under the pointer as the target; Escape cancels.
+        ''' </summary>
+        Public Sub StartTargeting()
+            If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Exit Sub
+            ' A press made before targeting is not the target's click.
+            Call frmMouseRecorder.ButtonPressed(Keys.LButton)
+            Call frmMouseRecorder.ButtonPressed(Keys.Escape)
+            mobjSession.SelectorTargetingStarted()
+            tmrTarget.Start()
+        End Sub
+
+        ''' <summary>
+        ''' Waits for the target's click (the buttons and keys as the Windows API gives them); until
+        ''' then a page reports the element under the pointer again each time the pointer moves on.
+        ''' </summary>
+        Private Sub tmrTarget_Tick(sender As Object, e As EventArgs) Handles tmrTarget.Tick
+            Dim objTarget As CAction = Nothing
+            Dim venmTechnology As FOXEnum.genmTechnology
+            Dim pntScreen As Point
+
+            If Not mobjSession.SessionSettings.Targeting Then
+                tmrTarget.Stop()
+                Exit Sub
+            End If
+            If frmMouseRecorder.ButtonPressed(Keys.Escape) Then
+                ' Cancelled: nothing is added.
+            ElseIf frmMouseRecorder.ButtonPressed(Keys.LButton) Then
+                mobjSession.FTWin32Helper.GetCursorPos(pntScreen.X, pntScreen.Y)
+                objTarget = New CAction
+                venmTechnology = mobjSession.Target.GetTargetInfoAtPoint(pntScreen.X, pntScreen.Y, objTarget)
+            Else
+                mobjSession.Target.Target_Browser.ClearCurrentTargetElem()
+                Exit Sub
+            End If
+            tmrTarget.Stop()
+            ' A target brings the window back with the bar open in front (blacked out behind it) to offer its kinds.
+            mobjSession.SelectorTargetingStopped(objTarget IsNot Nothing)
+            If objTarget IsNot Nothing Then Call ShowTargetKinds(objTarget, venmTechnology)
+        End Sub
+
+        Private Sub ucBuilderBar_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+            tmrTarget.Stop()
+        End Sub
+
+        ''' <summary>Offers the kinds of action the run carries out on the target's technology; the one picked is added on the target.</summary>
+        Private Sub ShowTargetKinds(ByVal objTarget As CAction, ByVal venmTechnology As FOXEnum.genmTechnology)
+            mnuTargetKinds.Items.Clear()
+            For Each venmKind As FOXEnum.genmAction In CRun.TargetKinds(venmTechnology)
+                mnuTargetKinds.Items.Add(mobjSession.ActionDefs.RetrieveActionNameFromActionType(venmKind), Nothing,
+                                         Sub(s, e)
+                                             mnuTargetKinds.Close()
+                                             Call AddAction(venmKind, objTarget)
+                                         End Sub)
+            Next
+            mnuTargetKinds.Show(btnSelector, New Point(btnSelector.Width, 0))
+        End Sub
+
+        Private Sub mnuTargetKinds_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles mnuTargetKinds.Closed
+            RaiseEvent StopBlackOut()
         End Sub
 #End Region
 
@@ -312,12 +430,14 @@ Namespace Global.FOXControls
             End If
             mfrmRecorder = New frmMouseRecorder With {.Session = mobjSession}
             RaiseEvent StartBlackout()
+            mobjSession.StartRecording()
             mfrmRecorder.Show()
             mfrmRecorder.StartRecording()
         End Sub
 
         Private Sub mfrmRecorder_FormClosed(sender As Object, e As FormClosedEventArgs) Handles mfrmRecorder.FormClosed
             mfrmRecorder = Nothing
+            mobjSession.StopRecording(False)
             RaiseEvent StopBlackOut()
             RaiseEvent RecorderStopped()
         End Sub

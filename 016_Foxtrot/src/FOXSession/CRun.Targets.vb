@@ -234,6 +234,28 @@ Namespace Global.FOXSession
             Return objAction.TargetTechnology
         End Function
 
+        ''' <summary>
+        ''' The kinds of action the run carries out on a target of a technology, as the dispatch hands
+        ''' them on (the builder offers them for a target the selector took).
+        ''' </summary>
+        Public Shared Function TargetKinds(ByVal venmTechnology As FOXEnum.genmTechnology) As FOXEnum.genmAction()
+            Select Case venmTechnology
+                Case FOXEnum.genmTechnology.Browser
+                    Return {FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick, FOXEnum.genmAction.actSendData,
+                            FOXEnum.genmAction.actSelectItem, FOXEnum.genmAction.actCopyData, FOXEnum.genmAction.actGetTargetInfo, FOXEnum.genmAction.actScreenshot,
+                            FOXEnum.genmAction.actNavigateWeb, FOXEnum.genmAction.actZoomBrowser, FOXEnum.genmAction.genmActionQuitBrowser}
+                Case FOXEnum.genmTechnology.HLLAPI
+                    Return {FOXEnum.genmAction.actConnect, FOXEnum.genmAction.actDisconnect, FOXEnum.genmAction.actSearchScreen, FOXEnum.genmAction.actSendData,
+                            FOXEnum.genmAction.actCopyData, FOXEnum.genmAction.actMoveCursor, FOXEnum.genmAction.actEmulatorKeys}
+                Case FOXEnum.genmTechnology.PDFDocument
+                    Return {FOXEnum.genmAction.actOpenPdf, FOXEnum.genmAction.actCopyData, FOXEnum.genmAction.actSavePdf, FOXEnum.genmAction.actPrintPdf,
+                            FOXEnum.genmAction.actClosePdf}
+                Case Else
+                    Return {FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick, FOXEnum.genmAction.actSuperClick,
+                            FOXEnum.genmAction.actHoverMouse, FOXEnum.genmAction.actSendData, FOXEnum.genmAction.actScreenshot}
+            End Select
+        End Function
+
     End Class
 
 End Namespace

@@ -75,9 +75,35 @@ Namespace Global.FOXSession
             If mobjCurrentUser IsNot Nothing AndAlso mobjCurrentUser.FTOPrefs IsNot Nothing Then mobjCurrentUser.FTOPrefs.WriteAllPrefs()
         End Sub
 
-        ''' <summary>Targeting with the selector ended: tells the main window (SelectorTargetingStoppedEvent).</summary>
+        ''' <summary>
+        ''' Targeting with the selector starts: the targets look for what lies under the pointer (a
+        ''' page's element under it becomes CurrentTargetElem) and the main window steps aside
+        ''' (SelectorTargetingStartedEvent).
+        ''' </summary>
+        Public Sub SelectorTargetingStarted()
+            mobjSessionSettings.CurrentTargetElem = Nothing
+            mobjSessionSettings.Targeting = True
+            mobjTarget.StartTargeting()
+            RaiseEvent SelectorTargetingStartedEvent()
+        End Sub
+
+        ''' <summary>Targeting with the selector ended: the targets stop looking and the main window comes back (SelectorTargetingStoppedEvent).</summary>
         Public Sub SelectorTargetingStopped(ByVal blnAnimateBuilderBar As Boolean)
+            If mobjSessionSettings IsNot Nothing AndAlso mobjSessionSettings.Targeting Then
+                mobjSessionSettings.Targeting = False
+                mobjTarget.StopTargeting()
+            End If
             RaiseEvent SelectorTargetingStoppedEvent(blnAnimateBuilderBar)
+        End Sub
+
+        ''' <summary>Recording mouse clicks starts: the main window steps aside as for targeting (StartRecordingEvent).</summary>
+        Public Sub StartRecording()
+            RaiseEvent StartRecordingEvent()
+        End Sub
+
+        ''' <summary>Recording ended (or was cancelled): the main window comes back (StopRecordingEvent).</summary>
+        Public Sub StopRecording(ByVal blnCancelRecording As Boolean)
+            RaiseEvent StopRecordingEvent(blnCancelRecording)
         End Sub
 
         ''' <summary>Tells the user of an error (traced only in silent mode).</summary>

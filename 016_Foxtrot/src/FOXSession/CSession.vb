@@ -95,7 +95,7 @@ Namespace Global.FOXSession
         Private mblnDeclarationAdded As Boolean
         Private mblnExplodeFormLayoutEngines As Boolean
         Private mobjFoxtrotAppIcon As Object
-        Private mrectMainFormPosBeforeTargeting As FTWin32.CRect
+        Private mrectMainFormPosBeforeTargeting As New FTWin32.CRect
         Private mvenmDiagnosticView As genmDiagnosticViewDisplayType
         Private mblnDisposed As Boolean
 #End Region

@@ -1,0 +1,67 @@
+Option Strict Off
+Option Explicit On
+
+Imports GalvoTra
+Imports FTScriptProject
+
+''' <summary>
+''' Targeting: what lies under a point of the screen, written into an action as its executor reads
+''' it. A window is its top-level window's caption and class with the point as an offset from the
+''' window's corner (as Record Mouse writes a click).
+''' </summary>
+Partial Public Class CTarget
+
+    ''' <summary>
+    ''' Targeting starts (SessionSettings.Targeting is on): the open browsers, emulator sessions and
+    ''' PDF documents are looked for, and the pages report the element under the pointer.
+    ''' </summary>
+    Public Sub StartTargeting()
+        mobjTarget_Browser.RefreshBrowsers()
+        mobjTarget_Browser.Browsers.HandleHTMLDocEvent(genmHTMLEventType.OnMouseMove) = True
+        mobjTarget_HLLAPI.RefreshEmulatorCollection()
+        mobjTarget_PDF.RefreshPdfDocs()
+    End Sub
+
+    Public Sub StopTargeting()
+        mobjTarget_Browser.Browsers.HandleHTMLDocEvent(genmHTMLEventType.OnMouseMove) = False
+    End Sub
+
+    ''' <summary>
+    ''' What lies under a point of the screen, written into objAction as a target; the target's
+    ''' technology is returned.
+    ''' </summary>
+    Public Function GetTargetInfoAtPoint(ByVal intScreenX As Integer, ByVal intScreenY As Integer, ByVal objAction As CAction) As genmTechnology
+        Call GetWindowInfoAtPoint(intScreenX, intScreenY, objAction, IntPtr.Zero)
+        Return objAction.TargetTechnology
+    End Function
+
+    ''' <summary>
+    ''' The topmost visible top-level window (not hwndSkip) holding the screen point, written into
+    ''' objAction as a window target; zero, with the point as a screen position, when none is there.
+    ''' </summary>
+    Public Function GetWindowInfoAtPoint(ByVal intScreenX As Integer, ByVal intScreenY As Integer, ByVal objAction As CAction, ByVal hwndSkip As IntPtr) As IntPtr
+        Dim rectWindow As FTWin32.modAPI_Windows.RECT
+        Dim hwndWindow As IntPtr
+
+        With mobjFTWin32
+            hwndWindow = .GetWindow(.GetDesktopWindowHandle(), FenreBex.genmGetWindowRelationship.GW_ChildFirst)
+            Do While hwndWindow <> IntPtr.Zero
+                If hwndWindow <> hwndSkip AndAlso .IsWindowVisible(hwndWindow) AndAlso .GetWindowScreenRect(hwndWindow, rectWindow) AndAlso
+                   Rectangle.FromLTRB(rectWindow.Left, rectWindow.Top, rectWindow.Right, rectWindow.Bottom).Contains(intScreenX, intScreenY) Then Exit Do
+                hwndWindow = .GetWindow(hwndWindow, FenreBex.genmGetWindowRelationship.GW_HwndNext)
+            Loop
+            If hwndWindow = IntPtr.Zero Then rectWindow = Nothing
+            With objAction
+                .TargetTechnology = genmTechnology.Windows
+                .MouseX = intScreenX - rectWindow.Left
+                .MouseY = intScreenY - rectWindow.Top
+                If hwndWindow <> IntPtr.Zero Then
+                    .RootCaption = mobjFTWin32.GetWndCaption(hwndWindow)
+                    .RootClassName = mobjFTWin32.GetWndClassName(hwndWindow)
+                End If
+            End With
+        End With
+        Return hwndWindow
+    End Function
+
+End Class
