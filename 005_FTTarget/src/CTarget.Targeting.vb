@@ -13,17 +13,20 @@ Partial Public Class CTarget
 
     ''' <summary>
     ''' Targeting starts (SessionSettings.Targeting is on): the open browsers, emulator sessions and
-    ''' PDF documents are looked for, and the pages report the element under the pointer.
+    ''' PDF documents are looked for, and the pages report the element under the pointer (and leave
+    ''' the click to the selector).
     ''' </summary>
     Public Sub StartTargeting()
         mobjTarget_Browser.RefreshBrowsers()
         mobjTarget_Browser.Browsers.HandleHTMLDocEvent(genmHTMLEventType.OnMouseMove) = True
+        mobjTarget_Browser.Browsers.HandleHTMLDocEvent(genmHTMLEventType.OnClick) = True
         mobjTarget_HLLAPI.RefreshEmulatorCollection()
         mobjTarget_PDF.RefreshPdfDocs()
     End Sub
 
     Public Sub StopTargeting()
         mobjTarget_Browser.Browsers.HandleHTMLDocEvent(genmHTMLEventType.OnMouseMove) = False
+        mobjTarget_Browser.Browsers.HandleHTMLDocEvent(genmHTMLEventType.OnClick) = False
     End Sub
 
     ''' <summary>
@@ -31,8 +34,37 @@ Partial Public Class CTarget
     ''' technology is returned.
     ''' </summary>
     Public Function GetTargetInfoAtPoint(ByVal intScreenX As Integer, ByVal intScreenY As Integer, ByVal objAction As CAction) As genmTechnology
-        Call GetWindowInfoAtPoint(intScreenX, intScreenY, objAction, IntPtr.Zero)
+        Dim hwndWindow As IntPtr = GetWindowInfoAtPoint(intScreenX, intScreenY, objAction, IntPtr.Zero)
+
+        For Each objBrowser As CBrowser In mobjTarget_Browser.Browsers
+            If hwndWindow <> IntPtr.Zero AndAlso objBrowser.HwndMainIEFrame = hwndWindow Then Return GetBrowserTargetInfo(objBrowser, objAction)
+        Next
         Return objAction.TargetTechnology
+    End Function
+
+    ''' <summary>
+    ''' A browser's target: the page element the pointer was last over (CurrentTargetElem), found
+    ''' again by its ID and name, and by its caption when it has no ID; without one, the browser's page.
+    ''' </summary>
+    Private Function GetBrowserTargetInfo(ByVal objBrowser As CBrowser, ByVal objAction As CAction) As genmTechnology
+        Dim objElem As mshtml.IHTMLElement = mobjSessionSettings.CurrentTargetElem
+
+        objAction.TargetTechnology = genmTechnology.Browser
+        If objElem Is Nothing Then
+            objAction.HTMLDocURL = objBrowser.MainHTMLDoc.url
+            Return genmTechnology.Browser
+        End If
+        mobjTarget_Browser.GetItemInfoFromHTMLElem(objElem, objAction)
+        objAction.Caption = mobjTarget_Browser.TargetBrowserHelper.GetElemCaption(objElem)
+        With objAction.ExtProp
+            .CreateProperty("ELEM_ID_VALIDATION", genmPropertyDataType.PropDataTypeLong)
+            .SetValue("ELEM_ID_VALIDATION", genmElemIDValidation.CompleteMatch)
+            .CreateProperty("ELEM_NAME_VALIDATION", genmPropertyDataType.PropDataTypeLong)
+            .SetValue("ELEM_NAME_VALIDATION", genmElemNameValidation.CompleteMatch)
+            .CreateProperty("ELEM_CAPTION_VALIDATION", genmPropertyDataType.PropDataTypeLong)
+            .SetValue("ELEM_CAPTION_VALIDATION", If(objAction.ElemID = "", genmElemCaptionValidation.CompleteMatch, genmElemCaptionValidation.DoNotValidate))
+        End With
+        Return genmTechnology.Browser
     End Function
 
     ''' <summary>

@@ -1134,6 +1134,8 @@ Err_Handler:
 
         If mobjSessionSettings Is Nothing Then
         Else
+            ' While targeting, a click on the page is the selector's: the page does not act on it.
+            If mobjSessionSettings.Targeting AndAlso pEvtObj IsNot Nothing Then pEvtObj.returnValue = False
             If mobjSessionSettings.MouseSequenceTargeting = True Then
                 ' Reading the source element fails when the browser blocks access to the page (Access Denied)
                 On Error Resume Next

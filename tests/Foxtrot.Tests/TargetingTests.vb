@@ -144,6 +144,56 @@ Public Class TargetingTests
         End Try
     End Sub
 
+    ''' <summary>The middle of a page element on the screen.</summary>
+    Private Shared Function ElementPoint(ByVal objElem As mshtml.IHTMLElement) As Point
+        Dim pntScreen As New Point(objElem.offsetWidth \ 2, objElem.offsetHeight \ 2)
+        Dim objWindow As mshtml.IHTMLWindow3 = CType(objElem.document, mshtml.IHTMLDocument2).parentWindow
+        Do While objElem IsNot Nothing
+            pntScreen.Offset(objElem.offsetLeft, objElem.offsetTop)
+            objElem = objElem.offsetParent
+        Loop
+        pntScreen.Offset(objWindow.screenLeft, objWindow.screenTop)
+        Return pntScreen
+    End Function
+
+    <Fact>
+    Public Sub PageOfABrowser_TextFieldGivesASendDataThatTypesIntoIt_TableCellACopyData_LinkAClickToTheNextPage()
+        Dim strFolder As String = BuilderFixture.TempFolder()
+        Dim strPage As String = Path.Combine(strFolder, "order.html")
+        File.WriteAllText(strPage, "<html><head><title>Order</title></head><body><p><a id='lnkNext' href='next.html'>Next page</a></p>" &
+            "<form id='frmOrder'><input type='text' id='txtName' name='txtName' value=''></form>" &
+            "<table><tr><th>Name</th><th>City</th></tr><tr><td>Ann</td><td>Oslo</td></tr></table></body></html>")
+        File.WriteAllText(Path.Combine(strFolder, "next.html"), "<html><head><title>Next</title></head><body><p>Arrived</p></body></html>")
+        Using objFixture As New BuilderFixture
+            Dim objIE As New SHDocVw.InternetExplorer With {.Visible = True}
+            Try
+                objIE.Navigate2(strPage)
+                Dim objTitle As Func(Of String) = Function() CType(objIE.Document, mshtml.IHTMLDocument2).title
+                WaitUntil(Function() objTitle() = "Order", "the page")
+                Dim objDoc As Object = objIE.Document
+                objFixture.AddVariable("City")
+
+                Assert.Contains("Send Data", Target(objFixture, ElementPoint(objDoc.getElementById("txtName"))))
+                Pick(objFixture, "Send Data", "DATA", "Ann Smith")
+                Target(objFixture, ElementPoint(objDoc.getElementsByTagName("td").item(1)))
+                Pick(objFixture, "Copy Data", "DESTINATION", "[%City]")
+                Play(objFixture)
+                Assert.Equal("Ann Smith", objDoc.getElementById("txtName").getAttribute("value"))
+                Assert.Equal("Oslo", objFixture.VariableValue("City"))
+
+                ' The selector's click on the link is the selector's: the page stays. The Click goes in last.
+                objFixture.TaskEditor.ActiveAction = 2
+                Target(objFixture, ElementPoint(objDoc.getElementById("lnkNext")))
+                Assert.Equal("Order", objTitle())
+                Pick(objFixture, "Click")
+                Play(objFixture)
+                WaitUntil(Function() objTitle() = "Next", "the next page")
+            Finally
+                objIE.Quit()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RecordMouse_TurnsClicksOnAnXtermAndAnXclockIntoClicksThatReplay()
         Dim strReports As String = Path.Combine(BuilderFixture.TempFolder(), "reports.txt")

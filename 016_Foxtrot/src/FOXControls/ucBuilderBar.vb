@@ -38,6 +38,8 @@ Namespace Global.FOXControls
         Private WithEvents btnSelector As Button
         Private WithEvents tmrTarget As New Timer With {.Interval = 30}
         Private WithEvents mnuTargetKinds As New ContextMenuStrip With {.Name = "mnuTargetKinds"}
+        Private mobjTarget As CAction
+        Private menmTargetTechnology As FOXEnum.genmTechnology
         Private mobjSession As CSession
         Private menmStyle As menmBuilderBarStyle = menmBuilderBarStyle.Simple
         Private mblnCollapsed As Boolean
@@ -250,6 +252,9 @@ Namespace Global.FOXControls
             If objTarget IsNot Nothing Then
                 objAction.Copy(objTarget)
                 objAction.ActionType = venmActionType
+                ' The run waits for the target as long as the default wait, and stops when it is not there.
+                Call SetNumber(objAction, "TIMING", CInt(FOXEnum.genmTiming.StandardWait))
+                Call SetNumber(objAction, "ERRORHANDLING", CInt(FOXEnum.genmActionErrorHandlingOptions.Stop))
             End If
             Select Case venmActionType
                 Case FOXEnum.genmAction.actIf
@@ -277,8 +282,18 @@ Namespace Global.FOXControls
                 ' The kinds made on a target: what they do with it (the target's own details come from the selector).
                 Case FOXEnum.genmAction.actSendData
                     Call SetProperties(objAction, "DATA", "")
+                    Call SetFlag(objAction, "ENCRYPTED", False)
+                    Call SetNumber(objAction, "TRIM", CInt(FOXEnum.genmTrim.NoChange))
+                    Call SetNumber(objAction, "CAPITALIZE", CInt(FOXEnum.genmCaseAdjustment.None))
+                    Call SetNumber(objAction, "BEHAVIOR", CInt(FOXEnum.genmSendBehavior.Overwrite))
+                    Call SetNumber(objAction, "KEYBOARDOVERRIDE", CInt(FOXEnum.genmSendKeyboardOverride.Auto))
+                    Call SetNumber(objAction, "KEYBOARD", CInt(FOXEnum.genmSendKeyboard.Medium))
                 Case FOXEnum.genmAction.actCopyData
                     Call SetProperties(objAction, "ITEMTOCOPY", "TEXT", "DESTINATION", "")
+                    Call SetNumber(objAction, "TRIM", CInt(FOXEnum.genmTrim.NoChange))
+                    Call SetNumber(objAction, "CAPITALIZE", CInt(FOXEnum.genmCaseAdjustment.None))
+                Case FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick
+                    Call SetFlag(objAction, "BYPASSMOUSE", False)
                 Case FOXEnum.genmAction.actScreenshot
                     Call SetProperties(objAction, "DESTINATIONFILE", "")
                     Call SetNumber(objAction, "IMAGETARGET", CInt(FOXEnum.genmScreenShotImageTarget.ImageFile))
@@ -311,6 +326,13 @@ Namespace Global.FOXControls
                 objAction.ExtProp.CreateProperty(strName, FOXEnum.genmPropertyDataType.Lng, FOXEnum.genmPropertyType.genmPropTypeExternal)
             End If
             objAction.ExtProp.SetValue(strName, intValue)
+        End Sub
+
+        Private Shared Sub SetFlag(ByVal objAction As CAction, ByVal strName As String, ByVal blnValue As Boolean)
+            If Not objAction.ExtProp.PropertyExists(strName) Then
+                objAction.ExtProp.CreateProperty(strName, FOXEnum.genmPropertyDataType.dtypBool, FOXEnum.genmPropertyType.genmPropTypeExternal)
+            End If
+            objAction.ExtProp.SetValue(strName, blnValue)
         End Sub
 
         Private Shared Sub SetProperties(ByVal objAction As CAction, ByVal ParamArray aryProperties() As String)
@@ -365,6 +387,7 @@ Namespace Global.FOXControls
             ' A press made before targeting is not the target's click.
             Call frmMouseRecorder.ButtonPressed(Keys.LButton)
             Call frmMouseRecorder.ButtonPressed(Keys.Escape)
+            mobjTarget = Nothing
             mobjSession.SelectorTargetingStarted()
             tmrTarget.Start()
         End Sub
@@ -372,30 +395,38 @@ Namespace Global.FOXControls
         ''' <summary>
         ''' Waits for the target's click (the buttons and keys as the Windows API gives them); until
         ''' then a page reports the element under the pointer again each time the pointer moves on.
+        ''' The target is what lies under the pointer as the button goes down; targeting ends once it
+        ''' is up again (the program under it has had its whole click).
         ''' </summary>
         Private Sub tmrTarget_Tick(sender As Object, e As EventArgs) Handles tmrTarget.Tick
-            Dim objTarget As CAction = Nothing
-            Dim venmTechnology As FOXEnum.genmTechnology
             Dim pntScreen As Point
 
-            If Not mobjSession.SessionSettings.Targeting Then
-                tmrTarget.Stop()
-                Exit Sub
-            End If
-            If frmMouseRecorder.ButtonPressed(Keys.Escape) Then
-                ' Cancelled: nothing is added.
-            ElseIf frmMouseRecorder.ButtonPressed(Keys.LButton) Then
-                mobjSession.FTWin32Helper.GetCursorPos(pntScreen.X, pntScreen.Y)
-                objTarget = New CAction
-                venmTechnology = mobjSession.Target.GetTargetInfoAtPoint(pntScreen.X, pntScreen.Y, objTarget)
-            Else
-                mobjSession.Target.Target_Browser.ClearCurrentTargetElem()
-                Exit Sub
-            End If
+            With mobjSession.SessionSettings
+                If Not .Targeting Then
+                    tmrTarget.Stop()
+                    Exit Sub
+                End If
+                If frmMouseRecorder.ButtonPressed(Keys.Escape) Then
+                    ' Cancelled: nothing is added.
+                    mobjTarget = Nothing
+                ElseIf Not .WaitingForFirstLeftMouseUpWhileTargeting AndAlso frmMouseRecorder.ButtonPressed(Keys.LButton) Then
+                    mobjSession.FTWin32Helper.GetCursorPos(pntScreen.X, pntScreen.Y)
+                    mobjTarget = New CAction
+                    menmTargetTechnology = mobjSession.Target.GetTargetInfoAtPoint(pntScreen.X, pntScreen.Y, mobjTarget)
+                    .WaitingForFirstLeftMouseUpWhileTargeting = True
+                    Exit Sub
+                ElseIf Not .WaitingForFirstLeftMouseUpWhileTargeting Then
+                    mobjSession.Target.Target_Browser.ClearCurrentTargetElem()
+                    Exit Sub
+                ElseIf FTWin32.modAPI_Windows.GetAsyncKeyState(Keys.LButton) < 0 Then
+                    Exit Sub
+                End If
+                .WaitingForFirstLeftMouseUpWhileTargeting = False
+            End With
             tmrTarget.Stop()
             ' A target brings the window back with the bar open in front (blacked out behind it) to offer its kinds.
-            mobjSession.SelectorTargetingStopped(objTarget IsNot Nothing)
-            If objTarget IsNot Nothing Then Call ShowTargetKinds(objTarget, venmTechnology)
+            mobjSession.SelectorTargetingStopped(mobjTarget IsNot Nothing)
+            If mobjTarget IsNot Nothing Then Call ShowTargetKinds(mobjTarget, menmTargetTechnology)
         End Sub
 
         Private Sub ucBuilderBar_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed

@@ -19,10 +19,11 @@ namespace QuataTia
         #region Fields
 
         /// <summary>
-        /// The document whose parentWindow.event is passed to Handler. It is read on the worker
-        /// thread, not on the thread that received the event.
+        /// The document whose parentWindow.event is passed to Handler. It is read as the event
+        /// arrives (Call), since the events the wait lets through change it before the worker runs.
         /// </summary>
         private IHTMLDocument2 mobjDoc;
+        private IHTMLEventObj mobjEvent;
         /// <summary>
         /// Must be assigned before the first Call. ThreadWorker invokes it without a null check,
         /// and any exception there is only traced.
@@ -191,6 +192,7 @@ namespace QuataTia
                     mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), mvenmHTMLEventType.ToString() + " -> Thread = " + Thread.CurrentThread.GetApartmentState().ToString(), 0, 0, false, venmTraceLineColor);
                 }
 
+                mobjEvent = mobjDoc.parentWindow.@event;
                 // Set before Start so the wait loop cannot see false before the worker has begun.
                 mblnProcessing = true;
                 // The handler runs on its own STA thread, so a slow handler does not block the
@@ -387,7 +389,7 @@ namespace QuataTia
                 
                 // The handler's bool result is discarded. Exceptions are traced, not rethrown to
                 // Call.
-                Handler.Invoke(mobjDoc.parentWindow.@event);
+                Handler.Invoke(mobjEvent);
 
                 return;
             }
