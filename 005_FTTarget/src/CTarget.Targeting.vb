@@ -39,7 +39,41 @@ Partial Public Class CTarget
         For Each objBrowser As CBrowser In mobjTarget_Browser.Browsers
             If hwndWindow <> IntPtr.Zero AndAlso objBrowser.HwndMainIEFrame = hwndWindow Then Return GetBrowserTargetInfo(objBrowser, objAction)
         Next
+        For Each objEmulator As LansaVik.CEmulator In mobjTarget_HLLAPI.Emulators
+            If hwndWindow <> IntPtr.Zero AndAlso mobjFTWin32.GetTopParentWindow(objEmulator.WindowHandle) = hwndWindow Then Return GetEmulatorTargetInfo(objEmulator, intScreenX, intScreenY, objAction)
+        Next
         Return objAction.TargetTechnology
+    End Function
+
+    ''' <summary>
+    ''' An emulator session's target: the row and column under the point (the session's window, as
+    ''' the HLLAPI functions give it, holds the rows and columns of its screen), on the botflow's
+    ''' emulator connection of that session (added when it has none).
+    ''' </summary>
+    Private Function GetEmulatorTargetInfo(ByVal objEmulator As LansaVik.CEmulator, ByVal intScreenX As Integer, ByVal intScreenY As Integer, ByVal objAction As CAction) As genmTechnology
+        Dim intLeft, intTop, intWidth, intHeight, intRows, intCols As Integer
+        Dim strLetter As String = ""
+
+        With objEmulator.HllapiConnection
+            If Not .GetEmulatorWindowInfo(intLeft, intTop, intWidth, intHeight, .ShortName) OrElse Not .GetRowAndColumnCount(intRows, intCols) OrElse
+               intWidth <= 0 OrElse intHeight <= 0 Then Return objAction.TargetTechnology
+            If Not mobjTarget_HLLAPI.EmulatorConnections.ConnectionExists(.EmulatorType, .HostType, .ShortName, strLetter) Then
+                mobjTarget_HLLAPI.EmulatorConnections.GetNextAvailableLetter(strLetter)
+                mobjTarget_HLLAPI.EmulatorConnections.AddEmulatorConnection(strLetter, .EmulatorType, .HostType, .ShortName, "")
+            End If
+        End With
+        objAction.TargetTechnology = genmTechnology.HLLAPI
+        With objAction.ExtProp
+            .CreateProperty("HLLAPI_LETTER", genmPropertyDataType.PropDataTypeString)
+            .SetValue("HLLAPI_LETTER", strLetter)
+            .CreateProperty("HLLAPI_ADDRESS_TYPE", genmPropertyDataType.PropDataTypeLong)
+            .SetValue("HLLAPI_ADDRESS_TYPE", genmHllapiClickTargetAddressType.genmHllapiClickTargetAddressType_RowCol)
+            .CreateProperty("HLLAPI_ROW", genmPropertyDataType.PropDataTypeLong)
+            .SetValue("HLLAPI_ROW", (intScreenY - intTop) * intRows \ intHeight + 1)
+            .CreateProperty("HLLAPI_COL", genmPropertyDataType.PropDataTypeLong)
+            .SetValue("HLLAPI_COL", (intScreenX - intLeft) * intCols \ intWidth + 1)
+        End With
+        Return genmTechnology.HLLAPI
     End Function
 
     ''' <summary>

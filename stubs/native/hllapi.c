@@ -369,7 +369,8 @@ EXPORT uint32_t WinHLLAPIStartup(int16_t version, unsigned char *data)
 /*
  * Built with HLLAPI_EMULATOR, this file is also the terminal emulator itself, a host program:
  * a plain stand-in that shows each session of the same screen files in a window of its own,
- * where the HLLAPI functions say the session's window stands (function 103). The windows carry
+ * where the HLLAPI functions say the session's window stands (function 103), its rows and columns
+ * filling the window as a grid of cells, one character each. The windows carry
  * the classes of the emulator definition the build names it after (Rumba 3270: a "WdEngineWindow"
  * frame holding an "AfxOleControl42" display), and the program sits beside its HLLAPI library
  * (ehlapi32.DLL), so the emulator detection finds it. It draws the screen as its files give it
@@ -421,8 +422,12 @@ int main(void)
             if (e.type != Expose || e.xexpose.count) continue;
             for (int i = 0; i < 26; i++) {
                 if (views[i] != e.xexpose.window) continue;
-                for (int r = 0; r < sessions[i].rows; r++)
-                    XDrawString(d, views[i], gc, 8, 18 * (r + 1), sessions[i].ps + (size_t)r * sessions[i].cols, sessions[i].cols);
+                unsigned left, top, right, bottom;
+                session_window(i, &left, &top, &right, &bottom);
+                int w = (int)(right - left), h = (int)(bottom - top), rows = sessions[i].rows, cols = sessions[i].cols;
+                for (int r = 0; r < rows; r++)
+                    for (int c = 0; c < cols; c++)
+                        XDrawString(d, views[i], gc, c * w / cols + 1, (r + 1) * h / rows - 4, sessions[i].ps + (size_t)r * cols + c, 1);
             }
         }
         if (poll(fds, 2, -1) < 0) break;

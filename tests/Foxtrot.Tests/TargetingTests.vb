@@ -22,15 +22,17 @@ Public Class TargetingTests
         Dim objStart As New ProcessStartInfo("xdotool", String.Join(" ", aryArgs.Select(Function(a) If(a.Contains(" "), """" & a & """", a)))) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
         Using objXdo As Process = Process.Start(objStart)
-            Dim strOut As String = objXdo.StandardOutput.ReadToEnd()
-            Assert.True(objXdo.WaitForExit(30000), "xdotool " & objStart.Arguments)
-            Return strOut.Trim()
+            If Not objXdo.WaitForExit(30000) Then
+                objXdo.Kill()
+                Throw New TimeoutException("xdotool " & objStart.Arguments)
+            End If
+            Return objXdo.StandardOutput.ReadToEnd().Trim()
         End Using
     End Function
 
     ''' <summary>Starts a program (ended when the test ends) and waits for its window of that name; the window's screen rectangle.</summary>
     Private Function StartProgram(ByVal strWindowName As String, ByVal strFile As String, ByVal ParamArray aryArgs() As String) As Rectangle
-        mlstStarted.Add(Process.Start(New ProcessStartInfo(strFile, String.Join(" ", aryArgs)) With {.UseShellExecute = False}))
+        mlstStarted.Add(Process.Start(New ProcessStartInfo(strFile, String.Join(" ", aryArgs)) With {.UseShellExecute = False, .RedirectStandardInput = True}))
         Return WindowRect(strWindowName)
     End Function
 
@@ -192,6 +194,33 @@ Public Class TargetingTests
                 objIE.Quit()
             End Try
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PositionOnAnEmulatorSession_GivesACopyDataThatReadsThatScreensTextBack()
+        Dim strScreens As String = BuilderFixture.TempFolder()
+        File.WriteAllLines(Path.Combine(strScreens, "A.txt"), {"SIGN ON                                   SYSTEM  FOX1", "", " User  . . . . . .", " Password  . . . ."})
+        Environment.SetEnvironmentVariable("HLLAPI_SCREENS", strScreens)
+        Try
+            ' The emulator a user has running: the stand-in shows session A, a grid of 24 rows of 80 columns.
+            Dim rectSession As Rectangle = StartProgram("Session A", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "emulator", "WDDspPag.Bin"))
+            Dim objCell As Func(Of Integer, Integer, Point) = Function(r, c) New Point(rectSession.X + (2 * c - 1) * rectSession.Width \ 160, rectSession.Y + (2 * r - 1) * rectSession.Height \ 48)
+            Using objFixture As New BuilderFixture
+                objFixture.AddVariable("Title")
+                Assert.Equal({"Connect", "Disconnect", "Search Screen", "Send Data", "Copy Data", "Move Cursor", "Emulator Keys"}, Target(objFixture, objCell(1, 1)))
+                Pick(objFixture, "Connect")
+                Target(objFixture, objCell(1, 1))
+                Pick(objFixture, "Copy Data", "LENGTH", "7", "DESTINATION", "[%Title]")
+                Dim objCopy As CAction = objFixture.MainTask.Action(2)
+                Assert.Equal({"A", "1", "1"}, {"HLLAPI_LETTER", "HLLAPI_ROW", "HLLAPI_COL"}.Select(Function(s) CStr(objCopy.ExtProp.Value(s))).ToArray())
+
+                Play(objFixture)
+                Assert.Equal("SIGN ON", objFixture.VariableValue("Title"))
+            End Using
+        Finally
+            EndPrograms()
+            Environment.SetEnvironmentVariable("HLLAPI_SCREENS", Nothing)
+        End Try
     End Sub
 
     <Fact>

@@ -292,6 +292,8 @@ Namespace Global.FOXControls
                     Call SetProperties(objAction, "ITEMTOCOPY", "TEXT", "DESTINATION", "")
                     Call SetNumber(objAction, "TRIM", CInt(FOXEnum.genmTrim.NoChange))
                     Call SetNumber(objAction, "CAPITALIZE", CInt(FOXEnum.genmCaseAdjustment.None))
+                    ' A position of an emulator's screen is copied over a number of characters.
+                    If objAction.TargetTechnology = FOXEnum.genmTechnology.HLLAPI Then Call SetProperties(objAction, "LENGTH", "")
                 Case FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick
                     Call SetFlag(objAction, "BYPASSMOUSE", False)
                 Case FOXEnum.genmAction.actScreenshot
