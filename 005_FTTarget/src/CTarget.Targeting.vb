@@ -42,7 +42,48 @@ Partial Public Class CTarget
         For Each objEmulator As LansaVik.CEmulator In mobjTarget_HLLAPI.Emulators
             If hwndWindow <> IntPtr.Zero AndAlso mobjFTWin32.GetTopParentWindow(objEmulator.WindowHandle) = hwndWindow Then Return GetEmulatorTargetInfo(objEmulator, intScreenX, intScreenY, objAction)
         Next
+        For Each objDoc As ZallaVel.CPdfDoc In mobjTarget_PDF
+            If hwndWindow <> IntPtr.Zero AndAlso objDoc.AcrobatSDIWindowHwnd = hwndWindow Then Return GetPdfTargetInfo(objDoc, intScreenX, intScreenY, objAction)
+        Next
         Return objAction.TargetTechnology
+    End Function
+
+    ''' <summary>
+    ''' A PDF document's target: the node under the point (a word, a field...), kept as its place
+    ''' under the document (the sibling number of the node and of each of its ancestors), on the
+    ''' botflow's PDF connection of that document (added when it has none).
+    ''' </summary>
+    Private Function GetPdfTargetInfo(ByVal objDoc As ZallaVel.CPdfDoc, ByVal intScreenX As Integer, ByVal intScreenY As Integer, ByVal objAction As CAction) As genmTechnology
+        Dim objDomNode As AcrobatAccessLib.IPDDomNode = Nothing
+        Dim objNode As New ZallaVel.CPdfNode
+        Dim objConnection As ZallaVel.CPdfConnection = mobjTarget_PDF.PdfConnections.GetConnectionFromIPDDomDoc(objDoc.LiveIPDDomDoc)
+        Dim strLetter As String = ""
+
+        If objConnection Is Nothing Then
+            mobjTarget_PDF.PdfConnections.GetNextAvailableLetter(strLetter)
+            mobjTarget_PDF.PdfConnections.AddPdfConnection(strLetter, objDoc.GetFileName(False), "")
+            mobjTarget_PDF.PdfConnections.StoreIPDDomDocRefWithConnection(objDoc.LiveIPDDomDoc)
+        Else
+            strLetter = objConnection.Letter
+        End If
+        objAction.TargetTechnology = genmTechnology.PDFDocument
+        With objAction.ExtProp
+            .CreateProperty("PDF_LETTER", genmPropertyDataType.PropDataTypeString)
+            .SetValue("PDF_LETTER", strLetter)
+            If mobjTarget_PDF.GetIPDDomNodeAtPoint(objDoc.AVPageViewHwnd, intScreenX, intScreenY, objDomNode) Then
+                objNode.LiveIPDDomNode = objDomNode
+                objNode.PopulateFamilyTree()
+                .CreateProperty("PDF_TARGETNODE_ANCESTORCOUNT", genmPropertyDataType.PropDataTypeLong)
+                .SetValue("PDF_TARGETNODE_ANCESTORCOUNT", objNode.AncestorCount)
+                .CreateProperty("PDF_TARGETNODE_SIBLINGNUMBER", genmPropertyDataType.PropDataTypeLong)
+                .SetValue("PDF_TARGETNODE_SIBLINGNUMBER", objNode.SiblingNumber)
+                For intLevel As Integer = 1 To objNode.AncestorCount - 1
+                    .CreateProperty("PDF_PARENTNODE" & CStr(intLevel) & "_SIBLINGNUMBER", genmPropertyDataType.PropDataTypeLong)
+                    .SetValue("PDF_PARENTNODE" & CStr(intLevel) & "_SIBLINGNUMBER", objNode.Ancestors(intLevel).SiblingNumber)
+                Next
+            End If
+        End With
+        Return genmTechnology.PDFDocument
     End Function
 
     ''' <summary>

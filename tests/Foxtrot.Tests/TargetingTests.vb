@@ -224,6 +224,32 @@ Public Class TargetingTests
     End Sub
 
     <Fact>
+    Public Sub WordOfAPdfOpenInAcrobat_GivesACopyDataThatReadsIt()
+        Dim strPdf As String = Path.Combine(BuilderFixture.TempFolder(), "invoice.pdf")
+        Dim objBuilder As New UglyToad.PdfPig.Writer.PdfDocumentBuilder
+        objBuilder.AddPage(UglyToad.PdfPig.Content.PageSize.A4).AddText("Invoice summary", 18, New UglyToad.PdfPig.Core.PdfPoint(72, 720),
+                                                                         objBuilder.AddStandard14Font(UglyToad.PdfPig.Fonts.Standard14Fonts.Standard14Font.Helvetica))
+        File.WriteAllBytes(strPdf, objBuilder.Build())
+        Try
+            StartProgram("invoice.pdf - Adobe Acrobat", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "acrobat"), strPdf)
+            Using objFixture As New BuilderFixture
+                objFixture.AddVariable("Word")
+                ' Where Acrobat shows the second word of the page (the stand-in keeps the words' places; it draws no text).
+                Dim intLeft, intTop, intWidth, intHeight As Integer
+                AcrobatAccessLib.NativeOM.FromHwnd(New IntPtr(CInt(Xdo("search", "--sync", "--class", "^AVPageView$")))).GetChild(0).GetChild(0).GetChild(1).
+                    GetLocation(intLeft, intTop, intWidth, intHeight)
+                Assert.Equal({"Open PDF", "Copy Data", "Save PDF", "Print PDF", "Close PDF"}, Target(objFixture, New Point(intLeft + intWidth \ 2, intTop + intHeight \ 2)))
+                Pick(objFixture, "Copy Data", "DESTINATION", "[%Word]")
+
+                Play(objFixture)
+                Assert.Equal("summary", objFixture.VariableValue("Word"))
+            End Using
+        Finally
+            EndPrograms()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RecordMouse_TurnsClicksOnAnXtermAndAnXclockIntoClicksThatReplay()
         Dim strReports As String = Path.Combine(BuilderFixture.TempFolder(), "reports.txt")
         Dim strTitle As String = "Clicks " & Guid.NewGuid().ToString("N").Substring(0, 8)

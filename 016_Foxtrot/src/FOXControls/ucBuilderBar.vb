@@ -311,7 +311,7 @@ Namespace Global.FOXControls
                 Case FOXEnum.genmAction.actEmulatorKeys
                     Call SetNumber(objAction, "CTRLKEYTYPE", CInt(FOXEnum.genmCtrlKeyType.ctkEnter))
                 Case FOXEnum.genmAction.actOpenPdf
-                    Call SetProperties(objAction, "FILEPATH", "", "LETTERTOASSIGN", "")
+                    Call SetProperties(objAction, "FILEPATH", "", "LETTERTOASSIGN", CStr(objAction.ExtProp.Value("PDF_LETTER")))
             End Select
             Return {objAction}
         End Function
