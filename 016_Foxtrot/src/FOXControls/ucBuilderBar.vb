@@ -10,7 +10,9 @@ Namespace Global.FOXControls
     ''' The builder bar: the kinds of action a botflow can hold (the project's action definitions,
     ''' by group), searchable. Choosing one makes the new action (an If with its End If, a loop with
     ''' its end), lets the user fill it in and puts it into the current task after the current
-    ''' action, as the task editor inserts (undoable). It also starts the mouse recorder.
+    ''' action, as the task editor inserts (undoable). Its selector takes a target on another
+    ''' program's window and offers the kinds of action the target's technology takes. It also
+    ''' starts the mouse recorder.
     ''' </summary>
     Public Class ucBuilderBar
         Inherits UserControl
@@ -33,6 +35,11 @@ Namespace Global.FOXControls
         Private WithEvents txtSearch As TextBox
         Private WithEvents tvwActions As TreeView
         Private WithEvents btnCollapse As Button
+        Private WithEvents btnSelector As Button
+        Private WithEvents tmrTarget As New Timer With {.Interval = 30}
+        Private WithEvents mnuTargetKinds As New ContextMenuStrip With {.Name = "mnuTargetKinds"}
+        Private mobjTarget As CAction
+        Private menmTargetTechnology As FOXEnum.genmTechnology
         Private mobjSession As CSession
         Private menmStyle As menmBuilderBarStyle = menmBuilderBarStyle.Simple
         Private mblnCollapsed As Boolean
@@ -47,10 +54,12 @@ Namespace Global.FOXControls
 
         Public Sub New()
             btnCollapse = New Button With {.Name = "btnCollapse", .Text = "<", .Dock = DockStyle.Top, .Height = 22}
+            btnSelector = New Button With {.Name = "btnSelector", .Dock = DockStyle.Top, .Height = 32, .BackgroundImageLayout = ImageLayout.Zoom}
             txtSearch = New TextBox With {.Name = "txtSearch", .Dock = DockStyle.Top}
             tvwActions = New TreeView With {.Name = "tvwActions", .Dock = DockStyle.Fill, .HideSelection = False}
             Me.Controls.Add(tvwActions)
             Me.Controls.Add(txtSearch)
+            Me.Controls.Add(btnSelector)
             Me.Controls.Add(btnCollapse)
         End Sub
 
@@ -114,6 +123,7 @@ Namespace Global.FOXControls
             End Get
             Set(value As Image)
                 mobjSelectorIcon = value
+                Call ShowSelectorImage()
             End Set
         End Property
 
@@ -124,6 +134,7 @@ Namespace Global.FOXControls
             End Get
             Set(value As Image)
                 mobjMiniSelectorIcon = value
+                Call ShowSelectorImage()
             End Set
         End Property
 
@@ -142,6 +153,14 @@ Namespace Global.FOXControls
         Public ReadOnly Property ActionTree As TreeView
             Get
                 Return tvwActions
+            End Get
+        End Property
+
+        ''' <summary>The kinds offered for the target the selector took (for the ones that drive the bar).</summary>
+        <Browsable(False)>
+        Public ReadOnly Property TargetKindsMenu As ContextMenuStrip
+            Get
+                Return mnuTargetKinds
             End Get
         End Property
 #End Region
@@ -207,9 +226,9 @@ Namespace Global.FOXControls
         ''' Makes a new action of a kind (with the actions that close it), lets the user fill it in and
         ''' puts it into the current task. False when the user cancelled or no task is open.
         ''' </summary>
-        Public Function AddAction(ByVal venmActionType As FOXEnum.genmAction) As Boolean
+        Public Function AddAction(ByVal venmActionType As FOXEnum.genmAction, Optional ByVal objTarget As CAction = Nothing) As Boolean
             If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Return False
-            Dim aryActions() As CAction = NewActions(venmActionType)
+            Dim aryActions() As CAction = NewActions(venmActionType, objTarget)
             ' A new loop is of the user's default loop type (at first a loop over the data file's records).
             If venmActionType = FOXEnum.genmAction.actLoop Then Call SetNumber(aryActions(0), "LOOPTYPE", CInt(mobjSession.CurrentUser.FTOPrefVal(FOXEnum.genmFTO.fdcfgDefaultLoopType)))
             Dim strName As String = mobjSession.ActionDefs.RetrieveActionNameFromActionType(venmActionType)
@@ -228,10 +247,18 @@ Namespace Global.FOXControls
 
         ''' <summary>
         ''' The new action(s) of a kind: an If with its End If and a loop with its end share a GUID;
-        ''' the properties the run reads are there, empty, for the user to fill in.
+        ''' the properties the run reads are there, empty, for the user to fill in. An action made on
+        ''' a target starts from what the selector took of it.
         ''' </summary>
-        Public Shared Function NewActions(ByVal venmActionType As FOXEnum.genmAction) As CAction()
+        Public Shared Function NewActions(ByVal venmActionType As FOXEnum.genmAction, Optional ByVal objTarget As CAction = Nothing) As CAction()
             Dim objAction As CAction = NewAction(venmActionType)
+            If objTarget IsNot Nothing Then
+                objAction.Copy(objTarget)
+                objAction.ActionType = venmActionType
+                ' The run waits for the target as long as the default wait, and stops when it is not there.
+                Call SetNumber(objAction, "TIMING", CInt(FOXEnum.genmTiming.StandardWait))
+                Call SetNumber(objAction, "ERRORHANDLING", CInt(FOXEnum.genmActionErrorHandlingOptions.Stop))
+            End If
             Select Case venmActionType
                 Case FOXEnum.genmAction.actIf
                     Dim strGUID As String = Guid.NewGuid().ToString().ToUpper()
@@ -255,6 +282,39 @@ Namespace Global.FOXControls
                     Call SetProperties(objAction, "PROMPTTITLE", "", "PROMPTMESSAGE", "", "PROMPTHIDECANCELBUTTON", "False", "PROMPTREQUIRECONFIRMATION", "False",
                                        "PROMPTMASKINPUT", "False", "PROMPTSHOWDEFAULTVALUE", "False", "PROMPTDEFAULTVALUE", "", "PROMPTSENDINPUTTO", "", "PROMPTSENDRESPONSETO", "")
                     Call SetNumber(objAction, "PROMPTFORMAT", CInt(FOXEnum.genmShowPromptFormat.Text))
+                ' The kinds made on a target: what they do with it (the target's own details come from the selector).
+                Case FOXEnum.genmAction.actSendData
+                    Call SetProperties(objAction, "DATA", "")
+                    Call SetFlag(objAction, "ENCRYPTED", False)
+                    Call SetNumber(objAction, "TRIM", CInt(FOXEnum.genmTrim.NoChange))
+                    Call SetNumber(objAction, "CAPITALIZE", CInt(FOXEnum.genmCaseAdjustment.None))
+                    Call SetNumber(objAction, "BEHAVIOR", CInt(FOXEnum.genmSendBehavior.Overwrite))
+                    Call SetNumber(objAction, "KEYBOARDOVERRIDE", CInt(FOXEnum.genmSendKeyboardOverride.Auto))
+                    Call SetNumber(objAction, "KEYBOARD", CInt(FOXEnum.genmSendKeyboard.Medium))
+                Case FOXEnum.genmAction.actCopyData
+                    Call SetProperties(objAction, "ITEMTOCOPY", "TEXT", "DESTINATION", "")
+                    Call SetNumber(objAction, "TRIM", CInt(FOXEnum.genmTrim.NoChange))
+                    Call SetNumber(objAction, "CAPITALIZE", CInt(FOXEnum.genmCaseAdjustment.None))
+                    ' A position of an emulator's screen is copied over a number of characters.
+                    If objAction.TargetTechnology = FOXEnum.genmTechnology.HLLAPI Then Call SetProperties(objAction, "LENGTH", "")
+                Case FOXEnum.genmAction.actClick, FOXEnum.genmAction.actDoubleClick, FOXEnum.genmAction.actRightClick
+                    Call SetFlag(objAction, "BYPASSMOUSE", False)
+                Case FOXEnum.genmAction.actScreenshot
+                    Call SetProperties(objAction, "DESTINATIONFILE", "")
+                    Call SetNumber(objAction, "IMAGETARGET", CInt(FOXEnum.genmScreenShotImageTarget.ImageFile))
+                    Call SetNumber(objAction, "FILEFORMAT", CInt(FOXEnum.genmScreenshotFileFormat.PNG))
+                Case FOXEnum.genmAction.actNavigateWeb
+                    Call SetProperties(objAction, "URL", objAction.HTMLDocURL)
+                    Call SetNumber(objAction, "TYPE", CInt(FOXEnum.genmNavigateWebType.SpecificURL))
+                Case FOXEnum.genmAction.actSelectItem
+                    Call SetProperties(objAction, "SPECIFICITEM", "")
+                    Call SetNumber(objAction, "TYPE", CInt(FOXEnum.genmSelectItem.SpecificItem))
+                Case FOXEnum.genmAction.actSearchScreen
+                    Call SetProperties(objAction, "SEARCHSTRING", "", "SUCCESSDESTINATION", "")
+                Case FOXEnum.genmAction.actEmulatorKeys
+                    Call SetNumber(objAction, "CTRLKEYTYPE", CInt(FOXEnum.genmCtrlKeyType.ctkEnter))
+                Case FOXEnum.genmAction.actOpenPdf
+                    Call SetProperties(objAction, "FILEPATH", "", "LETTERTOASSIGN", CStr(objAction.ExtProp.Value("PDF_LETTER")))
             End Select
             Return {objAction}
         End Function
@@ -271,6 +331,13 @@ Namespace Global.FOXControls
                 objAction.ExtProp.CreateProperty(strName, FOXEnum.genmPropertyDataType.Lng, FOXEnum.genmPropertyType.genmPropTypeExternal)
             End If
             objAction.ExtProp.SetValue(strName, intValue)
+        End Sub
+
+        Private Shared Sub SetFlag(ByVal objAction As CAction, ByVal strName As String, ByVal blnValue As Boolean)
+            If Not objAction.ExtProp.PropertyExists(strName) Then
+                objAction.ExtProp.CreateProperty(strName, FOXEnum.genmPropertyDataType.dtypBool, FOXEnum.genmPropertyType.genmPropTypeExternal)
+            End If
+            objAction.ExtProp.SetValue(strName, blnValue)
         End Sub
 
         Private Shared Sub SetProperties(ByVal objAction As CAction, ByVal ParamArray aryProperties() As String)
@@ -298,10 +365,94 @@ Namespace Global.FOXControls
             End If
             txtSearch.Visible = Not blnCollapse
             tvwActions.Visible = Not blnCollapse
+            Call ShowSelectorImage()
         End Sub
 
         Private Sub btnCollapse_Click(sender As Object, e As EventArgs) Handles btnCollapse.Click
             Call Collapse(Not mblnCollapsed)
+        End Sub
+#End Region
+
+#Region "Selector"
+        ''' <summary>The selector shows the theme's selector image (the small one when the bar is folded).</summary>
+        Private Sub ShowSelectorImage()
+            btnSelector.BackgroundImage = If(mblnCollapsed, mobjMiniSelectorIcon, mobjSelectorIcon)
+        End Sub
+
+        Private Sub btnSelector_Click(sender As Object, e As EventArgs) Handles btnSelector.Click
+            Call StartTargeting()
+        End Sub
+
+        ''' <summary>
+        ''' Starts targeting: the main window steps aside and the next click, on whichever program's
+        ''' window, takes what lies under the pointer as the target; Escape cancels.
+        ''' </summary>
+        Public Sub StartTargeting()
+            If mobjSession Is Nothing OrElse mobjSession.Project Is Nothing OrElse mobjSession.Project.CurrentTask Is Nothing Then Exit Sub
+            ' A press made before targeting is not the target's click.
+            Call frmMouseRecorder.ButtonPressed(Keys.LButton)
+            Call frmMouseRecorder.ButtonPressed(Keys.Escape)
+            mobjTarget = Nothing
+            mobjSession.SelectorTargetingStarted()
+            tmrTarget.Start()
+        End Sub
+
+        ''' <summary>
+        ''' Waits for the target's click (the buttons and keys as the Windows API gives them); until
+        ''' then a page reports the element under the pointer again each time the pointer moves on.
+        ''' The target is what lies under the pointer as the button goes down; targeting ends once it
+        ''' is up again (the program under it has had its whole click).
+        ''' </summary>
+        Private Sub tmrTarget_Tick(sender As Object, e As EventArgs) Handles tmrTarget.Tick
+            Dim pntScreen As Point
+
+            With mobjSession.SessionSettings
+                If Not .Targeting Then
+                    tmrTarget.Stop()
+                    Exit Sub
+                End If
+                If frmMouseRecorder.ButtonPressed(Keys.Escape) Then
+                    ' Cancelled: nothing is added.
+                    mobjTarget = Nothing
+                ElseIf Not .WaitingForFirstLeftMouseUpWhileTargeting AndAlso frmMouseRecorder.ButtonPressed(Keys.LButton) Then
+                    mobjSession.FTWin32Helper.GetCursorPos(pntScreen.X, pntScreen.Y)
+                    mobjTarget = New CAction
+                    menmTargetTechnology = mobjSession.Target.GetTargetInfoAtPoint(pntScreen.X, pntScreen.Y, mobjTarget)
+                    .WaitingForFirstLeftMouseUpWhileTargeting = True
+                    Exit Sub
+                ElseIf Not .WaitingForFirstLeftMouseUpWhileTargeting Then
+                    mobjSession.Target.Target_Browser.ClearCurrentTargetElem()
+                    Exit Sub
+                ElseIf FTWin32.modAPI_Windows.GetAsyncKeyState(Keys.LButton) < 0 Then
+                    Exit Sub
+                End If
+                .WaitingForFirstLeftMouseUpWhileTargeting = False
+            End With
+            tmrTarget.Stop()
+            ' A target brings the window back with the bar open in front (blacked out behind it) to offer its kinds.
+            mobjSession.SelectorTargetingStopped(mobjTarget IsNot Nothing)
+            If mobjTarget IsNot Nothing Then Call ShowTargetKinds(mobjTarget, menmTargetTechnology)
+        End Sub
+
+        Private Sub ucBuilderBar_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+            tmrTarget.Stop()
+        End Sub
+
+        ''' <summary>Offers the kinds of action the run carries out on the target's technology; the one picked is added on the target.</summary>
+        Private Sub ShowTargetKinds(ByVal objTarget As CAction, ByVal venmTechnology As FOXEnum.genmTechnology)
+            mnuTargetKinds.Items.Clear()
+            For Each venmKind As FOXEnum.genmAction In CRun.TargetKinds(venmTechnology)
+                mnuTargetKinds.Items.Add(mobjSession.ActionDefs.RetrieveActionNameFromActionType(venmKind), Nothing,
+                                         Sub(s, e)
+                                             mnuTargetKinds.Close()
+                                             Call AddAction(venmKind, objTarget)
+                                         End Sub)
+            Next
+            mnuTargetKinds.Show(btnSelector, New Point(btnSelector.Width, 0))
+        End Sub
+
+        Private Sub mnuTargetKinds_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles mnuTargetKinds.Closed
+            RaiseEvent StopBlackOut()
         End Sub
 #End Region
 
@@ -315,12 +466,14 @@ Namespace Global.FOXControls
             End If
             mfrmRecorder = New frmMouseRecorder With {.Session = mobjSession}
             RaiseEvent StartBlackout()
+            mobjSession.StartRecording()
             mfrmRecorder.Show()
             mfrmRecorder.StartRecording()
         End Sub
 
         Private Sub mfrmRecorder_FormClosed(sender As Object, e As FormClosedEventArgs) Handles mfrmRecorder.FormClosed
             mfrmRecorder = Nothing
+            mobjSession.StopRecording(False)
             RaiseEvent StopBlackOut()
             RaiseEvent RecorderStopped()
         End Sub
