@@ -429,6 +429,9 @@ Namespace Global.FOXControls
                 .WaitingForFirstLeftMouseUpWhileTargeting = False
             End With
             tmrTarget.Stop()
+            ' The program under the pointer takes the button's release from its queue (a page's
+            ' click, which targeting cancels) before targeting ends.
+            Application.DoEvents()
             ' A target brings the window back with the bar open in front (blacked out behind it) to offer its kinds.
             mobjSession.SelectorTargetingStopped(mobjTarget IsNot Nothing)
             If mobjTarget IsNot Nothing Then Call ShowTargetKinds(mobjTarget, menmTargetTechnology)
@@ -436,6 +439,7 @@ Namespace Global.FOXControls
 
         Private Sub ucBuilderBar_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
             tmrTarget.Stop()
+            mnuTargetKinds.Dispose()
         End Sub
 
         ''' <summary>Offers the kinds of action the run carries out on the target's technology; the one picked is added on the target.</summary>
