@@ -35,15 +35,16 @@ Partial Public Class CTarget
     ''' </summary>
     Public Function GetTargetInfoAtPoint(ByVal intScreenX As Integer, ByVal intScreenY As Integer, ByVal objAction As CAction) As genmTechnology
         Dim hwndWindow As IntPtr = GetWindowInfoAtPoint(intScreenX, intScreenY, objAction, IntPtr.Zero)
+        If hwndWindow = IntPtr.Zero Then Return objAction.TargetTechnology
 
         For Each objBrowser As CBrowser In mobjTarget_Browser.Browsers
-            If hwndWindow <> IntPtr.Zero AndAlso objBrowser.HwndMainIEFrame = hwndWindow Then Return GetBrowserTargetInfo(objBrowser, objAction)
+            If objBrowser.HwndMainIEFrame = hwndWindow Then Return GetBrowserTargetInfo(objBrowser, objAction)
         Next
         For Each objEmulator As LansaVik.CEmulator In mobjTarget_HLLAPI.Emulators
-            If hwndWindow <> IntPtr.Zero AndAlso mobjFTWin32.GetTopParentWindow(objEmulator.WindowHandle) = hwndWindow Then Return GetEmulatorTargetInfo(objEmulator, intScreenX, intScreenY, objAction)
+            If mobjFTWin32.GetTopParentWindow(objEmulator.WindowHandle) = hwndWindow Then Return GetEmulatorTargetInfo(objEmulator, intScreenX, intScreenY, objAction)
         Next
         For Each objDoc As ZallaVel.CPdfDoc In mobjTarget_PDF
-            If hwndWindow <> IntPtr.Zero AndAlso objDoc.AcrobatSDIWindowHwnd = hwndWindow Then Return GetPdfTargetInfo(objDoc, intScreenX, intScreenY, objAction)
+            If objDoc.AcrobatSDIWindowHwnd = hwndWindow Then Return GetPdfTargetInfo(objDoc, intScreenX, intScreenY, objAction)
         Next
         Return objAction.TargetTechnology
     End Function
