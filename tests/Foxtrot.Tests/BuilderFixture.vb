@@ -101,16 +101,27 @@ Public Class BuilderFixture
         Assert.True(TaskEditor.InsertActions(aryActions))
     End Sub
 
-    ''' <summary>Adds an action of a kind as the builder bar does (its list's double-click), captioned in the action's dialog, the properties given as name/value pairs typed into its rows.</summary>
+    ''' <summary>Adds an action of a kind as the builder bar does (its list's double-click), captioned in the action's dialog, the properties given as name/value pairs: a property the dialog lists gets its value typed into its row, another is typed into a new row, its name then its value.</summary>
     Public Sub AddAction(ByVal venmType As genmAction, ByVal strCaption As String, ByVal ParamArray aryProperties() As String)
+        Call EditNewAction(venmType, strCaption, False, aryProperties)
+    End Sub
+
+    ''' <summary>Adds an action as AddAction does, typing values only: each property named must have its row in the dialog already.</summary>
+    Public Sub FillAction(ByVal venmType As genmAction, ByVal strCaption As String, ByVal ParamArray aryProperties() As String)
+        Call EditNewAction(venmType, strCaption, True, aryProperties)
+    End Sub
+
+    Private Sub EditNewAction(ByVal venmType As genmAction, ByVal strCaption As String, ByVal blnValuesOnly As Boolean, ByVal aryProperties() As String)
         Using objDriver As New DialogDriver(Of FOXControls.frmActionProperties)(
                 Sub(f)
                     DialogDriver(Of FOXControls.frmActionProperties).SetText(f, "txtCaption", strCaption)
-                    ' Each property typed into a new row of the dialog's grid, its name then its value.
                     Dim grdRows As DataGridView = DirectCast(f.Controls.Find("grdProperties", True)(0), DataGridView)
                     For intIndex As Integer = 0 To aryProperties.Length - 2 Step 2
-                        Dim intRow As Integer = grdRows.NewRowIndex
-                        For intColumn As Integer = 0 To 1
+                        Dim strName As String = aryProperties(intIndex)
+                        Dim objRow As DataGridViewRow = grdRows.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) Not r.IsNewRow AndAlso CStr(r.Cells(0).Value) = strName)
+                        If blnValuesOnly Then Assert.True(objRow IsNot Nothing, strName & " has no row")
+                        Dim intRow As Integer = If(objRow Is Nothing, grdRows.NewRowIndex, objRow.Index)
+                        For intColumn As Integer = If(objRow Is Nothing, 0, 1) To 1
                             grdRows.CurrentCell = grdRows.Rows(intRow).Cells(intColumn)
                             grdRows.BeginEdit(True)
                             grdRows.EditingControl.Text = aryProperties(intIndex + intColumn)
