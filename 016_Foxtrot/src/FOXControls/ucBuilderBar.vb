@@ -315,6 +315,57 @@ Namespace Global.FOXControls
                     Call SetNumber(objAction, "CTRLKEYTYPE", CInt(FOXEnum.genmCtrlKeyType.ctkEnter))
                 Case FOXEnum.genmAction.actOpenPdf
                     Call SetProperties(objAction, "FILEPATH", "", "LETTERTOASSIGN", CStr(objAction.ExtProp.Value("PDF_LETTER")))
+                ' Files & folders, processes, workstation, FTP, detecting targets, Contentverse
+                Case FOXEnum.genmAction.actCopyFile, FOXEnum.genmAction.actMoveFile, FOXEnum.genmAction.actCopyFolder, FOXEnum.genmAction.actMoveFolder
+                    Call SetProperties(objAction, "FILENAME", "", "FILEDESTINATION", "")
+                    Call SetFlag(objAction, "FILEOVERWRITE", False)
+                Case FOXEnum.genmAction.actRenameFile, FOXEnum.genmAction.actRenameFolder
+                    Call SetProperties(objAction, "FILENAME", "", "FILEDESTINATION", "")
+                Case FOXEnum.genmAction.actFileExists, FOXEnum.genmAction.actFolderExists, FOXEnum.genmAction.actCreateFolder,
+                     FOXEnum.genmAction.actDeleteFile, FOXEnum.genmAction.actDeleteFolder
+                    Call SetProperties(objAction, "FILENAME", "")
+                Case FOXEnum.genmAction.actOpenFile, FOXEnum.genmAction.actOpenFolder
+                    Call SetProperties(objAction, If(venmActionType = FOXEnum.genmAction.actOpenFile, "FILETOOPEN", "FOLDER"), "")
+                Case FOXEnum.genmAction.actWaitForFile, FOXEnum.genmAction.actWaitForFolder
+                    Call SetProperties(objAction, If(venmActionType = FOXEnum.genmAction.actWaitForFile, "TARGETFILEPATH", "TARGETFOLDER"), "", "CUSTOMWAITTIME", "")
+                    Call SetNumber(objAction, "WAITTYPE", CInt(FOXEnum.genmWaitForFileWaitType.WaitToAppear))
+                    Call SetNumber(objAction, "TIMING", CInt(FOXEnum.genmTiming.StandardWait))
+                Case FOXEnum.genmAction.actZip, FOXEnum.genmAction.actUnzip
+                    Call SetProperties(objAction, "ZIPFILENAME", "", "UNCOMPRESSEDPATH", "")
+                    Call SetNumber(objAction, "DUPLICATESMODE", CInt(FOXEnum.genmZipDuplicatesMode.Replace))
+                    ' Only a zip is written over (or added to).
+                    If venmActionType = FOXEnum.genmAction.actZip Then Call SetNumber(objAction, "ZIPOVERWRITEMODE", 0)
+                Case FOXEnum.genmAction.actDownloadFile
+                    Call SetProperties(objAction, "FILEURL", "", "DOWNLOADTO", "")
+                    Call SetFlag(objAction, "OVERWRITEFILE", False)
+                Case FOXEnum.genmAction.actStartProcess, FOXEnum.genmAction.actKillProcess
+                    Call SetProperties(objAction, "PROCESS", "")
+                Case FOXEnum.genmAction.actLock
+                    Call SetNumber(objAction, "LOCKTYPE", 0)
+                Case FOXEnum.genmAction.actLogOff, FOXEnum.genmAction.actReboot, FOXEnum.genmAction.actShutDown
+                    Call SetFlag(objAction, "FORCE", False)
+                Case FOXEnum.genmAction.actUnlock
+                    Call SetProperties(objAction, "UNLOCK_PASSWORD", "")
+                    Call SetNumber(objAction, "UNLOCK_DELAYTIME", 0)
+                ' An FTP action names its connection by the connection's letter.
+                Case FOXEnum.genmAction.actFtpLogOn, FOXEnum.genmAction.actFtpLogOff
+                    Call SetProperties(objAction, "FTP_LETTER", "")
+                Case FOXEnum.genmAction.actFtpGoToFolder
+                    Call SetProperties(objAction, "FTP_LETTER", "", "FOLDERPATH", "", "PARENTLEVELS", "")
+                    Call SetNumber(objAction, "NAVTYPE", CInt(FOXEnum.genmFtpGoToFolderNavType.SpecificFolder))
+                    Call SetFlag(objAction, "STOPATROOT", False)
+                Case FOXEnum.genmAction.actFtpCreateFolder
+                    Call SetProperties(objAction, "FTP_LETTER", "", "NEWFOLDERNAME", "")
+                Case FOXEnum.genmAction.actFtpDeleteFile
+                    Call SetProperties(objAction, "FTP_LETTER", "", "FILETODELETE", "")
+                Case FOXEnum.genmAction.actFtpDownloadFile
+                    Call SetProperties(objAction, "FTP_LETTER", "", "FILETODOWNLOAD", "", "TARGETFOLDER", "")
+                    Call SetFlag(objAction, "OVERWRITEFILE", False)
+                Case FOXEnum.genmAction.actFtpRenameFile
+                    Call SetProperties(objAction, "FTP_LETTER", "", "FILETORENAME", "", "NEWFILENAME", "")
+                Case FOXEnum.genmAction.actFtpUploadFile
+                    Call SetProperties(objAction, "FTP_LETTER", "", "FILETOUPLOAD", "")
+                    Call SetFlag(objAction, "OVERWRITEFILE", False)
             End Select
             Return {objAction}
         End Function
