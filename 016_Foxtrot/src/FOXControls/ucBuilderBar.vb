@@ -315,6 +315,102 @@ Namespace Global.FOXControls
                     Call SetNumber(objAction, "CTRLKEYTYPE", CInt(FOXEnum.genmCtrlKeyType.ctkEnter))
                 Case FOXEnum.genmAction.actOpenPdf
                     Call SetProperties(objAction, "FILEPATH", "", "LETTERTOASSIGN", CStr(objAction.ExtProp.Value("PDF_LETTER")))
+                ' Data, lists, flow, loops, errors, diagnostics, Foxtrot, programming
+                Case FOXEnum.genmAction.actCalculation
+                    Call SetProperties(objAction, "EQUATION", "", "DESTINATION", "")
+                Case FOXEnum.genmAction.actChangeSpeed
+                    Call SetProperties(objAction, "SPEED", "")
+                Case FOXEnum.genmAction.actClearDataFile
+                    Call SetProperties(objAction, "TEMPLATENAMES", "")
+                Case FOXEnum.genmAction.actClearField
+                    Call SetProperties(objAction, "FIELD_1", "", "STARTRECORD", "", "ENDRECORD", "")
+                    Call SetNumber(objAction, "FIELDTYPE", CInt(FOXEnum.genmClearFieldClearType.AllFields))
+                    Call SetNumber(objAction, "TARGETFIELD", CInt(FOXEnum.genmClearFieldTargetRecord.cfrCurrentRecord))
+                Case FOXEnum.genmAction.actClearVariable
+                    Call SetProperties(objAction, "VARIABLE_1", "")
+                    Call SetNumber(objAction, "CLEARVARIABLETYPE", CInt(FOXEnum.genmClearVariableClearType.AllVariables))
+                Case FOXEnum.genmAction.actCloseApp
+                    Call SetFlag(objAction, "ONLYWHENRUNNING", False)
+                    Call SetFlag(objAction, "MARKRECORDBEFORECLOSING", False)
+                    Call SetNumber(objAction, "SAVEOPTION", CInt(FOXEnum.genmCloseAppSaveOptions.Save))
+                Case FOXEnum.genmAction.actCloseData
+                    Call SetFlag(objAction, "MARKCURRENTRECORD", False)
+                    Call SetFlag(objAction, "DELETEFILE", False)
+                Case FOXEnum.genmAction.actCreateList
+                    Call SetProperties(objAction, "LISTNAME", "", "PARENTFOLDER", "", "FILEFILTER", "", "CSVFILEPATH", "", "FIXEDWIDTHFILEPATH", "", "TEXTFILEPATH", "")
+                    Call SetNumber(objAction, "LISTTYPE", CInt(FOXEnum.genmListType.FilesFolders))
+                    Call SetNumber(objAction, "ITEMSTORETRIEVE", CInt(FOXEnum.genmFileFolderItemListType.FilesOnly))
+                    Call SetNumber(objAction, "SUBFOLDERDEPTH", 0)
+                    For Each strFlag As String In {"INCLUDESUBFOLDERS", "LIMITSUBFOLDERDEPTH", "INCLUDEHIDDENITEMS", "INCLUDESYSTEMITEMS", "FILTERFILES", "IGNOREINACCESSIBLEFOLDERS"}
+                        Call SetFlag(objAction, strFlag, False)
+                    Next
+                Case FOXEnum.genmAction.actCreateVariable
+                    Call SetProperties(objAction, "VARIABLENAME", "", "VARIABLEVALUE", "", "VARIABLEDESCRIPTION", "")
+                    Call SetNumber(objAction, "VARIABLETYPE", CInt(FOXEnum.genmVariableDataType.Str))
+                    Call SetFlag(objAction, "REPLACEVARIABLE", False)
+                Case FOXEnum.genmAction.actDdeCommand
+                    Call SetProperties(objAction, "COMMAND", "", "CHANNEL", "")
+                Case FOXEnum.genmAction.actDelay
+                    Call SetProperties(objAction, "SECONDS", "", "MILLISECONDS", "")
+                Case FOXEnum.genmAction.actDeleteList
+                    Call SetProperties(objAction, "LISTNAME", "")
+                Case FOXEnum.genmAction.actDeleteVariable
+                    Call SetProperties(objAction, "VARIABLE_1", "")
+                    Call SetNumber(objAction, "DELETEVARIABLETYPE", CInt(FOXEnum.genmDeleteVariableDeleteType.genmDeleteVariableDeleteType_ALL_VARIABLES))
+                Case FOXEnum.genmAction.actDiagnosticLine
+                    Call SetProperties(objAction, "DIAGNOSTICLINETEXT", "")
+                    Call SetNumber(objAction, "DIAGNOSTICLINECOLOR", CInt(FOXEnum.genmTraceLineColor.None))
+                    Call SetNumber(objAction, "DIAGNOSTICLINEINDENT", 0)
+                Case FOXEnum.genmAction.actFormula
+                    Call SetProperties(objAction, "FORMULA", "", "SENDRESULTSTO", "")
+                Case FOXEnum.genmAction.actGoToLabel, FOXEnum.genmAction.actLabel
+                    ' Go To Label goes to the Label of its name.
+                    Call SetProperties(objAction, "LABELNAME", "")
+                Case FOXEnum.genmAction.actGoToLoop
+                    Call SetProperties(objAction, "LOOPGOTOVALUE", "")
+                    Call SetNumber(objAction, "LOOPGOTOTYPE", CInt(FOXEnum.genmLoopGoToType.Unknown))
+                Case FOXEnum.genmAction.actGoToRecord
+                    Call SetProperties(objAction, "SPECIFICRECORD", "")
+                    Call SetNumber(objAction, "RECORD", CInt(FOXEnum.genmGoToRecRecord.NextRec))
+                    Call SetFlag(objAction, "SKIPRECORD", False)
+                    Call SetFlag(objAction, "SKIPRECORDMARKED", False)
+                    Call SetFlag(objAction, "MARKRECORD", False)
+                Case FOXEnum.genmAction.actGoToStart
+                    Call SetNumber(objAction, "STARTLOCATION", CInt(FOXEnum.genmGoToStart_StartLocation.StartupTask))
+                Case FOXEnum.genmAction.actMarkRecord
+                    Call SetProperties(objAction, "SPECIFICRECORD", "", "MARKRECORDSTARTRECORD", "", "MARKRECORDENDRECORD", "")
+                    Call SetNumber(objAction, "TARGETRECORD", CInt(FOXEnum.genmTargetRecord.AllRecords))
+                Case FOXEnum.genmAction.actOpenData
+                    Call SetProperties(objAction, "SOURCEPATH", "", "TABLENAME", "")
+                Case FOXEnum.genmAction.actPrintReport
+                    Call SetNumber(objAction, "REPORTTOPRINT", CInt(FOXEnum.genmReportType.Unknown))
+                Case FOXEnum.genmAction.actResumeScript
+                    Call SetProperties(objAction, "RESUMELABELNAME", "", "RESUMETASKNAME", "")
+                    Call SetNumber(objAction, "RESUMETYPE", CInt(FOXEnum.genmScriptErrorResumeType.Stop))
+                    Call SetFlag(objAction, "RESTRICTJUMP", False)
+                Case FOXEnum.genmAction.actRunVBScript
+                    Call SetProperties(objAction, "CODE", "", "EXTERNALFILEPATH", "")
+                    Call SetFlag(objAction, "USEEXTERNALFILE", False)
+                Case FOXEnum.genmAction.actSaveProject
+                    Call SetFlag(objAction, "ONLYWHENRUNNING", False)
+                Case FOXEnum.genmAction.actSetClipboard
+                    Call SetProperties(objAction, "VALUE", "")
+                Case FOXEnum.genmAction.actSetErrorTask
+                    Call SetProperties(objAction, "TASKNAME", "")
+                Case FOXEnum.genmAction.actSetField
+                    Call SetProperties(objAction, "FIELD", "", "VALUE", "")
+                Case FOXEnum.genmAction.actSortList
+                    Call SetProperties(objAction, "LISTNAME", "", "COLUMN", "")
+                    Call SetNumber(objAction, "SORTMODE", CInt(FOXEnum.genmSortListSortMode.Ascending))
+                    Call SetNumber(objAction, "COMPARISONTYPE", CInt(FOXEnum.genmSortListComparisonType.Auto))
+                    Call SetFlag(objAction, "IGNORESPACES", False)
+                Case FOXEnum.genmAction.actSwitchView
+                    Call SetNumber(objAction, "SWITCHVIEW", CInt(FOXEnum.genmViewCenterView.None))
+                Case FOXEnum.genmAction.actUnmarkRecord
+                    Call SetProperties(objAction, "SPECIFICRECORD", "", "UNMARKRECORDSTARTRECORD", "", "UNMARKRECORDENDRECORD", "")
+                    Call SetNumber(objAction, "TARGETRECORD", CInt(FOXEnum.genmTargetRecord.AllRecords))
+                Case FOXEnum.genmAction.actWriteDataFile
+                    Call SetProperties(objAction, "TEMPLATENAMES", "", "MESSAGETYPE", "", "CUSTOMMESSAGE", "")
             End Select
             Return {objAction}
         End Function
