@@ -545,8 +545,8 @@ HandleError:
         ' Get the Answer selected
         '---------------------------------------------------------------------------------------------------------
         Me.mstrFinalAnswer = CType(sender, Button).Text
-        ' The form is hidden rather than closed, and FinalAnswer stays readable afterwards.
-        Me.Hide()
+        ' Ends ShowDialog as the Cancel answer does, giving the owner back; FinalAnswer stays readable afterwards.
+        Me.DialogResult = DialogResult.OK
 
         On Error Resume Next
 

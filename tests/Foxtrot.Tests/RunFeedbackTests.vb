@@ -86,6 +86,7 @@ Public Class RunFeedbackTests
                 Assert.Equal("Who, Ada?", strPromptTitle)
                 Assert.Equal("Grace", .VariableValue("Answer"))
                 Assert.Equal("Paris", .VariableValue("City"))
+                Assert.True(.Harness.Form.Enabled, "An answer gives the main window back.")
                 Assert.Equal(strFile, .VariableValue("Picked"))
                 Assert.DoesNotContain("Error", strErrors)
             End With
