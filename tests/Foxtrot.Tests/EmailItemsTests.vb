@@ -22,6 +22,18 @@ Public Class EmailItemsTests
         objGrid.ActiveRow = intRow
     End Sub
 
+    ''' <summary>A right-click on a message through the list's own mouse handling (the right button down and up), the focus in the views' list first.</summary>
+    Private Shared Sub RightClickMessage(ByVal objFixture As BuilderFixture, ByVal strSubject As String)
+        Dim objMessages As FOXControls.ucItemsGrid = objFixture.ItemsView.EmailPanel
+        objFixture.Member(Of Control)("ucProjectBar1").Controls.Find("lstViews", True)(0).Focus()
+        Dim pntAt As Drawing.Point = objMessages.GetCellDisplayRectangle(2, objMessages.GetRowIndexByCellText(strSubject, 3) - 1, False).Location + New Drawing.Size(5, 5)
+        For Each strHandler As String In {"OnMouseDown", "OnMouseUp"}
+            GetType(Control).GetMethod(strHandler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objMessages, {New MouseEventArgs(MouseButtons.Right, 1, pntAt.X, pntAt.Y, 0)})
+        Next
+        FoxtrotHarness.Pump(300)
+        Assert.True(DirectCast(objFixture.Harness.ToolbarItem("mnuPopupEmailMessage"), ToolStripDropDownItem).DropDown.Visible)
+    End Sub
+
     ''' <summary>Fills the account dialog (name, address, SMTP server and port, IMAP server and port, user, password) and presses OK.</summary>
     Private Shared Function FillAccount(ByVal ParamArray aryValues() As String) As Action(Of FOXControls.frmAskFields)
         Return Sub(f)
@@ -125,9 +137,11 @@ Public Class EmailItemsTests
                 Assert.Equal(2, objMessages.Rows.Count)
                 Assert.Equal({"Unread", "Unread"}, {StatusOf("First"), StatusOf("Second")})
 
-                SelectMessage("First")
-                Assert.Empty(.Harness.Click("mnuPopupEmailMessageMarkRead"))
+                ' Right-clicked with the focus elsewhere (the views' list) and the other message current, a message's menu acts on it.
                 SelectMessage("Second")
+                RightClickMessage(objFixture, "First")
+                Assert.Empty(.Harness.Click("mnuPopupEmailMessageMarkRead"))
+                RightClickMessage(objFixture, "Second")
                 Assert.Empty(.Harness.Click("mnuPopupEmailMessageDelete"))
                 ' The server lists both: one read, one deleted.
                 Assert.Equal({"Read", "Unread, deleted"}, {StatusOf("First"), StatusOf("Second")})

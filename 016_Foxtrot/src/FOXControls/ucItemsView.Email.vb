@@ -174,6 +174,8 @@ Namespace Global.FOXControls
 
         Private Sub mobjEmailPanel_CellMouseUp(sender As Object, e As DataGridViewCellMouseEventArgs) Handles mobjEmailPanel.CellMouseUp
             If e.Button <> MouseButtons.Right Then Exit Sub
+            ' The menu's commands act on the view that has the focus: the right-click gives it.
+            mobjEmailPanel.Focus()
             If e.RowIndex >= 0 AndAlso Not mobjEmailPanel.Rows(e.RowIndex).Selected Then mobjEmailPanel.CurrentCell = mobjEmailPanel.Rows(e.RowIndex).Cells(Math.Max(0, e.ColumnIndex))
             RaiseEvent ShowContextMenu(Control.MousePosition, menmView)
         End Sub
