@@ -315,6 +315,81 @@ Namespace Global.FOXControls
                     Call SetNumber(objAction, "CTRLKEYTYPE", CInt(FOXEnum.genmCtrlKeyType.ctkEnter))
                 Case FOXEnum.genmAction.actOpenPdf
                     Call SetProperties(objAction, "FILEPATH", "", "LETTERTOASSIGN", CStr(objAction.ExtProp.Value("PDF_LETTER")))
+                ' Feedback, display, images
+                Case FOXEnum.genmAction.actBox
+                    Call SetProperties(objAction, "BOXDISPLAYTIME", "")
+                    Call SetNumber(objAction, "BOXCOLOR", 0)
+                    Call SetNumber(objAction, "BOXTHICKNESS", 0)
+                    Call SetNumber(objAction, "BOXTRANSPARENCY", CInt(FOXEnum.genmBoxTransparency.None))
+                    Call SetNumber(objAction, "BOXDISPLAYTIMETYPE", 0)
+                Case FOXEnum.genmAction.actEmail
+                    Call SetProperties(objAction, "FROM", "", "DISPLAYNAME", "", "REPLYTO", "", "TO", "", "CC", "", "BCC", "", "SUBJECT", "", "MESSAGE", "", "ATTACHMENTS", "")
+                    Call SetNumber(objAction, "PRIORITY", CInt(FOXEnum.genmEmailActionPriority.Normal))
+                    Call SetNumber(objAction, "FORMAT", CInt(FOXEnum.genmEmailActionFormat.Text))
+                Case FOXEnum.genmAction.actMuteUnmute
+                    Call SetNumber(objAction, "TYPE", CInt(FOXEnum.genmMuteUnmuteType.Mute))
+                Case FOXEnum.genmAction.actPlaySound
+                    ' The run takes the sound by its name or its number.
+                    Call SetProperties(objAction, "SOUND", "")
+                    Call SetFlag(objAction, "AUTOUNMUTE", False)
+                Case FOXEnum.genmAction.actSpeak
+                    Call SetProperties(objAction, "TEXTTOSPEAK", "")
+                Case FOXEnum.genmAction.actTextMessage
+                    Call SetProperties(objAction, "PHONENUMBER", "", "MESSAGE", "")
+                    Call SetNumber(objAction, "PHONECARRIER", CInt(FOXEnum.genmPhoneCarrier.Unknown))
+                Case FOXEnum.genmAction.actFilePrompt, FOXEnum.genmAction.actFolderPrompt
+                    Call SetProperties(objAction, "FILEFOLDERPROMPT_INSTRUCTIONS", "", "FILEFOLDERPROMPT_SAVEPATHTO", "")
+                    Call SetFlag(objAction, "FILEFOLDERPROMPT_SHOWINSTRUCTIONS", False)
+                    Call SetFlag(objAction, "FILEFOLDERPROMPT_HIDECANCEL", False)
+                Case FOXEnum.genmAction.actQuestion
+                    Call SetProperties(objAction, "QUESTION", "", "QUESTIONPLAINTEXT", "", "ANSWERS", "", "DEFAULTANSWER", "", "CANCELANSWER", "", "SAVEANSWERTO", "")
+                Case FOXEnum.genmAction.actShowMessage
+                    Call SetProperties(objAction, "TITLE", "", "MESSAGE", "")
+                    Call SetNumber(objAction, "ICON", CInt(MsgBoxStyle.OkOnly))
+                Case FOXEnum.genmAction.actOpenImage
+                    Call SetProperties(objAction, "IMAGEFILEPATH", "")
+                Case FOXEnum.genmAction.actSaveImage
+                    Call SetProperties(objAction, "SAVETOFILEPATH", "")
+                Case FOXEnum.genmAction.actCloseImage
+                    Call SetFlag(objAction, "SAVEIMAGEBEFORECLOSING", False)
+                Case FOXEnum.genmAction.actBorderImage, FOXEnum.genmAction.actCropImage, FOXEnum.genmAction.actFlipImage, FOXEnum.genmAction.actGrayscaleImage,
+                     FOXEnum.genmAction.actJoinImages, FOXEnum.genmAction.actLabelImage, FOXEnum.genmAction.actPadImage, FOXEnum.genmAction.actResizeImage,
+                     FOXEnum.genmAction.actRotateImage, FOXEnum.genmAction.actTrimImage
+                    ' On the open image or on an image file, saved over itself or to SAVETOFILEPATH; the amounts take tokens.
+                    Call SetProperties(objAction, "TARGETIMAGEFILEPATH", "", "SAVETOFILEPATH", "")
+                    Call SetNumber(objAction, "TARGETIMAGETYPE", CInt(FOXEnum.genmTargetImageType.OpenImage))
+                    Call SetNumber(objAction, "IMAGEPREVIEWSPEED", CInt(FOXEnum.genmImagePreviewSpeed.None))
+                    If {FOXEnum.genmAction.actBorderImage, FOXEnum.genmAction.actJoinImages, FOXEnum.genmAction.actPadImage, FOXEnum.genmAction.actResizeImage}.Contains(venmActionType) Then
+                        Call SetProperties(objAction, "RGBRED", "", "RGBGREEN", "", "RGBBLUE", "")
+                    End If
+                    Select Case venmActionType
+                        Case FOXEnum.genmAction.actBorderImage
+                            Call SetProperties(objAction, "BORDERSIZE", "")
+                        Case FOXEnum.genmAction.actCropImage
+                            Call SetProperties(objAction, "CROPPIXELSFROMALLSIDES", "", "CROPPIXELSFROMRIGHT", "", "CROPPIXELSFROMLEFT", "", "CROPPIXELSFROMTOP", "", "CROPPIXELSFROMBOTTOM", "")
+                        Case FOXEnum.genmAction.actFlipImage
+                            Call SetNumber(objAction, "FLIPIMAGETYPE", 0)
+                        Case FOXEnum.genmAction.actJoinImages
+                            Call SetProperties(objAction, "SPACESIZE", "", "IMAGETOJOIN", "")
+                            Call SetNumber(objAction, "JOINIMAGETYPE", 0)
+                        Case FOXEnum.genmAction.actLabelImage
+                            Call SetProperties(objAction, "LABELTEXT", "")
+                        Case FOXEnum.genmAction.actPadImage
+                            Call SetProperties(objAction, "PADRIGHT", "", "PADLEFT", "", "PADTOP", "", "PADBOTTOM", "")
+                            Call SetNumber(objAction, "PADIMAGETYPE", 0)
+                        Case FOXEnum.genmAction.actResizeImage
+                            Call SetProperties(objAction, "RESIZEIMAGEWIDTH", "", "RESIZEIMAGEHEIGHT", "")
+                            Call SetNumber(objAction, "RESIZEIMAGETYPE", 0)
+                        Case FOXEnum.genmAction.actRotateImage
+                            Call SetProperties(objAction, "CUSTOMANGLE", "")
+                            Call SetNumber(objAction, "ROTATEIMAGETYPE", 0)
+                        Case FOXEnum.genmAction.actTrimImage
+                            Call SetNumber(objAction, "TRIMBASEDON", 0)
+                            Call SetFlag(objAction, "TRIMAWAYTOP", False)
+                            Call SetFlag(objAction, "TRIMAWAYBOTTOM", False)
+                            Call SetFlag(objAction, "TRIMAWAYLEFT", False)
+                            Call SetFlag(objAction, "TRIMAWAYRIGHT", False)
+                    End Select
             End Select
             Return {objAction}
         End Function
