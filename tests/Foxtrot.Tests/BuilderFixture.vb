@@ -134,6 +134,22 @@ Public Class BuilderFixture
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A right-click at a point of a control, through the control's own mouse handling (the right
+    ''' button down and up there); the message loop then paints the menu it opened. The window stays
+    ''' open, says nothing, and the menu strMenu is shown.
+    ''' </summary>
+    Public Sub RightClick(ByVal objControl As Control, ByVal pntAt As Drawing.Point, ByVal strMenu As String)
+        Using objMessages As New DialogDriver(Of FOXControls.frmAskFields)
+            For Each strHandler As String In {"OnMouseDown", "OnMouseUp"}
+                GetType(Control).GetMethod(strHandler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(objControl, {New MouseEventArgs(MouseButtons.Right, 1, pntAt.X, pntAt.Y, 0)})
+            Next
+            FoxtrotHarness.Pump(300)
+            Assert.Empty(objMessages.MessageCaptions)
+        End Using
+        Assert.True(Harness.Form.Visible AndAlso DirectCast(Harness.ToolbarItem(strMenu), ToolStripDropDownItem).DropDown.Visible, strMenu)
+    End Sub
+
     ''' <summary>The captions of the task editor's task, End Task left out.</summary>
     Public Function Captions() As String()
         Dim objTask As CTask = TaskEditor.TaskToDisplay

@@ -62,22 +62,6 @@ Public Class ConnectionItemsTests
         objTimer.Dispose()
     End Sub
 
-    ''' <summary>
-    ''' A right-click at a point of a control, through the control's own mouse handling (the right
-    ''' button down and up there); the message loop then paints the menu it opened. The window stays
-    ''' open, says nothing, and the menu strMenu is shown.
-    ''' </summary>
-    Private Shared Sub RightClick(ByVal objFixture As BuilderFixture, ByVal objControl As Control, ByVal pntAt As Drawing.Point, ByVal strMenu As String)
-        Using objMessages As New DialogDriver(Of FOXControls.frmAskFields)
-            For Each strHandler As String In {"OnMouseDown", "OnMouseUp"}
-                GetType(Control).GetMethod(strHandler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(objControl, {New MouseEventArgs(MouseButtons.Right, 1, pntAt.X, pntAt.Y, 0)})
-            Next
-            FoxtrotHarness.Pump(300)
-            Assert.Empty(objMessages.MessageCaptions)
-        End Using
-        Assert.True(objFixture.Harness.Form.Visible AndAlso DirectCast(objFixture.Harness.ToolbarItem(strMenu), ToolStripDropDownItem).DropDown.Visible, strMenu)
-    End Sub
-
     ''' <summary>A point in the items view's row whose key is strRow.</summary>
     Private Shared Function RowPoint(ByVal objFixture As BuilderFixture, ByVal strRow As String) As Drawing.Point
         Dim objGrid As FOXControls.ucItemsGrid = objFixture.ItemsView.Grid
@@ -127,27 +111,27 @@ Public Class ConnectionItemsTests
                 .AddAction(genmAction.actSetVariable, "one")
                 .AddAction(genmAction.actSetVariable, "two")
                 .TaskEditor.ActiveAction = 1
-                RightClick(objFixture, .TaskEditor.ActionList, .TaskEditor.ActionList.GetItemRect(0).Location + New Drawing.Size(5, 5), "mnuEdit")
+                .RightClick(.TaskEditor.ActionList, .TaskEditor.ActionList.GetItemRect(0).Location + New Drawing.Size(5, 5), "mnuEdit")
                 Assert.Empty(.Harness.Click("mnuEditDisable"))
                 Assert.Equal({True, False}, {.MainTask.Action(1).Disabled, .MainTask.Action(2).Disabled})
 
                 ' The empty Lists view: below the header, then on it; the first list is added from there.
                 ShowView(objFixture, genmViewCenterView.LookupLists)
-                RightClick(objFixture, .ItemsView.Grid, New Drawing.Point(20, .ItemsView.Grid.Height - 10), "mnuPopupLists")
+                .RightClick(.ItemsView.Grid, New Drawing.Point(20, .ItemsView.Grid.Height - 10), "mnuPopupLists")
                 Assert.Empty(ClickWithFields(objFixture, "mnuPopupListsAdd", "Prices", ""))
-                RightClick(objFixture, .ItemsView.Grid, New Drawing.Point(20, 5), "mnuPopupLists")
+                .RightClick(.ItemsView.Grid, New Drawing.Point(20, 5), "mnuPopupLists")
                 Assert.Empty(ClickWithFields(objFixture, "mnuPopupListsAdd", "Rates", ""))
                 ' On the row of Prices while Rates is the current one: Delete deletes Prices.
                 ShowView(objFixture, genmViewCenterView.LookupLists, "Rates")
-                RightClick(objFixture, .ItemsView.Grid, RowPoint(objFixture, "Prices"), "mnuPopupLists")
+                .RightClick(.ItemsView.Grid, RowPoint(objFixture, "Prices"), "mnuPopupLists")
                 ClickDelete(objFixture, "mnuPopupListsDelete")
                 Assert.Equal({"Rates"}, .Session.Project.LookupLists.Cast(Of JalriRel.CLookupList)().Select(Function(l) l.Name))
 
                 ' The tasks' menu on the botflow's task; the email accounts' own menu on their empty view.
                 ShowView(objFixture, genmViewCenterView.Tasks)
-                RightClick(objFixture, .ItemsView.Grid, RowPoint(objFixture, .MainTask.TaskName), "mnuPopupTasks")
+                .RightClick(.ItemsView.Grid, RowPoint(objFixture, .MainTask.TaskName), "mnuPopupTasks")
                 ShowView(objFixture, genmViewCenterView.Emails)
-                RightClick(objFixture, .ItemsView.Grid, New Drawing.Point(20, .ItemsView.Grid.Height - 10), "mnuPopupEmailAccount")
+                .RightClick(.ItemsView.Grid, New Drawing.Point(20, .ItemsView.Grid.Height - 10), "mnuPopupEmailAccount")
             End With
         End Using
     End Sub
@@ -171,7 +155,7 @@ Public Class ConnectionItemsTests
                 ShowView(objFixture, CType(aryKind(0), genmViewCenterView))
                 Assert.Empty(ClickWithFields(objFixture, strMenu & "Add", CType(aryKind(2), String())))
                 Dim strRow As String = Rows(objFixture).Single()
-                RightClick(objFixture, objFixture.ItemsView.Grid, RowPoint(objFixture, strRow.Split("|"c)(0)), strMenu)
+                objFixture.RightClick(objFixture.ItemsView.Grid, RowPoint(objFixture, strRow.Split("|"c)(0)), strMenu)
                 Assert.Empty(objFixture.Harness.Click(strMenu & "Duplicate"))
                 Dim strCopy As String = CStr(aryKind(3)) & strRow.Substring(strRow.IndexOf("|"c))
                 Assert.Equal({strRow, strCopy}.OrderBy(Function(r) r), Rows(objFixture).OrderBy(Function(r) r))

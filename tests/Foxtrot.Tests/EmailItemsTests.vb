@@ -27,11 +27,7 @@ Public Class EmailItemsTests
         Dim objMessages As FOXControls.ucItemsGrid = objFixture.ItemsView.EmailPanel
         objFixture.Member(Of Control)("ucProjectBar1").Controls.Find("lstViews", True)(0).Focus()
         Dim pntAt As Drawing.Point = objMessages.GetCellDisplayRectangle(2, objMessages.GetRowIndexByCellText(strSubject, 3) - 1, False).Location + New Drawing.Size(5, 5)
-        For Each strHandler As String In {"OnMouseDown", "OnMouseUp"}
-            GetType(Control).GetMethod(strHandler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objMessages, {New MouseEventArgs(MouseButtons.Right, 1, pntAt.X, pntAt.Y, 0)})
-        Next
-        FoxtrotHarness.Pump(300)
-        Assert.True(DirectCast(objFixture.Harness.ToolbarItem("mnuPopupEmailMessage"), ToolStripDropDownItem).DropDown.Visible)
+        objFixture.RightClick(objMessages, pntAt, "mnuPopupEmailMessage")
     End Sub
 
     ''' <summary>Fills the account dialog (name, address, SMTP server and port, IMAP server and port, user, password) and presses OK.</summary>
