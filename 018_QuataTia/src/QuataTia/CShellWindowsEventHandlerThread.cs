@@ -442,8 +442,8 @@ namespace QuataTia
             try
             {
                 // There is nothing to stop when no thread was created, it was never started, or it
-                // has already ended. The comparisons are exact equality on ThreadState values.
-                if ((mobjThread == null) || (mobjThread != null && (mobjThread.ThreadState == ThreadState.Unstarted || mobjThread.ThreadState == ThreadState.Aborted || mobjThread.ThreadState == ThreadState.Stopped)))
+                // has already ended. ThreadState is tested as flags, since it also carries Background.
+                if ((mobjThread == null) || (mobjThread != null && ((mobjThread.ThreadState & (ThreadState.Unstarted | ThreadState.Aborted | ThreadState.Stopped)) != 0)))
                 {
                     if (mobjDiagnostics != null)
                     {
@@ -566,7 +566,7 @@ namespace QuataTia
 
                 // This loop has no pause, unlike the other wait loops; it relies on DoEvents alone
                 // between state checks.
-                while (mobjThread.ThreadState != ThreadState.Stopped && mobjThread.ThreadState != ThreadState.Aborted)
+                while ((mobjThread.ThreadState & (ThreadState.Stopped | ThreadState.Aborted)) == 0)
                 {                    
                     if (mobjTimeout.CalculateElapsedTime(false, ref strTimeoutError) > dblTimeout)
                     {
@@ -578,7 +578,7 @@ namespace QuataTia
 
                 // The thread is still alive after 300 ms. This happens if it stayed parked or is
                 // still inside its handler.
-                if (mobjThread.ThreadState != ThreadState.Stopped && mobjThread.ThreadState != ThreadState.Aborted)
+                if ((mobjThread.ThreadState & (ThreadState.Stopped | ThreadState.Aborted)) == 0)
                 {
                     if (mobjDiagnostics != null)
                     {
@@ -600,7 +600,7 @@ namespace QuataTia
                     dblTimeout = 50;
                     mobjTimeout.StartTimer();
 
-                    while (mobjThread.ThreadState != ThreadState.Stopped && mobjThread.ThreadState != ThreadState.Aborted)
+                    while ((mobjThread.ThreadState & (ThreadState.Stopped | ThreadState.Aborted)) == 0)
                     {
                         if (mobjTimeout.CalculateElapsedTime(false, ref strTimeoutError) > dblTimeout)
                         {
@@ -612,7 +612,7 @@ namespace QuataTia
 
                     // The thread may still be running when this check is made. The abort is left
                     // to complete on its own, and no further wait is done here.
-                    if (mobjThread.ThreadState == ThreadState.Stopped || mobjThread.ThreadState == ThreadState.Aborted)
+                    if ((mobjThread.ThreadState & (ThreadState.Stopped | ThreadState.Aborted)) != 0)
                     {
                         if (mobjDiagnostics != null)
                         {
@@ -796,11 +796,13 @@ namespace QuataTia
                         // collection, at Count - 1. This casts it to WebBrowser. An empty
                         // collection or a window of another type throws here, and the catch below
                         // only traces the error.
-                        mobjBrowser = (SHDocVw.WebBrowser)mobjShellWindows.Item(mobjShellWindows.Count - 1);
-                        // The browser is passed by ref, so the handler may replace the shared
-                        // static reference. If no handler is attached, the event field is null,
+                        SHDocVw.WebBrowser objBrowser = (SHDocVw.WebBrowser)mobjShellWindows.Item(mobjShellWindows.Count - 1);
+                        // The browser is passed by ref, so the handler may replace this worker's
+                        // reference before it is stored in the shared static field. If no handler
+                        // is attached, the event field is null,
                         // the call throws, and the worker ends through the catch.
-                        WindowRegistered(intCookie, ref mobjBrowser, ref blnKeepThreadAlive);
+                        WindowRegistered(intCookie, ref objBrowser, ref blnKeepThreadAlive);
+                        mobjBrowser = objBrowser;
                         break;
                     case genmShellWindowsEventType.WindowRevoked:
                         // Invoked the same way; with no subscriber, the worker ends through the
