@@ -128,8 +128,11 @@ namespace QuataTia
                     }
 
                     // True makes every child unsubscribe and be disposed before the collection is
-                    // emptied.
-                    ClearCollection(true);  // -> True because we want ClearCollection() to Dispose() all objects in our CShellWindowsEventHandlerThreads Collection
+                    // emptied; the finalizer leaves the children to their own finalizers.
+                    if (blnDisposing == true)
+                    {
+                        ClearCollection(true);  // -> True because we want ClearCollection() to Dispose() all objects in our CShellWindowsEventHandlerThreads Collection
+                    }
 
                     #region [ Clear Member Variable(es) ]
                     // The handlers are cleared after the children are removed, because removal
@@ -759,7 +762,11 @@ namespace QuataTia
 
                 // The client is told about the close before the matching registered listener is
                 // disposed, so its handlers still run while that listener exists.
-                WindowRevoked(intCookie);
+                DShellWindowsEvent_WindowRevoked objWindowRevoked = WindowRevoked;
+                if (objWindowRevoked != null)
+                {
+                    objWindowRevoked(intCookie);
+                }
 
                 if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn == true)
                 {
