@@ -89,7 +89,10 @@ namespace ThisAssemblyName
                     }
 
                     //** Free State (managed objects).
-                    this.ClearCollection(true);     // True = Dispose - true = Dispose child objects in the collection
+                    if (blnDisposing == true)
+                    {
+                        this.ClearCollection(true);     // True = Dispose - true = Dispose child objects in the collection
+                    }
 
                     if (this.mobjDiagnostics != null && this.mobjDiagnostics.IsTraceOn == true)
                     {
