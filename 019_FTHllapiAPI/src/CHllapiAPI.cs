@@ -494,10 +494,10 @@ namespace FTHllapiAPI
 					if (this.mobjDiagnostics != null && this.mobjDiagnostics.IsTraceOn)
 						this.mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Dll IS LOADED -> Free the Dll", 4);
 
-					// The handle field is not reset after release. Until the next ConnectDll, it
-					// still holds the old value, so DllIsConnected checks and later FreeDll calls
-					// see it as loaded.
+					// The handle field is reset after release, so DllIsConnected checks and later
+					// FreeDll calls see nothing loaded.
 					FreeDll = this.mobjFenreBex.FreeWin32Library(this.mintptrModuleHandle);
+					this.mintptrModuleHandle = IntPtr.Zero;
 				}
 
 				// cleanup delegates 
@@ -539,6 +539,8 @@ namespace FTHllapiAPI
 					if (this.mobjDiagnostics != null && this.mobjDiagnostics.IsTraceOn)
 						this.mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "(WinHLLAPIStartup) Function pointer (mfunctWinHllapiStartupDelegate) is already Nothing.", 4);
 				}
+
+				this.mfunctTandemHllapiDelegate = null;
 
 				return FreeDll;
 			}
