@@ -337,11 +337,11 @@ namespace FenreBex
             {
                 //Call Win32API Declared funtion to return the caption of the window handle passed in.
                 int intRetChars;
-                // 4096 bytes hold 2048 UTF-16 characters, but the byte count is what gets passed
+                // 4096 bytes hold 2048 UTF-16 characters, so half the byte count is passed
                 // as the maximum character count. The decode below assumes the API writes Unicode
                 // into this byte array.
                 byte[] strRet_Caption = new byte[4096];
-                intRetChars = strRet_Caption.GetLength(0);
+                intRetChars = strRet_Caption.GetLength(0) / 2;
 
                 if ((mobjDiagnostics != null && mobjDiagnostics.IsTraceOn))
                 {
@@ -815,10 +815,10 @@ namespace FenreBex
 
                 System.Text.StringBuilder sb = new System.Text.StringBuilder(100);
 
-                // GetStateText is given the full state value. The default action runs only when
-                // the resulting text exactly equals STATE_TEXT_HASPOPUP, so any button that also
-                // has other state bits set is skipped.
-                GetStateText(uintB, sb, 100);
+                // GetStateText is given only the popup bit of the state value. The default action
+                // runs only when the resulting text equals STATE_TEXT_HASPOPUP, so other state
+                // bits set on the button do not prevent it.
+                GetStateText(uintB & (uint)AccessibleStates.HasPopup, sb, 100);
 
                 if (sb.ToString().Equals(STATE_TEXT_HASPOPUP))
                 {
