@@ -646,18 +646,18 @@ namespace FenreBex
                      }
 
                      // With SQL_DRIVER_NOPROMPT, no dialog is shown for missing details; the
-                     // connection simply fails. Only SQL_SUCCESS counts as valid, so
-                     // SQL_SUCCESS_WITH_INFO is reported as a failure.
+                     // connection simply fails. SQL_SUCCESS and SQL_SUCCESS_WITH_INFO both
+                     // count as valid.
                      shrtReturnCode = SQLDriverConnect(prtHandleConnection, IntPtr.Zero, strDSN, (short) strDSN.Length,
                                                        sbOutConnectionString, DEFAULT_RESULT_SIZE,
                                                        out shrtOutConnectionLengthPtr, SQL_DRIVER_NOPROMPT);
 
-                     if (shrtReturnCode == SQL_SUCCESS)
+                     if (shrtReturnCode == SQL_SUCCESS || shrtReturnCode == SQL_SUCCESS_WITH_INFO)
                      {
                         if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn)
                         {
                            mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(),
-                                                        "Call to SQLDriverConnect(DSN='" + strTraceDSN + "') -> Succeeded -> Return = SQL_SUCCESS (0)",
+                                                        "Call to SQLDriverConnect(DSN='" + strTraceDSN + "') -> Succeeded -> Return = " + shrtReturnCode.ToString(),
                                                         0, 0, false, genmTraceLineColor.genmBlack, true, false);
                         }
 
@@ -1052,10 +1052,9 @@ namespace FenreBex
 
                objFile = objZipFilename.AddFile(strFilepath, CZipArchive.CompressionMethodEnum.Deflated, CZipArchive.DeflateOptionEnum.Normal);
 
-               // The source is opened with ReadWrite access even though it is only read, so a file
-               // that is read-only, or that another process holds open for writing, makes the add
-               // fail with an unknown error after the entry was already created.
-               using (System.IO.FileStream fileSstream = System.IO.File.Open(strPath + "\\" + strFilepath, System.IO.FileMode.Open, System.IO.FileAccess.ReadWrite))
+               // The source is only read, so it is opened with Read access and shares write
+               // access with other processes that hold it open.
+               using (System.IO.FileStream fileSstream = System.IO.File.Open(strPath + "\\" + strFilepath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite))
                {
                   using (Stream outputStream = objFile.GetStream(FileMode.Open, System.IO.FileAccess.ReadWrite))
                   {
