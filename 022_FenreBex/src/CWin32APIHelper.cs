@@ -587,9 +587,9 @@ namespace FenreBex
                 // call has room to write up to cch characters.
                 MII.cch = (uint)80;
                 MII.dwTypeDat = new string(' ', (int)MII.cch);
-                // fMask 1 is MIIM_STATE, yet wID is also passed in; the item is located by the ID
-                // given as the second argument, not by the structure field.
-                MII.fMask = 1;
+                // fMask 3 is MIIM_STATE | MIIM_ID, so state and ID are both read and written; the
+                // item is located by the ID given as the second argument, not by the structure field.
+                MII.fMask = 3;
 
                 if (blnEnabled == true)
                 {
@@ -759,8 +759,8 @@ namespace FenreBex
         }
         /// <summary>
         /// On return strSQLError holds the combined ODBC diagnostics for the first step that
-        /// failed, or "" on success. Only SQL_SUCCESS counts as success, so SQL_SUCCESS_WITH_INFO
-        /// at any step is treated as failure.
+        /// failed, or "" on success. The connection also succeeds with SQL_SUCCESS_WITH_INFO; at
+        /// any other step only SQL_SUCCESS counts as success.
         /// </summary>
         public bool ExecuteSQLStatement(string strDSN, string strSQL, out string strSQLError)
         {
@@ -845,7 +845,7 @@ namespace FenreBex
 
                             // Attempt to use the connection string to connect to the DSN
                             nRetVal = SQLDriverConnect(handleConnection, IntPtr.Zero, strDSN, (Int16)strDSN.Length, lpszOutConnStr, DEFAULT_RESULT_SIZE, out cbInConnStr, SQL_DRIVER_COMPLETE_REQUIRED);
-                            if (nRetVal == SQL_SUCCESS)
+                            if (nRetVal == SQL_SUCCESS || nRetVal == SQL_SUCCESS_WITH_INFO)
                             {
                                 #region SUCCESSFULLY CONNECTED to DSN!
 
@@ -853,7 +853,7 @@ namespace FenreBex
                                 {
                                     mobjDiagnostics.AddTraceItem(
                                         System.Reflection.MethodInfo.GetCurrentMethod(),
-                                        "Call to SQLDriverConnect(DSN='" + strLoggedDSN + "') -> Succeeded -> Return = SQL_SUCCESS (0)",
+                                        "Call to SQLDriverConnect(DSN='" + strLoggedDSN + "') -> Succeeded -> Return = " + nRetVal.ToString(),
                                         0,
                                         0,
                                         false,
