@@ -432,9 +432,9 @@ namespace FenreBex
 						{
 							// Rights are compared for exact equality, so a rule that combines
 							// FullControl with other bits, or grants only some of its bits, does
-							// not match. Any exact FullControl deny rule ends the check with false
-							// at once.
-							if (rule.FileSystemRights == FileSystemRights.FullControl)
+							// not match. Any exact FullControl deny rule for the current user ends
+							// the check with false at once.
+							if (rule.FileSystemRights == FileSystemRights.FullControl && RuleAppliesToCurrentUser(rule))
 							{
 								if (rule.AccessControlType == AccessControlType.Allow)
 								{
@@ -448,23 +448,23 @@ namespace FenreBex
 							}
 						}
 
-						// Within this loop a later matching Write rule overwrites an earlier one,
-						// so the last exact Write rule decides. With no matching rule in either
-						// loop the result stays false.
+						// Within this loop a Write allow for the current user sets true, and a
+						// Write deny for the current user ends the check with false at once.
+						// With no matching rule in either loop the result stays false.
 						foreach (FileSystemAccessRule rule in arrRules)
 						{
 							// It does not actually check for Write specifically, but at minimum the user must be able to open 
 							// this file with write access in order to update the file later...
-							if (rule.FileSystemRights == FileSystemRights.Write)
+							if ((rule.FileSystemRights & FileSystemRights.Write) != 0 && RuleAppliesToCurrentUser(rule))
 							{
-								if (rule.AccessControlType == AccessControlType.Allow)
+								if (rule.AccessControlType == AccessControlType.Allow && (rule.FileSystemRights & FileSystemRights.Write) == FileSystemRights.Write)
 								{
 									blnRetVal = true;
 								}
 
 								if (rule.AccessControlType == AccessControlType.Deny)
 								{
-									blnRetVal = false;
+									return false;
 								}
 							}
 						}
@@ -493,6 +493,19 @@ namespace FenreBex
 						mobjDiagnostics.AddTraceExit(MethodInfo.GetCurrentMethod(), 5, genmTraceLineColor.cLIGHTVIOLET);
 					}
 				}
+			}
+		}
+		#endregion
+
+		#region "RuleAppliesToCurrentUser(...)"
+		/// <summary>
+		/// Returns true when the rule is for the current user or one of the current user's groups.
+		/// </summary>
+		private static Boolean RuleAppliesToCurrentUser(FileSystemAccessRule rule)
+		{
+			using (WindowsIdentity objIdentity = WindowsIdentity.GetCurrent())
+			{
+				return rule.IdentityReference.Equals(objIdentity.User) || (objIdentity.Groups != null && objIdentity.Groups.Contains(rule.IdentityReference));
 			}
 		}
 		#endregion
@@ -529,9 +542,9 @@ namespace FenreBex
 					{
 						foreach (FileSystemAccessRule rule in arrRules)
 						{
-							// Rights are compared for exact equality. An exact FullControl deny
-							// returns false before any Read rule is looked at.
-							if (rule.FileSystemRights == FileSystemRights.FullControl)
+							// Rights are compared for exact equality. An exact FullControl deny for
+							// the current user returns false before any Read rule is looked at.
+							if (rule.FileSystemRights == FileSystemRights.FullControl && RuleAppliesToCurrentUser(rule))
 							{
 								if (rule.AccessControlType == AccessControlType.Allow)
 								{
@@ -545,20 +558,20 @@ namespace FenreBex
 							}
 						}
 
-						// The last exact Read rule overrides any earlier result, including a
-						// FullControl allow from the loop above.
+						// A Read deny for the current user overrides any earlier result, including
+						// a FullControl allow from the loop above.
 						foreach (FileSystemAccessRule rule in arrRules)
 						{
-							if (rule.FileSystemRights == FileSystemRights.Read)
+							if ((rule.FileSystemRights & FileSystemRights.Read) != 0 && RuleAppliesToCurrentUser(rule))
 							{
-								if (rule.AccessControlType == AccessControlType.Allow)
+								if (rule.AccessControlType == AccessControlType.Allow && (rule.FileSystemRights & FileSystemRights.Read) == FileSystemRights.Read)
 								{
 									blnRetVal = true;
 								}
 
 								if (rule.AccessControlType == AccessControlType.Deny)
 								{
-									blnRetVal = false;
+									return false;
 								}
 							}
 						}
