@@ -158,8 +158,9 @@ namespace QuataTia
 						}
 					}
 
-					// The worker threads are stopped before the event handlers are detached.
-					if (mobjShellWindowsEventHandlerThreads != null)
+					// The worker threads are stopped before the event handlers are detached; the
+					// finalizer leaves them to their own finalizers.
+					if (blnDisposing == true && mobjShellWindowsEventHandlerThreads != null)
 					{ // Stop and Dispose ALL STA Threads that launched Event Handlers
 						if (mobjDiagnostics != null)
 						{
