@@ -269,8 +269,8 @@ ErrorHandler:
             ' read when the field is Nothing. A thread that was never started, or has already
             ' ended, needs no stop request.
             If mobjThread_TargetBrowser Is Nothing Or _
-                (Not mobjThread_TargetBrowser Is Nothing AndAlso (mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Unstarted Or _
-                mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Aborted Or mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Stopped)) Then
+                (Not mobjThread_TargetBrowser Is Nothing AndAlso ((mobjThread_TargetBrowser.ThreadState And (Threading.ThreadState.Unstarted Or _
+                Threading.ThreadState.Aborted Or Threading.ThreadState.Stopped)) <> 0)) Then
 
                 If Not mobjDiagnostics Is Nothing Then
                     If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
@@ -328,7 +328,7 @@ ErrorHandler:
                 Dim intTimeOut As Integer = 300
                 objHPT = New FTTimer.CHighPerformanceTimer
                 objHPT.StartTimer()
-                Do Until (mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Stopped Or mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Aborted)
+                Do Until (mobjThread_TargetBrowser.ThreadState And (Threading.ThreadState.Stopped Or Threading.ThreadState.Aborted)) <> 0
                     If objHPT.CalculateElapsedTime(False, "") > intTimeOut Then
                         Exit Do
                     Else
@@ -339,7 +339,7 @@ ErrorHandler:
                 Loop
 
                 ' This is checked again because the loop above can also end through the timeout.
-                If Not (mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Stopped Or mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Aborted) Then
+                If (mobjThread_TargetBrowser.ThreadState And (Threading.ThreadState.Stopped Or Threading.ThreadState.Aborted)) = 0 Then
 
                     If Not mobjDiagnostics Is Nothing Then
                         If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
@@ -359,14 +359,14 @@ ErrorHandler:
                     intTimeOut = 50
                     objHPT.StartTimer()
                     'DOES THE TIMER INTERFERES WITH THE PROPER ABORT OF A LOCKED THREAD WHICH HAS BEEN PULSED?
-                    Do Until (mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Stopped Or mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Aborted)
+                    Do Until (mobjThread_TargetBrowser.ThreadState And (Threading.ThreadState.Stopped Or Threading.ThreadState.Aborted)) <> 0
                         If objHPT.CalculateElapsedTime(False, "") > intTimeOut Then
                             Exit Do
                         Else
                             System.Windows.Forms.Application.DoEvents()
                         End If
                     Loop
-                    If mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Stopped Or mobjThread_TargetBrowser.ThreadState = Threading.ThreadState.Aborted Then
+                    If (mobjThread_TargetBrowser.ThreadState And (Threading.ThreadState.Stopped Or Threading.ThreadState.Aborted)) <> 0 Then
                         If Not mobjDiagnostics Is Nothing Then
                             If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
                                 CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
