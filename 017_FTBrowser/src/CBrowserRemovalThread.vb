@@ -273,7 +273,7 @@ ErrHand:
 #Disable Warning BC42362 ' Due to comparrison istype VB logik
          ' Or evaluates both sides, so the AndAlso guard is what keeps the ThreadState reads from
          ' running on Nothing. Unstarted counts as nothing to stop, since no worker is running.
-         If Me.mobjThread Is Nothing Or (Me.mobjThread IsNot Nothing AndAlso (Me.mobjThread.ThreadState = ThreadState.Unstarted Or Me.mobjThread.ThreadState = ThreadState.Aborted Or Me.mobjThread.ThreadState = ThreadState.Stopped)) Then
+         If Me.mobjThread Is Nothing Or (Me.mobjThread IsNot Nothing AndAlso (Me.mobjThread.ThreadState And (ThreadState.Unstarted Or ThreadState.Aborted Or ThreadState.Stopped)) <> 0) Then
 #Enable Warning BC42362
             If Me.mobjDiagnostics IsNot Nothing Then
                If Me.mobjDiagnostics.IsTraceOn Then
@@ -314,7 +314,7 @@ ErrHand:
          objTimer.StartTimer()
          ' DoEvents keeps the calling thread pumping window messages while it waits. Other event
          ' handlers, including ones that call back into this object, can run during the wait.
-         Do Until (Me.mobjThread.ThreadState = ThreadState.Stopped) Or (Me.mobjThread.ThreadState = ThreadState.Aborted)   'This method has stopped or aborted: Otherwise the Thread is still running
+         Do Until (Me.mobjThread.ThreadState And (ThreadState.Stopped Or ThreadState.Aborted)) <> 0   'This method has stopped or aborted: Otherwise the Thread is still running
             If objTimer.CalculateElapsedTime(False, "") > intWaitForThreadToStop Then    'Wait for this length of time for the Worker Thread to Stop
                Exit Do
             End If
@@ -323,7 +323,7 @@ ErrHand:
 
 
          'Check if the timer expired
-         If (Me.mobjThread.ThreadState = ThreadState.Stopped) Or (Me.mobjThread.ThreadState = ThreadState.Aborted) Then
+         If (Me.mobjThread.ThreadState And (ThreadState.Stopped Or ThreadState.Aborted)) <> 0 Then
             If Me.mobjDiagnostics IsNot Nothing Then
                If Me.mobjDiagnostics.IsTraceOn Then
                   Me.mobjDiagnostics.AddTraceDivider("<>")
@@ -354,7 +354,7 @@ ErrHand:
          ' The same timer is restarted for a second, 50 ms window. If the worker still has not
          ' ended, the method returns anyway and only traces the timeout.
          objTimer.StartTimer()
-         Do Until (Me.mobjThread.ThreadState = ThreadState.Stopped) Or (Me.mobjThread.ThreadState = ThreadState.Aborted)   'This method has stopped or aborted: Otherwise the Thread is still running
+         Do Until (Me.mobjThread.ThreadState And (ThreadState.Stopped Or ThreadState.Aborted)) <> 0   'This method has stopped or aborted: Otherwise the Thread is still running
             If objTimer.CalculateElapsedTime(False, "") > intWaitForThreadToStop Then    'Wait for this length of time for the Worker Thread to Stop
                Exit Do
             End If
@@ -362,7 +362,7 @@ ErrHand:
          Loop
 
          'Check if the timer expired
-         If (Me.mobjThread.ThreadState = ThreadState.Stopped) Or (Me.mobjThread.ThreadState = ThreadState.Aborted) Then
+         If (Me.mobjThread.ThreadState And (ThreadState.Stopped Or ThreadState.Aborted)) <> 0 Then
             If Me.mobjDiagnostics IsNot Nothing Then
                If Me.mobjDiagnostics.IsTraceOn Then
                   Me.mobjDiagnostics.AddTraceDivider("*")
