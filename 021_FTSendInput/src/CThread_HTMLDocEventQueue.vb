@@ -256,7 +256,7 @@ Public Class CThread_HTMLDocEventQueue
     Try
       ' Nothing to do when no thread was ever created, or it has not started or has already ended.
       ' This check runs before the flag is set.
-      If Me.mobjThread_HTMLDocEventQueue Is Nothing Or (Me.mobjThread_HTMLDocEventQueue IsNot Nothing AndAlso (Me.mobjThread_HTMLDocEventQueue.ThreadState = System.Threading.ThreadState.Unstarted Or Me.mobjThread_HTMLDocEventQueue.ThreadState = System.Threading.ThreadState.Aborted Or Me.mobjThread_HTMLDocEventQueue.ThreadState = System.Threading.ThreadState.Stopped)) Then
+      If Me.mobjThread_HTMLDocEventQueue Is Nothing Or (Me.mobjThread_HTMLDocEventQueue IsNot Nothing AndAlso (Me.mobjThread_HTMLDocEventQueue.ThreadState And (System.Threading.ThreadState.Unstarted Or System.Threading.ThreadState.Aborted Or System.Threading.ThreadState.Stopped)) <> 0) Then
         If Me.mobjDiagnostics IsNot Nothing Then
           If Me.mobjDiagnostics.IsTraceOn Then
             If Me.mobjThread_HTMLDocEventQueue IsNot Nothing Then
@@ -308,14 +308,14 @@ Public Class CThread_HTMLDocEventQueue
         ' Polls for up to msAllotedTime (50) against the timer instead of using Join, calling
         ' DoEvents on each pass. Window messages keep being handled while waiting, so event
         ' handlers on this thread may run during the wait.
-        Do While (Me.mobjThread_HTMLDocEventQueue.ThreadState <> System.Threading.ThreadState.Stopped And Me.mobjThread_HTMLDocEventQueue.ThreadState <> System.Threading.ThreadState.Aborted)
+        Do While (Me.mobjThread_HTMLDocEventQueue.ThreadState And (System.Threading.ThreadState.Stopped Or System.Threading.ThreadState.Aborted)) = 0
           If objTimer.CalculateElapsedTime(False, "") > msAllotedTime Then
             Exit Do
           Else
             System.Windows.Forms.Application.DoEvents()
           End If
         Loop
-        If Me.mobjThread_HTMLDocEventQueue.ThreadState <> System.Threading.ThreadState.Stopped And Me.mobjThread_HTMLDocEventQueue.ThreadState <> System.Threading.ThreadState.Aborted Then
+        If (Me.mobjThread_HTMLDocEventQueue.ThreadState And (System.Threading.ThreadState.Stopped Or System.Threading.ThreadState.Aborted)) = 0 Then
           ' OK .. at this point .. if .. after the allotted ms the Thread did not stop .. then we need to force it to stop
           ' This is BAD .. but the only way to stop the Thread if there is a breakpoint in a function in the Thread
           If Me.mobjDiagnostics IsNot Nothing Then
@@ -332,7 +332,7 @@ Public Class CThread_HTMLDocEventQueue
           objTimer.StartTimer()
           ' A second wait of 50 ms for the abort to take effect. Either way the method goes on and
           ' decrements the count.
-          Do While (Me.mobjThread_HTMLDocEventQueue.ThreadState <> System.Threading.ThreadState.Stopped And Me.mobjThread_HTMLDocEventQueue.ThreadState <> System.Threading.ThreadState.Aborted)
+          Do While (Me.mobjThread_HTMLDocEventQueue.ThreadState And (System.Threading.ThreadState.Stopped Or System.Threading.ThreadState.Aborted)) = 0
             If objTimer.CalculateElapsedTime(False, "") > msAllotedTime Then
               Exit Do
             Else
@@ -340,7 +340,7 @@ Public Class CThread_HTMLDocEventQueue
             End If
           Loop
 
-          If Me.mobjThread_HTMLDocEventQueue.ThreadState = System.Threading.ThreadState.Stopped Or Me.mobjThread_HTMLDocEventQueue.ThreadState = System.Threading.ThreadState.Aborted Then
+          If (Me.mobjThread_HTMLDocEventQueue.ThreadState And (System.Threading.ThreadState.Stopped Or System.Threading.ThreadState.Aborted)) <> 0 Then
             If Me.mobjDiagnostics IsNot Nothing Then
               If Me.mobjDiagnostics.IsTraceOn Then
                 Me.mobjDiagnostics.AddTraceDivider("*")
