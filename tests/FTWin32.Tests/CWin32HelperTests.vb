@@ -106,7 +106,10 @@ Public Class CWin32HelperTests
         File.WriteAllText(Path.Combine(strSource, "a.txt"), "first file")
         File.WriteAllText(Path.Combine(strSource, "sub", "b.txt"), "second file")
 
-        Assert.Equal(0, objWin32.ZipDirectory(strZip, strSource & Path.DirectorySeparatorChar))
+        ' A source file that a writer holds open is zipped all the same.
+        Using objWriter As New FileStream(Path.Combine(strSource, "a.txt"), FileMode.Append, FileAccess.Write, FileShare.Read)
+            Assert.Equal(0, objWin32.ZipDirectory(strZip, strSource & Path.DirectorySeparatorChar))
+        End Using
         Assert.True(File.Exists(strZip))
 
         ' The archive holds the folder itself, so unzipping recreates "source" below the target.
