@@ -340,8 +340,8 @@ namespace FenreBex
                 // 4096 bytes hold 2048 UTF-16 characters, so half the byte count is passed
                 // as the maximum character count. The decode below assumes the API writes Unicode
                 // into this byte array.
-                byte[] strRet_Caption = new byte[4096];
-                intRetChars = strRet_Caption.GetLength(0) / 2;
+                byte[] aryRet_Caption = new byte[4096];
+                intRetChars = aryRet_Caption.GetLength(0) / 2;
 
                 if ((mobjDiagnostics != null && mobjDiagnostics.IsTraceOn))
                 {
@@ -349,11 +349,11 @@ namespace FenreBex
                 }
 
                 //Get the window text into the buffer
-                InternalGetWindowText(hwndTarget, strRet_Caption, intRetChars);
+                InternalGetWindowText(hwndTarget, aryRet_Caption, intRetChars);
 
                 //Trim the returned string by only using the right length of the return string 
                 //so that we don't report trailing spaces (trim trailing zeroes from the value)
-                string strCaption = Encoding.Unicode.GetString(strRet_Caption).TrimEnd('\0');
+                string strCaption = Encoding.Unicode.GetString(aryRet_Caption).TrimEnd('\0');
 
                 if ((mobjDiagnostics != null && mobjDiagnostics.IsTraceOn))
                 {
@@ -811,14 +811,14 @@ namespace FenreBex
                 // get_accState returns the state bit flags. Parsing their text form back into a
                 // uint throws when the result is null, and the catch then leaves the return value
                 // false.
-                uint uintB = uint.Parse(oAccessibleTaskbarPoint.get_accState(intHitTest).ToString());
+                uint uintState = uint.Parse(oAccessibleTaskbarPoint.get_accState(intHitTest).ToString());
 
                 System.Text.StringBuilder sb = new System.Text.StringBuilder(100);
 
                 // GetStateText is given only the popup bit of the state value. The default action
                 // runs only when the resulting text equals STATE_TEXT_HASPOPUP, so other state
                 // bits set on the button do not prevent it.
-                GetStateText(uintB & (uint)AccessibleStates.HasPopup, sb, 100);
+                GetStateText(uintState & (uint)AccessibleStates.HasPopup, sb, 100);
 
                 if (sb.ToString().Equals(STATE_TEXT_HASPOPUP))
                 {

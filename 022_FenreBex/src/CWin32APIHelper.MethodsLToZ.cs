@@ -921,7 +921,7 @@ namespace FenreBex
 
                   if (!blnSkipFile)
                   {
-                     using (System.IO.FileStream fileSstream = System.IO.File.Open(strTargetPath, System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite))
+                     using (System.IO.FileStream fileStream = System.IO.File.Open(strTargetPath, System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite))
                      {
                         using (inputStream = objFile.GetStream(System.IO.FileMode.Open, System.IO.FileAccess.Read))
                         {
@@ -929,7 +929,7 @@ namespace FenreBex
                            int bytesRead;
                            while ((bytesRead = inputStream.Read(buffer, 0, 1024)) > 0)
                            {
-                              fileSstream.Write(buffer,
+                              fileStream.Write(buffer,
                                      0,
                                      bytesRead);
                            }
@@ -1054,14 +1054,14 @@ namespace FenreBex
 
                // The source is only read, so it is opened with Read access and shares write
                // access with other processes that hold it open.
-               using (System.IO.FileStream fileSstream = System.IO.File.Open(strPath + "\\" + strFilepath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite))
+               using (System.IO.FileStream fileStream = System.IO.File.Open(strPath + "\\" + strFilepath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite))
                {
                   using (Stream outputStream = objFile.GetStream(FileMode.Open, System.IO.FileAccess.ReadWrite))
                   {
                      var buffer = new byte[1024];
                      int bytesRead;
                      int totalBytesRead = 0;
-                     while ((bytesRead = fileSstream.Read(buffer, 0, 1024)) > 0)
+                     while ((bytesRead = fileStream.Read(buffer, 0, 1024)) > 0)
                      {
                         outputStream.Write(buffer, 0, bytesRead);
 
