@@ -585,7 +585,7 @@ namespace FenreBex
                 MII.cbSize = MENUITEMINFO.sizeOf;
                 // The buffer size and its space-filled string must agree in length (80), so the
                 // call has room to write up to cch characters.
-                MII.cch = (uint)80;
+                MII.cch = 80;
                 MII.dwTypeDat = new string(' ', (int)MII.cch);
                 // fMask 3 is MIIM_STATE | MIIM_ID, so state and ID are both read and written; the
                 // item is located by the ID given as the second argument, not by the structure field.
