@@ -1,7 +1,7 @@
 // Stand-in for Internet Explorer's SHDocVw type library (the browser windows and the shell's list
 // of them). IE is a host program: each InternetExplorer is a window of this process (an "IEFrame"
 // with its "Internet Explorer_Server" page area) showing a real page (see mshtml).
-// Note: 018_QuataTia declares DShellWindowsEvents, DShellWindowsEvents_Event and their delegates in
+// Note: QuataTia declares DShellWindowsEvents, DShellWindowsEvents_Event and their delegates in
 // this namespace; ShellWindows raises its events through ShellWindowsEventHandler instead.
 using System;
 using System.Collections;

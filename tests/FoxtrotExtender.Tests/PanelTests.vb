@@ -24,7 +24,7 @@ Public Class PanelTests
     Public Sub New()
         'The folder the README starts it in (and its languages)
         Dim strApp As String = mstrApp
-        Dim strBuild As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../016_Foxtrot/src/bin/Debug"))
+        Dim strBuild As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../Foxtrot/src/bin/Debug"))
         Directory.CreateDirectory(Path.Combine(strApp, "Languages"))
         For Each strFile As String In Directory.GetFiles(strBuild).Concat(Directory.GetFiles(Path.Combine(strBuild, "Languages")))
             File.Copy(strFile, strFile.Replace(strBuild, strApp))
