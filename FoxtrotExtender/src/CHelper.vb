@@ -636,7 +636,7 @@ ErrorHandler:
                         If strLineData IsNot Nothing AndAlso strLineData <> "" Then
                             strDefault = strDefault & strLineData & vbNewLine
                         End If
-                    Loop Until strLineData = String.Empty
+                    Loop Until strLineData Is Nothing
                 End Using
 
                 SaveToFile(strDefault)
@@ -687,7 +687,7 @@ ErrorHandler:
                 mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error " & l_lngError & ": '" & l_strError)
             End If
         End If
-        Resume Next
+        Exit Function
     End Function
 
     ''' <summary>
@@ -1190,8 +1190,8 @@ ErrorHandler:
         Exit Sub
 ErrorHandler:
         If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn = True Then
-            Dim l_lngError As Integer
-            Dim l_strError As String
+            Dim l_lngError As Integer = Err.Number
+            Dim l_strError As String = Err.Description
             mobjDiagnostics.AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod(), l_lngError, l_strError)
         End If
         Resume Next
