@@ -199,7 +199,7 @@ Public Class CLocalTraceItems
     Overloads Sub Remove(intPositionIndex As Integer)
         Try
             If Me.ItemExists(intPositionIndex) = True Then
-                MyBase.BaseRemove(intPositionIndex.ToString)
+                MyBase.BaseRemoveAt(intPositionIndex)
             End If
         Catch ex As Exception
         End Try
