@@ -430,6 +430,8 @@ Catch_Error:
         Dim strExceptionError As String = String.Empty
         Dim blnIsMatch As Boolean = False
 
+        Do
+
         Try
 
             'Infinite worker thread loop
@@ -455,8 +457,9 @@ Catch_Error:
                             ' Monitor.Wait releases the lock while it sleeps, which is what lets
                             ' AddWindowHandle enter its SyncLock and pulse. With no timeout it
                             ' returns only after a pulse, once the lock is taken back, so in
-                            ' practice it returns True.
-                            If Monitor.Wait(mobjLockObject) Then
+                            ' practice it returns True. The queue is checked again after the flag
+                            ' is set, so a window added before that is not left waiting.
+                            If mobjNewWindows.Count = 0 AndAlso Monitor.Wait(mobjLockObject) Then
 
                                 mblnWorkerEnteredWaitState = False
 
@@ -738,6 +741,7 @@ Catch_Error:
                     'Calling this function which will attempt to remove objects by index
                     ' If it cannot remove the currently processed item, then it will
                     ' clear the queue to allow us to recover
+                    hwndCurrentWindow = IntPtr.Zero
                     AttemptQueueRecovery(hwndCurrentWindow)
 
                 End If
@@ -750,12 +754,17 @@ Catch_Error:
                 mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Error = '" & ex.ToString & "'")
             End If
 
+            ' The window being handled is taken off the queue, so the worker does not stop on it again.
+            mobjNewWindows.Remove(hwndCurrentWindow.ToInt32.ToString)
+
         Finally
 
             objNewAppWindow = Nothing
             objPkgBtn = Nothing
 
         End Try
+
+        Loop
 
     End Sub
 
