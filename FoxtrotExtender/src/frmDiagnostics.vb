@@ -86,9 +86,9 @@ Public Class frmDiagnostics
 
         Try
 
-            ' Hours, minutes and seconds are not zero-padded. Milliseconds are appended as a plain
-            ' number, so 7 ms shows as ".7" and 70 ms as ".70".
-            strReturn = datTimeStamp.ToString("M/dd/yy  H:m:s.") & datTimeStamp.Millisecond.ToString
+            ' Hours, minutes and seconds are not zero-padded. Milliseconds are padded to three
+            ' digits, so 7 ms shows as ".007" and 70 ms as ".070".
+            strReturn = datTimeStamp.ToString("M/dd/yy  H:m:s.") & datTimeStamp.Millisecond.ToString("000")
 
         Catch ex As Exception
             If (Not IsNothing(Me.mobjDiagnostics)) Then
@@ -250,7 +250,7 @@ Public Class frmDiagnostics
                         strTemp = ""
                     End If
 
-                    strTemp2 = strTemp2 & """" & strTemp & ""","
+                    strTemp2 = strTemp2 & """" & strTemp.Replace("""", """""") & ""","
                 Next
 
                 'kill extra comma at end of string
@@ -273,6 +273,9 @@ Public Class frmDiagnostics
             strHeader_Row = Nothing
             strTemp = Nothing
             strTemp2 = Nothing
+            If objTextWriter IsNot Nothing Then
+                objTextWriter.Close()
+            End If
             objTextWriter = Nothing
         End Try
 
