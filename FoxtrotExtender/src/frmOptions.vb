@@ -215,10 +215,10 @@ Public Class frmOptions
                 End If
 
                 .SelectedPath = strDefaultFileDialogPath
-                .ShowDialog()
-                ' The result is not checked. After Cancel, SelectedPath still holds the starting
-                ' folder set above.
-                txtUpdatePath.Text = objFTUpdateFolderBrowser.SelectedPath
+                ' The box changes only when a folder is chosen.
+                If .ShowDialog() = DialogResult.OK Then
+                    txtUpdatePath.Text = objFTUpdateFolderBrowser.SelectedPath
+                End If
             End With
 
         Catch ex As Exception
@@ -289,6 +289,12 @@ Public Class frmOptions
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
 
         Try
+            ' The form stays open when no Script Project path is given.
+            If (txtScriptProjectPath.Text = String.Empty Or txtScriptProjectPath.Text Is Nothing) Then
+                MessageBox.Show("Please select a Script Project file (*.fsp). ", "Missing File Name", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+
             ' Set the const OK to TRUE.
             Me.DialogResult = DialogResult.OK
             ' The form is hidden rather than closed, so the saves and events below run while it
@@ -380,6 +386,10 @@ Public Class frmOptions
     Private Sub btnReset_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnReset.Click
 
         Try
+            mobjSelectedPkgBtn = Nothing
+            mobjTempPkgButtons.Clear()
+            mblnMenuBtnVisibilityModified = False
+
             lvwButtons.Clear()
             PopulateButtonsTab()
 
