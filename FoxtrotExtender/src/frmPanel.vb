@@ -364,8 +364,8 @@ L0:
                 mobjDiagnostics.AddTraceItem(Reflection.MethodInfo.GetCurrentMethod, "Before handling the Click")
             End If
 
-            ' The menu is built only while the type is still NotSet. The type then becomes
-            ' MenuButton, so later clicks do not build it again.
+            ' NotSet has the same value as MenuButton, so the menu is built and shown on every
+            ' click of a menu button.
             If FTX_Button_Type = CEnums.enum_ButtonType.ButtonType_NotSet Then
                 FTX_Button_Type = CEnums.enum_ButtonType.ButtonType_MenuButton
 
@@ -882,6 +882,7 @@ L0:
                             If .ItemLevel = 1 Then
                                 objMainMenuStrip.Items.Add(objMenuItem)
                             Else
+                                AddHandler objMenuItem.Click, AddressOf MenuItem_Click
                                 objParentMenuItem.DropDownItems.Add(objMenuItem)
                             End If
 
