@@ -33,8 +33,8 @@ Module modWin32API
     ''' The class name is typed Integer so that 0 can be passed as a null pointer, which matches on
     ''' window title alone.
     ''' </summary>
-    Public Declare Function FindWindowNullClassName Lib "user32.dll" Alias "FindWindow" (lpClassName As Integer, lpWindowName As String) As Integer
-    Public Declare Function FormatMessage Lib "kernel32.dll" Alias "FormatMessage" (dwFlags As Format_Message_Flags, lpSource As Integer, dwMessageId As Integer, dwLanguageId As Integer, lpBuffer As System.Text.StringBuilder, nSize As Integer, Arguments As Integer) As Integer
+    Public Declare Function FindWindowNullClassName Lib "user32.dll" Alias "FindWindowA" (lpClassName As Integer, lpWindowName As String) As Integer
+    Public Declare Function FormatMessage Lib "kernel32.dll" Alias "FormatMessageA" (dwFlags As Format_Message_Flags, lpSource As Integer, dwMessageId As Integer, dwLanguageId As Integer, lpBuffer As System.Text.StringBuilder, nSize As Integer, Arguments As Integer) As Integer
 
     Public Declare Function GetActiveWindow Lib "user32.dll" () As Integer
     Public Declare Function GetAncestor Lib "user32.dll" (hWnd As Integer, gaFlags As Integer) As Integer
