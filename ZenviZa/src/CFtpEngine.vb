@@ -737,6 +737,11 @@ ProcExit:
         ' The remote response is requested before the local file is opened for writing.
         objFtpWebResponse = CType (objFtpWebRequest.GetResponse, FtpWebResponse)
         objStream = objFtpWebResponse.GetResponseStream ()
+        ' Without a remote data stream nothing can be copied, so the local file is left untouched.
+        If objStream Is Nothing Then
+            strErrMsg = "Unable to download the file. Make sure the file exists and is accessible."
+            GoTo ProcExit
+        End If
 
         ' file could already be there and we want to overwrite the existing file
         If blnOverwrite = True AndAlso objFileInfo.Exists Then
@@ -764,7 +769,7 @@ ProcExit:
         On Error GoTo POST_NEXTCODE_ERRORTRAP_1
         blnResult = True
 
-' ProcExit is reached from the validation exits, the copy-loop trap and normal success. Each
+' ProcExit is reached from the validation exits, a failed response, the copy-loop trap and normal success. Each
 ' object is tested for Nothing before closing, because early exits never opened them.
 ProcExit:
         On Error Resume Next
@@ -1380,6 +1385,7 @@ ProcExit:
 
         Dim objFs As FileStream = Nothing
         Dim objRequestStream As Stream = Nothing
+        Dim objFtpWebResponse As FtpWebResponse = Nothing
         Dim buffer(2047) As Byte
         Dim bytesRead As Integer
         ' The result starts as False, so every early exit reports failure.
@@ -1456,12 +1462,24 @@ ProcExit:
         ' The local file is opened before the request stream, so the read side exists before any
         ' bytes are sent.
         objRequestStream = objFtpWebRequest.GetRequestStream ()
+        ' No request stream means the request could not be made or the server refused the store
+        ' command, so nothing is sent.
+        If objRequestStream Is Nothing Then
+            GoTo ProcExit
+        End If
         Do
             ' Each read fills at most the 2048-byte buffer.
             bytesRead = objFs.Read (buffer, 0, 2048)
             objRequestStream.Write (buffer, 0, bytesRead)
         Loop While bytesRead >= 2048
-        ' Success is recorded once the copy loop has finished sending.
+        ' Closing the request stream ends the transfer, and the server's final reply is read.
+        objRequestStream.Close ()
+        objFtpWebResponse = CType (objFtpWebRequest.GetResponse (), FtpWebResponse)
+        If objFtpWebResponse Is Nothing Then
+            GoTo ProcExit
+        End If
+        objFtpWebResponse.Close ()
+        ' Success is recorded once the server has replied to the finished transfer.
         blnResult = True
 
 ProcExit:
