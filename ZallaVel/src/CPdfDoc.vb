@@ -208,7 +208,7 @@ ErrorHandler:
 #Region " ClosePdf "
     ''' <summary>
     ''' Returns True only when the close step is reached. Returns False when there is no PDDoc or
-    ''' the requested save fails.
+    ''' AVDoc, or the requested save fails.
     ''' </summary>
     Public Function ClosePdf(ByVal blnSaveChanges As Boolean, Optional ByVal blnSaveAs As Boolean = False,
                                 Optional ByVal strNewFilePath As String = "", Optional ByVal blnOverwrite As Boolean = False,
@@ -257,6 +257,7 @@ ErrorHandler:
         End If
 
         'Now close the file  (NOTE: If sender specified SaveChanges, then it should already be done by this point.)
+        If mobjLiveAcroAVDoc Is Nothing Then GoTo ExitHandler
         mobjLiveAcroAVDoc.Close(1)
 
         If Not mobjDiagnostics Is Nothing Then
@@ -718,7 +719,7 @@ ExitHandler:
 ErrorHandler:
         Dim intErrNum As Integer = Err.Number
         Dim strErrDesc As String = Err.Description
-        Resume Next
+        Resume ExitHandler
 
     End Function
 #End Region
