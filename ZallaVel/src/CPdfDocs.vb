@@ -148,7 +148,8 @@ Public Class CPdfDocs : Inherits FTCollection.CGeneric_Collection
 
         ' Gets the live IPDDomDocument for a page view window, waits for its DOM to fill, then
         ' hands it to AddPdfDocByObject. Returns True once AddPdfDocByObject has been called, even
-        ' if the DOM was still empty. Returns False only when no IPDDomDocument could be obtained.
+        ' if the DOM was still empty. Returns False when the page view is already held or when no
+        ' IPDDomDocument could be obtained.
         ' Errors from any step are traced, and execution resumes at the next statement.
         Dim objLiveIPDDomDoc As AcrobatAccessLib.IPDDomDocument = Nothing
         Dim objDelayTimer As FTTimer.CHighPerformanceTimer = Nothing
@@ -169,6 +170,7 @@ Public Class CPdfDocs : Inherits FTCollection.CGeneric_Collection
             If Me.mobjDiagnostics IsNot Nothing Then
                 If Me.mobjDiagnostics.IsTraceOn Then Me.mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "The PDF Document (hwndAVPageView = " & Hex(hwndAVPageView.ToInt32()) & ") ALREADY exists in our collection.", 1, genmTraceInfo.genmTrace_NoProcessingInfo, False, genmTraceLineColor.genmTraceLineColor_Green, True, False)
             End If
+            GoTo clean_up
         Else
             If Me.mobjDiagnostics IsNot Nothing Then
                 If Me.mobjDiagnostics.IsTraceOn Then Me.mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "The PDF Document (hwndAVPageView = " & Hex(hwndAVPageView.ToInt32()) & ") does NOT yet exist in our collection. Will now attempt to add it to the collection.", 1, genmTraceInfo.genmTrace_NoProcessingInfo, False, genmTraceLineColor.genmTraceLineColor_Green, True, False)
@@ -262,8 +264,8 @@ Public Class CPdfDocs : Inherits FTCollection.CGeneric_Collection
 
         AddPdfDocByHwnd = True
 
-' Reached both after a successful add and from the Nothing check in the loop. AddPdfDocByHwnd
-' stays False only on the latter path.
+' Reached after a successful add, from the Nothing check in the loop, and for a page view
+' already held. AddPdfDocByHwnd stays False on the latter two paths.
 clean_up:
         ' Do this "On Error Resume Next" so we won't get a possible Error 91 - 'Object variable or With block variable not set'
         On Error Resume Next
