@@ -722,7 +722,7 @@ ErrorHandler:
 
             intSnapTop = GetSystemMetrics(33) + GetSystemMetrics(51) + 1        ' SM_CYFRAME + SM_CYSMCAPTION
 
-            intSnapHeight = System.Windows.Forms.SystemInformation.CaptionHeight
+            intSnapHeight = System.Windows.Forms.SystemInformation.ToolWindowCaptionHeight
 
             intSnapRight = GetSystemMetrics(32) + 1                              ' SM_CXFRAME
 
