@@ -244,8 +244,8 @@ Partial Public Class CWin32Helper
                     End If
                 Next intY
 
-                ' blnFitOnImage is set False only before the outer loop, so once a pass has found
-                ' a black pixel it stays True on later passes.
+                ' blnFitOnImage is set False before the outer loop and again when the bitmap is
+                ' enlarged; otherwise once a pass has found a black pixel it stays True on later passes.
                 If Not blnFitOnImage Then
                     'No, increment the counter indicating that the last X row is white.
                     intWhiteSpaceThickness = intWhiteSpaceThickness + 1
@@ -273,10 +273,13 @@ Partial Public Class CWin32Helper
                             'No, if this is the first time the white space is too narrow add it to the bottom of the bitmap.
                             If intWhiteSpaceThickness = 1 Then
                                 'Yes, add in enough to capture the white space that is missing from the top of the page.
+                                intHeightAdjustment = intWHITESPACEBUFFER - intWhiteSpaceThickness
                                 sngNewHeight = sngNewHeight + intHeightAdjustment
                                 ' The new bmpPic replaces the old one, so the next pass draws onto
                                 ' a blank bitmap of sngNewHeight rows.
+                                bmpPic.Dispose()
                                 bmpPic = New Bitmap(sngNewWidth, sngNewHeight, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+                                blnFitOnImage = False
                             Else
                                 blnFinished = True
                                 'No more adding whitespace. Just crop it.
@@ -339,10 +342,15 @@ Cleanup:
         recTrg = Nothing
         recSrc = Nothing
         bmpNew = Nothing
+        If Not bmpPic Is Nothing Then bmpPic.Dispose()
         bmpPic = Nothing
+        If Not bmpText Is Nothing Then bmpText.Dispose()
         bmpText = Nothing
         sizFullLabelHeight = Nothing
         sizLabelTextHeight = Nothing
+        If Not fntArial Is Nothing Then fntArial.Dispose()
+        If Not pnGreenPen Is Nothing Then pnGreenPen.Dispose()
+        If Not stFormat Is Nothing Then stFormat.Dispose()
         stFormat = Nothing
 
         If Not mobjDiagnostics Is Nothing Then
@@ -374,7 +382,8 @@ ErrorHandler:
     End Function
     ''' <summary>
     ''' An ampersand is kept only when the next character is a space or when it is the last
-    ''' character; every other ampersand is dropped. Examples: "&amp;File" gives "File", "A &amp; B"
+    ''' character, and a doubled ampersand gives one; every other ampersand is dropped.
+    ''' Examples: "&amp;File" gives "File", "A &amp; B"
     ''' gives "A &amp; B", "Tom &amp;&amp; Jerry" gives "Tom &amp; Jerry", and "Save&amp;" gives
     ''' "Save&amp;". Empty or Nothing input returns "".
     ''' </summary>
@@ -482,9 +491,10 @@ ErrorHandler:
                     'or we have a character that isn't an ampersand.
                     If Mid(strStringToClean, lngStringIndex, 1) = "&" Then
                         'So, we have an ampersand that is being used to escape a literal ampersand.
-                        'Handles two ampersands at the end of the string.
-                        If Mid(strStringToClean, lngStringIndex, 2) = "& " Then
+                        'Keep one ampersand and skip the ampersand that follows it.
+                        If Mid(strStringToClean, lngStringIndex, 2) = "&&" Then
                             strCleanedString = strCleanedString & strCharToDrop
+                            lngStringIndex = lngStringIndex + 1
                         End If
                     Else
                         'So, we have a character that isn't an ampersand.  Keep it.
