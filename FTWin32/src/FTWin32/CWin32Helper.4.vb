@@ -181,7 +181,7 @@ errHand:
                 ' Windows stores theming information in the registry at
                 ' HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\ThemeManager
 
-                Dim ThemeManagerKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\ThemeManager")
+                Using ThemeManagerKey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\ThemeManager")
 
                 ' ThemeActive = "1" if system theming is on, "0" if switched off.
                 ' When themes are disabled in Windows Vista, the ColorName string value also changes
@@ -215,6 +215,7 @@ errHand:
                     genmDesktopTheme = GalvoTra.genmWindowsTheme.NoColor
 
                 End If
+                End Using
             End If
 
         Catch lobjException As System.Exception
@@ -509,7 +510,7 @@ errHand:
             If IsInWindowsRestrictedFolder(strLocalPath) = True Then
 
                 strProgramDataFolder = GetFoxtrotProgramDataFolder()
-                GetFTSessionControlPath = strProgramDataFolder & "\"
+                GetFTSessionControlPath = strProgramDataFolder
 
             Else
                 '   We Are NOT Running in Windows Restricted Folder
