@@ -238,7 +238,7 @@ GetKnownFolderErr:
                 GetObjectValue = CType(objValue, Short)
             Case "System.Int32"
                 GetObjectValue = CType(objValue, Integer)
-            Case "System.Long"
+            Case "System.Int64"
                 GetObjectValue = CType(objValue, Long)
             Case "System.Double"
                 GetObjectValue = CType(objValue, Double)
@@ -424,7 +424,7 @@ GetODBCTableNamesErr:
                         End Select
 
                     Case Else
-                        GetOperatingSystem = CType(mintDEFAULT_WATERMARK_VISIBILITY, genmOperatingSystem)
+                        GetOperatingSystem = genmOperatingSystem.UnknownWin32NT
 
                 End Select
             Case PlatformID.WinCE
@@ -607,7 +607,7 @@ GetOperatingSystemBitnessGenErr:
                 strFileName = Mid$(strFullPath, lngPos + 1)
 
                 'Set the direcotry value
-                strDirectory = Left$(strFullPath, lngPos - 1)
+                strDirectory = Left$(strFullPath, Math.Max(lngPos - 1, 0))
             Else
                 'No file extension was found.  Check to see if the path ends with a file
                 If blnPathEndsWithFile Then
@@ -771,7 +771,7 @@ GetReadWritePermissonsErr:
             'Fill the string with the current decimal separator
             modAPI_Windows.GetLocaleInfo(lngUserLCID, &HE&, sngLocaleSep, sngLocaleSep.Capacity)
             'remove the ending NULL
-            lngResultLength = InStr(sngLocaleSep.ToString(), Chr(0))
+            lngResultLength = InStr(sngLocaleSep.ToString() & Chr(0), Chr(0))
             GetRegionalSetting_DecimalChar = Left$(sngLocaleSep.ToString(), lngResultLength - 1)
 
         End If
@@ -1024,15 +1024,15 @@ GetTotalRunningFoxtrotExesErr:
             Case genmSpecialFolderPath.ProgramFiles
                 GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ProgramFiles)
             Case genmSpecialFolderPath.CommonPrograms
-                GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Programs)
+                GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonPrograms)
             Case genmSpecialFolderPath.Recent
                 GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Recent)
             Case genmSpecialFolderPath.SendTo
                 GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.SendTo)
             Case genmSpecialFolderPath.CommonStartMenu
-                GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.StartMenu)
+                GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonStartMenu)
             Case genmSpecialFolderPath.CommonStartup
-                GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Startup)
+                GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonStartup)
             Case genmSpecialFolderPath.System
                 GetSpecialFolderPath_DotNet = System.Environment.GetFolderPath(System.Environment.SpecialFolder.System)
             Case genmSpecialFolderPath.Templates
@@ -1101,7 +1101,7 @@ GetSystemManagementInfoErr:
         End If
 
         '- Cleanup and Exit
-        Resume Next
+        Resume GetSystemManagementInfoExit
 
     End Function
 #End Region 'GetSystemManagementInfo
