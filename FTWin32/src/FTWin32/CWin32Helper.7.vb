@@ -333,6 +333,8 @@ ErrorHandler:
 
                 End If 'If (FileExists(strFTSessionControlCfgFilePath) = True) Then
 
+            Else
+                blnFTSessionControlCfgIsReady = True
             End If 'If (FileExists(strFTSessionControlCfgFilePath) = False) Then
 
             On Error Resume Next
@@ -474,7 +476,7 @@ ErrorHandler:
         End Function
 
         ''' <summary>
-        ''' Rejects text that IsNumeric refuses, and text with a "." or "," after the first
+        ''' Rejects text that IsNumeric refuses, text with a ".", and text with a "," after the first
         ''' character. For example "42" is True, while "12.5" and "1,000" are False.
         ''' </summary>
         Public Function IsInteger(ByRef strSource As String) As Boolean
@@ -494,7 +496,7 @@ ErrorHandler:
 
                 Exit Function
 
-            ElseIf (InStr(1, strSource, ".", vbTextCompare) > 1) Then
+            ElseIf (InStr(1, strSource, ".", vbTextCompare) > 0) Then
                 Exit Function
 
             ElseIf InStr(1, strSource, ",", vbTextCompare) > 1 Then
@@ -530,7 +532,7 @@ ErrorHandler:
         ''' Returns True, meaning the address is treated as intranet and rejected, in these cases:
         ''' it does not parse as an absolute URI, its host is a literal IP, it is a file URI, its
         ''' scheme is neither http nor https, its host has no dot, or any address it resolves to is
-        ''' private or loopback. strIntranetKeyword is reset and then set to whatever caused the
+        ''' private, link-local or loopback. strIntranetKeyword is reset and then set to whatever caused the
         ''' result. For an accepted URL it is set to the whole URL.
         ''' </summary>
         Public Function IsIntranet(strURL As String, Optional ByRef strIntranetKeyword As String = "") As Boolean
@@ -624,7 +626,7 @@ ErrorHandler:
                     bytesIp = objIpAddress.GetAddressBytes()
 
                     'handle windows 10 machine uris resulting in defaultNS 127.0.0.1
-                    If (bytesIp(0) = 10) Or ((bytesIp(0) = 192) And (bytesIp(1) = 168)) Or ((bytesIp(0) = 172) And (bytesIp(1) >= 16) And (bytesIp(1) <= 31)) Or System.Net.IPAddress.IsLoopback(objIpAddress) = True Then
+                    If (bytesIp(0) = 10) Or ((bytesIp(0) = 192) And (bytesIp(1) = 168)) Or ((bytesIp(0) = 172) And (bytesIp(1) >= 16) And (bytesIp(1) <= 31)) Or ((bytesIp(0) = 169) And (bytesIp(1) = 254)) Or objIpAddress.IsIPv6LinkLocal Or objIpAddress.IsIPv6SiteLocal Or ((objIpAddress.AddressFamily = System.Net.Sockets.AddressFamily.InterNetworkV6) AndAlso ((bytesIp(0) And &HFE) = &HFC)) Or System.Net.IPAddress.IsLoopback(objIpAddress) = True Then
                         blnIsIntranet = True
                         strIntranetKeyword = objIpAddress.ToString() 'CLUE_0002
                         If Not (mobjDiagnostics Is Nothing) Then ' CLUE_0002
