@@ -296,6 +296,7 @@ ErrorHandler:
 
 ExitHandler:
             On Error Resume Next
+            If objProcess IsNot Nothing Then objProcess.Dispose()
             objProcess = Nothing
             Exit Function
 
