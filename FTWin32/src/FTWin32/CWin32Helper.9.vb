@@ -74,6 +74,7 @@ Partial Public Class CWin32Helper
 
         ' WRITE strOutput to the open textstream object ->
         objStreamWriter.Write(strOutput)
+        objStreamWriter.Flush()
 
         WriteStringToTextFile = True
 
@@ -130,7 +131,7 @@ ErrorHandler:
 
         ' GetDirectoryName drops the trailing separator, so one is added back.
         ' "C:\MyTestDirectory\TestFile.txt" gives "C:\MyTestDirectory\" and "TestFile.txt".
-        strDirectory = System.IO.Path.GetDirectoryName(strFilepath) & "\"
+        strDirectory = System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(strFilepath)) & "\"
         strFilename = System.IO.Path.GetFileName(strFilepath)
 
         ZipFile = mobjFenreBex.ZipFile(strZipFilepath, strDirectory, strFilename, blnOverwrite, venmDuplicates) 'NOTE-> venmDuplicates defaults to zIgnoreAllDuplicates if unspecified by the calller.
