@@ -476,8 +476,8 @@ ErrorHandler:
         ' first entry of Screen.AllScreens, which need not be the primary screen.
         For i = 0 To MonitorCount - 1
             ps = New Rectangle(s(i).WorkingArea.X, s(i).WorkingArea.Y, s(i).WorkingArea.Width, s(i).WorkingArea.Height)
-            ' The overlap is measured against the rectangle of the form being centred.
-            overlap = Rectangle.Intersect(ps, targetWindow)
+            ' The overlap is measured against the rectangle of the parent form.
+            overlap = Rectangle.Intersect(ps, Rectangle.FromLTRB(parent.Left, parent.Top, parent.Right, parent.Bottom))
             If Not overlap.IsEmpty Then
                 ' Only overlap width decides, not area, and the strict less-than keeps the earlier
                 ' screen on a tie: overlaps 300x900 and 500x100 pick the second screen.
