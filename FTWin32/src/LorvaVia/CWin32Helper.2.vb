@@ -37,7 +37,7 @@ Partial Public Class CWin32Helper
         For intCtr = 1 To Len(strRawName)
             strChar = Mid(strRawName, intCtr, 1)
             Select Case strChar
-                Case ":", "?", ",", ".", "/", ";", Chr(34), "\", "|", "%"
+                Case ":", "?", ",", ".", "/", ";", Chr(34), "\", "|", "%", "*", "<", ">"
                     ' Do nothing in these cases
                     ' just don't include those chars in the name
 
@@ -256,7 +256,9 @@ PROC_ERR:
 
         On Error Resume Next
 
+        If Not nw Is Nothing Then nw.ReleaseHandle()
         nw = Nothing
+        If Not objFolderDlg Is Nothing Then objFolderDlg.Dispose()
         objFolderDlg = Nothing
 
         Exit Function
@@ -356,7 +358,9 @@ PROC_ERR:
 
         On Error Resume Next
 
+        If Not nw Is Nothing Then nw.ReleaseHandle()
         nw = Nothing
+        If Not dlg Is Nothing Then dlg.Dispose()
         dlg = Nothing
 
         Exit Function
@@ -403,6 +407,7 @@ PROC_ERR:
             .CheckPathExists = blnCheckPathExists
             ' The dialog asks before overwriting an existing file.
             .OverwritePrompt = True
+            If strGuaranteedFileExt <> "" Then .DefaultExt = strGuaranteedFileExt
             If Not intOwnerHandle = 0 Then
                 nw = New NativeWindow
                 'Make hwnd Owner of dialog
@@ -430,7 +435,9 @@ PROC_ERR:
 
         On Error Resume Next
 
+        If Not nw Is Nothing Then nw.ReleaseHandle()
         nw = Nothing
+        If Not dlg Is Nothing Then dlg.Dispose()
         dlg = Nothing
 
         Exit Function
