@@ -105,9 +105,13 @@ ErrorHandler:
         strFullRoot = Trim(strFullRoot)
         strFullPath = Trim(strFullPath)
 
-        ' InStr returning 1 means the upper-cased path begins with the upper-cased root. For
-        ' example, root "c:\data" and path "C:\Data\Logs" give True.
-        If InStr(strFullPath, strFullRoot) = 1 Then IsSubDirectory = True
+        ' InStr returning 1 means the upper-cased path begins with the upper-cased root, and the
+        ' root must end at a folder boundary. For example, root "c:\data" and path "C:\Data\Logs"
+        ' give True.
+        If InStr(strFullPath, strFullRoot) = 1 AndAlso _
+           (Len(strFullPath) = Len(strFullRoot) OrElse _
+            Right(strFullRoot, 1) Like "[\/]" OrElse _
+            Mid(strFullPath, Len(strFullRoot) + 1, 1) Like "[\/]") Then IsSubDirectory = True
 
 ExitHandler:
 
@@ -975,6 +979,8 @@ ErrorHandler:
 ExitHandler:
 
         On Error Resume Next
+
+        If objProcess IsNot Nothing Then objProcess.Dispose()
 
         objProcess = Nothing
 
