@@ -1347,7 +1347,7 @@ ErrorHandler:
 
             intWindowLeft = objScreen.WorkingArea.X
             intWindowTop = objScreen.WorkingArea.Y
-            intMessageXPosition = (objScreen.WorkingArea.Width - objLabel.Width) / 2
+            objLabel.AutoSize = True
             objLabel.Text = mstrMessage
             ' White text is used on the black box and black text on every other colour.
             If BoxColor = genmBoxColor.BOXCOLOR_BLACK Then
@@ -1358,6 +1358,7 @@ ErrorHandler:
             ' With GraphicsUnit.Pixel the 12 unit size is in pixels, so it does not scale with the
             ' display's DPI setting.
             objLabel.Font = New Font(objLabel.Font.FontFamily, 12, FontStyle.Bold, GraphicsUnit.Pixel)
+            intMessageXPosition = (objScreen.WorkingArea.Width - objLabel.PreferredWidth) / 2
             objLabel.Location = New Point(intMessageXPosition, 2)
 
             With frmTop
@@ -1375,6 +1376,7 @@ ErrorHandler:
                 .BackColor = moleBoxColor
                 .TopMost = True
                 .ShowInTaskbar = False
+                .StartPosition = FormStartPosition.Manual
             End With
         End If
 
@@ -2115,7 +2117,7 @@ ErrorHandler:
 
                 Loop
 
-                mobjTimer.StopTimer()
+                objDelayTimer.StopTimer()
             End If
 
         End If
