@@ -213,6 +213,7 @@ ERROR_HANDLER:
         'If all the rows are identidical to the rows above, then it is not any kind of valid datatable/search table
         'assume valid datatable/search table until evidence to the contrary is discovered
         bRet = True
+        If Array.IndexOf(bRow, False) < 0 Then bRet = False
 
 CLEANUP_AND_EXIT:
         On Error Resume Next
