@@ -360,9 +360,8 @@ Partial Public Class CTarget_Browser
 		If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then
 			mobjDiagnostics.AddTraceErr(MethodBase.GetCurrentMethod, lngErrNumber, strErrDescription)
 		End If
-		' Resume Next carries on with the statement after the one that raised the error, so the
-		' remaining checks still run. Nothing here sets the result back to False after an error.
-		Resume Next
+		' Resume BlockExit skips the remaining checks after an error, so the result stays False.
+		Resume BlockExit
 	End Function
 
 #End Region
