@@ -20,8 +20,8 @@ Partial Public Class CTarget_Browser
                     blnRequireTagName As Boolean, _
                     blnAdjustElemIDForITINavigator As Boolean) As Boolean
 
-        ' The handler traces the error and resumes at the statement after the failing one, so a
-        ' failing lookup does not end the method; the later checks still run.
+        ' The handler traces the error and leaves through ExitProc with the result False, so a
+        ' failing lookup ends the method; the later checks do not run.
         On Error GoTo ErrorHandler
 
         Dim strElemIDToCheck As String
@@ -315,9 +315,9 @@ ErrorHandler:
         If mobjDiagnostics IsNot Nothing Then
             If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), lngErrNumber, strErrDescription, 0, genmTraceLineColor.genmTraceLineColorRed)
         End If
-        ' Resume Next continues after the failing statement instead of leaving, so the result
-        ' depends on whatever the remaining steps set.
-        Resume Next
+        ' The result is cleared and the method leaves through ExitProc, so no later step runs.
+        IsHTMLElem_PreVer6_7 = False
+        Resume ExitProc
 
     End Function
 
@@ -490,7 +490,8 @@ ErrorHandler:
         If mobjDiagnostics IsNot Nothing Then
             If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), lngErrNumber, strErrDescription, 0, genmTraceLineColor.genmTraceLineColorRed)
         End If
-        Resume Next
+        IsHTMLElemInTableCell = False
+        Resume ExitProc
 
     End Function
 #End Region
@@ -665,7 +666,7 @@ ErrorHandler:
         If Not mobjDiagnostics Is Nothing Then
             If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), lngErrNumber, strErrDescription, 0, genmTraceLineColor.genmTraceLineColorRed)
         End If
-        ' Unlike the two methods above, an error here ends the walk and goes straight to ExitProc.
+        ' As in the two methods above, an error here ends the walk and goes straight to ExitProc.
         ' IsIEBrowser is set True only as the last step, so the result is False.
         GoTo ExitProc
 
