@@ -506,7 +506,7 @@ ErrorHandler:
         ' is found in time, on break or abort, or when an argument is missing.
         On Error GoTo ErrorHandler
 
-        Dim objCursor As System.Windows.Forms.Cursor = Nothing
+        Dim objCursor As System.Windows.Forms.Cursor = System.Windows.Forms.Cursor.Current
         Dim objHighPerformanceTimer As FTTimer.CHighPerformanceTimer = Nothing
         Dim dblStartSeconds As Double
         Dim intAttempt As Integer
