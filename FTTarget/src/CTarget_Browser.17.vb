@@ -52,6 +52,8 @@ Partial Public Class CTarget_Browser
         Dim rectElem As FTWin32.CRect
 
         Dim blnIsTraceOn_Cached As Boolean
+        Dim lngRaiseErrNum As Integer = 0
+        Dim strRaiseErrDescription As String = ""
 
         On Error GoTo ErrorHandler
 
@@ -104,7 +106,7 @@ Partial Public Class CTarget_Browser
 
         ' The click happens only when the extended property exists and converts to True; otherwise
         ' the window is brought to the top without a click.
-        If objAction.ExtProp.PropertyExists("CLICK_TARGET_BEFORE_SEND") AndAlso CBool(objAction.ExtProp.Value("CLICK_TARGET_BEFORE_SEND")) Then
+        If Not objAction Is Nothing AndAlso objAction.ExtProp.PropertyExists("CLICK_TARGET_BEFORE_SEND") AndAlso CBool(objAction.ExtProp.Value("CLICK_TARGET_BEFORE_SEND")) Then
             '//CLICK TARGET BEFORE SEND
 
             If Not mobjDiagnostics Is Nothing Then
@@ -549,6 +551,11 @@ CleanUp:
 
         SendDataToBrowser = blnSuccess
 
+        If lngRaiseErrNum <> 0 Then
+            On Error GoTo 0
+            Err.Raise(lngRaiseErrNum, System.Reflection.MethodBase.GetCurrentMethod().ToString, strRaiseErrDescription)
+        End If
+
         Exit Function
 
 ErrorHandler:
@@ -573,11 +580,12 @@ ErrorHandler:
             blnTargetWindowIsTopMost = False
         End If
 
-        ' The error is re-raised to the caller with its original number and description, and this
-        ' method is named as the source.
-        Err.Raise(lngErrNum, System.Reflection.MethodBase.GetCurrentMethod().ToString, strErrDescription)
+        ' The error is re-raised to the caller after CleanUp with its original number and
+        ' description, and this method is named as the source.
+        lngRaiseErrNum = lngErrNum
+        strRaiseErrDescription = strErrDescription
 
-        GoTo CleanUp
+        Resume CleanUp
 
     End Function
 
