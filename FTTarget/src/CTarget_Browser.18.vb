@@ -616,9 +616,9 @@ ErrorHandler:
 
 				Case GalvoTra.genmActionErrorHandlingOptions.genmActionErrorHandlingOptions_Stop
 					SetSLI_Wnd = False
-					' When the run is not in the Stop state, FTAbortProject is raised before the
-					' message is built.
-					If (Not mobjRunSettings.RunState = GalvoTra.genmRunState.genmRunState_Stop) Or ((Not mobjRunSettings.RunState = GalvoTra.genmRunState.genmRunState_Stop) And (blnStopInReadyState)) Then
+					' When the run is not in the Stop state, or is in it and blnStopInReadyState is
+					' set, FTAbortProject is raised before the message is built.
+					If (Not mobjRunSettings.RunState = GalvoTra.genmRunState.genmRunState_Stop) Or ((mobjRunSettings.RunState = GalvoTra.genmRunState.genmRunState_Stop) And (blnStopInReadyState)) Then
 						RaiseEvent FTAbortProject(True, 999)
 						strMessage = "The script has been stopped.  " & strMessage
 					End If
