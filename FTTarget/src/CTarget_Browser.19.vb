@@ -714,7 +714,7 @@ UnexpectedErrorHandler:
         Dim objElemAsIHTMLElem As mshtml.IHTMLElement
         Dim blnAllowWildcards As Boolean
 
-        Dim intItemIndexFound As Integer
+        Dim intItemIndexFound As Integer = -1
         Dim lngHWND_WndSelectComboBox As IntPtr
         Dim strWndClassName As String
 
