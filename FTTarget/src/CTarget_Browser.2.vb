@@ -70,6 +70,7 @@ Partial Public Class CTarget_Browser
             End If
 
             objHTMLTable.ClearCurCell()
+            If lngErrNumber = 0 Then Execute_ClearHighlight = True
 
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn = True Then
