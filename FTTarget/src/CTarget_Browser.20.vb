@@ -574,9 +574,9 @@ ErrorHandler:
                 End If
             End If
 
-            ' After tracing, execution resumes at the statement after the one that failed, so the
-            ' method keeps going. The result stays -1 unless a valid index was already assigned.
-            Resume Next
+            ' After tracing, execution resumes at ExitProc, so the result stays -1 unless a valid
+            ' index was already assigned.
+            Resume ExitProc
 
         End With
 
