@@ -43,6 +43,7 @@ Partial Public Class CTarget_Browser
         Dim oHTMLElem As mshtml.IHTMLElement
         Dim lngElemCnt As Integer
         Dim blnFound As Boolean
+        Dim blnIsMatch As Boolean
 
         '~~~~ If Verbose Diagnostics is on -> Add Method Enter marker.
         If Not mobjDiagnostics Is Nothing Then
@@ -125,7 +126,9 @@ Partial Public Class CTarget_Browser
                             End If
                             ' The single NAME match is tested with the third flag True. The
                             ' multi-match and TAGNAME paths below pass False.
-                            If IsHTMLElem_PreVer6_7(oHTMLElem, objAction, True, False) Then
+                            blnIsMatch = False
+                            blnIsMatch = IsHTMLElem_PreVer6_7(oHTMLElem, objAction, True, False)
+                            If blnIsMatch Then
                                 ' A candidate is recorded by browser key, document key and
                                 ' sourceIndex, not by the element reference.
                                 objElemCandidates.AddElemCandidate(objHTMLDoc.ParentBrowserKey, objHTMLDoc.Key, oHTMLElem.sourceIndex)
@@ -190,7 +193,9 @@ Partial Public Class CTarget_Browser
                                             mobjDiagnostics.AddElemTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Examine Elem(" & CStr(lngElemCnt) & ")", oHTMLElem)
                                         End If
                                     End If
-                                    If IsHTMLElem_PreVer6_7(oHTMLElem, objAction, False, False) Then
+                                    blnIsMatch = False
+                                    blnIsMatch = IsHTMLElem_PreVer6_7(oHTMLElem, objAction, False, False)
+                                    If blnIsMatch Then
                                         objElemCandidates.AddElemCandidate(objHTMLDoc.ParentBrowserKey, objHTMLDoc.Key, oHTMLElem.sourceIndex)
                                         If Not mobjDiagnostics Is Nothing Then
                                             If mobjDiagnostics.IsTraceOn Then
@@ -257,7 +262,9 @@ Partial Public Class CTarget_Browser
                                         mobjDiagnostics.AddElemTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Examine Elem(1)", oHTMLElem)
                                     End If
                                 End If
-                                If IsHTMLElem_PreVer6_7(oHTMLElem, objAction, False, False) Then
+                                blnIsMatch = False
+                                blnIsMatch = IsHTMLElem_PreVer6_7(oHTMLElem, objAction, False, False)
+                                If blnIsMatch Then
                                     objElemCandidates.AddElemCandidate(objHTMLDoc.ParentBrowserKey, objHTMLDoc.Key, oHTMLElem.sourceIndex)
                                     If Not mobjDiagnostics Is Nothing Then
                                         If mobjDiagnostics.IsTraceOn Then
@@ -291,7 +298,9 @@ Partial Public Class CTarget_Browser
                                             mobjDiagnostics.AddElemTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Examine Elem(" & CStr(lngElemCnt) & ")", oHTMLElem)
                                         End If
                                     End If
-                                    If IsHTMLElem_PreVer6_7(oHTMLElem, objAction, False, False) Then
+                                    blnIsMatch = False
+                                    blnIsMatch = IsHTMLElem_PreVer6_7(oHTMLElem, objAction, False, False)
+                                    If blnIsMatch Then
                                         objElemCandidates.AddElemCandidate(objHTMLDoc.ParentBrowserKey, objHTMLDoc.Key, oHTMLElem.sourceIndex)
                                         If Not mobjDiagnostics Is Nothing Then
                                             If mobjDiagnostics.IsTraceOn Then
@@ -380,6 +389,7 @@ vbErrHandler:
         Dim objAC2 As FTBrowser.CSearchCandidates = Nothing
         Dim objAC2_MatchObjs As JalriRel.CMatchCollection = Nothing
         Dim lngTempCnt As Integer
+        Dim blnIsMatch As Boolean
 
         '~~ Validate that Calling procedure provided needed arguments.
         If Not (objTable Is Nothing) And _
@@ -424,7 +434,9 @@ vbErrHandler:
                             ' A lone tag match is tested at level 1 only and kept if it passes.
                             ' Levels 2 and 3 run only when several elements in the cell share the
                             ' tag.
-                            If IsHTMLElemInTableCell(oHTMLElem, objAction, 1) Then
+                            blnIsMatch = False
+                            blnIsMatch = IsHTMLElemInTableCell(oHTMLElem, objAction, 1)
+                            If blnIsMatch Then
 
                                 objElemCandidates.AddElemCandidate(objTable.ParentBrowserKey, objTable.ParentDocKey, oHTMLElem.sourceIndex)
                                 ' Each candidate gets a match slot at the same 1-based position,
@@ -438,8 +450,11 @@ vbErrHandler:
                             ' mshtml collection items are 0-based, so the loop runs from 0 to
                             ' length - 1.
                             For lngTempCnt = 0 To oHTMLElems.length - 1
+                                blnIsMatch = False
+                                oHTMLElem = Nothing
                                 oHTMLElem = oHTMLElems.item(lngTempCnt)
-                                If IsHTMLElemInTableCell(oHTMLElem, objAction, 1) Then
+                                blnIsMatch = IsHTMLElemInTableCell(oHTMLElem, objAction, 1)
+                                If blnIsMatch Then
                                     objElemCandidates.AddElemCandidate(objTable.ParentBrowserKey, objTable.ParentDocKey, oHTMLElem.sourceIndex)
                                     objElemCandidates_MatchObjs.InsertMatchObject(Nothing, objElemCandidates.Count)
 
@@ -463,8 +478,11 @@ vbErrHandler:
                                         ' the 0-based mshtml collection walked above.
                                         For lngTempCnt = 1 To objElemCandidates.Count
                                             '~~ Test HTML Elem to see which truly matches.
+                                            blnIsMatch = False
+                                            oHTMLElem = Nothing
                                             oHTMLElem = GetSearchCandidate_Elem(objElemCandidates.Item(lngTempCnt))
-                                            If IsHTMLElemInTableCell(oHTMLElem, objAction, 2) Then
+                                            blnIsMatch = IsHTMLElemInTableCell(oHTMLElem, objAction, 2)
+                                            If blnIsMatch Then
                                                 objAC1.AddElemCandidate(objTable.ParentBrowserKey, objTable.ParentDocKey, oHTMLElem.sourceIndex)
                                                 ' The parent's match object is carried across by its
                                                 ' 1-based index, so each survivor keeps its pairing
@@ -490,11 +508,14 @@ vbErrHandler:
                                                     objAC2_MatchObjs.Diagnostics = mobjDiagnostics
                                                     For lngTempCnt = 1 To objAC1.Count
                                                         '~~ Test HTML Elem to see which truly matches.
+                                                        blnIsMatch = False
+                                                        oHTMLElem = Nothing
                                                         oHTMLElem = GetSearchCandidate_Elem(objAC1.Item(lngTempCnt))
                                                         ' Level 3 is the last property test. For example, 5
                                                         ' level-1 candidates might drop to 2 at level 2 and
                                                         ' to 1 here, and only that one is handed back.
-                                                        If IsHTMLElemInTableCell(oHTMLElem, objAction, 3) Then
+                                                        blnIsMatch = IsHTMLElemInTableCell(oHTMLElem, objAction, 3)
+                                                        If blnIsMatch Then
                                                             objAC2.AddElemCandidate(objTable.ParentBrowserKey, objTable.ParentDocKey, oHTMLElem.sourceIndex)
                                                             objAC2_MatchObjs.InsertMatchObject(objAC1_MatchObjs.ItemByExtCollectionIndex(lngTempCnt), objAC2.Count)
                                                         End If
