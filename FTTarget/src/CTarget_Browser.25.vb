@@ -39,7 +39,7 @@ Partial Public Class CTarget_Browser
         'This function will call the 'FireEvent("onfocusin")' on the Target HTML Element Object passed as a Parameter
         'The purpose of doing this is to intercept the 'OnFocusIn' Event that is being raised by the Target HTML Element
 
-        Dim blnOrigHandleOnFocusIn As Boolean
+        Dim blnOrigHandleOnFocusIn As Boolean = True
 
         On Error GoTo ErrorHandler
 
@@ -209,7 +209,7 @@ ErrorHandler:
                     If objIHTMLElem_ParentChildRefresh Is Nothing Then GoTo ContinueProcessing
                     If objIHTMLElem_ParentChildRefresh.className = "txt-left" Then
                         objIHTMLElem_Refresh = mobjTargetBrowserHelper.FindChildElemByTagName(objIHTMLElem_ParentChildRefresh, objHTMLElem.tagName)
-                        If objIHTMLElem_Refresh Is Nothing Then GoTo ContinueProcessing
+                        If objIHTMLElem_Refresh Is Nothing Then Continue For
                         intItemCount = intItemCount + 1
                         If mobjTargetBrowserHelper.ContainsElem(objIHTMLElem_ParentChildRefresh, objHTMLElem) Then
                             'Found the Table Cell!
