@@ -393,6 +393,8 @@ Partial Public Class CTarget_Browser
             '-----------
             '2     Use the Href to Screen the matches which may not have visible Caption
             '-----------
+            If objElemCandidates_BestHrefMatchWithCaption IsNot Nothing Then objElemCandidates_BestHrefMatchWithCaption.Dispose()
+            If objElemCandidates_BestHrefMatchWithCaption_MatchObjs IsNot Nothing Then objElemCandidates_BestHrefMatchWithCaption_MatchObjs.Dispose()
             objElemCandidates_BestHrefMatchWithCaption = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
             objElemCandidates_BestHrefMatchWithCaption_MatchObjs = New CMatchCollection
             objElemCandidates_BestHrefMatchWithCaption_MatchObjs.Diagnostics = mobjDiagnostics
@@ -459,6 +461,8 @@ Partial Public Class CTarget_Browser
                 End If
                 ' The offset variables are reused in the same way and hold only matches taken from
                 ' this href list.
+                If objElemCandidates_OffsetMatchWithCaptionAndHref IsNot Nothing Then objElemCandidates_OffsetMatchWithCaptionAndHref.Dispose()
+                If objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs IsNot Nothing Then objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs.Dispose()
                 objElemCandidates_OffsetMatchWithCaptionAndHref = New CSearchCandidates(mobjDiagnostics, genmSearchCandidateType.CandidateType_SearchResult_List)
                 objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs = New CMatchCollection
                 objElemCandidates_OffsetMatchWithCaptionAndHref_MatchObjs.Diagnostics = mobjDiagnostics
