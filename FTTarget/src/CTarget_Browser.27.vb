@@ -173,7 +173,7 @@ ErrorHandler_Exit:
         On Error Resume Next
 
         ' STEP 2: Return filtered candidate parent CBrowser BrowserKeys and ElementSourceIndexes 
-        If Not objMatchingElems.IsEmpty Then
+        If (objMatchingElems IsNot Nothing) AndAlso (Not objMatchingElems.IsEmpty) Then
             If (mobjDiagnostics IsNot Nothing) AndAlso (mobjDiagnostics.IsTraceOn) Then
                 DiagnosticDump_MatchingElems(objMatchingElems, objMatchingElems_MatchObjs,
                         System.Reflection.MethodBase.GetCurrentMethod(),
@@ -460,8 +460,8 @@ ErrorHandler:
             ' This Do loop rescans after each removal. m remembers where the last pass stopped.
             ' After a removal, m still holds the removed item's slot, which now holds the
             ' following item, so the next pass starts there and skips nothing. When a pass finds
-            ' nothing generic, m ends at the last index and the loop stops.
-            Do While m < objResultingCandidateElems_MatchObjs.Count 'we how many elems to check until we run out of match obj, if this matchTarget is end of the array then the loop ends.
+            ' nothing generic, m ends past the last index and the loop stops.
+            Do While m <= objResultingCandidateElems_MatchObjs.Count 'we how many elems to check until we run out of match obj, if this matchTarget is end of the array then the loop ends.
                 For n = m To objResultingCandidateElems_MatchObjs.Count 'we'll loop through tha match obj array
                     objMatchObject = objResultingCandidateElems_MatchObjs.Item(n)      ' <- SPECIFIC Objects Candidate that we're testing!
                     strMatchString = objMatchObject.GetMatchStringByDescription("Href")  'this is the beginning of the loop, we get it to check this particular elem and make sure it's not a generic name like "HTTP" or "HTTPS" or its combination with "HTTP://" or "HTTPS://' or 'FTP" and so on.
@@ -495,6 +495,7 @@ ErrorHandler:
                         ' and read shifted entries.
                         Exit For  'we then get out
                     Else  'otherwise
+                        m = n + 1
                         If objMatchObject IsNot Nothing Then objMatchObject = Nothing 'we release this object and go on
                         Continue For
                     End If
