@@ -121,7 +121,7 @@ Partial Public Class CTarget_Browser
         ' slot i, and j = i makes the new pass begin on that shifted item. Example: with 5
         ' candidates where item 3 has no table, item 3 is removed, items 4 and 5 become 3 and 4,
         ' and the next pass starts at i = 3.
-        While j < objElemCandidates_MatchObjs.Count
+        While j <= objElemCandidates_MatchObjs.Count
 
             For i = j To objElemCandidates_MatchObjs.Count
 
@@ -171,6 +171,8 @@ Partial Public Class CTarget_Browser
                 End If
 
             Next i
+
+            Exit While
 
 ' Jumping here abandons the current For pass, whose upper bound was taken before the removal, and
 ' the While re-enters it at the index held in j.
