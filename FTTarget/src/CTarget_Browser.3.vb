@@ -861,9 +861,9 @@ Partial Public Class CTarget_Browser
                                     Select Case Err.Number
 
                                         ' On an invisible element the fallback fires
-                                        ' mousedown, mouseup and click(), the same sequence as
-                                        ' a left click; no right-button or context-menu event
-                                        ' is raised. Unlike the left Click path there are no
+                                        ' mousedown, mouseup and contextmenu; click() is not
+                                        ' called, so no onclick or default action runs.
+                                        ' Unlike the left Click path there are no
                                         ' 10 ms pauses and no ITI garbage collection here.
                                         Case 2110
 
@@ -936,9 +936,9 @@ Partial Public Class CTarget_Browser
                                                 End If
                                             End If
 
-                                            ' As on the left Click path, this call runs onclick
-                                            ' and the element's default action.
-                                            objHTMLElem.click()
+                                            ' Raises oncontextmenu, the event a right click
+                                            ' gives, without onclick or the default action.
+                                            objHTMLElemExt.FireEvent("oncontextmenu", System.Reflection.Missing.Value)
 
                                             'Changed - 9/28/16
                                             If Not mobjDiagnostics Is Nothing Then
