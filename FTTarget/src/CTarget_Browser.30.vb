@@ -419,7 +419,7 @@ ErrHandler:
             ' sourceIndex is the element's position in document order, so it matches only when the
             ' same number of elements precede the table. Candidates from different documents can
             ' share a sourceIndex, so more than one may be kept.
-            If objAction.ParentTables(1).SrcIndex = objCandidateTable.Table.sourceIndex Then
+            If objAction.ParentTables.Count >= 1 AndAlso objAction.ParentTables(1).SrcIndex = objCandidateTable.Table.sourceIndex Then
                 objResultingCandidateTables.AddTableCandidate(objCandidateTable.ParentBrowserKey, objCandidateTable.ParentDocKey, objCandidateTable.Key)
                 ' Adding the candidate before inserting the match object keeps both result
                 ' collections at equal positions.
