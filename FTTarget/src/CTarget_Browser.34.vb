@@ -224,6 +224,7 @@ Partial Public Class CTarget_Browser
                 'Compare the document's Domain with the Action's HTMLDoc Domain
                 objMatchObj.AddComparisonString(strDocDomain, strHTMLDocDomain, 0, GalvoTra.genmMatchComparisonMethod.gMCMDirectComparison, "Domain")
 
+                strDocURL = ""
                 strDocURL = Trim(UCase(Me.mobjTargetBrowserHelper.AdjustURL(objCurrDoc.HTMLDoc.url)))
 
                 ' The URL must only start-with match, while domain, frame name and name prop must
@@ -269,6 +270,7 @@ Partial Public Class CTarget_Browser
 
 
                     'Compare the document's NameProp with the Action's HTMLDoc NameProp
+                    strDocNameProp = ""
                     strDocNameProp = UCase(objCurrDoc.HTMLDoc.nameProp)
 
                     objMatchObj.AddComparisonString(strDocNameProp, strHTMLDocNameProp, 0, GalvoTra.genmMatchComparisonMethod.gMCMDirectComparison, "NameProp")
@@ -517,9 +519,9 @@ ErrorHandler:
 
         End If
 
-        ' After an error, execution continues at the next statement instead of returning, so the
-        ' comparison runs on whatever strings were built.
-        Resume Next
+        ' After an error, execution leaves through ExitSub, so no comparison is made on partly
+        ' built strings.
+        Resume ExitSub
 
     End Function
     
