@@ -547,10 +547,10 @@ Error_Handler:
                 End If
             End With
         End If
-        ' Resume Next continues with the statement after the one that raised, so a failure is only
-        ' traced and the method carries on. The Nothing and result checks after each step still
-        ' decide the outcome. Unlike Execute_CopyData, nothing is sent to Error_Action here.
-        Resume Next
+        ' An error ends the action through the cleanup block, so the result stays False and the
+        ' error text is shown there. Unlike Execute_CopyData, nothing is sent to Error_Action here.
+        strErrMsg = sErrDesc
+        Resume Cleanup_Exit
 
     End Function
 
