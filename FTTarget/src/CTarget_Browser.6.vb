@@ -14,6 +14,8 @@ Imports mshtml
 
 Partial Public Class CTarget_Browser
 
+    Private Declare Function ReleaseScreenDC Lib "user32" Alias "ReleaseDC" (ByVal hWnd As IntPtr, ByVal hDC As IntPtr) As Integer
+
 
 #Region " Execute_PixelExists "
     Public Function Execute_PixelExists(ByRef objAction As CAction) As Boolean
@@ -22,6 +24,7 @@ Partial Public Class CTarget_Browser
         Dim objRetry_Table As CHTMLTable
         Dim objBMP As stdole.StdPicture
         Dim objSrcDC As IntPtr
+        Dim lngScreenDC As IntPtr
         Dim strSaveToVariable As String
         Dim blnDestIsVariable As Boolean
         Dim strDBFieldName As String = ""
@@ -92,7 +95,8 @@ Partial Public Class CTarget_Browser
             objRetry_Table = FindTargetTable(objAction, objTableMatch)
 
             If objAction.TreatAsTableMode = genmTreatAsTableMode.HighlightTableItem Then
-                objIHTMLElem = objRetry_Table.Table
+                objIHTMLElem = Nothing
+                If objRetry_Table IsNot Nothing Then objIHTMLElem = objRetry_Table.Table
 
             ElseIf objAction.TreatAsTableMode = genmTreatAsTableMode.HighlightElementInCell Then
                 ' TD, TH and TABLE tags mean the cell or table itself is the target. Other tags
@@ -130,7 +134,9 @@ Partial Public Class CTarget_Browser
 
         '*******************************************************
         'Put the bitmap into a DC object so that we can read its pixel values.
-        objSrcDC = mobjFTWin32.CreateCompatibleDC(mobjFTWin32.GetDC(IntPtr.Zero))
+        lngScreenDC = mobjFTWin32.GetDC(IntPtr.Zero)
+        objSrcDC = mobjFTWin32.CreateCompatibleDC(lngScreenDC)
+        ReleaseScreenDC(IntPtr.Zero, lngScreenDC)
         ' SelectObject returns the object that was previously selected into the new DC, and that
         ' object is passed to DeleteObject. objBMP's bitmap stays selected until DeleteDC.
         mobjFTWin32.DeleteObject(mobjFTWin32.SelectObject(objSrcDC, New IntPtr(objBMP.Handle)))
@@ -161,6 +167,7 @@ Partial Public Class CTarget_Browser
         '*******************************************************
         'Release resources associated with the CDC object.
         mobjFTWin32.DeleteDC(objSrcDC)
+        objSrcDC = IntPtr.Zero
 
         '*******************************************************
         'Now, if the Pixel Color of the Source Image matches the Pixel Color of the
@@ -253,6 +260,9 @@ CleanUp:
         If objTableMatch IsNot Nothing Then objTableMatch.Dispose()
         objTableMatch = Nothing
 
+        If objSrcDC <> IntPtr.Zero Then mobjFTWin32.DeleteDC(objSrcDC)
+        objSrcDC = IntPtr.Zero
+
         objIHTMLElem = Nothing
         objRetry_Table = Nothing
 
@@ -281,6 +291,7 @@ CleanUp:
         Dim objIHTMLElemRect As CRect = Nothing
         Dim objIHTMLElem As IHTMLElement = Nothing
         Dim lngImageTarget As genmScreenShotImageTarget = genmScreenShotImageTarget.DefaultImageViewer
+        Dim blnWindowRaised As Boolean = False
         Dim strHighlightLocationType As String = ""
 
         On Error GoTo ErrorHandler
@@ -365,9 +376,10 @@ CleanUp:
         End If
 
         ' The capture below reads a screen rectangle, so the window is raised first. Only the
-        ' success path reaches the lowering call further down; every GoTo CleanUp skips it.
+        ' success path reaches the lowering call further down; CleanUp lowers it on every other path.
         mobjFTWin32.BringWindowTopMost(lngParentElementHwnd, IntPtr.Zero, True, 50, mobjSessionSettings.OpMode,
                                        True)
+        blnWindowRaised = True
         '********************************************************
 
         If lngImageTarget = genmScreenShotImageTarget.ImageViewer_FTLite Then
@@ -389,10 +401,18 @@ CleanUp:
         'Send the window to the background, so that the script can continue to executed.
         mobjFTWin32.BringWindowTopMost(lngParentElementHwnd, mobjSessionSettings.FTAppHandle, False, 0,
                                        mobjSessionSettings.OpMode)
+        blnWindowRaised = False
         '********************************************************
+
+        Execute_Screenshot = True
 
 CleanUp:
         On Error Resume Next
+
+        If blnWindowRaised = True Then
+            mobjFTWin32.BringWindowTopMost(lngParentElementHwnd, mobjSessionSettings.FTAppHandle, False, 0,
+                                           mobjSessionSettings.OpMode)
+        End If
 
         If objRetry_Table IsNot Nothing Then objRetry_Table.Dispose()
         objRetry_Table = Nothing
@@ -422,9 +442,9 @@ ErrorHandler:
             SetSLI_Wnd(IntPtr.Zero, "Error " & CStr(lngErrorNumber) & ":  " & strErrorDesc)
         End If
 
-        ' Execution resumes after the statement that raised the error, so CleanUp and trace exit
+        ' Execution resumes at CleanUp, so CleanUp and trace exit
         ' still run and the return value stays False.
-        Resume Next
+        Resume CleanUp
     End Function
 #End Region
 
@@ -725,10 +745,12 @@ ErrorHandler:
 
         If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn = True Then _
             mobjDiagnostics.AddTraceErr(MethodInfo.GetCurrentMethod, lngErrorNumber, strErrorDesc, 0, genmTraceLineColor.Error)
+        If mobjRunSettings IsNot Nothing Then _
+            mobjRunSettings.Error_Action.SetUnexpectedError(lngErrorNumber, strErrorDesc, MethodInfo.GetCurrentMethod)
 
-        ' Execution resumes after the failing statement, so a late error can leave an already-set
-        ' return value in place.
-        Resume Next
+        ' The error is recorded, the return value is False, and execution resumes at CleanUp.
+        Execute_SelectItem = False
+        Resume CleanUp
     End Function
 #End Region
 
