@@ -53,9 +53,11 @@ Partial Public Class CTarget_Browser
             If (Me.mobjDiagnostics.IsTraceOn) Then
                 Me.mobjDiagnostics.AddTraceEnter(
                     System.Reflection.MethodBase.GetCurrentMethod(), 3, genmTraceLineColor.enm_Default_Color)
-                Me.mobjDiagnostics.AddTraceItem(
-                    System.Reflection.MethodBase.GetCurrentMethod(), "Action's Target Elem > Name:[" & objAction.ElemName & "];TagName:[" & objAction.ElemTagName & "];Type:[" & objAction.ElemType & "];Id:[" & objAction.ElemID & "];Alt:[" & objAction.ElemAlt & "];InnerText:[" & objAction.ElemInnerText & "];Value:[" & objAction.ElemValue & "]",
-                    1, 0, False, genmTraceLineColor.enm_Default_Color, True, False)
+                If (objAction IsNot Nothing) Then
+                    Me.mobjDiagnostics.AddTraceItem(
+                        System.Reflection.MethodBase.GetCurrentMethod(), "Action's Target Elem > Name:[" & objAction.ElemName & "];TagName:[" & objAction.ElemTagName & "];Type:[" & objAction.ElemType & "];Id:[" & objAction.ElemID & "];Alt:[" & objAction.ElemAlt & "];InnerText:[" & objAction.ElemInnerText & "];Value:[" & objAction.ElemValue & "]",
+                        1, 0, False, genmTraceLineColor.enm_Default_Color, True, False)
+                End If
             End If
         End If
 
@@ -606,6 +608,9 @@ ErrorHandler:
                         Me.mobjDiagnostics.AddTraceDivider("*", 0, 100, genmTraceLineColor.enm_Default_Color)
                     End If
                 End If
+                strStatusMsg = "The zoom could not be set because zooming in is not supported."
+                Call SetSLI_Wnd(System.IntPtr.Zero, strStatusMsg, False)
+                GoTo ReleaseOBJS
 
             Case genmZoomBrowser.enm_ZoomOut
 
@@ -619,6 +624,9 @@ ErrorHandler:
                         Me.mobjDiagnostics.AddTraceDivider("*", 0, 100, genmTraceLineColor.enm_Default_Color)
                     End If
                 End If
+                strStatusMsg = "The zoom could not be set because zooming out is not supported."
+                Call SetSLI_Wnd(System.IntPtr.Zero, strStatusMsg, False)
+                GoTo ReleaseOBJS
 
             Case genmZoomBrowser.enm_400percent
 
