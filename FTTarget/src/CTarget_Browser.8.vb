@@ -373,8 +373,8 @@ ErrorHandler:
                     objMatchObject = objMatchingTables_MatchObjs.Item(intIdx)
 
                     objTable = GetSearchCandidate_Table(objMatchingTables.Item(objMatchObject.ExtCollectionIndex))
-                    objIHTMLTable = objTable.Table
                     If Not (objTable Is Nothing) Then
+                        objIHTMLTable = objTable.Table
 
                         If blnAddHTMLDocTrace Then
                             objHTMLDoc = GetSearchCandidate_Doc(objMatchingTables.Item(objMatchObject.ExtCollectionIndex))
@@ -428,6 +428,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         Dim objBrowser As FTBrowser.CBrowser
         Dim objHTMLDoc As FTBrowser.CHTMLDoc
+        Dim blnIsMatch As Boolean
         Dim lngErrNumber As Integer
         Dim strErrDescription As String
 
@@ -442,7 +443,9 @@ ErrorHandler:
                 ' different object reference than the one held in CHTMLDoc still matches. The
                 ' first matching browser is returned, and Nothing when the element's document is
                 ' in no listed browser.
-                If (CType(objElem.document, mshtml.HTMLDocument) Is objHTMLDoc.HTMLDoc) Or (CType(objElem.document, mshtml.HTMLDocument).firstChild Is objHTMLDoc.HTMLDoc.firstChild) Then
+                blnIsMatch = False
+                blnIsMatch = (CType(objElem.document, mshtml.HTMLDocument) Is objHTMLDoc.HTMLDoc) Or (CType(objElem.document, mshtml.HTMLDocument).firstChild Is objHTMLDoc.HTMLDoc.firstChild)
+                If blnIsMatch Then
                     FindElementsParentBrowser = objBrowser
                     GoTo StandardExit
                 End If
