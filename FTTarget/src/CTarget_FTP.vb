@@ -30,6 +30,8 @@ Partial Public Class CTarget_FTP
     Private mobjFTWin32 As FTWin32.CWin32Helper
     Private mobjRunSettings As JalriRel.CRunSettings
     Private mobjFtpConnections As ZenviZa.CFtpConnections
+    Private mobjDownloadError As Exception
+    Private mblnDownloadCompleted As Boolean
 
 #End Region
 
@@ -117,7 +119,7 @@ Partial Public Class CTarget_FTP
 #Region "Class Methods..."
 
     ''' <summary>
-    ''' The method returns True only after the download loop ends without a cancel. A wrong
+    ''' The method returns True only after the download loop ends without a cancel or a transfer error. A wrong
     ''' action type or a cancel returns False without setting strErrMsg. Every path leaves
     ''' through vExit.
     ''' </summary>
@@ -351,9 +353,13 @@ Partial Public Class CTarget_FTP
             vstrResult = DOWNLOAD_FILE_STATUS
             ' vstrResult holds only the sized prefix, e.g. "Downloading file (5.00 MB) ... ".
             ' Every later status line appends its percentage to it.
-            vstrResult = vstrResult.Replace("%TOTAL_FILE_SIZE", _
-                                            vdblContentLength.ToString("0.00") & _
-                                            " " & vstrContentLengthUnitOfMeasure)
+            If vlngContentLength >= 0 Then
+                vstrResult = vstrResult.Replace("%TOTAL_FILE_SIZE", _
+                                                vdblContentLength.ToString("0.00") & _
+                                                " " & vstrContentLengthUnitOfMeasure)
+            Else
+                vstrResult = vstrResult.Replace("%TOTAL_FILE_SIZE", "unknown size")
+            End If
 
             'Close the previous (intermediate) status message...
             vstrWebClientStatus = vstrResult & "0% complete"
@@ -371,6 +377,9 @@ Partial Public Class CTarget_FTP
             ' DownloadFileAsync returns at once. The download continues in the background
             ' while this thread polls IsBusy, so status updates and cancelling keep working
             ' during the transfer.
+            mobjDownloadError = Nothing
+            mblnDownloadCompleted = False
+            AddHandler objDownloader.DownloadFileCompleted, AddressOf Downloader_DownloadFileCompleted
             objDownloader.DownloadFileAsync(objFileUri, vstrDownloadTo)
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, _
@@ -393,7 +402,7 @@ Partial Public Class CTarget_FTP
 
                         'Translate the current bytes downloaded into a percentage and add it
                         'to the status message...
-                        vstrWebClientStatus = vstrResult & CStr(CLng((vstrFileInfo.Length / vlngContentLength) * 100)) & "% complete"
+                        If vlngContentLength > 0 Then vstrWebClientStatus = vstrResult & CStr(CLng((vstrFileInfo.Length / vlngContentLength) * 100)) & "% complete" Else vstrWebClientStatus = vstrResult
                         Call mobjRunSettings.UpdateExecutionStatus(vstrWebClientStatus)
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, _
@@ -526,6 +535,18 @@ Partial Public Class CTarget_FTP
                                                                                "AFTER the .IsBusy loop.")
             End If
 
+            'The completed event comes through this thread's window messages when a form runs
+            'the step, so hand them on until it has come...
+            Do Until mblnDownloadCompleted
+                objStopWatch.Pause(10)
+            Loop
+
+            'Check whether the transfer ended with an error...
+            If Not mobjDownloadError Is Nothing Then
+                If FileSystem.FileExists(vstrDownloadTo) Then FileSystem.DeleteFile(vstrDownloadTo)
+                Throw mobjDownloadError
+            End If
+
             'If the file exists and the download was successful...
             '(objFileInfo will not be 'nothing')...
             If Not vstrFileInfo Is Nothing Then
@@ -573,6 +594,11 @@ vExit:
         objWebResponse = Nothing
         objWebRequest = Nothing
 
+        If Not objDownloader Is Nothing Then
+            RemoveHandler objDownloader.DownloadFileCompleted, AddressOf Downloader_DownloadFileCompleted
+            objDownloader.CancelAsync()
+            objDownloader.Dispose()
+        End If
         objDownloader = Nothing
         vstrFileInfo = Nothing
         objFileUri = Nothing
@@ -610,6 +636,11 @@ vError:
         GoTo vExit
 
     End Function
+
+    Private Sub Downloader_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        mobjDownloadError = e.Error
+        mblnDownloadCompleted = True
+    End Sub
 
     Public Function Execute_FtpCreateFolder(ByRef objAction As CAction, ByRef strErrMsg As String) As Boolean
 
@@ -732,7 +763,7 @@ vExit:
         On Error Resume Next
 
         If Not mobjDiagnostics Is Nothing Then
-            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceEnter(System.Reflection.MethodBase.GetCurrentMethod, , genmFtpUpload)
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceEnter(System.Reflection.MethodBase.GetCurrentMethod)
         End If
 
         Call mobjRunSettings.UpdateExecutionStatus("Deleting file...please wait.")
@@ -744,7 +775,7 @@ vExit:
             vstrLetter = mobjRunSettings.Core.TranslateEntireString(vstrLetter)
 
             If Not mobjDiagnostics Is Nothing Then
-                If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "strLetter = " & vstrLetter, , , , genmFtpUpload)
+                If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "strLetter = " & vstrLetter)
             End If
 
             'Get a reference to the connection object...
@@ -755,7 +786,7 @@ vExit:
                 strErrMsg = "FTP Connection " & vstrLetter & " does not exist."
 
                 If Not mobjDiagnostics Is Nothing Then
-                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "FAILED to obtain a reference to the FTP Connection object.", , , , genmFtpUpload)
+                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "FAILED to obtain a reference to the FTP Connection object.")
                 End If
 
             ElseIf Not vobjConnection.IsConnected Then
@@ -765,13 +796,13 @@ vExit:
                 strErrMsg = "Unable to delete the file because the connection is closed."
 
                 If Not mobjDiagnostics Is Nothing Then
-                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, strErrMsg, , , , genmFtpUpload)
+                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, strErrMsg)
                 End If
 
             Else
 
                 If Not mobjDiagnostics Is Nothing Then
-                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "SUCCESSFULLY obtained a reference to the FTP Connection object.", , , , genmFtpUpload)
+                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "SUCCESSFULLY obtained a reference to the FTP Connection object.")
                 End If
 
                 'Get the file to delete...
@@ -779,7 +810,7 @@ vExit:
                 vstrFileToDelete = mobjRunSettings.Core.TranslateEntireString(vstrFileToDelete)
 
                 If Not mobjDiagnostics Is Nothing Then
-                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "File to delete='" & vstrFileToDelete & "'", , , , genmFtpUpload)
+                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "File to delete='" & vstrFileToDelete & "'")
                 End If
 
                 ' A blank message after a failure is replaced with "Unable to delete the
@@ -796,8 +827,8 @@ vExit:
 vExit:
 
         If Not mobjDiagnostics Is Nothing Then
-            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Returning " & vblnResult.ToString & ".", , , , genmFtpUpload)
-            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceExit(System.Reflection.MethodBase.GetCurrentMethod, , genmFtpUpload)
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Returning " & vblnResult.ToString & ".")
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceExit(System.Reflection.MethodBase.GetCurrentMethod)
         End If
 
         Call mobjRunSettings.UpdateExecutionStatus("")
