@@ -261,6 +261,7 @@ ResumeNormal:
         mobjRunSettings.UpdateExecutionStatus("")
 
         'Destroy the objQuestionAction Form instance.
+        If Not objQuestionAction Is Nothing Then objQuestionAction.Dispose()
         objQuestionAction = Nothing
 
         'Destroy objects instantiated above.
