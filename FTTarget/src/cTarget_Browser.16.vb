@@ -365,10 +365,10 @@ ErrorHandler:
             End If
         End If
 
-        ' Execution continues with the statement after the one that raised the error. The function
-        ' therefore returns whatever index was last assigned, which is -1 unless a match had
-        ' already been set.
-        Resume Next
+        ' Execution continues at ProcExit, so the cleanup and trace exit still run, and the
+        ' function returns -1.
+        SelectElem_FindItem = -1
+        Resume ProcExit
 
     End Function
 
