@@ -251,6 +251,18 @@ ErrorHandler:
 #Region " Private Functions "
 
     ''' <summary>
+    ''' Sets a panel's background image and disposes the image it replaces.
+    ''' </summary>
+    Private Sub ReplacePanelImage(pnlTarget As Control, objImage As Image)
+
+        Dim objOldImage As Image = pnlTarget.BackgroundImage
+
+        pnlTarget.BackgroundImage = objImage
+        If objOldImage IsNot Nothing AndAlso objOldImage IsNot objImage Then objOldImage.Dispose()
+
+    End Sub
+
+    ''' <summary>
     ''' Highlights one target by swapping in its _Selected image, and un-highlights the rest.
     ''' Passing BlankSpace clears everything, because no case below matches it.
     ''' </summary>
@@ -278,25 +290,25 @@ ErrorHandler:
                 If pnlExcel_Excel.Tag <> mstrBOXED_TAG Then
                     pnlExcel_Excel.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Excel_Excel_Selected
-                    pnlExcel_Excel.BackgroundImage = objImage
+                    ReplacePanelImage(pnlExcel_Excel, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_Excel_Workbook
                 If pnlExcel_Workbook.Tag <> mstrBOXED_TAG Then
                     pnlExcel_Workbook.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Excel_Workbook_Selected
-                    pnlExcel_Workbook.BackgroundImage = objImage
+                    ReplacePanelImage(pnlExcel_Workbook, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_Excel_Sheets
                 If pnlExcel_Sheets.Tag <> mstrBOXED_TAG Then
                     pnlExcel_Sheets.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Excel_Sheets_Selected
-                    pnlExcel_Sheets.BackgroundImage = objImage
+                    ReplacePanelImage(pnlExcel_Sheets, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_Excel_Cells
                 If pnlExcel_Cells.Tag <> mstrBOXED_TAG Then
                     pnlExcel_Cells.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Excel_Cells_Selected
-                    pnlExcel_Cells.BackgroundImage = objImage
+                    ReplacePanelImage(pnlExcel_Cells, objImage)
                 End If
                 ' This sits outside the Tag check, so a forced refresh shows the sub-menu again
                 ' even when Cells was already boxed.
@@ -305,51 +317,51 @@ ErrorHandler:
                 If pnlExcel_Columns.Tag <> mstrBOXED_TAG Then
                     pnlExcel_Columns.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Excel_Columns_Selected
-                    pnlExcel_Columns.BackgroundImage = objImage
+                    ReplacePanelImage(pnlExcel_Columns, objImage)
                 End If
                 ShowDropZoneSubMenu(genmDropZoneSubMenuMode.genmDropZoneSubMenuMode_Columns)
             Case genmDropZoneTarget.genmDropZoneTarget_Excel_Rows
                 If pnlExcel_Rows.Tag <> mstrBOXED_TAG Then
                     pnlExcel_Rows.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Excel_Rows_Selected
-                    pnlExcel_Rows.BackgroundImage = objImage
+                    ReplacePanelImage(pnlExcel_Rows, objImage)
                 End If
                 ShowDropZoneSubMenu(genmDropZoneSubMenuMode.genmDropZoneSubMenuMode_Rows)
             Case genmDropZoneTarget.genmDropZoneTarget_Hllapi_Screen
                 If pnlHllapi_Screen.Tag <> mstrBOXED_TAG Then
                     pnlHllapi_Screen.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Hllapi_Screen_Selected
-                    pnlHllapi_Screen.BackgroundImage = objImage
+                    ReplacePanelImage(pnlHllapi_Screen, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_Hllapi_ExactPosition
                 If pnlHllapi_ExactPosition.Tag <> mstrBOXED_TAG Then
                     pnlHllapi_ExactPosition.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Hllapi_ExactPosition_Selected
-                    pnlHllapi_ExactPosition.BackgroundImage = objImage
+                    ReplacePanelImage(pnlHllapi_ExactPosition, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_Hllapi_CursorPosition
                 If pnlHllapi_CursorPosition.Tag <> mstrBOXED_TAG Then
                     pnlHllapi_CursorPosition.Tag = mstrBOXED_TAG
                     objImage = My.Resources.Hllapi_CursorPosition_Selected
-                    pnlHllapi_CursorPosition.BackgroundImage = objImage
+                    ReplacePanelImage(pnlHllapi_CursorPosition, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_PDF_AdobeAcrobat
                 If pnlPDF_AdobeAcrobat.Tag <> mstrBOXED_TAG Then
                     pnlPDF_AdobeAcrobat.Tag = mstrBOXED_TAG
                     objImage = My.Resources.PDF_AdobeAcrobat_Selected
-                    pnlPDF_AdobeAcrobat.BackgroundImage = objImage
+                    ReplacePanelImage(pnlPDF_AdobeAcrobat, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_PDF_AdobeReader
                 If pnlPDF_AdobeReader.Tag <> mstrBOXED_TAG Then
                     pnlPDF_AdobeReader.Tag = mstrBOXED_TAG
                     objImage = My.Resources.PDF_AdobeReader_Selected
-                    pnlPDF_AdobeReader.BackgroundImage = objImage
+                    ReplacePanelImage(pnlPDF_AdobeReader, objImage)
                 End If
             Case genmDropZoneTarget.genmDropZoneTarget_PDF_PDFDocument
                 If pnlPDF_PDFDocument.Tag <> mstrBOXED_TAG Then
                     pnlPDF_PDFDocument.Tag = mstrBOXED_TAG
                     objImage = My.Resources.PDF_PDFDocument_Selected
-                    pnlPDF_PDFDocument.BackgroundImage = objImage
+                    ReplacePanelImage(pnlPDF_PDFDocument, objImage)
                 End If
         End Select
 
@@ -396,7 +408,7 @@ ErrorHandler:
             If pnlExcel_Excel.Tag = mstrBOXED_TAG Then
                 pnlExcel_Excel.Tag = ""
                 objImage = My.Resources.Excel_Excel
-                pnlExcel_Excel.BackgroundImage = objImage
+                ReplacePanelImage(pnlExcel_Excel, objImage)
             End If
         End If
 
@@ -404,7 +416,7 @@ ErrorHandler:
             If pnlExcel_Workbook.Tag = mstrBOXED_TAG Then
                 pnlExcel_Workbook.Tag = ""
                 objImage = My.Resources.Excel_Workbook
-                pnlExcel_Workbook.BackgroundImage = objImage
+                ReplacePanelImage(pnlExcel_Workbook, objImage)
             End If
         End If
 
@@ -412,7 +424,7 @@ ErrorHandler:
             If pnlExcel_Sheets.Tag = mstrBOXED_TAG Then
                 pnlExcel_Sheets.Tag = ""
                 objImage = My.Resources.Excel_Sheets
-                pnlExcel_Sheets.BackgroundImage = objImage
+                ReplacePanelImage(pnlExcel_Sheets, objImage)
             End If
         End If
 
@@ -420,7 +432,7 @@ ErrorHandler:
             If pnlExcel_Cells.Tag = mstrBOXED_TAG Then
                 pnlExcel_Cells.Tag = ""
                 objImage = My.Resources.Excel_Cells
-                pnlExcel_Cells.BackgroundImage = objImage
+                ReplacePanelImage(pnlExcel_Cells, objImage)
             End If
         End If
 
@@ -428,7 +440,7 @@ ErrorHandler:
             If pnlExcel_Columns.Tag = mstrBOXED_TAG Then
                 pnlExcel_Columns.Tag = ""
                 objImage = My.Resources.Excel_Columns
-                pnlExcel_Columns.BackgroundImage = objImage
+                ReplacePanelImage(pnlExcel_Columns, objImage)
             End If
         End If
 
@@ -436,7 +448,7 @@ ErrorHandler:
             If pnlExcel_Rows.Tag = mstrBOXED_TAG Then
                 pnlExcel_Rows.Tag = ""
                 objImage = My.Resources.Excel_Rows
-                pnlExcel_Rows.BackgroundImage = objImage
+                ReplacePanelImage(pnlExcel_Rows, objImage)
             End If
         End If
 
@@ -444,7 +456,7 @@ ErrorHandler:
             If pnlHllapi_Screen.Tag = mstrBOXED_TAG Then
                 pnlHllapi_Screen.Tag = ""
                 objImage = My.Resources.Hllapi_Screen
-                pnlHllapi_Screen.BackgroundImage = objImage
+                ReplacePanelImage(pnlHllapi_Screen, objImage)
             End If
         End If
 
@@ -452,7 +464,7 @@ ErrorHandler:
             If pnlHllapi_ExactPosition.Tag = mstrBOXED_TAG Then
                 pnlHllapi_ExactPosition.Tag = ""
                 objImage = My.Resources.Hllapi_ExactPosition
-                pnlHllapi_ExactPosition.BackgroundImage = objImage
+                ReplacePanelImage(pnlHllapi_ExactPosition, objImage)
             End If
         End If
 
@@ -460,7 +472,7 @@ ErrorHandler:
             If pnlHllapi_CursorPosition.Tag = mstrBOXED_TAG Then
                 pnlHllapi_CursorPosition.Tag = ""
                 objImage = My.Resources.Hllapi_CursorPosition
-                pnlHllapi_CursorPosition.BackgroundImage = objImage
+                ReplacePanelImage(pnlHllapi_CursorPosition, objImage)
             End If
         End If
 
@@ -468,7 +480,7 @@ ErrorHandler:
             If pnlPDF_AdobeAcrobat.Tag = mstrBOXED_TAG Then
                 pnlPDF_AdobeAcrobat.Tag = ""
                 objImage = My.Resources.PDF_AdobeAcrobat
-                pnlPDF_AdobeAcrobat.BackgroundImage = objImage
+                ReplacePanelImage(pnlPDF_AdobeAcrobat, objImage)
             End If
         End If
 
@@ -476,7 +488,7 @@ ErrorHandler:
             If pnlPDF_AdobeReader.Tag = mstrBOXED_TAG Then
                 pnlPDF_AdobeReader.Tag = ""
                 objImage = My.Resources.PDF_AdobeReader
-                pnlPDF_AdobeReader.BackgroundImage = objImage
+                ReplacePanelImage(pnlPDF_AdobeReader, objImage)
             End If
         End If
 
@@ -484,7 +496,7 @@ ErrorHandler:
             If pnlPDF_PDFDocument.Tag = mstrBOXED_TAG Then
                 pnlPDF_PDFDocument.Tag = ""
                 objImage = My.Resources.PDF_PDFDocument
-                pnlPDF_PDFDocument.BackgroundImage = objImage
+                ReplacePanelImage(pnlPDF_PDFDocument, objImage)
             End If
         End If
 
