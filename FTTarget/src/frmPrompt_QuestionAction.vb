@@ -319,7 +319,9 @@ HandleError:
                 End If
                 arrayAnswers(arrayAnswers.GetUpperBound(0)) = strAnswer
 
-                Dim objSize As SizeF = Me.CreateGraphics.MeasureString(strAnswer, Me.Font)
+                Dim objGraphics As Graphics = Me.CreateGraphics
+                Dim objSize As SizeF = objGraphics.MeasureString(strAnswer, Me.Font)
+                objGraphics.Dispose()
                 ' The width is the text width plus 24, with a minimum of 73. A text measuring 40.6
                 ' px gives 41 + 24 = 65, which is raised to 73. The measurement uses the form
                 ' font, not the 8.5 pt button font.
@@ -652,7 +654,19 @@ HandleError:
         End If
 
         Dim objImage As Image = Nothing
+        Dim objSavedData As DataObject = Nothing
         objImage = Image.FromFile(strFile)
+
+        '--- Keep the user's clipboard contents so they can be put back after the paste.
+        On Error Resume Next
+        Dim objClipData As IDataObject = Clipboard.GetDataObject()
+        objSavedData = New DataObject
+        If objClipData IsNot Nothing Then
+            For Each strFormat As String In objClipData.GetFormats(False)
+                objSavedData.SetData(strFormat, objClipData.GetData(strFormat, False))
+            Next
+        End If
+        On Error GoTo HandleError
 
         '--- Copy the bitmap to the clipboard.
         Clipboard.SetImage(objImage)
@@ -672,7 +686,9 @@ HandleError:
 ' writes the missing-image text instead.
 Terminate:
         On Error Resume Next
+        If objImage IsNot Nothing Then objImage.Dispose()
         objImage = Nothing
+        If objSavedData IsNot Nothing Then Clipboard.SetDataObject(objSavedData, True)
 
     End Function
 
