@@ -37,6 +37,7 @@ Public Class CAppSecurity
 		Try
 			mobjFTWin32 = New FTWin32.CWin32Helper
 		Catch ex As Exception
+			Throw
 
 		End Try
 
@@ -127,23 +128,23 @@ Public Class CAppSecurity
 		'write a prefs record with the current configuration settings
 		'default file folder for all filters...
 		strDefaultPrefsPath = mobjFTWin32.GetDefaultPrefsPath("", False)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3501, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3502, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3503, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3504, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3505, strDefaultPrefsPath, objDatabase)
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3501, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3502, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3503, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3504, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 3505, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
 
 		'these prefs are stored with the main product ID
 		'NOTE: this 1504 pref does not belong in the user prefs, but this is how prior versions
 		'      of CRM stored it and so this is how it gets retrieved
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 1504, CStr(mobjFTWin32.VersionMajor) & "." & CStr(mobjFTWin32.VersionMinor) & "." & CStr(mobjFTWin32.VersionRevision), objDatabase)
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.CRM, 1504, CStr(mobjFTWin32.VersionMajor) & "." & CStr(mobjFTWin32.VersionMinor) & "." & CStr(mobjFTWin32.VersionRevision), objDatabase) Then GoTo TidyAndExit
 
 		'5 previews
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 1, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 2, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 3, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 4, strDefaultPrefsPath, objDatabase)
-		WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 5, strDefaultPrefsPath, objDatabase)
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 1, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 2, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 3, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 4, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
+		If Not WriteUserStringPref(CInt(lngProfileID), GalvoTra.genmProduct.PTP1828, 5, strDefaultPrefsPath, objDatabase) Then GoTo TidyAndExit
 
 		'successful
 		blnSuccess = True
@@ -174,7 +175,7 @@ ErrorHandler:
 
 		PrintDebugMessage(System.Reflection.MethodBase.GetCurrentMethod(), Err.Number, Err.Description)
 
-		Resume Next
+		GoTo TidyAndExit
 
 	End Function
 	Public Function ChangePassword(ByVal intProfileID As Integer, ByVal intParentWindowHandle As Integer) As Boolean
@@ -234,6 +235,7 @@ TidyAndExit:
 
 		If Not objfrmChangePassword Is Nothing Then
 			objfrmChangePassword.Close()
+			objfrmChangePassword.Dispose()
 			objfrmChangePassword = Nothing
 		End If
 
@@ -420,7 +422,7 @@ ErrorHandler:
 
 		PrintDebugMessage(System.Reflection.MethodBase.GetCurrentMethod(), Err.Number, Err.Description)
 
-		Resume Next
+		GoTo TidyAndExit
 
 	End Function
 	Public Function EditUser(ByVal intProfileIDToEdit As Integer, ByVal intProfileIDOfModifyingUser As Integer) As Boolean
@@ -452,6 +454,7 @@ TidyAndExit:
 
 		If Not objForm Is Nothing Then
 			objForm.Close()
+			objForm.Dispose()
 			objForm = Nothing
 		End If
 
@@ -517,7 +520,7 @@ ErrorHandler:
 
 		PrintDebugMessage(System.Reflection.MethodBase.GetCurrentMethod(), Err.Number, Err.Description)
 
-		Resume Next
+		Throw New System.InvalidOperationException("The access code could not be generated.")
 
 	End Function
 	Public Function GetProfileIDFromUsername(ByVal strFTConfigDBPath As String, ByVal strUsername As String) As Integer
@@ -827,6 +830,7 @@ TidyAndExit:
 
 		If Not objForm Is Nothing Then
 			objForm.Close()
+			objForm.Dispose()
 			objForm = Nothing
 		End If
 
@@ -1054,7 +1058,7 @@ ErrorHandler:
 
 		PrintDebugMessage(System.Reflection.MethodBase.GetCurrentMethod(), Err.Number, Err.Description)
 
-		Resume Next
+		Return False
 
 	End Function
 	Public Function UpdateUserProperty(ByVal intProfileID As Integer, ByVal venmUserPropertyType As GalvoTra.genmUserPropertyType, ByVal objPropertyValue As Object) As Boolean
@@ -1333,6 +1337,6 @@ ErrorHandler:
 
 		PrintDebugMessage(System.Reflection.MethodBase.GetCurrentMethod(), Err.Number, Err.Description)
 
-		Resume Next
+		GoTo TidyAndExit
 	End Function
 End Class
