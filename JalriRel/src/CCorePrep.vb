@@ -670,10 +670,15 @@ ErrorHandler:
                                         rsOutput = Nothing
                                     End If
 
-                                    ' This advance sits inside the ProfileID block, so it only
-                                    ' happens after a ProfileID recordset came back.
-                                    .MoveNext()
                                 End If
+                                If (rsProfile Is Nothing) = False Then
+                                    rsProfile.Close()
+                                    rsProfile = Nothing
+                                End If
+
+                                ' This advance sits after the ProfileID block, so it happens
+                                ' whether or not a ProfileID recordset came back.
+                                .MoveNext()
 
                             Loop
 
