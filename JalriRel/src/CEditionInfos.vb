@@ -120,12 +120,13 @@ Imports GalvoTra
         MyBase.Add(objEditionInfo)
 		blnResult = True
 
+ProcExit:
         On Error Resume Next
         AddItemByObject = blnResult
         Exit Function
 
 ProcError:
-        Resume Next
+        Resume ProcExit
     End Function
 	Public Overrides Sub Clear()
         Try
