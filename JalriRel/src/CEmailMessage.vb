@@ -79,6 +79,9 @@ Imports EvlaRo.CDiag
 
         ' The client and message are replaced on every call, so attachments added before a second
         ' InitializeEmail are dropped.
+        If Not mobjSMTPServer Is Nothing Then mobjSMTPServer.Dispose()
+        If Not mobjMailMessage Is Nothing Then mobjMailMessage.Attachments.Dispose()
+        If Not mobjMailMessage Is Nothing Then mobjMailMessage.Dispose()
         mobjSMTPServer = New System.Net.Mail.SmtpClient(strSmtpServerName)
         mobjNetworkCredential = New System.Net.NetworkCredential(strSmtpUsername, strSmtpPassword)
 
@@ -325,6 +328,14 @@ ProcError:
 ProcExit: 
         'Clean up and Exit
         On Error Resume Next
+        ' The message, its attachments and the client are released after every send, whether it
+        ' went or not; call InitializeEmail before the next send. The attachments are disposed by
+        ' name, since Mono's MailMessage.Dispose leaves them open.
+        If Not mobjMailMessage Is Nothing Then mobjMailMessage.Attachments.Dispose()
+        If Not mobjMailMessage Is Nothing Then mobjMailMessage.Dispose()
+        mobjMailMessage = Nothing
+        If Not mobjSMTPServer Is Nothing Then mobjSMTPServer.Dispose()
+        mobjSMTPServer = Nothing
 
 		If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
             mobjDiagnostics.AddTraceExit(Reflection.MethodBase.GetCurrentMethod)
