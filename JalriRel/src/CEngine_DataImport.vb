@@ -25,6 +25,7 @@ Public Class CEngine_DataImport
 
         If objWizard IsNot Nothing Then
             objWizard.Close()
+            objWizard.Dispose()
             objWizard = Nothing
         End If
 
