@@ -32,6 +32,8 @@ Partial Public Class CEngine_Database
 		Dim blnLogTextFlag As Boolean
 		Dim blnRecordNmbrFlag As Boolean
 		Dim strOutFileDir, strOutFileName, strOutFileExt As String
+		Dim lngErrNumber As Integer
+		Dim strErrDescription As String
 
 		strOutFileDir = String.Empty
 		strOutFileName = String.Empty
@@ -189,32 +191,39 @@ Partial Public Class CEngine_Database
 		ConvertODBC = True
 		Exit Function
 
-' The handler releases references without closing them and reports the error number through
+' The handler closes and releases the objects and reports the error number through
 ' FTError.
 ErrorHandler:
+		lngErrNumber = Err.Number
+		strErrDescription = Err.Description
+		On Error Resume Next
 
 		If Not mobjTable Is Nothing Then
 			mobjTable = Nothing
 		End If
 
 		If Not mobjSource Is Nothing Then
+			mobjSource.Close()
 			mobjSource = Nothing
 		End If
 
 		If Not mobjDSource Is Nothing Then
+			mobjDSource.Close()
 			mobjDSource = Nothing
 		End If
 
 		If Not mobjDestinations Is Nothing Then
+			mobjDestinations.Close()
 			mobjDestinations = Nothing
 		End If
 
 		If Not mobjDDest Is Nothing Then
+			mobjDDest.Close()
 			mobjDDest = Nothing
 		End If
 
 		ConvertODBC = False
-		RaiseEvent FTError(Err.Description, System.Reflection.MethodBase.GetCurrentMethod.ToString, Err.Number, 0)
+		RaiseEvent FTError(strErrDescription, System.Reflection.MethodBase.GetCurrentMethod.ToString, lngErrNumber, 0)
 
 	End Function
 
@@ -317,6 +326,9 @@ ErrorHandler:
 				Else
 					' Any answer other than Yes leaves the existing file untouched and returns
 					' False.
+					rstSourceFile.Close()
+					mdbSourceFile.Close()
+					dbExample.Close()
 					Exit Function
 				End If
 			End If
@@ -382,6 +394,9 @@ ErrorHandler:
 					rsExample2.Close()
 				End If
 				mdbSourceFile.Close()
+				dbExample.Close()
+				wrkspDBEngine.Close()
+				wsExample.Close()
 				RaiseEvent WaitMsgClose()
 				Exit Function
 			End If
@@ -465,6 +480,7 @@ ErrorHandler:
 		dbExample.TableDefs.Append(tdfExample)
 
 		' The source is opened again here for the copy, starting from its first record.
+		rstSourceFile.Close()
 		rstSourceFile = mdbSourceFile.OpenRecordset(SheetName)
 		rsExample2 = dbExample.OpenRecordset(strOutputFileName)
 
@@ -480,6 +496,11 @@ ErrorHandler:
 		' function returns False.
 		If intNumRecords = 0 Then
 			RaiseEvent FTError("No records to import!", System.Reflection.MethodBase.GetCurrentMethod.ToString, 0, 0)
+			rstSourceFile.Close()
+			rsExample2.Close()
+			mdbSourceFile.Close()
+			dbExample.Close()
+			RaiseEvent WaitMsgClose()
 			Exit Function
 		ElseIf intNumRecords > 1000 Then
 			RaiseEvent WaitMsgLoad("Importing records from '" &
@@ -566,26 +587,32 @@ ErrorHandler:
 		End Select
 
 		' Errors are ignored while releasing references so cleanup cannot re-enter the handler.
-		' Objects are set to Nothing, not closed.
+		' Objects are closed and set to Nothing.
 		On Error Resume Next
 
 		If Not rstSourceFile Is Nothing Then
+			rstSourceFile.Close()
 			rstSourceFile = Nothing
 		End If
 		If Not mdbSourceFile Is Nothing Then
+			mdbSourceFile.Close()
 			mdbSourceFile = Nothing
 		End If
 		If Not wrkspDBEngine Is Nothing Then
+			wrkspDBEngine.Close()
 			wrkspDBEngine = Nothing
 		End If
 
 		If Not rsExample2 Is Nothing Then
+			rsExample2.Close()
 			rsExample2 = Nothing
 		End If
 		If Not dbExample Is Nothing Then
+			dbExample.Close()
 			dbExample = Nothing
 		End If
 		If Not wsExample Is Nothing Then
+			wsExample.Close()
 			wsExample = Nothing
 		End If
 		RaiseEvent WaitMsgClose()
@@ -670,9 +697,9 @@ ErrorHandler:
 		End If
 
 		Dim objField As Object
-		' Reading the value forces the name lookup. Any error raised while reading it, including
+		' Getting the field forces the name lookup. Any error raised by the lookup, including
 		' an unknown field name, returns False.
-		objField = mobjRecordset.Fields(strFieldName).Value()
+		objField = mobjRecordset.Fields(strFieldName)
 
 		Return True
 
@@ -978,9 +1005,9 @@ ErrorHandler:
 		' Local Error Handler
 		'********************************************************************
 ErrorHandler:
-		' An error resumes at the statement after the one that failed, so the loop and its result
-		' continue.
-		Resume Next
+		FindNextUnmarkedRecord = False
+		Err.Raise(Err.Number, System.Reflection.MethodBase.GetCurrentMethod.ToString, Err.Description)
+		Exit Function
 
 	End Function
 
