@@ -277,7 +277,7 @@ ErrHandler:
 		If IsDBNull(objSourceField) = False AndAlso IsDBNull(objSourceField.Value) = False Then
 			' An empty text value is written as a single space before the type comparison, so even
 			' a text-to-text copy never writes "".
-			If objSourceField.Type = DAO.DataTypeEnum.dbText And CStr(objSourceField.Value) = "" Then
+			If objSourceField.Type = DAO.DataTypeEnum.dbText AndAlso CStr(objSourceField.Value) = "" Then
 				objTargetField.Value = " "
 			ElseIf objSourceField.Type = objTargetField.Type Then
 				objTargetField.Value = objSourceField.Value
