@@ -238,6 +238,7 @@ Partial Public Class CEngine_Database
 
                     ' Raise the BeforeOpenDatabase event
                     RaiseEvent BeforeOpenDatabase((mstrTableName))
+                    Dim tobjPrevRecordset As DAO.Recordset = mobjRecordset
 
                     ' Apply filter
                     If UsingODBC() = True Then
@@ -262,6 +263,7 @@ Partial Public Class CEngine_Database
                             mobjRecordset = mobjDatabase.OpenRecordset((mstrFilter), mobjRecordset.Type)
                         End If
                     End If
+                    If Not tobjPrevRecordset Is Nothing Then tobjPrevRecordset.Close()
 
                     ' Only a non-empty filter needs a recount. With no filter the filtered count
                     ' equals the full count, e.g. 500 records give FilteredRecordCount 500.
@@ -280,9 +282,10 @@ Partial Public Class CEngine_Database
                 End If
 
             Catch ex As Exception
-                ' On failure only the filter text is restored, and AfterOpenDatabase is not
-                ' raised.
+                ' On failure the filter text is restored and the error is shown; AfterOpenDatabase
+                ' is not raised.
                 mstrFilter = tstrFilterStgr
+                DisplayMsg(Err.Number, ex.Message, System.Reflection.MethodBase.GetCurrentMethod(), True)
             End Try
 
         End Set
@@ -501,7 +504,7 @@ Partial Public Class CEngine_Database
 
         Select Case intFieldType
 
-            Case 2, 3, 4, 6, 7, 16, 19, 20, 21
+            Case 2, 3, 4, 5, 6, 7, 16, 19, 20, 21
                 If Not mobjDiagnostics Is Nothing Then
                     If mobjDiagnostics.IsTraceOn = True Then
                         mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "Resetting NUMERIC field to Zero.")
@@ -687,9 +690,10 @@ ExitProc:
         Exit Sub
 
 ErrorHandler:
-        ' Any error in a close step jumps straight here. The remaining resets, AfterCloseDatabase
-        ' and the Ready change are then skipped, and nothing is reported.
-        Resume ExitProc
+        ' Any error in a close step is shown, then the remaining steps, resets, AfterCloseDatabase
+        ' and the Ready change still run.
+        DisplayMsg(Err.Number, Err.Description, System.Reflection.MethodBase.GetCurrentMethod(), True)
+        Resume Next
 
     End Sub
 #End Region
