@@ -137,7 +137,7 @@ Public Class CEngine_ScriptControl
         ' Eval returns the expression's value, which goes back to the caller through the ByRef
         ' objResult.
         objResult = mobjMSScriptEngine.Eval(strExpression)
-        Evaluate = Not IsNothing(CStr(objResult))
+        Evaluate = True
         On Error Resume Next
         Exit Function
 
@@ -146,7 +146,7 @@ ErrorHandler:
         If Err.Number = 1002 Or Err.Number = 5 Then
             ' Bad expression.
         End If
-        Resume Next
+        Exit Function
     End Function
 
     '##ModelId=4C8AF21802CD
@@ -165,7 +165,7 @@ ErrorHandler:
         ' </test-exec-1>
 
         ' Setup local error handling.
-        On Error Resume Next
+        On Error GoTo ErrorHandler
         Execute = False
 
         ' Execute the useful parts of the procedure.
@@ -231,7 +231,7 @@ ErrorHandler:
 
             ' The whole file runs as one ExecuteStatement call, so the result follows the same
             ' error flag as a single statement.
-            RunVBScriptFile = Execute(strScriptContent)
+            If sr IsNot Nothing Then RunVBScriptFile = Execute(strScriptContent)
         End If
 
         On Error Resume Next
