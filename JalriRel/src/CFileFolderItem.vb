@@ -129,7 +129,7 @@ Public Class CFileFolderItem
             Else
                 ' The decimal point is searched for in the text. A whole result such as 2048 bytes
                 ' ("2") has none and is left unchanged.
-                intDecimalPt = InStr(strTempNumber, ".")
+                intDecimalPt = InStr(strTempNumber, System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
                 If intDecimalPt > 0 Then
                     strTempNumber = Left(strTempNumber, intDecimalPt - 1)
 
@@ -141,7 +141,7 @@ Public Class CFileFolderItem
             If blnShowCommas = True Then
                 ' The "#" placeholders print nothing for zero, so a zero size comes out as ""
                 ' here.
-                strTempNumber = CLng(strTempNumber).ToString("###,###,###,###,###,###,###,###,###")
+                strTempNumber = CDbl(strTempNumber).ToString("###,###,###,###,###,###,###,###,###.####")
             End If
 
             strRtn = strTempNumber
@@ -303,11 +303,11 @@ Public Class CFileFolderItem
         Get
             Dim strRtn As String = String.Empty
 
-            ' FullPath must be at least three characters long here, or Substring throws
-            ' ArgumentOutOfRangeException. A path that is neither drive-rooted nor UNC yields "".
-            If mstrFullPath.Substring(1, 2) = ":\" Then
+            ' A path shorter than three characters, or one that is neither drive-rooted nor UNC,
+            ' yields "".
+            If mstrFullPath.Length > 2 AndAlso mstrFullPath.Substring(1, 2) = ":\" Then
                 strRtn = mstrFullPath.Substring(0, mstrFullPath.IndexOf(":\") + 2)
-            ElseIf mstrFullPath.Substring(0, 2) = "\\" Then
+            ElseIf mstrFullPath.Length > 1 AndAlso mstrFullPath.Substring(0, 2) = "\\" Then
                 strRtn = String.Empty
             End If
 
@@ -322,9 +322,9 @@ Public Class CFileFolderItem
         Get
             Dim strRtn As String = String.Empty
 
-            If mstrFullPath.Substring(1, 2) = ":\" Then
+            If mstrFullPath.Length > 2 AndAlso mstrFullPath.Substring(1, 2) = ":\" Then
                 strRtn = mstrFullPath.Substring(0, 1)
-            ElseIf mstrFullPath.Substring(0, 2) = "\\" Then
+            ElseIf mstrFullPath.Length > 1 AndAlso mstrFullPath.Substring(0, 2) = "\\" Then
                 strRtn = String.Empty
             End If
 
@@ -632,7 +632,7 @@ Public Class CFileFolderItem
             Dim intLen As Integer
             Dim intPos As Integer
 
-            strTemp = mstrParentFolderPath
+            strTemp = mstrParentFolderPath.TrimEnd("\"c)
             intLen = strTemp.Length
             intPos = strTemp.LastIndexOf("\", intLen - 1)
             strRtn = strTemp.Substring(intPos + 1)
