@@ -245,13 +245,13 @@ Error_Handler_Exit:
         Exit Function
 
 Error_Handler:
-        ' Error 75 returns False. Other errors continue with the next statement.
+        ' Error 75 returns False. Other errors also return False.
         If Err.Number = 75 Then ''Path/File access error
             ' - path does not exist...
             ' ...skip the dest folder delete
             Resume Error_Handler_Exit
         Else
-            Resume Next
+            Resume Error_Handler_Exit
         End If
 
     End Function
@@ -716,14 +716,14 @@ Error_Handler_Exit:
 
 Error_Handler:
 
-        ' Error 75 ends the write and returns False. Any other error continues with the following
-        ' statement.
+        ' Error 75 ends the write and returns False. Any other error also ends the write and
+        ' returns False.
         If Err.Number = 75 Then 'Path/File access error
             ' ...skip the write
             Resume Error_Handler_Exit
         Else
 
-            Resume Next
+            Resume Error_Handler_Exit
         End If
     End Function
 
