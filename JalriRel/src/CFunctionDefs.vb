@@ -843,7 +843,7 @@ Public Class CFunctionDefs
             .FunctionName = strName
             .GroupName = genmFunctionGroups.MathFunctions
             .Description = "Returns the quotient of two or more numbers."
-            .Example = strName & "(3, 2) = 1.33"
+            .Example = strName & "(3, 2) = 1.5"
             .ReturnType = genmParameterType.NumericParameter
             .AddParameter("Number 1", "The first number that will be divided into.", genmParameterType.NumericParameter, False)
             .AddParameter("Number 2", "The number to divide into number 1.", genmParameterType.NumericParameter, False)
@@ -1907,7 +1907,7 @@ Public Class CFunctionDefs
             ' Pi rounded to 2 decimal places is 3.14.
             .Example = strName & "(2) = 3.14"
             .ReturnType = genmParameterType.NumericParameter
-            .AddParameter("Decimal Places", "The number (0 - 14) of desired decimal places (defaults to 2).", genmParameterType.NumericParameter, False)
+            .AddParameter("Decimal Places", "The number (0 - 14) of desired decimal places (defaults to 2).", genmParameterType.NumericParameter, True)
         End With
         MyBase.Add(objFunctionDef, strName)
 
