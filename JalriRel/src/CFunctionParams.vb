@@ -125,7 +125,8 @@ Imports GalvoTra
         Exit Sub
 
     InitializeParameters_Error:
-        Resume Next
+        objFunctionDef = Nothing
+        Err.Raise(Err.Number, Err.Source, Err.Description)
     End Sub
 
     ''' <summary>
