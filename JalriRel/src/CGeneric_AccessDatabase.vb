@@ -575,12 +575,12 @@ Proc_Exit:
         Exit Function
 
 Error_Handler:
-        ' Every error, 3381 included, resumes at the line after Execute, so the result is True
-        ' once the statement was attempted. Only non-3381 errors are traced.
+        ' Every error, 3381 included, leaves through Proc_Exit, so the result is False when the
+        ' column was not dropped. Only non-3381 errors are traced.
         Select Case Err.Number
             Case 3381
                 'Ignore
-                Resume Next
+                GoTo Proc_Exit
         End Select
 
         If mobjDiagnostics IsNot Nothing Then
@@ -588,7 +588,7 @@ Error_Handler:
                 mobjDiagnostics.AddTraceItem(Reflection.MethodBase.GetCurrentMethod(), ("Error " & Err.Number() & ": '" & Err.Description()), 0, 0, False, 0, True, False)
             End If
         End If
-        Resume Next
+        GoTo Proc_Exit
     End Function
 
     ''' <summary>
@@ -1493,7 +1493,7 @@ Error_Handler:
 
             ReadExtendedObjectProperties = True
 
-            Exit Function
+            GoTo PROC_EXIT
 
         End If
 
@@ -2085,8 +2085,8 @@ ERR_HANDLER:
 
     ''' <summary>
     ''' Returns 0 on success and the VB error number on failure. String and Date values are quoted
-    ''' with apostrophes doubled; everything else goes in through ToString. Table, field and key
-    ''' names go into the SQL as given.
+    ''' with apostrophes doubled; other values go in as invariant-culture text, and other keys
+    ''' through ToString. Table, field and key names go into the SQL as given.
     ''' </summary>
     Public Function UpdateFieldValue(ByVal strTableName As String,
                                      ByVal strPrimaryKeyFieldName As String,
@@ -2118,7 +2118,7 @@ ERR_HANDLER:
         If varFieldValue.GetType.FullName = "System.String" Or varFieldValue.GetType.FullName = "System.DateTime" Then
             strFieldValue = "'" & Replace(varFieldValue.ToString, "'", "''") & "'"
         Else
-            strFieldValue = varFieldValue.ToString
+            strFieldValue = Convert.ToString(varFieldValue, System.Globalization.CultureInfo.InvariantCulture)
         End If
 
         strSql = "UPDATE " & strTableName & " SET " & strFieldName & " = " & strFieldValue
@@ -2212,7 +2212,7 @@ ERR_HANDLER:
             'Done
             WriteExtendedObjectProperties = True
 
-            Exit Function
+            GoTo PROC_EXIT
 
         End If
 
@@ -2343,7 +2343,9 @@ ERR_HANDLER:
             bmpFromImage.Save(strTempFilePathName)
 
             'Deallocate memory without waiting for the auto garbage collection thread
+            bmpFromImage.Dispose()
             bmpFromImage = Nothing
+            imgFromStdPicture.Dispose()
             imgFromStdPicture = Nothing
             nthHandle = Nothing
 
@@ -2414,7 +2416,9 @@ PROC_EXIT:
         On Error Resume Next
 
         'Deallocate these objects from memory
+        If bmpFromImage IsNot Nothing Then bmpFromImage.Dispose()
         bmpFromImage = Nothing 'Disposal of the referenced image
+        If imgFromStdPicture IsNot Nothing Then imgFromStdPicture.Dispose()
         imgFromStdPicture = Nothing 'Disposal of the referenced image
 
         'Close the file IO objects
@@ -2679,6 +2683,8 @@ ERR_HANDLER:
                     .Fields("VALUE").Value = CInt(objValue)
                 Case "System.Single"
                     .Fields("VALUE").Value = CSng(objValue)
+                Case "System.DateTime"
+                    .Fields("VALUE").Value = CDate(objValue)
                 Case "System.String"
                     intLength = Len(objValue.ToString)
 
