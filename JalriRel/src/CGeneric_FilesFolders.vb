@@ -405,8 +405,8 @@ ErrHandler2:
         lngErrNumber = Err.Number
         strErrDesc = Err.Description
 
-        ' Access denied only flags the folder, and any other error is only traced. Either way,
-        ' Resume Next continues with the next statement, so the scan goes on.
+        ' Access denied only flags the folder, and Resume Next continues with the next statement,
+        ' so the scan goes on. Any other error is traced and ends the scan through ErrHandler.
         If lngErrNumber = Error_AccessDenied Then
             blnAccessDenied = True
             If mobjDiagnostics IsNot Nothing Then
@@ -433,6 +433,8 @@ ErrHandler2:
                         )
                 End If
             End If
+            strErrMsg = strErrDesc
+            Resume ErrHandler
         End If
 
         Resume Next
@@ -480,6 +482,8 @@ ErrHandler:
         intErrNumber = Err.Number
         strErrDescription = Err.Description
         Call PrintDebugMessage(System.Reflection.MethodInfo.GetCurrentMethod, intErrNumber, strErrDescription)
+        strErrorMessage = strErrDescription
+        Return False
 
         Resume Next
 
