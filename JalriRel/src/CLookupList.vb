@@ -210,10 +210,11 @@ ErrLabel:
                                 .MoveLast()
                             End If
                             For lngColindex = 1 To lngFieldCount
-                                ' CStr raises on a Null field. INIT_ERR then ends the copy,
-                                ' returning False and keeping the rows copied so far.
-                                strValue = CStr(.Fields(lngColindex - 1).Value)
-                                StoreValue(lngRowindex, lngColindex, strValue)
+                                ' A Null field is skipped, so the copied cell stays Null as well.
+                                If IsDBNull(.Fields(lngColindex - 1).Value) = False Then
+                                    strValue = CStr(.Fields(lngColindex - 1).Value)
+                                    StoreValue(lngRowindex, lngColindex, strValue)
+                                End If
                             Next lngColindex
                         Next lngRowindex
                     End If
@@ -287,7 +288,7 @@ INIT_ERR:
                         ' The first row whose text equals strSearchValue wins. With duplicate
                         ' values, the result depends on the current row order, for example after a
                         ' sort.
-                        If CStr(.Fields(lngSearchColIndex - 1).Value) = strSearchValue Then
+                        If IsDBNull(.Fields(lngSearchColIndex - 1).Value) = False AndAlso CStr(.Fields(lngSearchColIndex - 1).Value) = strSearchValue Then
                             strReturnValue = CStr(.Fields(lngReturnColindex - 1).Value)
                             blnFound = True
                             Exit Do
@@ -391,6 +392,7 @@ GetLookupValueRowColumn_ERR:
         End If
 
         If mobjRecordset Is Nothing = False Then
+            If mobjRecordset.State = 1 Then mobjRecordset.Close()
             mobjRecordset = Nothing
 
         End If
@@ -447,8 +449,8 @@ INIT_ERR:
 
         'loop through the collection of columns and get a match
         For lngCol = 1 To mobjColumns.Count
-            ' Names are matched exactly. If no column matches, mintColumnIndex keeps its previous
-            ' value (0, the first field, on a fresh instance), and the sort runs on that field.
+            ' Names are matched exactly. If no column matches, the list is left in its current
+            ' order.
             If mobjColumns.Column(lngCol).ColumnName = strColumnName Then
                 ' Stored zero-based, because Fields() is indexed from 0 while columns are counted
                 ' from 1.
@@ -456,6 +458,7 @@ INIT_ERR:
                 Exit For
             End If
         Next lngCol
+        If lngCol > mobjColumns.Count Then Exit Sub
 
         menmSortComparisonType = lngComparisonType
         menmSortMode = lngSortMode
@@ -502,7 +505,7 @@ FUNCTION_FAIL:
         If Me.ListType = genmListType.genmListType_OrderList And strColumnName = "Item No" Then
             blnProcessOK = True
             'ignoring sort requests for Items
-        Else
+        ElseIf mobjColumns.LookupListColExists(strColumnName) = True Then
             RunQuickSort(strColumnName, lngSortMode, lngComparisonType, blnIgnoreSpaces)
 
             blnProcessOK = True
