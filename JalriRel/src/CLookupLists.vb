@@ -382,11 +382,14 @@ TriggerLoadComplete_Err:
         Else
             ' using the delete and re-add method to update the type
             venmListType = LookupList(strOrigLookupListName).ListType
-            ' Renaming deletes the list under the old key and adds a fresh CLookupList from the
-            ' new name, the description and the saved type, because the collection key is the name
+            ' Renaming deletes the list under the old key and adds the same CLookupList back
+            ' under the new name with the new description, because the collection key is the name
             ' and only the delete and add raise events.
+            If LookupListExists(strNewLookupListName) AndAlso LookupList(strNewLookupListName) IsNot objListToUpdate Then GoTo UpdateLookupList_Exit
             DeleteLookupList(strOrigLookupListName)
-            AddLookupListByName(strNewLookupListName, strDescription, [venmListType])
+            objListToUpdate.Name = strNewLookupListName
+            objListToUpdate.Description = strDescription
+            AddLookupListByObject(objListToUpdate)
         End If
 
         ' After a rename, handlers have already seen LookupListDeleted and LookupListAdded; this
