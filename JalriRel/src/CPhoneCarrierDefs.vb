@@ -167,7 +167,7 @@ Imports GalvoTra
 		For Each objSourcePhoneCarrierDef As CPhoneCarrierDef In objSourceObjects
 			objDestPhoneCarrierDef = New CPhoneCarrierDef
 			objDestPhoneCarrierDef.Copy(objSourcePhoneCarrierDef)
-			MyBase.Add(objDestPhoneCarrierDef)
+			MyBase.Add(objDestPhoneCarrierDef, CStr(objDestPhoneCarrierDef.PhoneCarrier))
 		Next
 
 		On Error Resume Next
