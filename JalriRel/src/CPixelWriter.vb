@@ -106,7 +106,7 @@ ErrorHandler:
 	End Sub
 
 	''' <summary>
-	''' Locks the whole image in its own pixel format and copies it row by row. Calling it again
+	''' Locks the whole image as 32 bits per pixel and copies it row by row. Calling it again
 	''' while locked, or with no bitmap, does nothing.
 	''' </summary>
 	Public Sub Lock()
@@ -120,7 +120,8 @@ ErrorHandler:
 		End If
 
 		objRectangle = New System.Drawing.Rectangle(0, 0, mobjBitmap.Width, mobjBitmap.Height)
-		mobjBitmapData = mobjBitmap.LockBits(objRectangle, System.Drawing.Imaging.ImageLockMode.ReadWrite, mobjBitmap.PixelFormat)
+		mobjBitmapData = Nothing
+		mobjBitmapData = mobjBitmap.LockBits(objRectangle, System.Drawing.Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 		mintBitmapPointer = mobjBitmapData.Scan0
 		' Stride can be negative for bottom-up images, so its absolute value is used. Example:
 		' width 100 at 4 bytes per pixel gives stride 400, and height 50 gives 20000 bytes.
@@ -151,6 +152,9 @@ ErrorHandler:
 				mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), intErrNum, strErrDesc, 0, genmTraceLineColor.genmErrorText)
 
 			End If
+		End If
+		If (mobjBitmapData Is Nothing) Then
+			Exit Sub
 		End If
 		Resume Next
 
