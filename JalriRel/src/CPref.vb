@@ -185,9 +185,11 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        MsgBox("Error: " & Err.Number & " -> Description:" & Err.Description)
-        Call PrintDebugMessage(System.Reflection.MethodInfo.GetCurrentMethod(), Err.Number, Err.Description)
-        Resume Next
+        ' The overload below has already shown the message; the error is passed on to the caller.
+        Dim intErrorNumber As Integer = Err.Number
+        Dim strSystemError As String = Err.Description
+        Call PrintDebugMessage(System.Reflection.MethodInfo.GetCurrentMethod(), intErrorNumber, strSystemError)
+        Err.Raise(intErrorNumber, , strSystemError)
     End Sub
     ''' <summary>
     ''' Every branch records the data type before converting, and Nothing is replaced by that type's
@@ -205,6 +207,7 @@ ErrorHandler:
         ' The previous value is captured before conversion so the dirty test compares old and new
         ' stored values, not the raw input.
         varOldPrefValue = mobjPrefValue
+        Dim venmOldDataType As genmPrefDataType = mvenmPrefDataType
 
         Select Case venmDataType
 
@@ -362,11 +365,15 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        ' Resume Next continues after the statement that raised, so a failed conversion leaves the
-        ' previous stored value while the data type above has already been switched.
-        MsgBox("Error " & Err.Number & ":  " & Err.Description, vbExclamation)
-        Call PrintDebugMessage(System.Reflection.MethodInfo.GetCurrentMethod(), Err.Number, Err.Description)
-        Resume Next
+        ' A failed conversion restores the previous value and data type and passes the error on
+        ' to the caller.
+        Dim intErrorNumber As Integer = Err.Number
+        Dim strSystemError As String = Err.Description
+        mobjPrefValue = varOldPrefValue
+        mvenmPrefDataType = venmOldDataType
+        MsgBox("Error " & intErrorNumber & ":  " & strSystemError, vbExclamation)
+        Call PrintDebugMessage(System.Reflection.MethodInfo.GetCurrentMethod(), intErrorNumber, strSystemError)
+        Err.Raise(intErrorNumber, , strSystemError)
     End Sub
     Public Function Write() As Boolean
         On Error GoTo ErrorHandler
