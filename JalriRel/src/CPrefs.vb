@@ -444,9 +444,9 @@ database_error:
 
             End If
 
+            WriteAllPrefs = True
         End If
 
-        WriteAllPrefs = True
 
 file_error:
         On Error Resume Next
@@ -542,6 +542,7 @@ database_error:
 
 file_error:
         On Error Resume Next
+        If Not (objRecordset Is Nothing) Then objRecordset.Close()
         objRecordset = Nothing
         objAccessDatabase = Nothing
         If blnOpenDatabase = True Then
@@ -1773,7 +1774,7 @@ database_error:
 
     End Sub
     ''' <summary>
-    ''' Deletes every stored recent document of this profile under the FTO product ID and inserts
+    ''' Deletes every stored recent document of this profile under the current product ID and inserts
     ''' the list as it is in memory. The next read orders the entries by their PrefIndex.
     ''' </summary>
     Public Function FTO_WriteRecentDocs(Optional ByRef objDatabase As DAO.Database = Nothing) As Boolean
@@ -1798,7 +1799,7 @@ database_error:
             '> Delete the values in the database for RecentDocs
             strSQL = "DELETE FROM Prefs" _
             & " WHERE ProfileID = " & mintProfileID _
-            & " AND AppID = " & genmProduct.ProductFTO _
+            & " AND AppID = " & mvenmCurrentProduct _
             & " AND PrefType = " & genmFTO.fdcfgRecentDocs
             objDatabase.Execute(strSQL)
 
@@ -1952,7 +1953,7 @@ database_error:
         AddFTOPref(genmFTO.fdcfgEmailAddress, genmPrefDataType.pldtInteger, genmDataSourceType.dsrcActiveDirectory, genmFTOPrefCategory.pfcGeneral)
         AddFTOPref(genmFTO.fdcfgCustomEmailAddress, genmPrefDataType.pldtString, "", genmFTOPrefCategory.pfcGeneral)
         AddFTOPref(genmFTO.fdcfgUseSMTP, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.pfcGeneral)
-        AddFTOPref(genmFTO.fdcfgSMTPPort, genmPrefDataType.pldtInteger, 1433, genmFTOPrefCategory.pfcGeneral)
+        AddFTOPref(genmFTO.fdcfgSMTPPort, genmPrefDataType.pldtInteger, 25, genmFTOPrefCategory.pfcGeneral)
         AddFTOPref(genmFTO.fdcfgSMTPServer, genmPrefDataType.pldtBoolean, False, genmFTOPrefCategory.pfcGeneral)
         AddFTOPref(genmFTO.fdcfgSMTPServerAddress, genmPrefDataType.pldtString, "", genmFTOPrefCategory.pfcGeneral)
 
