@@ -44,9 +44,9 @@ Imports System.Reflection
                     DefaultValue = CSng(mobjDefaultValue)
                 Case "System.Byte"
                     DefaultValue = CByte(mobjDefaultValue)
-                ' Unlike Value, there is no System.__ComObject case here. Such a default falls to
-                ' Case Else and returns its ToString text.
-                Case "stdole.StdPicture"
+                ' As in Value, a COM picture arriving through interop may report the runtime
+                ' wrapper type, so both names are cast to StdPicture.
+                Case "stdole.StdPicture", "System.__ComObject"
                     DefaultValue = CType(mobjDefaultValue, stdole.StdPicture)
                 Case Else
                     ' After the constructor the default is a plain Object, so this returns the
@@ -156,8 +156,12 @@ DefaultValue_Error:
                     Value = CType(mobjPropertyValue, stdole.StdPicture)
                 Case Else
                     ' Before any SetValue the stored value is a plain Object, so Value returns the
-                    ' text "System.Object".
-                    Value = mobjPropertyValue.ToString
+                    ' text "System.Object" unless the data type is dtypObject.
+                    If mvenmPropertyDataType = GalvoTra.genmPropertyDataType.dtypObject Then
+                        Value = mobjPropertyValue
+                    Else
+                        Value = mobjPropertyValue.ToString
+                    End If
 
             End Select
 
@@ -514,8 +518,9 @@ SetValue_Error:
                     varValue = New Object
                 End If
 
-                ' This branch leaves mvenmPropertyDataType unchanged and stores DBNull as it is.
+                ' This branch stores DBNull as it is.
                 ' Only Nothing is replaced.
+                mvenmPropertyDataType = GalvoTra.genmPropertyDataType.dtypObject
                 mobjPropertyValue = varValue
 
             Case Else
