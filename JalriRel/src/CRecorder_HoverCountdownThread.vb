@@ -80,6 +80,8 @@ Public Class CRecorder_HoverCountdownThread
         mobjThread = New System.Threading.Thread(AddressOf Me.DoHoverCountDown)
         ' A background thread does not keep the process alive when the application exits.
         mobjThread.IsBackground = True
+        ' Cleared before the worker starts, so an abort requested right after this call is kept.
+        mblnAbortCountdown = False
         mobjThread.Start()
 
 PROC_EXIT:
@@ -109,12 +111,12 @@ PROC_ERR:
         Dim intErrNum As Integer
         Dim strErrDescription As String
 
+        On Error GoTo PROC_ERR
+
         stpHoverCountdown = New CHighPerformanceTimer
 
-        ' Cleared at the start of each run, so an abort requested before the worker reaches
-        ' this line is lost; StopThreadWorker is never reset here and a leftover True cancels
+        ' StopThreadWorker is never reset here and a leftover True cancels
         ' the next run at its first step.
-        mblnAbortCountdown = False
 
         Dim intNumLoops As Integer = 5
 
