@@ -18,6 +18,8 @@ Public Class CShutdown
     'API declaration
     Private mobjFenreBex As FenreBex.CWin32APIHelper
 
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Boolean
+
     ''' <summary>
     ''' Optional. While this is Nothing, or tracing is off, errors inside this class are dropped
     ''' without any trace.
@@ -42,7 +44,7 @@ Public Class CShutdown
     End Sub
 
     ''' <summary>
-    ''' Returns True only when the privilege was enabled and the exit request ran without raising.
+    ''' Returns True only when the privilege was enabled and Windows accepted the exit request.
     ''' Otherwise it returns False.
     ''' </summary>
     Public Function LogOff(Optional ByVal blnForce As Boolean = False) As Boolean
@@ -60,12 +62,10 @@ Public Class CShutdown
         If blnForce Then
             ' EWX_FORCE is ORed onto the action flag, so applications are ended without being
             ' asked.
-            mobjFenreBex.ExitWindowsExAPI(EWX_FORCE Or EWX_LOGOFF, 0)
+            bSuccess = CBool(mobjFenreBex.ExitWindowsExAPI(EWX_FORCE Or EWX_LOGOFF, 0))
         Else
-            mobjFenreBex.ExitWindowsExAPI(EWX_LOGOFF, 0)
+            bSuccess = CBool(mobjFenreBex.ExitWindowsExAPI(EWX_LOGOFF, 0))
         End If
-
-        bSuccess = True
 
         ' Keeps the result assignment from re-entering ErrorHandler.
         On Error Resume Next
@@ -104,12 +104,10 @@ ErrorHandler:
         End If
 
         If blnForce Then
-            mobjFenreBex.ExitWindowsExAPI(EWX_FORCE Or EWX_REBOOT, 0)
+            bSuccess = CBool(mobjFenreBex.ExitWindowsExAPI(EWX_FORCE Or EWX_REBOOT, 0))
         Else
-            mobjFenreBex.ExitWindowsExAPI(EWX_REBOOT, 0)
+            bSuccess = CBool(mobjFenreBex.ExitWindowsExAPI(EWX_REBOOT, 0))
         End If
-
-        bSuccess = True
 
         On Error Resume Next
 
@@ -145,12 +143,10 @@ ErrorHandler:
         End If
 
         If blnForce Then
-            mobjFenreBex.ExitWindowsExAPI(EWX_FORCE Or EWX_SHUTDOWN, 0)
+            bSuccess = CBool(mobjFenreBex.ExitWindowsExAPI(EWX_FORCE Or EWX_SHUTDOWN, 0))
         Else
-            mobjFenreBex.ExitWindowsExAPI(EWX_SHUTDOWN, 0)
+            bSuccess = CBool(mobjFenreBex.ExitWindowsExAPI(EWX_SHUTDOWN, 0))
         End If
-
-        bSuccess = True
 
         On Error Resume Next
 
@@ -233,6 +229,10 @@ ErrorHandler:
 L_Return:
 
         On Error Resume Next
+
+        If Not hToken.Equals(IntPtr.Zero) Then
+            CloseHandle(hToken)
+        End If
 
         AdjustToken = bSuccess
 
