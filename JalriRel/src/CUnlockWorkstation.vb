@@ -97,6 +97,7 @@ Error_Handler:
         End If
         ' The Enabled flag lives in its own Diagnostics subkey, apart from the token and response
         ' values.
+        If Not objKey Is Nothing Then objKey.Close()
         objKey = objRegistry.CreateRegistrySubKey(mstrDIAGNOSTICS_KEY, Microsoft.Win32.RegistryHive.LocalMachine)
         If objKey Is Nothing Then
             If Not mobjDiagnostics Is Nothing Then
@@ -119,6 +120,7 @@ Error_Handler:
             End If
         End If
 
+        If Not objKey Is Nothing Then objKey.Close()
         objKey = Nothing
         objRegistry = Nothing
 
@@ -217,6 +219,7 @@ Err_ClearUnlockValues:
         End If
 
         objRegistry = Nothing
+        If Not objKey Is Nothing Then objKey.Close()
         objKey = Nothing
 
         Return enmResponse
@@ -277,7 +280,7 @@ Err_ReadResponseString:
             strUnlockToken &= "@" & strDomain & "|"
             strUnlockToken &= "@" & strUsername & "|"
             ' An empty password is marked by a bare "!" in place of "@" plus a value.
-            strUnlockToken &= CStr(IIf(strPassword.Equals(String.Empty), "!", "@" & strPassword)) & "|"
+            strUnlockToken &= CStr(IIf(strPassword = String.Empty, "!", "@" & strPassword)) & "|"
             strUnlockToken &= "@</token>"
 
             If Not mobjDiagnostics Is Nothing Then
@@ -412,6 +415,7 @@ Err_UnlockWorkstation:
         End If
 
         objRegistry = Nothing
+        If Not objKey Is Nothing Then objKey.Close()
         objKey = Nothing
 
         WriteUnlockToken = blnSuccess
@@ -501,6 +505,7 @@ Err_WriteUnlockToken:
         End If
 
         objRegistry = Nothing
+        If Not objKey Is Nothing Then objKey.Close()
         objKey = Nothing
 
         WriteDiagnosticToken = blnSuccess
