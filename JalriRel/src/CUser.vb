@@ -306,10 +306,13 @@ Public Class CUser
             Call mobjFTXPrefs.SetupFTXPrefs()
 
             'we need a FTO pref in the CUser -- so we have to look up a few things in FTO to make FTX work
-            mobjFTOPrefs = New CPrefs
-            ' Assigning mobjFTOPrefs rebinds its WithEvents handler, so RefreshRecentDocs comes
-            ' from this instance. For FTBase it replaces the FTO set built above.
-            mobjFTOPrefs.SetupFTOPrefs()
+            If venmProduct = genmProduct.FTX Then
+                mobjFTOPrefs = New CPrefs
+                ' Assigning mobjFTOPrefs rebinds its WithEvents handler, so RefreshRecentDocs comes
+                ' from this instance. For FTBase the FTO set built above is kept.
+                mobjFTOPrefs.CurrentProduct = genmProduct.FTO
+                mobjFTOPrefs.SetupFTOPrefs()
+            End If
         End If
 
         'FTAT prefs
@@ -332,6 +335,7 @@ Public Class CUser
         ' created, since the setter only updates sets that exist. Keep this after every set is
         ' built.
         FTConfigFile_FullPath = mstrFTConfigFile_FullPath
+        ProfileID = mintProfileID
 
         Exit Sub
 L0:
