@@ -212,7 +212,7 @@ Public Class frmColorPicker
     '
     Public Sub HandlePickedColor(ByVal strPickedHexColor As String)
         '
-        Dim vcolorPicked As Color = Color.Aqua
+        Dim vcolorPicked As Color = ColorTranslator.FromHtml(strPickedHexColor)
         '
         Dim vstrPickedHexColor As String = "#" & Strings.Right("0" & Hex(vcolorPicked.R), 2) & Strings.Right("0" & Hex(vcolorPicked.G), 2) & Strings.Right("0" & Hex(vcolorPicked.B), 2)
         '
@@ -253,6 +253,7 @@ Public Class frmColorPicker
             ' copy covers the swatch's inner 11x11, 1 pixel in from its edge.
             .Size = New Size(11, 11)
             .Location = New Point(3, 3)
+            .BackgroundImage = objColor.Image
         End With
         '
         vpnlHighlight.Visible = True
