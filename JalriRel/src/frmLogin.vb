@@ -260,9 +260,6 @@ ErrorHandler:
 
                 Select Case enmAuthenticationFailure
 
-                    Case genmActiveDirectoryAuthenticationResult.Success
-                        'This shouldn't happen - the remaining account checks still apply
-
                     Case genmActiveDirectoryAuthenticationResult.Account_Disabled
                         Call mobjCore.HistoryLogger.LogHistory(genmHistoryEventID.Security_Log_On_Failure_AD_Account_Disabled, "", "", "", strUsername, "", "", mintLoginAttempt.ToString, "", "", False, "", False, "", 0)
                         MsgBox("Access Denied.  The account is disabled.", MsgBoxStyle.Critical, "Access Denied")
@@ -289,8 +286,8 @@ ErrorHandler:
                         GoTo PermitFailureThreshold
 
                     Case Else
-                        'Unexpected error - we still treat this as a login failure, not
-                        'a valid login
+                        'Unexpected error, or a failure the directory gives no reason for (Success) -
+                        'we still treat this as a login failure, not a valid login
                         mintLoginAttempt = mintLoginAttempt - 1
                         Call mobjCore.HistoryLogger.LogHistory(genmHistoryEventID.Security_Log_On_Failure_Unexpected_Error, "", "", "", strUsername, "", "", strAuthenticationError, "", "", False, "", False, "", 0)
                         MsgBox("An unexpected error occurred.  " & strAuthenticationError, MsgBoxStyle.Critical, "Access Denied")
