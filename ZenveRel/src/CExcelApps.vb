@@ -681,7 +681,7 @@ ERROR_HANDLER:
 				' Main window handles are checked before workbook handles. A handle that matches
 				' an app removes the whole app entry and never reaches the workbook search.
 				If ItemExistsByKey(CStr(hwndDestroyedWindow)) Then
-					If .IsTraceOn And .LogHookedMsgs Then
+					If mobjDiagnostics IsNot Nothing AndAlso .IsTraceOn AndAlso .LogHookedMsgs Then
 						.AddTraceDivider("*", 2, 100, stmBASE_COLOR)
 						.AddTraceItem(MethodBase.GetCurrentMethod, "CExcelApp obj (hwndDestroyedWindow=" & Hex(hwndDestroyedWindow) & ") EXISTS in the collection -> REMOVE the CExcelApp object from the Collection!")
 						.AddTraceDivider("*", 2, 100, stmBASE_COLOR)
