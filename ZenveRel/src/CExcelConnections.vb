@@ -721,6 +721,7 @@ Public Sub UpdateExcelConnection(strOrigLetter As String, _
                                  strNote As String, _
                                  Optional blnUpdateNote As Boolean = True)
 Dim objExcelConnection        As CExcelConnection
+Dim objOtherConnection        As CExcelConnection
 
    On Error GoTo ErrorHandler
    
@@ -740,6 +741,14 @@ Dim objExcelConnection        As CExcelConnection
       ' still runs the rename, re-sync, event and dirty steps below.
       If .Letter = strNewLetter And .WorkbookName = strWorkbookName And .Note = strNote Then
          Exit Sub  'Exit as there are no textual changes required
+      End If
+      
+      'Exit if the new letter already belongs to another ExcelConnection
+      objOtherConnection = Me.ExcelConnection(strNewLetter)
+      If Not objOtherConnection Is Nothing Then
+         If Not objOtherConnection Is objExcelConnection Then
+            Exit Sub
+         End If
       End If
       
       'Update the ExcelConnection
