@@ -521,11 +521,10 @@ ProcErr:
 
 
             'Check if the ignore case Param value is populated with the value of the param substitute.
-            If aryFunctionParams(2) IsNot Nothing Then
-                ' The If above reads element 2, so this function expects at least three elements.
-                ' With only two, that read raises an error, and ProcErr returns False with
-                ' strResult blank. CBool takes "True", "False" or numeric text, where nonzero
-                ' means True. Any other text also ends in ProcErr.
+            If aryFunctionParams.Length > 2 AndAlso aryFunctionParams(2) IsNot Nothing Then
+                ' The If above reads element 2 only when it is present. With only two elements
+                ' the search stays case-sensitive. CBool takes "True", "False" or numeric text,
+                ' where nonzero means True. Any other text ends in ProcErr.
                 blnTemp = CBool(aryFunctionParams(2))
             End If
 
