@@ -200,9 +200,9 @@ ErrorHandler:
         If mobjDiagnostics IsNot Nothing Then
             If CBool(mobjDiagnostics.IsTraceOn) = True Then mobjDiagnostics.AddTraceErr(MethodInfo.GetCurrentMethod, lngErrNumber, strErrDescription, 0, genmTraceLineColor.enmRed)
         End If
-        ' Resume Next carries on with the statement after the one that failed, so the method can
-        ' still reach blnReturn = True after an error.
-        Resume Next
+        ' Resume CleanUp abandons the calculation, so the return value stays False after an
+        ' error.
+        Resume CleanUp
 CleanUp:
         ' Errors inside CleanUp are ignored, so a trace failure cannot jump back into
         ' ErrorHandler.
@@ -361,7 +361,7 @@ ErrorHandler:
         If mobjDiagnostics IsNot Nothing Then
             If CBool(mobjDiagnostics.IsTraceOn) = True Then mobjDiagnostics.AddTraceErr(MethodInfo.GetCurrentMethod, lngErrNumber, strErrDescription, 0, genmTraceLineColor.enmRed)
         End If
-        ' As in the median, execution continues after the failing statement, so blnReturn can
+        ' Execution continues after the failing statement, so blnReturn can
         ' still be set True.
         Resume Next
 CleanUp:
