@@ -81,7 +81,7 @@ Partial Public Class CEngine_Tokens
             GoTo EndFunction
         End If
         ' get the first weekday name in a month: sunday - saturday
-        If Not DayNameInMonth(strDayName, genmDayInMonth.eWeekDay, "") Then
+        If Not DayNameInMonth(strDayName, genmDayInMonth.eWeekDay, strDate) Then
             ' the call to DayNameInMonth() Failed!
             If mobjDiagnostics?.IsTraceOn Then _
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(),
@@ -199,7 +199,7 @@ ErrHandler:
             GoTo EndFunction
         End If
         ' get the first weekend day in a month: sunday - saturday
-        If Not DayNameInMonth(strDayName, genmDayInMonth.eWeekend, "") Then
+        If Not DayNameInMonth(strDayName, genmDayInMonth.eWeekend, strDate) Then
             ' the call to DayNameInMonth() Failed!
             If mobjDiagnostics?.IsTraceOn Then _
                     mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(),
