@@ -293,7 +293,7 @@ Errs:
 		Dim strIsIgnoreBreakpoints As String = String.Empty
 
 		' Any error while reading the run settings is skipped, not raised to the caller.
-		On Error Resume Next
+		On Error GoTo Errs
 		If mobjScriptProject.RunSettings.IgnoreBreakpoints = True Then
 			strIsIgnoreBreakpoints = "True"
 		Else
@@ -301,6 +301,7 @@ Errs:
 		End If
 		blnResult = True
 
+Errs:
 		On Error Resume Next
 		If Not blnResult Then strIsIgnoreBreakpoints = "False"
 		GetSpecialTokenValue_IsIgnoreBreakpoints = strIsIgnoreBreakpoints
