@@ -148,8 +148,8 @@ PROC_ERR:
         Dim blnTrace As Boolean = False
         Dim strValue As String = String.Empty
 
-        On Error Resume Next
-        ' This runs under Resume Next, so a failing lookup does not raise out of this token.
+        On Error GoTo PROC_ERR
+        ' A failing lookup goes to PROC_ERR, so it does not raise out of this token and gives "False".
         If mobjScriptProject.RunSettings.RunState = genmRunState.gintSTATE_RUNNING Then
             strValue = "True"
         Else
@@ -177,7 +177,7 @@ PROC_ERR:
         Dim blnTrace As Boolean = False
         Dim strValue As String = String.Empty
 
-        On Error Resume Next
+        On Error GoTo PROC_ERR
         If mobjSessionSettings.SilentMode Then
             strValue = "True"
         Else
