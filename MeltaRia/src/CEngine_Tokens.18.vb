@@ -56,13 +56,15 @@ Partial Public Class CEngine_Tokens
 		' Flag that the value was generated successfully.
 		blnResult = True
 
+		Dim intErrNum As Integer = Err.Number
+		Dim strErrDesc As String = Err.Description
 		On Error Resume Next
 		If blnResult = False Then
 			strResult = ""
 		End If
 
 		' Detect any sort of problem.
-		If Err.Number <> 0 Then
+		If intErrNum <> 0 Then
 
 			' First check if the Logger is assigned (but not yet ready).
 			If mobjDiagnostics IsNot Nothing Then
@@ -71,7 +73,7 @@ Partial Public Class CEngine_Tokens
 				If mobjDiagnostics.IsTraceOn Then
 
 					' Add the error to the trace stack.
-					mobjDiagnostics.AddTraceErr(MethodInfo.GetCurrentMethod(), Err.Number, Err.Description, 0, genmTraceLineColor.Errors)
+					mobjDiagnostics.AddTraceErr(MethodInfo.GetCurrentMethod(), intErrNum, strErrDesc, 0, genmTraceLineColor.Errors)
 
 				End If
 			End If
@@ -459,7 +461,7 @@ CleanUp:
 
 				' Get the days in the year based on the given date.
 				Dim dteDate01 As Date = CDate(strDate)
-				Dim intYearNumber As Int32 = Year(dteDate01)
+				Dim intYearNumber As Int32 = objCalendar.GetYear(dteDate01)
 				' The count comes from the culture's calendar. Under the Gregorian calendar a leap
 				' year gives 366 and other years 365.
 				strResult = CStr(objCalendar.GetDaysInYear(intYearNumber))
@@ -480,7 +482,7 @@ CleanUp:
 
 				' Get the months in the year based on the given date.
 				Dim dteDate01 As Date = CDate(strDate)
-				Dim intYearNumber As Int32 = Year(dteDate01)
+				Dim intYearNumber As Int32 = objCalendar.GetYear(dteDate01)
 				' A Gregorian year always gives 12. A calendar with leap months, such as the
 				' Hebrew calendar, can give 13.
 				strResult = CStr(objCalendar.GetMonthsInYear(intYearNumber))
@@ -529,10 +531,9 @@ CleanUp:
 				For intCount = 1 To 12
 					' Get the month number first.
 					strTempMonth = CStr(intCount)
-					' The day of strDate is reused for every month. A strDate on the 15th gives
-					' "1/15/ yyyy" through "12/15/ yyyy", always month first and with a space
-					' after the second slash.
-					strTempDate = strTempMonth & "/" & strDateOfMonth & "/ " & strDateYear
+					' The 1st of each month stands for the whole month. It is written in the
+					' current culture's format and calendar, the ones GetMonthInfo reads back.
+					strTempDate = CStr(DateSerial(CInt(strDateYear), intCount, 1))
 
 					' Get the whole of the given month.
 					If GetMonthInfo(strTempDate, strCurrentDate, strCurrentDateOfMonth, intDayOfMonth, strCurrentYear, _
@@ -669,10 +670,10 @@ PROC_ERR:
 			End If
 		End If
 
-		' Resume Next goes back to the statement after the one that failed, so an error inside a
-		' Case does not leave the method. Execution carries on and can still reach GetYearInfo =
-		' True with whatever strResult holds at that point.
-		Resume Next
+		' Resume PROC_EXIT clears the error and leaves the method, so it returns False with an
+		' empty strResult.
+		strResult = ""
+		Resume PROC_EXIT
 
 	End Function
 	''' <summary>
@@ -857,7 +858,7 @@ PROC_ERR:
 			End If
 		End If
 
-		' As in GetYearInfo, Resume Next goes back to the statement after the failure, so a failed
+		' Resume Next goes back to the statement after the failure, so a failed
 		' field read does not end the loop.
 		Resume Next
 
