@@ -521,7 +521,7 @@ ProcedureError:
             ' Each entry is read as the day-of-month Sunday of one full week. For example, entries
             ' 3, 10, 17, 24 followed by 0 make days 3 to 30 give "True", while days 1, 2 and 31
             ' give "False".
-            For intIndex = 1 To aryFullWeeks.Length
+            For intIndex = 1 To aryFullWeeks.Length - 1
                 intLastWeekSunday = aryFullWeeks(intIndex)
                 ' A zero entry marks the end of the filled weeks, so the entries after it are not
                 ' checked.
