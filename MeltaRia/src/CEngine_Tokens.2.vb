@@ -166,11 +166,11 @@ Partial Public Class CEngine_Tokens
 
         Exit Function
 
-' Resume Next continues at the statement after the one that failed, so a bad item or lookup does
-' not stop the search. The result stays False unless a later line sets it.
+' Any error ends the search, and the result is False.
 EarlyExit:
         '**Something is wrong with the token -- skip it
-        Resume Next
+        GetInfoFromToken = False
+        Exit Function
 
     End Function
 
@@ -320,7 +320,7 @@ EarlyExit:
 
         Exit Function
 
-' Errors are traced, then execution resumes after the failing statement. The method always returns
+' Errors are traced, then execution resumes at EarlyExit with nothing made. The method always returns
 ' a string and never raises.
 ErrorHandler:
         ' Err is copied before the trace call so that call cannot change it first.
@@ -331,7 +331,8 @@ ErrorHandler:
         If Not mobjDiagnostics Is Nothing Then
             If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(MethodBase.GetCurrentMethod, lngError, strError)
         End If
-        Resume Next
+        blnMade = False
+        Resume EarlyExit
 
     End Function
 
