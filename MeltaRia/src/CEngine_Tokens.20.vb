@@ -515,7 +515,7 @@ CatchError:
 			End If
 		End If
 		''get the name of the last day of the month.
-		If DayNameInMonth(strLastDayOfTheMonth, genmDayInMonth.LAST_DAY, "") = False Then
+		If DayNameInMonth(strLastDayOfTheMonth, genmDayInMonth.LAST_DAY, strDate) = False Then
 			If Not mobjDiagnostics Is Nothing Then
 				If mobjDiagnostics.IsTraceOn Then
 					mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "The call to DayNameInMonth() to get the last weekday in the month FAILED!")
