@@ -45,7 +45,7 @@ Partial Public Class CEngine_Tokens
             End If
         End If
 
-        If DayNameInMonth(strWeekEndDay, GalvoTra.genmDayInMonth.genmDayInMonthLast, "") = False Then
+        If DayNameInMonth(strWeekEndDay, GalvoTra.genmDayInMonth.genmDayInMonthLast, strDate) = False Then
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "The call to DayNameInMonth() to get the last weekend day in the month FAILED!")
             End If
@@ -166,7 +166,7 @@ PROC_ERR:
                 If Not mobjDiagnostics Is Nothing Then
                     If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "The day field was not provieded the name will be extracted from this date -> [" & strDate & "].")
                 End If
-                strDayName = UCase(WeekdayName(intDayOfMonth, False, FirstDayOfWeek.Sunday))
+                strDayName = UCase(WeekdayName(Weekday(CDate(strDate), FirstDayOfWeek.Sunday), False, FirstDayOfWeek.Sunday))
             Else
                 ' Trimming and upper-casing let a supplied name match the Select regardless of
                 ' case and surrounding spaces.
@@ -608,7 +608,7 @@ PROC_ERR:
                         If fIsValidSpacer = True And intQuoteCount = 0 And fIsString = False Then
                             '// Move onto the next parm
                             intParam = intParam + 1
-                            If intParam > intParamsCount Then
+                            If intParam >= intParamsCount Then
                                 intParam = intParamsCount - 1
                             End If
                             ' The separating comma itself is not stored, and fUseParam marks the
