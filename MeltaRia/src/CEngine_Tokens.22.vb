@@ -112,7 +112,7 @@ Partial Public Class CEngine_Tokens
 
 		Select Case venmPreviousDay
 			Case genmPreviousDay.PreviousWeekDayName, genmPreviousDay.PreviousWeekendDayName, genmPreviousDay.PreviousDayName
-				strResult = WeekdayName(lngWeekday, True)
+				strResult = WeekdayName(lngWeekday, False)
 				If (Not (mobjDiagnostics Is Nothing)) Then
 					If (mobjDiagnostics.IsTraceOn) Then
 						If venmPreviousDay = genmPreviousDay.PreviousWeekDayName Then
@@ -136,7 +136,7 @@ Partial Public Class CEngine_Tokens
 					End If
 				End If
 			Case genmPreviousDay.PreviousWeekDayAbbreviation, genmPreviousDay.PreviousWeekendDayAbbreviation, genmPreviousDay.PreviousDayAbbreviation
-				strResult = WeekdayName(lngWeekday, False)
+				strResult = WeekdayName(lngWeekday, True)
 				If (Not (mobjDiagnostics Is Nothing)) Then
 					If (mobjDiagnostics.IsTraceOn) Then
 						If venmPreviousDay = genmPreviousDay.PreviousWeekDayAbbreviation Then
@@ -273,7 +273,7 @@ ProcError:
 
 		Select Case venmNextDay
 			Case genmNextDay.NextWeekDayName, genmNextDay.NextWeekendDayName, genmNextDay.NextDayName
-				strResult = WeekdayName(lngWeekday, True)
+				strResult = WeekdayName(lngWeekday, False)
 				If (Not (mobjDiagnostics Is Nothing)) Then
 					If (mobjDiagnostics.IsTraceOn) Then
 						If venmNextDay = genmNextDay.NextWeekDayName Then
@@ -296,7 +296,7 @@ ProcError:
 				End If
 
 			Case genmNextDay.NextWeekDayAbbreviation, genmNextDay.NextWeekendDayAbbreviation, genmNextDay.NextDayAbbreviation
-				strResult = WeekdayName(lngWeekday, False)
+				strResult = WeekdayName(lngWeekday, True)
 				If (Not (mobjDiagnostics Is Nothing)) Then
 					If (mobjDiagnostics.IsTraceOn) Then
 						If venmNextDay = genmNextDay.NextWeekDayAbbreviation Then
