@@ -147,7 +147,7 @@ Partial Public Class CEngine_Tokens
             If IsNumeric(strMonthDate) = True Then
                 ' strCurrentMonth drives the Select Case below and is upper-cased there.
                 ' strMonthName is the caller's copy and keeps the letter case MonthName returned.
-                strCurrentMonth = Microsoft.VisualBasic.DateAndTime.MonthName(CInt(strMonthDate), False)
+                strCurrentMonth = CultureInfo.InvariantCulture.DateTimeFormat.GetMonthName(CInt(strMonthDate))
                 strMonthName = Microsoft.VisualBasic.DateAndTime.MonthName(CInt(strMonthDate), False)
             End If
             'EXTRACT THE DAY OF THE MONTH.
@@ -172,7 +172,7 @@ Partial Public Class CEngine_Tokens
             Else
                 'MAKE SURE THE LETTER CASE IS CONSISTENT.
                 strCurrentMonth = UCase(strCurrentMonth)
-                ' Matching is done on the upper-cased name returned by MonthName, not on the month
+                ' Matching is done on the upper-cased invariant month name, not on the month
                 ' number.
                 Select Case strCurrentMonth
                     Case "JANUARY"
@@ -315,7 +315,7 @@ Partial Public Class CEngine_Tokens
                         str0 = "1/31/" & strYear
                         ' iFirstDay is reused from here on and holds the weekday of the last day,
                         ' not the first.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'SUNDAY = 1
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -337,7 +337,7 @@ Partial Public Class CEngine_Tokens
                         str0 = "2/1/" & strYear
                         ' The first of February is rebuilt from strYear like the other months,
                         ' after the month length has already been set.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -361,7 +361,7 @@ Partial Public Class CEngine_Tokens
                                         Exit For
                                     End If
                                 Next j
-                            ' In the Monday-to-Saturday start cases of February the loop bound is
+                            ' In the Monday-to-Friday start cases of February the loop bound is
                             ' 3, so at most three week starts are written there. A Monday start
                             ' puts the first Sunday on the 7th.
                             Case 2
@@ -417,7 +417,7 @@ Partial Public Class CEngine_Tokens
                             Case 7
                                 Dim j, iFac As Integer
                                 iFac = 1
-                                For j = 1 To 3
+                                For j = 1 To 4
                                     aryFullWeeks(j) = 1 + (iFac)
                                     iFac = iFac + 7
                                     If (iFac + 7) > CInt(strDaysInTheMonth) Then
@@ -430,7 +430,7 @@ Partial Public Class CEngine_Tokens
                         str0 = "2/" & strDaysInTheMonth & "/" & strYear
                         ' The day part of this date is strDaysInTheMonth, so the last day is the
                         ' 28th or the 29th depending on the year.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'SUNDAY = 1.
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -441,7 +441,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE FIRST DAY OF THE MONTH.
                         Dim d0 As Date, str0 As String
                         str0 = "3/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         Dim iFirstDay As Integer
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
@@ -535,7 +535,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "3/31/" & strYear
                         ' iFirstDay now holds the weekday of the 31st.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -546,7 +546,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "4/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -638,7 +638,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "4/30/" & strYear
                         ' iFirstDay now holds the weekday of the 30th.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -649,7 +649,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "5/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -741,7 +741,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "5/31/" & strYear
                         ' iFirstDay now holds the weekday of the 31st.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -752,7 +752,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "6/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -844,7 +844,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "6/30/" & strYear
                         ' iFirstDay now holds the weekday of the 30th.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -855,7 +855,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "7/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -947,7 +947,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "7/31/" & strYear
                         ' iFirstDay now holds the weekday of the 31st.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -958,7 +958,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "8/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -1050,7 +1050,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "8/31/" & strYear
                         ' iFirstDay now holds the weekday of the 31st.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -1061,7 +1061,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "9/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -1153,7 +1153,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "9/30/" & strYear
                         ' iFirstDay now holds the weekday of the 30th.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1.
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -1164,7 +1164,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "10/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -1256,7 +1256,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "10/31/" & strYear
                         ' iFirstDay now holds the weekday of the 31st.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1.
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -1267,7 +1267,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "11/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -1359,7 +1359,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "11/30/" & strYear
                         ' iFirstDay now holds the weekday of the 30th.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1.
                         strLastDayOfMonth = CStr(iFirstDay)
@@ -1370,7 +1370,7 @@ Partial Public Class CEngine_Tokens
                         Dim d0 As Date, str0 As String
                         Dim iFirstDay As Integer
                         str0 = "12/1/" & strYear
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1
                         strFirstDayOfMonth = CStr(iFirstDay)
@@ -1462,7 +1462,7 @@ Partial Public Class CEngine_Tokens
                         'CALCULATE AND EXTRACT THE LAST DAY OF THE MONTH.
                         str0 = "12/31/" & strYear
                         ' iFirstDay now holds the weekday of the 31st.
-                        d0 = CDate(str0)
+                        d0 = Date.Parse(str0, CultureInfo.InvariantCulture)
                         iFirstDay = Microsoft.VisualBasic.DateAndTime.Weekday(d0, Microsoft.VisualBasic.FirstDayOfWeek.Sunday)
                         'Sunday = 1.
                         strLastDayOfMonth = CStr(iFirstDay)
