@@ -1867,7 +1867,7 @@ Partial Public Class CEngine_Tokens
 
             '- String Value
             Case GalvoTra.genmSpecialItems.FTSI_COMMONAPPDATAPATH
-                strValue = mobjFTWin32.GetSpecialFolderPath_DotNet(GalvoTra.genmSpecialFolderPath.genmSpecialFolderPath_ProgramFilesCommon)
+                strValue = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData)
                 If (Len(strValue) > 0) Then
                     If (VB.Right(strValue, 1) <> "\") Then
                         strValue = strValue & "\"
@@ -1877,7 +1877,7 @@ Partial Public Class CEngine_Tokens
 
             '- String Value
             Case GalvoTra.genmSpecialItems.FTSI_COMMONDESKTOPPATH
-                strValue = mobjFTWin32.GetSpecialFolderPath_DotNet(GalvoTra.genmSpecialFolderPath.genmSpecialFolderPath_ProgramFilesCommonX86)
+                strValue = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonDesktopDirectory)
                 If (Len(strValue) > 0) Then
                     If (VB.Right(strValue, 1) <> "\") Then
                         strValue = strValue & "\"
