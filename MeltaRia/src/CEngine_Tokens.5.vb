@@ -356,6 +356,7 @@ Err_Renamed:
         strToken = GetStringToken(strTokens)
         Do While strToken <> ""
             strrepeat = ""
+            intrepeat = 0
             If Left(strToken, 2) = "[@" Then
                 If Right(strToken, 2) = ")]" Then
                     'Search from the right for the open parenthesis to extract the repeat number
@@ -446,6 +447,7 @@ Err_Renamed:
         strToken = GetStringToken(strTokens)
         Do While strToken <> ""
             strrepeat = ""
+            intrepeat = 0
             If Left(strToken, 2) = "[^" Then
                 If Right(strToken, 2) = ")]" Then
                     'Search from the right for the open parenthesis to extract the repeat number
@@ -576,8 +578,8 @@ Err_Renamed:
 
     ''' <summary>
     ''' Rebuilds "(p1,p2,...)" from the parameter array. Entries are trimmed and converted in place,
-    ''' so the caller's array changes as well. The method returns False only when a numeric
-    ''' parameter is not numeric, and the text is still built in that case.
+    ''' so the caller's array changes as well. The method returns False when a numeric
+    ''' parameter is not numeric, in which case the text is still built, or when an error occurs.
     ''' </summary>
     Public Function ReconstructFormulaFromFunctParams(ByRef aryFunctionParams() As String,
                                                       ByRef objFunctionDefinition As CFunctionDef,
@@ -643,7 +645,7 @@ Err_Renamed:
                     ' A Nothing entry adds a placeholder comma only before the last parameter with
                     ' a value, so empty trailing entries add no commas. Example: {"a", Nothing,
                     ' "c"} with lngLastParam 2 gives "a,,c".
-                    If i < lngLastParam Then
+                    If i > 0 And i < lngLastParam Then
                         strReformed = strReformed & ","
                     End If
                 End If
@@ -673,7 +675,8 @@ Err_Renamed:
                                         lngErrNbr, strErrDesc, 0, genmTraceLineColor.gintCOLOR_RED)
         End If
         ' The method ends here after an error. strResult keeps the value the caller passed in, and
-        ' the return value stays as already set.
+        ' the return value is False.
+        ReconstructFormulaFromFunctParams = False
         Resume Exit_Function
 
     End Function
@@ -712,7 +715,7 @@ Err_Renamed:
         'Replace all braces with square brackets.
 
         'Trim function.
-        s = Trim(s)
+        strFunction = Trim(strFunction)
 
         'Find and replace occurrences of open and close brace that do not
         'occur between double quotes.
@@ -959,9 +962,9 @@ Err_Renamed:
             mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, lngErrNbr,
                                         strErrDesc, 0, genmTraceLineColor.gintCOLOR_RED)
         End If
-        ' Errors are traced and execution resumes at the next statement, so the result reflects
-        ' only the checks that completed.
-        Resume Next
+        ' Errors are traced and the method ends, so the result reflects only the checks that
+        ' completed.
+        Resume Exit_Function
 
     End Function
 
