@@ -166,9 +166,11 @@ errHandler:
                 mobjDiagnostics.AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod, errNumber, errDescription, 0, genmTraceLineColor.Red)
             End If
         End If
-        ' Execution continues at the statement after the one that failed, so the return value is
-        ' whatever was last assigned. The error is only visible when tracing is on.
-        Resume Next
+        ' Execution continues at the cleanup and the function reports failure with an empty
+        ' result. The error is only visible when tracing is on.
+        EvaluateAllFunctions = False
+        strResult = ""
+        Resume Exit_Function
 
     End Function
 
