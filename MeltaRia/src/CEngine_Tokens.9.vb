@@ -1284,7 +1284,7 @@ Partial Public Class CEngine_Tokens
 		
 CleanUp: 
 		' Errors are ignored from here on so that a failure while tracing or converting back
-		' cannot jump into ErrorHandler and resume inside the Select.
+		' cannot jump into ErrorHandler and run CleanUp a second time.
 		On Error Resume Next
 		If Not (mobjDiagnostics Is Nothing) Then
 			If mobjDiagnostics.IsTraceOn Then
@@ -1311,9 +1311,8 @@ ErrorHandler:
 			End If
 		End If
 		
-		' A failed statement is traced and then skipped. Execution goes on at the statement after
-		' it, so a bad CBool, CDate or CInt does not end the call. The case can still reach the
-		' True return below with strResult partly built or unchanged.
-		Resume Next
+		' A failed statement is traced and the call then goes to CleanUp. A bad CBool, CDate or
+		' CInt therefore ends the call, and the return value stays False.
+		Resume CleanUp
 	End Function
 End Class
