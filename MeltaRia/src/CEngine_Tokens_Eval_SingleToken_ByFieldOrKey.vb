@@ -359,7 +359,7 @@ ErrorHandler:
         ' Street". The suffix must end the text, be followed by a space, or be followed by
         ' exactly one last character such as a trailing comma. The two-letter test uses the
         ' upper-cased copy, so st, nd, rd or th in any casing match.
-        For intIndex = 2 To strProper.Length - 2
+        For intIndex = 1 To strProper.Length - 2
             Select Case strProper.ToUpper.Substring(intIndex, 2)
                 Case "ST", "ND", "RD", "TH"
                     If IsNumeric(strProper.Substring(intIndex - 1, 1)) Then
