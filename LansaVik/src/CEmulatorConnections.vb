@@ -762,6 +762,8 @@ Exit_LetterIsAvailable:
             ' nothing.
             If .Letter = strNewLetter And .EmulatorType = venmEmulatorType And .HostType = venmHostType And .ShortName = strShortName And .Note = strNote Then
                 'Do Nothing
+            ElseIf MyBase.ItemExists(strNewLetter) AndAlso EmulatorConnection(strNewLetter) IsNot objEmulatorConnection Then
+                'Do Nothing
             Else
                 With objEmulatorConnection
                     .Letter = strNewLetter
