@@ -258,7 +258,7 @@ ErrorHandler:
       If Not Execute_TandemMnemonicKey(GalvoTra.genmClearInputInhibitSettings.WaitForUnlockState, _
                                        CStr(131), _
                                        False, 0, 0, strReturnErr) Then
-
+        GoTo ExitRoutine
 
       End If
 
@@ -383,6 +383,7 @@ ErrorHandler:
       If Not Execute_AsciiGoldKey(GalvoTra.genmClearInputInhibitSettings.WaitForUnlockState, 13, False, 0, 0, strReturnErr) Then
         If (Not mobjDiagnostics Is Nothing) AndAlso mobjDiagnostics.IsTraceOn Then _
           mobjDiagnostics.AddTraceItem(MethodInfo.GetCurrentMethod(), "The call to Execute_AsciiGoldKey failed to Enter with err [" & strReturnErr & "].", 1, , , GalvoTra.genmTraceLineColor.Hllapi, True)
+        GoTo ExitRoutine
       End If
     Else
       Dim strEnterHllapiKey As String
@@ -692,7 +693,7 @@ ErrorHandler:
     If venmSearchDirection = GalvoTra.genmSearchScreenSearchDirection.Forward Then
       '------ SEARCHING FORWARD ------
       If venmStartAt = GalvoTra.genmSearchScreenStartFrom.Home Then
-        intStartPos = 1
+        intStartPos = 0
       Else
         intStartPos = intCurPos
       End If
@@ -705,7 +706,7 @@ ErrorHandler:
       Else
         intStartPos = intCurPos - 2
       End If
-      intEndPos = 1
+      intEndPos = 0
       intStep = -1
     End If
 
