@@ -171,7 +171,7 @@ ErrorHandler:
             ' the rest is not numeric, nothing is sent and no error text is set.
             If IsNumeric(strAscii) Then
                 Dim intAscii As Integer = CInt(strAscii)
-                ' A failure here is only traced. It does not end the method early.
+                ' A failure here is traced and ends the method early.
                 If Execute_AsciiGoldKey(genmClearInputInhibitSettings.genmClrInputInh3270, intAscii, False, 0, 0, strReturnErr) = False Then
                     'Problem encountered
                     'Check for debugging item
@@ -179,14 +179,25 @@ ErrorHandler:
                         AndAlso (mobjDiagnostics.IsTraceOn = True) Then
                         mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "The call to Execute_AsciiGoldKey failed to Enter with err [" & strReturnErr & "].", 1, 0, False, genmTraceLineColor.genmTraceLineColorBlue, True, False)
                     End If
+                    GoTo EndOfFunction
                 End If
 
+            Else
+                GoTo EndOfFunction
             End If
         Else
             ' Any mnemonic without "ASCII" must be a numeric key code string. It is sent as
             ' Chr(255) followed by the character for that code, so "27" becomes Chr(255) &
-            ' Chr(27). A non-numeric string raises an error in CInt.
-            strMnemonic = Chr(255) & Chr(CInt(strMnemonic))
+            ' Chr(27). A non-numeric string is not sent. An empty one, as the Clear Field of a
+            ' session without the Tandem set gives, has nothing to send and counts as sent.
+            If strMnemonic = "" Then
+                'Nothing to send
+            ElseIf Not IsNumeric(strMnemonic) Then
+                strReturnErr = "Unable to send the key to the emulator session."
+                GoTo EndOfFunction
+            Else
+                strMnemonic = Chr(255) & Chr(CInt(strMnemonic))
+            End If
             If Not FUNCT_SendKey_3(strMnemonic) Then
                 'Failed to send data to the host
                 strReturnErr = "Unable to send the key to the emulator session."
