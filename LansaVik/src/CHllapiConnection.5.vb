@@ -685,6 +685,7 @@ ROUTINE_ERROR:
             intLocalLeft = objByteArray(I + 1)
             intLocalLeft = intLocalLeft * 256
             intLocalLeft = intLocalLeft + objByteArray(I)
+            If intLocalLeft > 32767 Then intLocalLeft = intLocalLeft - 65536
 
             I = I + 4
 
@@ -694,18 +695,21 @@ ROUTINE_ERROR:
             intLocalHeight = objByteArray(I + 1)
             intLocalHeight = intLocalHeight * 256
             intLocalHeight = intLocalHeight + objByteArray(I)
+            If intLocalHeight > 32767 Then intLocalHeight = intLocalHeight - 65536
 
             I = I + 4
 
             intLocalWidth = objByteArray(I + 1)
             intLocalWidth = intLocalWidth * 256
             intLocalWidth = intLocalWidth + objByteArray(I)
+            If intLocalWidth > 32767 Then intLocalWidth = intLocalWidth - 65536
 
             I = I + 4
 
             intLocalTop = objByteArray(I + 1)
             intLocalTop = intLocalTop * 256
             intLocalTop = intLocalTop + objByteArray(I)
+            If intLocalTop > 32767 Then intLocalTop = intLocalTop - 65536
 
             If mobjDiagnostics IsNot Nothing Then
                 If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(MethodInfo.GetCurrentMethod, _
