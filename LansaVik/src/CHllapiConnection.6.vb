@@ -366,12 +366,12 @@ PROC_ERR:
         End If
 
         'Set the length of the buffer
-        glngBufferLen = CUInt(strData.Length)
+        glngBufferLen = CUInt(Encoding.Default.GetByteCount(strData))
         'Create the buffer
         bytBuffer = Encoding.Default.GetBytes(strData)
 
         ' The buffer holds the Encoding.Default bytes of strData, and glngBufferLen is the
-        ' character count of strData.
+        ' byte count of that buffer.
         If FTHLLAPI(3, bytBuffer, glngBufferLen, venmReturnCode, intFunctionReturn) = False Then
             GoTo PROC_EXIT
         End If
