@@ -942,7 +942,7 @@ L_ERROR:
                 'so *move* the object by 1 pixel to try to force a
                 'break from the first candidate to the second
                 'Attempt to move the window object to a new position
-                MoveWindow(CType(hwndTarget, Int32), rectEmulatorScreen.Left + 1, rectEmulatorScreen.Top, _
+                MoveWindow(CType(If(hwndEmulatorTopWindow <> System.IntPtr.Zero, hwndEmulatorTopWindow, hwndTarget), Int32), rectEmulatorScreen.Left + 1, rectEmulatorScreen.Top, _
                            (rectEmulatorScreen.Right - rectEmulatorScreen.Left), (rectEmulatorScreen.Bottom - rectEmulatorScreen.Top), -1)
 
                 If Not mobjDiagnostics Is Nothing Then
