@@ -330,6 +330,7 @@ vbErrorTrap:
         ' Clearing first makes repeated calls replace the list instead of appending a second copy
         ' of every key. It also discards a Tandem set left by SetUpTandemHllapiCtrlKeyDefs.
         Clear()
+        mvenmEmulatorType = venmEmulatorType
 
         ' Any-emulator requests are mapped to Unknown. Because Unknown is listed in every block
         ' below, asking for any type yields the full list rather than an empty one.
@@ -522,7 +523,7 @@ vbErrorTrap:
         Select Case venmEmulatorType
             Case genmEmulatorType.genmEmulatorTypeUnknown, genmEmulatorType.genmEmulatorTypeIBM5250, genmEmulatorType.genmEmulatorTypeUNISYS, genmEmulatorType.genmEmulatorTypeIBM3270, _
             genmEmulatorType.genmEmulatorTypeIBM3270PRG, genmEmulatorType.genmEmulatorTypeUNISYSCHARDATA, genmEmulatorType.genmEmulatorTypeUNISYSFIELDATA, genmEmulatorType.genmEmulatorTypeWANG7228, genmEmulatorType.genmEmulatorTypeUNISYSA26CF, _
-            genmEmulatorType.genmEmulatorTypeDG, genmEmulatorType.genmEmulatorTypeUNISYSA12F, genmEmulatorType.genmEmulatorTypeUNKNOWNA12F
+            genmEmulatorType.genmEmulatorTypeDG, genmEmulatorType.genmEmulatorTypeUNISYSA12F, genmEmulatorType.genmEmulatorTypeDECVT, genmEmulatorType.genmEmulatorTypeUNKNOWNA12F
                 Call AddHllapiCtrlKeyDef(genmCtrlKeyType.genmHllapiCtrlKeyTypeEraseInput, "Erase Input", "Erase all input fields on the screen.", "@A@F")
         End Select
         Select Case venmEmulatorType
@@ -957,6 +958,7 @@ vbErrorHandler:
         ' Clearing first replaces any main set built by SetupHllapiCtrlKeyDefs, so main-set
         ' lookups find nothing useful after this call.
         Clear()
+        mvenmEmulatorType = venmEmulatorType
 
         ' Same mapping as the main setup: Any becomes Unknown, so it yields the full Tandem
         ' superset of 169 Add calls. Only Unknown, WANGPT and CONTRAVES appear in the case lists
