@@ -312,7 +312,9 @@ ErrorHandler:
                         mblnWorkerEnteredWaitState = True
                         ' Wait has no timeout, so the worker sleeps until AddWindowHandle pulses
                         ' the lock object. When Wait returns, the lock has been reacquired.
-                        If Monitor.Wait(mobjLockObject) Then
+                        ' The queue is checked again after the flag is set, so an item added
+                        ' before the flag was visible is not left waiting for a pulse.
+                        If mobjNewWindows.Count = 0 AndAlso Monitor.Wait(mobjLockObject) Then
                             mblnWorkerEnteredWaitState = False
                             If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn AndAlso mobjDiagnostics.LogEmulatorDetection Then
                                 mobjDiagnostics.AddTraceDivider("+>", 2, 50, genmTraceLineColor.DefaultColor)
