@@ -52,7 +52,7 @@ Public Module modDebugging
         Dim eBaseProcedureName As String = ""
 
         With strMen
-            BaseClassName = .ToString
+            BaseClassName = objCurrentMethod.DeclaringType.Name
             ' Enum.Parse is case-sensitive and throws ArgumentException when the method name is
             ' not a BaseProcedureName member. A Nothing method also throws, so callers must pass a
             ' method named in that enum.
