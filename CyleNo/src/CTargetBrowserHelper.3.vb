@@ -150,7 +150,9 @@ As mshtml.HTMLDocument
     ' The frames collection is zero-based; if no frame matches, the result stays Nothing.
     For intCounter = 0 To objFrameParentDoc.frames.length - 1
       ' frameElement is the FRAME or IFRAME element that hosts this frame's window.
+      objCurFrameElem = Nothing
       objCurFrameElem = CType(objFrameParentDoc.frames.item(intCounter), IHTMLWindow4).frameElement
+      If objCurFrameElem Is Nothing Then Continue For
       If objCurFrameElem Is objFrameElem Then
         objResultFrameDoc = CType(objFrameParentDoc.frames.item(intCounter), IHTMLWindow2).document
         Exit For
