@@ -454,7 +454,7 @@ ErrorHandler:
                 Else
 
                     ' Assign to strPropertyValue
-                    strPropertyValue = GetElemAttribute(objHTMLElem, genmElemAttribute.innerHTML)
+                    strPropertyValue = GetElemAttribute(objHTMLElem, genmElemAttribute.value_)
 
                 End If
 
@@ -499,8 +499,8 @@ ErrorHandler:
 
         Select Case enmHtmlElemType
 
-            ' Only these four types return True; every other type returns False.
-            Case genmHtmlElemType.TextBox_Password, genmHtmlElemType.TextBox_Email, genmHtmlElemType.TextBox_Number, genmHtmlElemType.TextBox_Search
+            ' Only these six types return True; every other type returns False.
+            Case genmHtmlElemType.TextBox_SingleLine, genmHtmlElemType.TextBox_MultiLine, genmHtmlElemType.TextBox_Password, genmHtmlElemType.TextBox_Email, genmHtmlElemType.TextBox_Number, genmHtmlElemType.TextBox_Search
 
                 IsElemTextbox = True
 
