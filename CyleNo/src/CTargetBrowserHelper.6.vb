@@ -46,9 +46,9 @@ MyTestExit:
 
         End If
 
-        ' Execution resumes after the failing statement, so a failed tagName read leaves the
+        ' Execution leaves the function here, so a failed tagName read leaves the
         ' result False and the function still returns normally.
-        Resume Next
+        Exit Function
 
     End Function
 
