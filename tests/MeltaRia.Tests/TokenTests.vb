@@ -82,4 +82,44 @@ Public Class TokenTests
         Assert.True(mobjRunSettings.Error_Action.ErrorOccurred)
     End Sub
 
+    <Theory>
+    <InlineData("[*IS_RUNNING]")>
+    <InlineData("[*IS_IGNORE_BREAKPOINTS]")>
+    Public Sub RunStateTokensGiveFalseWithoutAScriptProject(strToken As String)
+        Assert.Equal("False", mobjTokens.TranslateEntireString(strToken))
+    End Sub
+
+    <Fact>
+    Public Sub MedianOfNoNumbersFails()
+        Dim strResult As String = ""
+        Assert.False(mobjTokens.EvaluateFormula("[?Median(a, b)]", strResult))
+        Assert.Equal("", strResult)
+    End Sub
+
+    <Fact>
+    Public Sub KeyTokenWithABadRepeatCountIsKeptOnce()
+        Assert.Equal("[@E][@E][@E][@F(x)]", mobjTokens.ExpandRepeatedEmulatorKeyTokens("[@E(3)][@F(x)]"))
+        Assert.Equal("[^E][^E][^E][^F(x)]", mobjTokens.ExpandRepeatedVirtualKeyTokens("[^E(3)][^F(x)]"))
+    End Sub
+
+    <Theory>
+    <InlineData("en-US", "2/15/2020", "7", "7", "29", 2, 9, 16, 23)>
+    <InlineData("en-GB", "15/03/2026", "1", "3", "31", 1, 8, 15, 22)>
+    <InlineData("de-DE", "15.03.2026", "1", "3", "31", 1, 8, 15, 22)>
+    Public Sub MonthInfoIsRightInEachCulture(strCulture As String, strDate As String, strFirst As String, strLast As String, strDays As String, intWeek1 As Integer, intWeek2 As Integer, intWeek3 As Integer, intWeek4 As Integer)
+        Dim objOldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(strCulture)
+        Try
+            Dim strMonth As String = "", strName As String = "", strYear As String = ""
+            Dim strFirstDay As String = "", strLastDay As String = "", strDaysInMonth As String = ""
+            Dim intDay, intWeekday As Integer
+            Dim aryFullWeeks(4) As Integer
+            Assert.True(mobjTokens.GetMonthInfo(strDate, strMonth, strName, intDay, strYear, aryFullWeeks, intWeekday, strFirstDay, strLastDay, strDaysInMonth))
+            Assert.Equal({strFirst, strLast, strDays}, {strFirstDay, strLastDay, strDaysInMonth})
+            Assert.Equal({0, intWeek1, intWeek2, intWeek3, intWeek4}, aryFullWeeks)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objOldCulture
+        End Try
+    End Sub
+
 End Class
