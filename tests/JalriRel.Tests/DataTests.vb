@@ -76,6 +76,41 @@ Public Class DataTests
         Assert.Equal("n/a", strValue)
     End Sub
 
+    <Fact>
+    Public Sub LookupList_WithAnEmptyCell_IsLookedUpAndCopied()
+        ' The first row's code was never filled.
+        Dim objList As CLookupList = MakeList()
+        objList.InitializeRecordset(2, 3)
+        objList.StoreValue(1, 2, "Oslo")
+        objList.StoreValue(2, 1, "AMS")
+        objList.StoreValue(2, 2, "Amsterdam")
+        objList.StoreValue(3, 1, "BER")
+        objList.StoreValue(3, 2, "Berlin")
+        Dim strValue As String = ""
+
+        Assert.True(objList.GetLookupValue("BER", "Code", "City", strValue))
+        Assert.Equal("Berlin", strValue)
+
+        Dim objCopy As New CLookupList
+        Assert.True(objCopy.CopyFromLookupList(objList))
+        objCopy.GetLookupValueRowColumn(3, 2, strValue)
+        Assert.Equal("Berlin", strValue)
+    End Sub
+
+    <Fact>
+    Public Sub LookupLists_RenamedList_KeepsItsEntries()
+        Dim objLists As New CLookupLists
+        objLists.Dirty = New CDirty
+        Dim objList As CLookupList = MakeList()
+        objList.Name = "Cities"
+        Assert.True(objLists.AddLookupListByObject(objList))
+
+        objLists.UpdateLookupList("Cities", "Towns", "Where we go")
+        Assert.False(objLists.LookupListExists("Cities"))
+        Assert.Equal(3, objLists.LookupList("Towns").RowCount)
+        Assert.Equal("Where we go", objLists.LookupList("Towns").Description)
+    End Sub
+
     Private Function MakeDataSource() As String
         Dim strPath As String = Path.Combine(mstrFolder, "people.mdb")
         Dim objHelper As New CGeneric_AccessDatabase
@@ -120,6 +155,43 @@ Public Class DataTests
 
         objEngine.CloseDatabase()
         Assert.False(objEngine.IsOpen)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseEngine_FindsTheFields_WhenTheFilterMatchesNoRecord()
+        Dim objEngine As New CEngine_Database
+        objEngine.SessionSettings = New CSessionSettings With {.DemoMode = True}
+        objEngine.GetDatabase(MakeDataSource() & "!People", genmDataSourceType.gintACCESS_2000)
+        objEngine.Filter = "SELECT * FROM People WHERE Age > 100"
+        Assert.Equal(0, objEngine.FilteredRecordCount)
+        Assert.True(objEngine.FieldExists("Name"))
+        Assert.False(objEngine.FieldExists("Missing"))
+        objEngine.CloseDatabase()
+    End Sub
+
+    <Fact>
+    Public Sub AccessDatabase_UpdatesADoubleField_UnderACommaCulture()
+        Dim strPath As String = Path.Combine(mstrFolder, "prices.mdb")
+        Dim objHelper As New CGeneric_AccessDatabase
+        Dim objDb As DAO.Database = objHelper.OpenAccessDatabase(strPath, True)
+        objHelper.CreateField(objHelper.CreateTable(objDb, "Prices", "ID"), "Price", DAO.DataTypeEnum.dbDouble)
+        Dim objRs As DAO.Recordset = objDb.OpenRecordset("Prices", DAO.RecordsetTypeEnum.dbOpenTable)
+        objRs.AddNew()
+        objRs.Fields("Price").Value = 1.0
+        objRs.Update()
+        Dim intID As Integer = CInt(objDb.OpenRecordset("SELECT ID FROM Prices").Fields("ID").Value)
+        objRs.Close()
+
+        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Dim objPrice As Object = 2.5
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Assert.Equal(0, objHelper.UpdateFieldValue("Prices", "ID", intID, "Price", objPrice, objDb))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
+        Assert.Equal(2.5, CDbl(objDb.OpenRecordset("SELECT Price FROM Prices").Fields("Price").Value))
+        objDb.Close()
     End Sub
 
     <Fact>
