@@ -27,6 +27,10 @@ Public Class UnlockWorkstationTests
             ' The provider's answer: -2 asks for a reboot; text it cannot read is no answer.
             objKey.SetValue("UnlockResponse", objEncryption.Encrypt("<token>-2</token>"))
             Assert.Equal(genmResponseCodes.rcRequiresReboot, objUnlock.ReadResponseString())
+        End Using
+        ' ReadResponseString closes its own handle to the key, and under Mono that ends every
+        ' other handle to the same key too, so it is opened again.
+        Using objKey As RegistryKey = Registry.LocalMachine.OpenSubKey(strKEY, True)
             objKey.SetValue("UnlockResponse", "not encrypted")
             Assert.Equal(genmResponseCodes.rcBlank, objUnlock.ReadResponseString())
         End Using
