@@ -38,4 +38,17 @@ Public Class UnlockWorkstationTests
         Assert.True(objUnlock.ClearUnlockValues())
     End Sub
 
+    <Fact>
+    Public Sub UnlockToken_WithNoPassword_MarksThePasswordEmpty()
+        Dim objUnlock As New CUnlockWorkstation
+        Assert.True(objUnlock.UnlockWorkstation("CORP", "bob", Nothing, 0, 30000))
+
+        Using objKey As RegistryKey = Registry.LocalMachine.OpenSubKey(strKEY, False)
+            Dim strToken As String = New FTEncryption.CEncryption().Decrypt(CStr(objKey.GetValue("UnlockToken")))
+            Assert.EndsWith("|@30000|@CORP|@bob|!|@</token>", strToken)
+        End Using
+
+        Assert.True(objUnlock.ClearUnlockValues())
+    End Sub
+
 End Class
