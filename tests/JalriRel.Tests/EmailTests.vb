@@ -43,6 +43,23 @@ Public Class EmailTests
     End Sub
 
     <Fact>
+    Public Sub AttachedFile_IsReleased_OnceTheEmailIsSent()
+        Dim strAttachment As String = Path.Combine(mstrFolder, "log.txt")
+        File.WriteAllText(strAttachment, "first run")
+
+        Dim objMessage As New CEmailMessage
+        Dim strErr As String = ""
+        Assert.True(objMessage.InitializeEmail(mobjServer.Host, "", "", mobjServer.Port, False, "bot@example.test", "Bot", "", "ops@example.test", "", "", genmEmailActionPriority.ParEmailActionPriorityNormal, "Log", "See attached.", genmEmailActionFormat.genmEmailActionFormat_Text, strErr), strErr)
+        Assert.True(objMessage.AttachFile(strAttachment, strErr), strErr)
+        Assert.True(objMessage.SendEmail(strErr), strErr)
+
+        ' The next run writes the same file again.
+        File.WriteAllText(strAttachment, "second run")
+        Assert.Equal("second run", File.ReadAllText(strAttachment))
+        GC.KeepAlive(objMessage)
+    End Sub
+
+    <Fact>
     Public Sub Email_ToAnAddressThatIsNotOne_FailsWithAMessage()
         Dim objEmail As New CEmail
         Dim strErr As String = ""
