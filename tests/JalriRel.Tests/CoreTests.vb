@@ -84,6 +84,24 @@ Public Class CoreTests
         Assert.Contains(HistoryRows("Username: bob"), Function(r) r.Item1 = 4001)
     End Sub
 
+    <Fact>
+    Public Sub DirectoryLogin_ThatTheDirectoryDoesNotConfirm_IsRefused()
+        Assert.True(mobjFx.Core.AppSecurity.AddUser(genmProfileType.App_User_AD, "dave", "unused", genmUserAccessLevel.User, False, False, False, False, False))
+
+        Dim blnResult As Boolean
+        Using objDriver As New DialogDriver(Of frmLogin)(
+                Sub(f)
+                    DialogDriver(Of frmLogin).SetText(f, "txtDomain", "127.0.0.1")
+                    DialogDriver(Of frmLogin).SetText(f, "txtUsername", "dave")
+                    DialogDriver(Of frmLogin).SetText(f, "txtPassword", "guess")
+                    DialogDriver(Of frmLogin).Click(f, "btnOK")
+                End Sub,
+                Sub(f) DialogDriver(Of frmLogin).Click(f, "btnCancel"))
+            blnResult = mobjFx.Core.AppSecurity.ShowLoginForm(mobjFx.ConfigPath, 0, Nothing, True)
+        End Using
+        Assert.False(blnResult)
+    End Sub
+
     Private Function Login(strUser As String, strPassword As String, lstCaptions As List(Of String), Optional ByRef intProfileID As Integer = 0) As Boolean
         Dim blnResult As Boolean
         Using objDriver As New DialogDriver(Of frmLogin)(
