@@ -108,6 +108,52 @@ Public Class ExtenderTests
     End Sub
 
     <Fact>
+    Public Sub OlderPrefsFileIsMovedWholeDespiteABlankLine()
+        Dim strOld As String = New FTWin32.CWin32Helper().GetWritableOutputPath().Replace("\"c, "/"c) & "/FoxtrotXPrefs.txt"
+        Using objPrefs As New SavedPrefs("")
+            File.Delete(PrefsFilePath())
+            File.WriteAllText(strOld, "StartWithWindows: 0" & vbCrLf & vbCrLf & "ScriptProjectPath: " & mstrProject & vbCrLf)
+            Try
+                Dim objUser As New CUser
+                Call New FoxtrotExtender.CHelper().ReadFoxtrotExtenderPrefs(objUser)
+                Assert.Contains("ScriptProjectPath: " & mstrProject, File.ReadAllText(PrefsFilePath()))
+            Finally
+                File.Delete(strOld)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewWindowQueueGoesOnAfterAnErrorInHandlingAWindow()
+        Dim strProject As String = Path.Combine(mstrFolder, "Register.fsp")
+        WriteProject(strProject, "FtxQueueApp", "/bin/true", "http://localhost/")
+        Dim objProject As CScriptProject = NewProject()
+        Assert.True(objProject.ReadScriptProject(strProject, False))
+        'In this process the windows' program reads as the test runner
+        objProject.IntegrationPackage.PackageButtons.ItemByIndex(1).TargetAppInfo.ExtProp.SetValue("EXEPATH", Environment.GetCommandLineArgs()(0))
+        Dim hwndFirst As IntPtr = OpenAppWindow("FtxQueueApp", "first")
+        Dim hwndSecond As IntPtr = OpenAppWindow("FtxQueueApp", "second")
+        Try
+            Dim colSeen As New System.Collections.Concurrent.ConcurrentQueue(Of IntPtr)
+            Dim objQueue As New FoxtrotExtender.CNewWindowQueueThread(Nothing, objProject)
+            AddHandler objQueue.DetectedNewWindow,
+                Sub(hwnd As IntPtr, ByRef objPkgBtn As CPackage_Button)
+                    colSeen.Enqueue(hwnd)
+                    If hwnd = hwndFirst Then Throw New InvalidOperationException("the handler failed")
+                End Sub
+            objQueue.AddWindowHandle(hwndFirst)
+            Assert.True(WaitFor(Function() colSeen.Contains(hwndFirst), 20000), "the first window was not handled")
+            objQueue.AddWindowHandle(hwndSecond)
+            Assert.True(WaitFor(Function() colSeen.Contains(hwndSecond), 20000), "the queue stopped after the error")
+            objQueue.ProcessWindowHandles = False
+        Finally
+            CloseAppWindow(hwndFirst)
+            CloseAppWindow(hwndSecond)
+            objProject.CloseScriptProject()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OnlyNumberedTemporaryCopiesAreDeleted()
         For Each strName As String In {"Orders_ESITEMP_2.fsp", "Orders_ESITEMP_b.fsp", "Orders_ESITEMP_3.txt"}
             File.WriteAllText(Path.Combine(mstrFolder, strName), "")
