@@ -154,6 +154,28 @@ Public Class ExtenderTests
     End Sub
 
     <Fact>
+    Public Sub PanelMenuItemInASubmenuRunsItsAction()
+        Dim strOut As String = Path.Combine(mstrFolder, "app.txt")
+        Dim objAction As New CPackage_Action With {.PackageActionType = genmPackageActionTypes.PackageActType_RunApp, .Order = 1}
+        objAction.ExtProp.CreateProperty("EXEPATH", genmPropertyDataType.Str, genmPropertyType.genmPropTypeExternal)
+        objAction.ExtProp.SetValue("EXEPATH", NewRecorderScript(Path.Combine(mstrFolder, "app.sh"), strOut))
+        Dim objItem As New CPackage_MenuItem With {.ItemText = "Print", .ItemOrder = 2, .MenuItemType = genmPackageMenuItemType.RegularMenuItem, .ItemLevel = 2, .Visible = True}
+        objItem.PackageActions.AddPackageAction(objAction)
+        Dim objButton As New CPackage_Button With {.ButtonType = genmPackageButtonType.MenuButton, .ButtonText = "Tools", .ButtonDescription = "Tools menu"}
+        objButton.MenuItems.AddMenuItem(New CPackage_MenuItem With {.ItemText = "More", .ItemOrder = 1, .MenuItemType = genmPackageMenuItemType.SubMenuItem, .ItemLevel = 1, .Visible = True}, True)
+        objButton.MenuItems.AddMenuItem(objItem, True)
+
+        Using frmPnl As New FoxtrotExtender.frmPanel With {.Diagnostics = New EvlaRo.CDiag, .Helper = New FoxtrotExtender.CHelper, .FTX_PkgBtn = objButton}
+            frmPnl.Show()
+            Find(Of Button)(frmPnl, "btnMain").PerformClick()
+            Dim objMore As ToolStripMenuItem = frmPnl.mobjMenuStrip.Items(0)
+            objMore.DropDownItems(0).PerformClick()
+            Assert.True(WaitFor(Function() File.Exists(strOut), 10000), "the submenu item's action did not run")
+            frmPnl.mobjMenuStrip.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OnlyNumberedTemporaryCopiesAreDeleted()
         For Each strName As String In {"Orders_ESITEMP_2.fsp", "Orders_ESITEMP_b.fsp", "Orders_ESITEMP_3.txt"}
             File.WriteAllText(Path.Combine(mstrFolder, strName), "")
