@@ -78,4 +78,24 @@ Public Class CFtpConnectionTests
         Assert.False(Directory.Exists(strFolder))
     End Sub
 
+    <Fact>
+    Public Sub OverwritingDownloadOfAMissingFileKeepsTheLocalFile()
+        Dim strErr As String = ""
+        Dim strTarget As String = Path.Combine(mstrLocal, "keep.txt")
+        File.WriteAllText(strTarget, "old data")
+
+        Assert.False(mobjConnection.DownloadFile("/nothere.bin", strTarget, True, strErr))
+        Assert.Equal("old data", File.ReadAllText(strTarget))
+    End Sub
+
+    <Fact>
+    Public Sub UploadIntoAMissingFolderFails()
+        Dim strErr As String = ""
+        Dim strSource As String = Path.Combine(mstrLocal, "source.txt")
+        File.WriteAllText(strSource, "data")
+
+        Assert.False(mobjConnection.UploadFile(strSource, "/nofolder/data.txt", True, strErr))
+        Assert.Equal("Unable to upload the file.", strErr)
+    End Sub
+
 End Class
