@@ -56,4 +56,28 @@ Public Class CExcelAppsTests
         Assert.Equal("K", objConnections.GetConnectionFromLiveExcelWorkbook(objBook).Letter)
     End Sub
 
+    <Fact>
+    Public Sub ClosedExcelIsRemovedWithoutDiagnostics()
+        Dim objExcel As New Excel.Application
+        Dim objBook As Excel.Workbook = objExcel.Workbooks.Add()
+        Dim objApps As New CExcelApps
+        AddHandler objApps.ForceExcelReadyStateEvent, AddressOf ForceExcelReady
+        Assert.True(objApps.AddExcelWorkbook(objBook.Windows(1).Hwnd, objExcel.Hwnd))
+
+        Assert.True(objApps.RemoveExcelApp(objExcel.Hwnd))
+        Assert.False(objApps.ItemExistsByKey(CStr(objExcel.Hwnd)))
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionKeepsItsLetterWhenTheNewLetterIsTaken()
+        Dim objConnections As New CExcelConnections With {.Core = New JalriRel.CCore, .Dirty = New JalriRel.CDirty, .ExcelApps = New CExcelApps}
+        Assert.True(objConnections.AddExcelConnection("w", "Book1", ""))
+        Assert.True(objConnections.AddExcelConnection("k", "Book2", ""))
+
+        objConnections.UpdateExcelConnection("W", "k", "Book1", "")
+        Assert.Equal("Book1", objConnections.ExcelConnection("W").WorkbookName)
+        Assert.Equal("W", objConnections.ExcelConnection("W").Letter)
+        Assert.Equal("Book2", objConnections.ExcelConnection("K").WorkbookName)
+    End Sub
+
 End Class
