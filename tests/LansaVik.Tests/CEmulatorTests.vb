@@ -82,4 +82,33 @@ Public Class CEmulatorTests
         End Using
     End Sub
 
+    <Theory>
+    <InlineData(genmSearchScreenSearchDirection.Forward, genmSearchScreenStartFrom.Home)>
+    <InlineData(genmSearchScreenSearchDirection.Backward, genmSearchScreenStartFrom.End)>
+    Public Sub SearchFindsTextAtTheFirstScreenPosition(ByVal venmDirection As genmSearchScreenSearchDirection, ByVal venmStartAt As genmSearchScreenStartFrom)
+        Dim objEmulator As CEmulator = mobjFixture.NewEmulator(mobjFixture.Window.Handle)
+        Dim blnFound As Boolean = False
+        Dim strErr As String = ""
+
+        Assert.True(objEmulator.Connect())
+        Try
+            Assert.True(objEmulator.HllapiConnection.Execute_SearchScreen(genmClearInputInhibitSettings.WaitForUnlockState, "SIGN ON", venmDirection, venmStartAt,
+                                                                          True, False, blnFound, strErr), strErr)
+            Assert.True(blnFound)
+        Finally
+            objEmulator.HllapiConnection.FreeConnection()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionKeepsItsLetterWhenTheNewLetterIsTaken()
+        Dim objConnections As New CEmulatorConnections With {.Dirty = New JalriRel.CDirty, .EmulatorDefs = mobjFixture.EmulatorDefs}
+        Assert.True(objConnections.AddEmulatorConnection("A", genmEmulatorType.genmEmulatorType_Rumba3270, genmHostType.Unknown, "A", ""))
+        Assert.True(objConnections.AddEmulatorConnection("B", genmEmulatorType.genmEmulatorType_Rumba3270, genmHostType.Unknown, "B", ""))
+
+        objConnections.UpdateEmulatorConnection("A", "B", genmEmulatorType.genmEmulatorType_Rumba3270, genmHostType.Unknown, "A", "")
+        Assert.Equal("A", objConnections.EmulatorConnection("A").Letter)
+        Assert.Equal("B", objConnections.EmulatorConnection("B").ShortName)
+    End Sub
+
 End Class
