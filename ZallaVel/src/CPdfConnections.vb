@@ -802,6 +802,11 @@ ErrorHandler:
             End If
         End With
 
+        'a new letter that already belongs to another connection is not taken...
+        If MyBase.ItemExists(strNewLetter) AndAlso Me.PdfConnection(strNewLetter) IsNot objPdfConnection Then
+            GoTo UpdatePDFConnectionCleanup
+        End If
+
         With objPdfConnection
             .Letter = strNewLetter
 
