@@ -751,6 +751,11 @@ ErrorHandler:
             End If
         End With
 
+        ' A new letter that already belongs to another connection is not taken.
+        If MyBase.ItemExists(strNewLetter) AndAlso FtpConnection(strNewLetter) IsNot objFtpConnection Then
+            GoTo ExitRoutine
+        End If
+
         With objFtpConnection
             .Letter = strNewLetter
             .Host = strHost
