@@ -100,4 +100,45 @@ Public Class CTarget_BrowserTests
         Assert.True(mobjTarget.Abort.Aborted)
     End Sub
 
+    <Fact>
+    Public Sub HighlightOfATableIsClearedAndTheClearSucceeds()
+        Open("<table id='tblPeople'><tr><th>Name</th><th>City</th></tr><tr><td>Ann</td><td>Oslo</td></tr><tr><td>Bob</td><td>Rome</td></tr></table>")
+        Dim objTable As CHTMLTable = mobjTarget.Target_Browser.Browsers(1).HTMLDocs(1).Tables(1)
+        Dim objHighlight As CAction = RecordedTable(mobjTarget, RecordedAction(genmAction.actStartHighlight, "TABLE", "tblPeople", "",
+            "ROWPOS", "3", "COLPOS", "2"), objTable)
+        Dim objClear As CAction = RecordedTable(mobjTarget, RecordedAction(genmAction.actClearHighlight, "TABLE", "tblPeople", ""), objTable)
+        Assert.True(mobjTarget.Target_Browser.Execute_StartHighlight(AsCurrentAction(mobjTarget, objHighlight)))
+
+        Assert.True(mobjTarget.Target_Browser.Execute_ClearHighlight(AsCurrentAction(mobjTarget, objClear)))
+    End Sub
+
+    <Fact>
+    Public Sub ScreenshotOfAnElementIsSavedToTheFile()
+        Open("<p>Text</p><input type='button' id='btnSave' name='btnSave' value='Save'>")
+        Dim strShot As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "ftA_" & Guid.NewGuid().ToString("N") & ".png")
+        Dim objAction As CAction = AsCurrentAction(mobjTarget, RecordedAction(genmAction.actScreenshot, "INPUT", "btnSave", "Save"))
+
+        Try
+            Assert.True(mobjTarget.Target_Browser.Execute_Screenshot(objAction, genmScreenshotFileFormat.PNG, strShot, 100, False, "", False, "",
+                                                                     genmScreenshotWatermarkFontColor.Black, "Arial", 26, 18, -7, False, 0))
+            Assert.True(System.IO.File.Exists(strShot))
+        Finally
+            System.IO.File.Delete(strShot)
+        End Try
+    End Sub
+
+    <Theory>
+    <InlineData(genmZoomBrowser.ZoomIn)>
+    <InlineData(genmZoomBrowser.ZoomOut)>
+    Public Sub ZoomInOrOutThatIsNotSupportedStopsTheRunWithAMessage(ByVal venmZoom As genmZoomBrowser)
+        Open("<p>Text</p>")
+        Dim strMessage As String = Nothing
+        AddHandler mobjTarget.FTError, Sub(strMsg As String, strTitle As String, intErr As Integer, intFlags As Integer) strMessage = strMsg
+        Dim objAction As CAction = RecordedAction(genmAction.actZoomBrowser, "", "", "", "ZOOMSELECTION", CInt(venmZoom), "ZOOMAMOUNT", "")
+        objAction.ExtProp.SetValue("ERRORHANDLING", CInt(genmActionErrorHandlingOptions.Stop))
+
+        Assert.False(mobjTarget.Target_Browser.Execute_ZoomBrowser(AsCurrentAction(mobjTarget, objAction)))
+        Assert.StartsWith("The script has been stopped.  The zoom could not be set", strMessage)
+    End Sub
+
 End Class
