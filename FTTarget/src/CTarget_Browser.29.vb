@@ -168,7 +168,7 @@ ErrHandler:
                 ' Equality is exact, with no tolerance. A recorded (120, 45) rejects a table at
                 ' (121, 45). offsetLeft and offsetTop are measured from the element's
                 ' offsetParent, so any layout change on the page moves them.
-                If (.ParentTables.Item(1).OffsetLeft = objCandidate_Table.Table.offsetLeft) And _
+                If .ParentTables.Count >= 1 AndAlso (.ParentTables.Item(1).OffsetLeft = objCandidate_Table.Table.offsetLeft) AndAlso _
                     (.ParentTables.Item(1).OffsetTop = objCandidate_Table.Table.offsetTop) Then
 
                     'this table candidate matches the Left, Top offsets.
