@@ -68,6 +68,47 @@ Public Class CTarget_FTPTests
     End Sub
 
     <Fact>
+    Public Sub DownloadFromTheWebThatBreaksOffFailsAndLeavesNoFile()
+        ' A web server on 127.0.0.1 that announces 1000 bytes, sends the first 10 and closes the connection.
+        Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objListener.Start()
+        Dim objServer As New Threading.Thread(
+            Sub()
+                Try
+                    For intRequest As Integer = 1 To 2
+                        Using objClient As Net.Sockets.TcpClient = objListener.AcceptTcpClient(), objStream As Net.Sockets.NetworkStream = objClient.GetStream()
+                            Dim objReader As New StreamReader(objStream)
+                            Dim strMethod As String = objReader.ReadLine().Split(" "c)(0)
+                            Do While objReader.ReadLine() <> ""
+                            Loop
+                            Dim aryReply() As Byte = Text.Encoding.ASCII.GetBytes(If(strMethod = "GET",
+                                "HTTP/1.1 200 OK" & vbCrLf & "Transfer-Encoding: chunked" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & "a" & vbCrLf & New String("x"c, 10) & vbCrLf,
+                                "HTTP/1.1 200 OK" & vbCrLf & "Content-Length: 1000" & vbCrLf & "Connection: close" & vbCrLf & vbCrLf))
+                            objStream.Write(aryReply, 0, aryReply.Length)
+                        End Using
+                    Next
+                Catch
+                End Try
+            End Sub) With {.IsBackground = True}
+        objServer.Start()
+
+        ' No window's message loop runs here to hand on the transfer's callbacks: they run on the thread pool.
+        Dim objContext As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+        Try
+            Dim strErr As String = "", strTo As String = Path.Combine(mstrLocal, "figures.txt")
+            Assert.False(mobjTarget.Target_FTP.Execute_DownloadFile(FtpAction(genmAction.actDownloadFile,
+                genm.cprDownloadURL, "http://127.0.0.1:" & CType(objListener.LocalEndpoint, Net.IPEndPoint).Port & "/figures.txt",
+                genm.cprDownloadTo, strTo, genm.cprOverwrite_File_Ex, False), strErr))
+            Assert.Equal("The file could not be downloaded.", strErr)
+            Assert.False(File.Exists(strTo))
+        Finally
+            Threading.SynchronizationContext.SetSynchronizationContext(objContext)
+            objListener.Stop()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LogOnToALetterWithoutAConnectionFails()
         Dim strErr As String = ""
         Assert.False(mobjTarget.Target_FTP.Execute_FtpLogOn(FtpAction(genmAction.actFtpLogOn, genm.cprConnection_Letter, "B"), strErr))
