@@ -308,7 +308,7 @@ Error_Handler:
             If Me.pnlExcel_Cells_ExactCell.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Cells_ExactCell.Tag = ""
                 vimgTemp = My.Resources.Excel_Cells_ExactCell
-                Me.pnlExcel_Cells_ExactCell.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Cells_ExactCell, vimgTemp)
             End If
         End If
 
@@ -316,7 +316,7 @@ Error_Handler:
             If Me.pnlExcel_Cells_CurrentCell.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Cells_CurrentCell.Tag = ""
                 vimgTemp = My.Resources.Excel_Cells_CurrentCell
-                Me.pnlExcel_Cells_CurrentCell.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Cells_CurrentCell, vimgTemp)
             End If
         End If
 
@@ -324,7 +324,7 @@ Error_Handler:
             If Me.pnlExcel_Cells_CellRange.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Cells_CellRange.Tag = ""
                 vimgTemp = My.Resources.Excel_Cells_CellRange
-                Me.pnlExcel_Cells_CellRange.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Cells_CellRange, vimgTemp)
             End If
         End If
 
@@ -332,7 +332,7 @@ Error_Handler:
             If Me.pnlExcel_Cells_NamedRange.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Cells_NamedRange.Tag = ""
                 vimgTemp = My.Resources.Excel_NamedRange
-                Me.pnlExcel_Cells_NamedRange.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Cells_NamedRange, vimgTemp)
             End If
         End If
 
@@ -340,7 +340,7 @@ Error_Handler:
             If Me.pnlExcel_Columns_ExactColumn.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Columns_ExactColumn.Tag = ""
                 vimgTemp = My.Resources.Excel_Columns_ExactColumn
-                Me.pnlExcel_Columns_ExactColumn.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Columns_ExactColumn, vimgTemp)
             End If
         End If
 
@@ -348,7 +348,7 @@ Error_Handler:
             If Me.pnlExcel_Columns_CurrentColumn.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Columns_CurrentColumn.Tag = ""
                 vimgTemp = My.Resources.Excel_Columns_CurrentColumn
-                Me.pnlExcel_Columns_CurrentColumn.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Columns_CurrentColumn, vimgTemp)
             End If
         End If
 
@@ -356,7 +356,7 @@ Error_Handler:
             If Me.pnlExcel_Columns_ColumnRange.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Columns_ColumnRange.Tag = ""
                 vimgTemp = My.Resources.Excel_Columns_ColumnRange
-                Me.pnlExcel_Columns_ColumnRange.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Columns_ColumnRange, vimgTemp)
             End If
         End If
 
@@ -364,7 +364,7 @@ Error_Handler:
             If Me.pnlExcel_Rows_ExactRow.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Rows_ExactRow.Tag = ""
                 vimgTemp = My.Resources.Excel_Rows_ExactRow
-                Me.pnlExcel_Rows_ExactRow.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Rows_ExactRow, vimgTemp)
             End If
         End If
 
@@ -372,7 +372,7 @@ Error_Handler:
             If Me.pnlExcel_Rows_CurrentRow.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Rows_CurrentRow.Tag = ""
                 vimgTemp = My.Resources.Excel_Rows_CurrentRow
-                Me.pnlExcel_Rows_CurrentRow.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Rows_CurrentRow, vimgTemp)
             End If
         End If
 
@@ -380,7 +380,7 @@ Error_Handler:
             If Me.pnlExcel_Rows_RowRange.Tag = mstrBOXED_TAG Then
                 Me.pnlExcel_Rows_RowRange.Tag = ""
                 vimgTemp = My.Resources.Excel_Rows_RowRange
-                Me.pnlExcel_Rows_RowRange.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlExcel_Rows_RowRange, vimgTemp)
             End If
         End If
 
@@ -388,7 +388,7 @@ Error_Handler:
             If Me.pnlHllapi_ExactPosition.Tag = mstrBOXED_TAG Then
                 Me.pnlHllapi_ExactPosition.Tag = ""
                 vimgTemp = My.Resources.Hllapi_ExactPosition
-                Me.pnlHllapi_ExactPosition.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlHllapi_ExactPosition, vimgTemp)
             End If
         End If
 
@@ -396,7 +396,7 @@ Error_Handler:
             If Me.pnlHllapi_CursorPosition.Tag = mstrBOXED_TAG Then
                 Me.pnlHllapi_CursorPosition.Tag = ""
                 vimgTemp = My.Resources.Hllapi_CursorPosition
-                Me.pnlHllapi_CursorPosition.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlHllapi_CursorPosition, vimgTemp)
             End If
         End If
 
@@ -404,7 +404,7 @@ Error_Handler:
             If Me.pnlWebTable_Table.Tag = mstrBOXED_TAG Then
                 Me.pnlWebTable_Table.Tag = ""
                 vimgTemp = My.Resources.WebTable_Table
-                Me.pnlWebTable_Table.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlWebTable_Table, vimgTemp)
             End If
         End If
 
@@ -412,7 +412,7 @@ Error_Handler:
             If Me.pnlWebTable_ExactTarget.Tag = mstrBOXED_TAG Then
                 Me.pnlWebTable_ExactTarget.Tag = ""
                 vimgTemp = My.Resources.WebTable_ExactTarget
-                Me.pnlWebTable_ExactTarget.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlWebTable_ExactTarget, vimgTemp)
             End If
         End If
 
@@ -420,7 +420,7 @@ Error_Handler:
             If Me.pnlWebTable_HighlightedTarget.Tag = mstrBOXED_TAG Then
                 Me.pnlWebTable_HighlightedTarget.Tag = ""
                 vimgTemp = My.Resources.WebTable_HighlightedTarget
-                Me.pnlWebTable_HighlightedTarget.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlWebTable_HighlightedTarget, vimgTemp)
             End If
         End If
 
@@ -428,7 +428,7 @@ Error_Handler:
             If Me.pnlImages_OpenImage.Tag = mstrBOXED_TAG Then
                 Me.pnlImages_OpenImage.Tag = ""
                 vimgTemp = My.Resources.Images_OpenImage
-                Me.pnlImages_OpenImage.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlImages_OpenImage, vimgTemp)
             End If
         End If
 
@@ -436,7 +436,7 @@ Error_Handler:
             If Me.pnlimages_ImageFile.Tag = mstrBOXED_TAG Then
                 Me.pnlimages_ImageFile.Tag = ""
                 vimgTemp = My.Resources.Images_ImageFile
-                Me.pnlimages_ImageFile.BackgroundImage = vimgTemp
+                ReplacePanelImage(Me.pnlimages_ImageFile, vimgTemp)
             End If
         End If
 
@@ -750,6 +750,18 @@ Error_Handler:
     End Sub
 
     ''' <summary>
+    ''' Sets a panel's background image and disposes the image it replaces.
+    ''' </summary>
+    Private Sub ReplacePanelImage(pnlTarget As Control, objImage As Image)
+
+        Dim objOldImage As Image = pnlTarget.BackgroundImage
+
+        pnlTarget.BackgroundImage = objImage
+        If objOldImage IsNot Nothing AndAlso objOldImage IsNot objImage Then objOldImage.Dispose()
+
+    End Sub
+
+    ''' <summary>
     ''' Boxes one target. It swaps the target's panel to its _Selected image, tags it BOXED,
     ''' un-boxes every other panel and records the target as the last boxed one. Unless
     ''' blnSuppressEvents is set, it then raises DropZoneTargetSelected. A target with no Case
@@ -780,119 +792,119 @@ Error_Handler:
                 If Me.pnlExcel_Cells_ExactCell.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Cells_ExactCell.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Cells_ExactCell_Selected
-                    Me.pnlExcel_Cells_ExactCell.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Cells_ExactCell, vimgTemp)
                 End If
 
             Case DZ_EXCEL_CELLS_CURRENTCELL
                 If Me.pnlExcel_Cells_CurrentCell.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Cells_CurrentCell.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Cells_CurrentCell_Selected
-                    Me.pnlExcel_Cells_CurrentCell.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Cells_CurrentCell, vimgTemp)
                 End If
 
             Case DZ_EXCEL_CELLS_CELLRANGE
                 If Me.pnlExcel_Cells_CellRange.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Cells_CellRange.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Cells_CellRange_Selected
-                    Me.pnlExcel_Cells_CellRange.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Cells_CellRange, vimgTemp)
                 End If
 
             Case DZ_EXCEL_CELLS_NAMEDRANGE
                 If Me.pnlExcel_Cells_NamedRange.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Cells_NamedRange.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_NamedRange_Selected
-                    Me.pnlExcel_Cells_NamedRange.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Cells_NamedRange, vimgTemp)
                 End If
 
             Case DZ_EXCEL_COLUMNS_EXACTCOLUMN
                 If Me.pnlExcel_Columns_ExactColumn.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Columns_ExactColumn.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Columns_ExactColumn_Selected
-                    Me.pnlExcel_Columns_ExactColumn.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Columns_ExactColumn, vimgTemp)
                 End If
 
             Case DZ_EXCEL_COLUMNS_CURRENTCOLUMN
                 If Me.pnlExcel_Columns_CurrentColumn.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Columns_CurrentColumn.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Columns_CurrentColumn_Selected
-                    Me.pnlExcel_Columns_CurrentColumn.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Columns_CurrentColumn, vimgTemp)
                 End If
 
             Case DZ_EXCEL_COLUMNS_COLUMNRANGE
                 If Me.pnlExcel_Columns_ColumnRange.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Columns_ColumnRange.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Columns_ColumnRange_Selected
-                    Me.pnlExcel_Columns_ColumnRange.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Columns_ColumnRange, vimgTemp)
                 End If
 
             Case DZ_EXCEL_ROWS_EXACTROW
                 If Me.pnlExcel_Rows_ExactRow.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Rows_ExactRow.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Rows_ExactRow_Selected
-                    Me.pnlExcel_Rows_ExactRow.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Rows_ExactRow, vimgTemp)
                 End If
 
             Case DZ_EXCEL_ROWS_CURRENTROW
                 If Me.pnlExcel_Rows_CurrentRow.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Rows_CurrentRow.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Rows_CurrentRow_Selected
-                    Me.pnlExcel_Rows_CurrentRow.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Rows_CurrentRow, vimgTemp)
                 End If
 
             Case DZ_EXCEL_ROWS_ROWRANGE
                 If Me.pnlExcel_Rows_RowRange.Tag <> mstrBOXED_TAG Then
                     Me.pnlExcel_Rows_RowRange.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Excel_Rows_RowRange_Selected
-                    Me.pnlExcel_Rows_RowRange.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlExcel_Rows_RowRange, vimgTemp)
                 End If
 
             Case DZ_HLLAPI_EXACTPOSITION
                 If Me.pnlHllapi_ExactPosition.Tag <> mstrBOXED_TAG Then
                     Me.pnlHllapi_ExactPosition.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Hllapi_ExactPosition_Selected
-                    Me.pnlHllapi_ExactPosition.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlHllapi_ExactPosition, vimgTemp)
                 End If
 
             Case DZ_HLLAPI_CURSORPOSITION
                 If Me.pnlHllapi_CursorPosition.Tag <> mstrBOXED_TAG Then
                     Me.pnlHllapi_CursorPosition.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Hllapi_CursorPosition_Selected
-                    Me.pnlHllapi_CursorPosition.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlHllapi_CursorPosition, vimgTemp)
                 End If
 
             Case DZ_WEBTABLE_ALLROWSINTABLE
                 If Me.pnlWebTable_Table.Tag <> mstrBOXED_TAG Then
                     Me.pnlWebTable_Table.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.WebTable_Table_Selected
-                    Me.pnlWebTable_Table.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlWebTable_Table, vimgTemp)
                 End If
 
             Case DZ_WEBTABLE_EXACTTARGET
                 If Me.pnlWebTable_ExactTarget.Tag <> mstrBOXED_TAG Then
                     Me.pnlWebTable_ExactTarget.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.WebTable_ExactTarget_Selected
-                    Me.pnlWebTable_ExactTarget.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlWebTable_ExactTarget, vimgTemp)
                 End If
 
             Case DZ_WEBTABLE_HIGHLIGHTEDTARGET
                 If Me.pnlWebTable_HighlightedTarget.Tag <> mstrBOXED_TAG Then
                     Me.pnlWebTable_HighlightedTarget.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.WebTable_HighlightedTarget_Selected
-                    Me.pnlWebTable_HighlightedTarget.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlWebTable_HighlightedTarget, vimgTemp)
                 End If
 
             Case DZ_IMAGES_OPENIMAGE
                 If Me.pnlImages_OpenImage.Tag <> mstrBOXED_TAG Then
                     Me.pnlImages_OpenImage.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Images_OpenImage_Selected
-                    Me.pnlImages_OpenImage.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlImages_OpenImage, vimgTemp)
                 End If
 
             Case DZ_IMAGES_IMAGEFILE
                 If Me.pnlimages_ImageFile.Tag <> mstrBOXED_TAG Then
                     Me.pnlimages_ImageFile.Tag = mstrBOXED_TAG
                     vimgTemp = My.Resources.Images_ImageFile_Selected
-                    Me.pnlimages_ImageFile.BackgroundImage = vimgTemp
+                    ReplacePanelImage(Me.pnlimages_ImageFile, vimgTemp)
                 End If
 
         End Select
