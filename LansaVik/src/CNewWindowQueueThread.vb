@@ -272,12 +272,14 @@ ErrorHandler:
         Dim strMatchingEmulatorHllapiDirectory As String = String.Empty
         Dim objPauseTimer As FTTimer.CHighPerformanceTimer = Nothing
 
+        Do
+
         Try
 
             objPauseTimer = New FTTimer.CHighPerformanceTimer
 
-            ' This loop has no exit. The worker runs until the process ends, or until an exception
-            ' reaches the outer Catch, after which no queued handles are processed.
+            ' This loop has no exit. The worker runs until the process ends; after an exception
+            ' reaches the outer Catch, the outer loop starts it again.
             Do While True
 
                 If mobjNewWindows.Count = 0 Then
@@ -386,6 +388,7 @@ ErrorHandler:
                         If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn AndAlso mobjDiagnostics.LogEmulatorDetection Then
                             mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "objNewWindow = mobjNewWindows.Item(1) -> objNewWindow is NOTHING!", 2, 0, True, genmTraceLineColor.ErrorColorDark, True, False)
                         End If
+                        hwndNewWindow = IntPtr.Zero
                         AttemptQueueRecovery(hwndNewWindow)
                     End If  'If Not objNewWindow Is Nothing Then
                 End If
@@ -395,10 +398,14 @@ ErrorHandler:
                 mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(),
                                          "Error = '" & objException.ToString & "'", 2, 0, False, genmTraceLineColor.ErrorColor, True, False)
             End If
+            ' The window being handled is taken off the queue, so the worker does not stop on it again.
+            mobjNewWindows.Remove(hwndNewWindow.ToInt32.ToString)
         Finally
             objNewWindow = Nothing
             objPauseTimer = Nothing
         End Try
+
+        Loop
     End Sub
 
     ''' <summary>
