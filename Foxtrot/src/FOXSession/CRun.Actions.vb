@@ -117,10 +117,12 @@ Namespace Global.FOXSession
                 Case FOXEnum.genmAction.actLogOff, FOXEnum.genmAction.actReboot, FOXEnum.genmAction.actShutDown
                     Dim objShutdown As New JalriRel.CShutdown With {.Diagnostics = mobjSession.Diag}
                     Select Case objAction.ActionType
-                        Case FOXEnum.genmAction.actLogOff : Return objShutdown.LogOff(PropFlag(objAction, "FORCE"))
-                        Case FOXEnum.genmAction.actReboot : Return objShutdown.Reboot(PropFlag(objAction, "FORCE"))
-                        Case Else : Return objShutdown.ShutDown(PropFlag(objAction, "FORCE"))
+                        Case FOXEnum.genmAction.actLogOff : If objShutdown.LogOff(PropFlag(objAction, "FORCE")) Then Return True Else strError = "logged off"
+                        Case FOXEnum.genmAction.actReboot : If objShutdown.Reboot(PropFlag(objAction, "FORCE")) Then Return True Else strError = "restarted"
+                        Case Else : If objShutdown.ShutDown(PropFlag(objAction, "FORCE")) Then Return True Else strError = "shut down"
                     End Select
+                    strError = "The workstation could not be " & strError & "."
+                    Return False
                 Case FOXEnum.genmAction.actUnlock
                     If Not objHelper.IsUnlockWorkstationRunnable() Then
                         strError = "The workstation cannot be unlocked here: the Foxtrot credential provider is not installed and registered."
