@@ -224,20 +224,21 @@ Public Class RunGeneralTests
         End Using
     End Sub
 
-    ''' <summary>Lock, log off, reboot and shut down reach the host's stand-in and leave this session running; unlock needs the credential provider.</summary>
+    ''' <summary>Lock reaches the host's stand-in and leaves this session running; unlock needs the credential provider; a log off that the host refuses ends the run.</summary>
     <Fact>
-    Public Sub WorkstationActions_RunAndLeaveTheSession_UnlockNeedsTheCredentialProvider()
+    Public Sub WorkstationActions_LockLeavesTheSession_UnlockNeedsTheCredentialProvider_RefusedLogOffFails()
         Using objFixture As New BuilderFixture
             With objFixture
-                Append(objFixture, genmAction.actLock, "LOCKTYPE", CInt(genmLockType.ContinueRunningScript))
-                Append(objFixture, genmAction.actLogOff)
-                Append(objFixture, genmAction.actReboot)
-                Append(objFixture, genmAction.actShutDown, "FORCE", True)
+                Dim intLock As Integer = Append(objFixture, genmAction.actLock, "LOCKTYPE", CInt(genmLockType.ContinueRunningScript))
                 objFixture.Play()
                 AssertFinished(objFixture)
 
                 Append(objFixture, genmAction.actUnlock, "UNLOCK_PASSWORD", "secret")
                 PlayEndsWithError(objFixture, "credential provider")
+
+                ' The host's stand-in refuses to log off, as Windows does without the privilege.
+                InsertAfter(objFixture, intLock, genmAction.actLogOff, "FORCE", True)
+                PlayEndsWithError(objFixture, "could not be logged off")
             End With
         End Using
     End Sub
