@@ -151,4 +151,14 @@ Public Class CWin32HelperTests
         Assert.False(objWin32.IsStringMatch("Invoice 2023.pdf", "Receipt*", False, True, False, True))
     End Sub
 
+    <Theory>
+    <InlineData("data", "database", False)>
+    <InlineData("data", "data/logs", True)>
+    Public Sub IsSubDirectory_TakesOnlyPathsBelowTheRootFolder(ByVal strRoot As String, ByVal strPath As String, ByVal blnExpected As Boolean)
+        Dim objWin32 As New CWin32Helper
+        Dim strTemp As String = NewTempFolder()
+
+        Assert.Equal(blnExpected, objWin32.IsSubDirectory(strTemp & "/" & strRoot, strTemp & "/" & strPath))
+    End Sub
+
 End Class
