@@ -70,4 +70,33 @@ Public Class CTargetBrowserHelperTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PlainTextInputIsATextbox()
+        Dim objIE As SHDocVw.InternetExplorer = OpenBrowser(WritePage("helper.html", mstrPAGE))
+        Try
+            Dim objDoc As Object = objIE.Document
+            Assert.True(New CTargetBrowserHelper().IsElemTextbox(objDoc.getElementById("txtName")))
+        Finally
+            objIE.Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TableOfAPageNavigatedAwayIsNoLongerATable()
+        Dim objIE As SHDocVw.InternetExplorer = OpenBrowser(WritePage("first.html", mstrPAGE))
+        Try
+            Dim objHelper As New CTargetBrowserHelper
+            Dim objDoc As Object = objIE.Document
+            Dim objTable As mshtml.IHTMLElement = objDoc.getElementById("tblOrders")
+            Assert.True(objHelper.IsTableElem(objTable))
+
+            objIE.Navigate2("about:blank")
+            Pump(200)
+
+            Assert.False(objHelper.IsTableElem(objTable))
+        Finally
+            objIE.Quit()
+        End Try
+    End Sub
+
 End Class
