@@ -792,7 +792,7 @@ ErrorHandler:
         Dim strErrorDescription As String = Err.Description
         If mobjDiagnostics IsNot Nothing Then If mobjDiagnostics.IsTraceOn = True Then mobjDiagnostics.AddTraceErr(MethodBase.GetCurrentMethod(), lngErrorNumber, strErrorDescription)
 
-        Resume Next
+        Exit Function
 
     End Function
 #End Region
