@@ -82,18 +82,21 @@ Public Class CTargetBrowserHelperTests
     End Sub
 
     <Fact>
-    Public Sub TableOfAPageNavigatedAwayIsNoLongerATable()
+    Public Sub TableAndCellOfAPageNavigatedAwayAreNoLongerATableAndCell()
         Dim objIE As SHDocVw.InternetExplorer = OpenBrowser(WritePage("first.html", mstrPAGE))
         Try
             Dim objHelper As New CTargetBrowserHelper
             Dim objDoc As Object = objIE.Document
             Dim objTable As mshtml.IHTMLElement = objDoc.getElementById("tblOrders")
+            Dim objCell As mshtml.IHTMLElement = objHelper.FindParentTableCellElem(objDoc.getElementById("spnAmount"))
             Assert.True(objHelper.IsTableElem(objTable))
+            Assert.True(objHelper.IsTableCell(objCell))
 
             objIE.Navigate2("about:blank")
             Pump(200)
 
             Assert.False(objHelper.IsTableElem(objTable))
+            Assert.False(objHelper.IsTableCell(objCell))
         Finally
             objIE.Quit()
         End Try
