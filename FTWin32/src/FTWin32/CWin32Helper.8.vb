@@ -360,6 +360,7 @@ ErrorHandler:
             On Error Resume Next
             If objProcess IsNot Nothing Then
                 blnResult = True
+                objProcess.Dispose()
             End If
             StartProcess = blnResult
             Exit Function
