@@ -408,7 +408,8 @@ ErrorHandler:
 
             Dim objStartInfo As New ProcessStartInfo(strURL)
             objStartInfo.UseShellExecute = True
-            Process.Start(objStartInfo)
+            Dim objProcess As Process = Process.Start(objStartInfo)
+            If objProcess IsNot Nothing Then objProcess.Dispose()
             Navigate = True
             Exit Function
 
