@@ -143,7 +143,11 @@ Partial Public Class CTarget
             mobjTargetHelper_ExecuteSendDataBehaviorEvent(If(venmSendBehavior = genmSendBehavior.Overwrite, genmSendBehavior.None, venmSendBehavior), genmSendKeyboard.Medium, False)
 
             SendKeys_(strText, genmSendKeyboard.Medium, False)
-            Application.DoEvents()
+            ' The keys reach the page through the window system; the last ones may still be on their way.
+            Dim dtEnd As Date = Now.AddSeconds(2)
+            Do
+                Pause(10)
+            Loop While CStr(objTargetElem.getAttribute("value", 0) & "").Length < strBefore.Length + strText.Length AndAlso Now < dtEnd
 
             Select Case venmSendBehavior
                 Case genmSendBehavior.InsertAtBeg
