@@ -108,6 +108,74 @@ Public Class ExtenderTests
     End Sub
 
     <Fact>
+    Public Sub OlderPrefsFileIsMovedWholeDespiteABlankLine()
+        Dim strOld As String = New FTWin32.CWin32Helper().GetWritableOutputPath().Replace("\"c, "/"c) & "/FoxtrotXPrefs.txt"
+        Using objPrefs As New SavedPrefs("")
+            File.Delete(PrefsFilePath())
+            File.WriteAllText(strOld, "StartWithWindows: 0" & vbCrLf & vbCrLf & "ScriptProjectPath: " & mstrProject & vbCrLf)
+            Try
+                Dim objUser As New CUser
+                Call New FoxtrotExtender.CHelper().ReadFoxtrotExtenderPrefs(objUser)
+                Assert.Contains("ScriptProjectPath: " & mstrProject, File.ReadAllText(PrefsFilePath()))
+            Finally
+                File.Delete(strOld)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewWindowQueueGoesOnAfterAnErrorInHandlingAWindow()
+        Dim strProject As String = Path.Combine(mstrFolder, "Register.fsp")
+        WriteProject(strProject, "FtxQueueApp", "/bin/true", "http://localhost/")
+        Dim objProject As CScriptProject = NewProject()
+        Assert.True(objProject.ReadScriptProject(strProject, False))
+        'In this process the windows' program reads as the test runner
+        objProject.IntegrationPackage.PackageButtons.ItemByIndex(1).TargetAppInfo.ExtProp.SetValue("EXEPATH", Environment.GetCommandLineArgs()(0))
+        Dim hwndFirst As IntPtr = OpenAppWindow("FtxQueueApp", "first")
+        Dim hwndSecond As IntPtr = OpenAppWindow("FtxQueueApp", "second")
+        Try
+            Dim colSeen As New System.Collections.Concurrent.ConcurrentQueue(Of IntPtr)
+            Dim objQueue As New FoxtrotExtender.CNewWindowQueueThread(Nothing, objProject)
+            AddHandler objQueue.DetectedNewWindow,
+                Sub(hwnd As IntPtr, ByRef objPkgBtn As CPackage_Button)
+                    colSeen.Enqueue(hwnd)
+                    If hwnd = hwndFirst Then Throw New InvalidOperationException("the handler failed")
+                End Sub
+            objQueue.AddWindowHandle(hwndFirst)
+            Assert.True(WaitFor(Function() colSeen.Contains(hwndFirst), 20000), "the first window was not handled")
+            objQueue.AddWindowHandle(hwndSecond)
+            Assert.True(WaitFor(Function() colSeen.Contains(hwndSecond), 20000), "the queue stopped after the error")
+            objQueue.ProcessWindowHandles = False
+        Finally
+            CloseAppWindow(hwndFirst)
+            CloseAppWindow(hwndSecond)
+            objProject.CloseScriptProject()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PanelMenuItemInASubmenuRunsItsAction()
+        Dim strOut As String = Path.Combine(mstrFolder, "app.txt")
+        Dim objAction As New CPackage_Action With {.PackageActionType = genmPackageActionTypes.PackageActType_RunApp, .Order = 1}
+        objAction.ExtProp.CreateProperty("EXEPATH", genmPropertyDataType.Str, genmPropertyType.genmPropTypeExternal)
+        objAction.ExtProp.SetValue("EXEPATH", NewRecorderScript(Path.Combine(mstrFolder, "app.sh"), strOut))
+        Dim objItem As New CPackage_MenuItem With {.ItemText = "Print", .ItemOrder = 2, .MenuItemType = genmPackageMenuItemType.RegularMenuItem, .ItemLevel = 2, .Visible = True}
+        objItem.PackageActions.AddPackageAction(objAction)
+        Dim objButton As New CPackage_Button With {.ButtonType = genmPackageButtonType.MenuButton, .ButtonText = "Tools", .ButtonDescription = "Tools menu"}
+        objButton.MenuItems.AddMenuItem(New CPackage_MenuItem With {.ItemText = "More", .ItemOrder = 1, .MenuItemType = genmPackageMenuItemType.SubMenuItem, .ItemLevel = 1, .Visible = True}, True)
+        objButton.MenuItems.AddMenuItem(objItem, True)
+
+        Using frmPnl As New FoxtrotExtender.frmPanel With {.Diagnostics = New EvlaRo.CDiag, .Helper = New FoxtrotExtender.CHelper, .FTX_PkgBtn = objButton}
+            frmPnl.Show()
+            Find(Of Button)(frmPnl, "btnMain").PerformClick()
+            Dim objMore As ToolStripMenuItem = frmPnl.mobjMenuStrip.Items(0)
+            objMore.DropDownItems(0).PerformClick()
+            Assert.True(WaitFor(Function() File.Exists(strOut), 10000), "the submenu item's action did not run")
+            frmPnl.mobjMenuStrip.Close()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OnlyNumberedTemporaryCopiesAreDeleted()
         For Each strName As String In {"Orders_ESITEMP_2.fsp", "Orders_ESITEMP_b.fsp", "Orders_ESITEMP_3.txt"}
             File.WriteAllText(Path.Combine(mstrFolder, strName), "")

@@ -296,6 +296,7 @@ ErrorHandler:
 
 ExitHandler:
             On Error Resume Next
+            If objProcess IsNot Nothing Then objProcess.Dispose()
             objProcess = Nothing
             Exit Function
 
@@ -359,6 +360,7 @@ ErrorHandler:
             On Error Resume Next
             If objProcess IsNot Nothing Then
                 blnResult = True
+                objProcess.Dispose()
             End If
             StartProcess = blnResult
             Exit Function
