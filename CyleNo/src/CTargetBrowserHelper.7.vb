@@ -85,7 +85,7 @@ Partial Public Class CTargetBrowserHelper
                             .AddTraceItem(objMethodBase, "HTMLDoc.nameProp           :[" & objTechDoc.nameProp & "] ", intIndent + 2)
                             ' GetFrameName takes an HTMLDocument, so the IHTMLDocument2 is cast
                             ' here. If the cast fails, only this line is skipped.
-                            .AddTraceItem(objMethodBase, "HTMLDoc.frames.Name        :[" & GetFrameName(CType(objTechDoc, HTMLDocument)) & "] ", intIndent + 3)
+                            .AddTraceItem(objMethodBase, "HTMLDoc.frames.Name        :[" & GetFrameName(CType(objTechDoc, HTMLDocument)) & "] ", intIndent + 2)
                             .AddTraceItem(objMethodBase, "HTMLDoc.URL                :[" & objTechDoc.url & "]", intIndent + 2)
                             .AddTraceItem(objMethodBase, "Href                       :[" & GetElemAttribute(objHTMLElem, genmElemAttribute.eHref) & "]", intIndent + 2)
                             .AddTraceItem(objMethodBase, "InnerHTML                  :[" & .LimitTraceLength(objHTMLElem.innerHTML, 1) & "]", intIndent + 2)
