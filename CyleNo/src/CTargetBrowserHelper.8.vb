@@ -100,7 +100,7 @@ Partial Public Class CTargetBrowserHelper
                     ' the document does not expose it, the cast throws, and only this line is
                     ' lost.
                     .AddTraceItem_Legacy(strSrc, strProc, "HTMLDoc.frames.Name        :[" & _
-                        GetFrameName(DirectCast(objParentHTMLDoc, mshtml.HTMLDocument)) & "] ", intIndent + 3)
+                        GetFrameName(DirectCast(objParentHTMLDoc, mshtml.HTMLDocument)) & "] ", intIndent + 2)
 
                     .AddTraceItem_Legacy(strSrc, strProc, "HTMLDoc.URL                :[" & _
                         objParentHTMLDoc.url & "]", intIndent + 2)
