@@ -405,6 +405,14 @@ HandleErr:
 
 LeaveFunction:
         On Error Resume Next
+        If venmTargetImageType = genmTargetImageType.PreviewImage Then
+            If mobjPreviewViewerForm IsNot Nothing Then
+                mobjPreviewViewerForm.Close()
+                mobjPreviewViewerForm = Nothing
+            End If
+            mobjPreviewViewerPictureBox = Nothing
+        End If
+
         objImage = Nothing
         objPictureBox = Nothing
         objClipboardImage = Nothing
@@ -425,9 +433,9 @@ HandleErr:
             If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), intErr, strErrString, 0, genmTraceLineColor.Red)
         End If
 
-        ' Resume Next continues at the statement after the one that failed rather than jumping to
-        ' LeaveFunction, so the remaining steps still run after an error.
-        Resume Next
+        ' Any error jumps to LeaveFunction with the return still False, so the call reports
+        ' failure.
+        GoTo LeaveFunction
 
     End Function
 
@@ -552,8 +560,7 @@ HandleErr:
                     strReturnErr = "Crop image failed."
                 Else
                     '   Draw the cropped area
-                    Using objGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(objCroppedImage)
-                        Dim objImageAttributes As New System.Drawing.Imaging.ImageAttributes
+                    Using objGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(objCroppedImage), objImageAttributes As New System.Drawing.Imaging.ImageAttributes
                         ' TileFlipXY mirrors the image beyond its edges. When high-quality
                         ' filtering samples just outside the source rectangle, border pixels are
                         ' blended with mirrored neighbours rather than with empty space.
@@ -569,6 +576,7 @@ HandleErr:
 
                     '   Save the image in the boxes
                     objPictureBox.Image = objCroppedImage
+                    objImage.Dispose()
 
                     '   Update the UI
                     UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
@@ -619,9 +627,9 @@ HandleErr:
             If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), intErr, strErrString, 0, genmTraceLineColor.Red)
         End If
 
-        ' Resume Next continues at the statement after the one that failed rather than jumping to
-        ' LeaveFunction, so the later steps of the crop still run after an error.
-        Resume Next
+        ' Any error jumps to LeaveFunction with the return still False, so the call reports
+        ' failure.
+        GoTo LeaveFunction
 
     End Function
 
