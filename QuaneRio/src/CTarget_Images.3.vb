@@ -125,6 +125,7 @@ ExitMethod:
         End If
 
         recDrawTo = Nothing
+        If Not objFTImage Is Nothing Then objFTImage.Dispose()
         objFTImage = Nothing
         objPictureBox = Nothing
         objImageToGrayscale = Nothing
@@ -564,7 +565,7 @@ ErrorHandler:
         objPictureBox.Image = objImage3
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
         If venmTargetImageType = genmTargetImageType.FileNameProvided Then
-            JoinImages = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse)
+            JoinImages = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse, strReturnErr)
         Else
             JoinImages = True
         End If
@@ -584,6 +585,7 @@ ExitMethod:
         objImage1 = Nothing
         objPictureBox = Nothing
         objImage2 = Nothing
+        If Not objImage2Resized Is Nothing Then objImage2Resized.Dispose()
         objImage2Resized = Nothing
         objImage3 = Nothing
         objImage2ResizedDraw = Nothing
@@ -613,10 +615,8 @@ ErrorHandler:
         Dim intErrNumber As Integer = Err.Number
         Dim strErrDescription As String = Err.Description
         If (Not mobjDiagnostics Is Nothing) Then If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod(), intErrNumber, strErrDescription, 0, genmTraceLineColor.Exceptional)
-        ' Unlike the other actions, this handler resumes at the statement after the one that
-        ' failed, so the remaining steps still run after a logged error. The result stays False
-        ' unless a later step sets it.
-        Resume Next
+        ' Errors are traced and then take the normal exit path, so the result stays False.
+        GoTo ExitMethod
     End Function
 
     ''' <summary>
@@ -675,7 +675,7 @@ ErrorHandler:
         End If
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
         If venmTargetImageType = genmTargetImageType.FileNameProvided Then
-            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile)
+            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnReturn = True
         End If
