@@ -154,8 +154,9 @@ ProcExit:
 
         On Error Resume Next
 
-        ' This only drops the local reference. The picture box still holds the bitmap as its
-        ' image.
+        ' On success this only drops the local reference. The picture box still holds the bitmap
+        ' as its image.
+        If OpenBrowserScreenShotInImageVeiwer = False AndAlso objImageViewerBitmap Is Nothing = False Then objImageViewerBitmap.Dispose()
         objImageViewerBitmap = Nothing
 
         If mobjDiagnostics Is Nothing = False Then
@@ -443,7 +444,8 @@ ProcExit:
 
         On Error Resume Next
 
-        ' Only the local reference is cleared. The picture box keeps the image.
+        ' On success only the local reference is cleared. The picture box keeps the image.
+        If OpenWindowsScreenShotInImageVeiwer = False AndAlso objImageViewerBitmap Is Nothing = False Then objImageViewerBitmap.Dispose()
         objImageViewerBitmap = Nothing
 
         objRECT = Nothing
