@@ -566,11 +566,13 @@ Partial Public Class CTarget_Images
 				g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
 
 				g.DrawImage(imgOriginal, targetRec, 0, 0, imgOriginal.Width, imgOriginal.Height, GraphicsUnit.Pixel, wrapMode)
+				wrapMode.Dispose()
 			End Using
 
 			' The padded bitmap replaces the picture box image before the update and the preview
 			' save that follow.
 			pctTarget.Image = imgTarget
+			If Not imgOriginal Is Nothing Then imgOriginal.Dispose()
 
 			UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
 
@@ -580,7 +582,7 @@ Partial Public Class CTarget_Images
 				' destination file. The viewer path returns True without saving and leaves the
 				' padded image in the open viewer.
 				PadImage = SaveImage(venmTargetImageType, strSourceFile,
-									 strdestinationFilse, "")
+									 strdestinationFilse, strReturnErr)
 
 			Else
 
@@ -630,10 +632,9 @@ ErrorHandler:
 			If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod, lngErrNumber, strErrMessage, 0, genmTraceLineColor.Red)
 		End If
 
-		' Resume Next continues with the statement after the one that failed, so the rest of the
-		' function, including ExitHandler cleanup, still runs. The return value stays False unless
-		' a later line sets it.
-		Resume Next
+		' Resume ExitHandler skips the rest of the function and runs the ExitHandler cleanup. The
+		' return value stays False unless it was already set.
+		Resume ExitHandler
 
 	End Function
 
