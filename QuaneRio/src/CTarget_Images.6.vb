@@ -225,6 +225,9 @@ Partial Public Class CTarget_Images
         ' image reaches the file only when objPictureBox is that same picture box.
         objPictureBox.Image = objNewImage
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
+        If objImage IsNot Nothing AndAlso objImage IsNot objNewImage Then
+            objImage.Dispose()
+        End If
 
         If venmTargetImageType = genmTargetImageType.ImageFile Then
             ' An empty string literal is passed for SaveImage's error text, so save failures
@@ -383,8 +386,8 @@ ErrorHandler:
                     sngY = arrPoints(intIndex).Y
                     ' Standard 2D rotation of each corner by intAngle. Both results are
                     ' rounded to whole pixels before the bounding box is measured.
-                    arrPoints(intIndex).X = CInt(sngX * sngCos + sngY * sngSin)
-                    arrPoints(intIndex).Y = CInt(-sngX * sngSin + sngY * sngCos)
+                    arrPoints(intIndex).X = CInt(sngX * sngCos - sngY * sngSin)
+                    arrPoints(intIndex).Y = CInt(sngX * sngSin + sngY * sngCos)
                 Next
 
                 Dim sngMinX As Single = arrPoints(0).X
@@ -419,6 +422,7 @@ ErrorHandler:
                 ' and the fourth corner follows from the other three.
                 ReDim Preserve arrPoints(2)
                 objGraphics.DrawImage(objImage, arrPoints)
+                objGraphics.Dispose()
                 objImage = objRotatedBitmap
         End Select
 
@@ -668,10 +672,14 @@ CleanUp:
 
         Exit Sub
 
-' Errors here are swallowed without any trace entry.
+' Errors here are recorded as a trace entry when tracing is on.
 ErrorHandler:
         intErrNum = Err.Number
         strErrDesc = Err.Description
+
+        If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then
+            mobjDiagnostics.AddTraceErr(Reflection.MethodBase.GetCurrentMethod(), intErrNum, strErrDesc, 0, genmTraceLineColor.Red)
+        End If
 
         GoTo CleanUp
     End Sub
