@@ -27,6 +27,7 @@ Partial Public Class CTarget_Images
         Dim lngRightTrime As Integer = 0
         Dim objTrimmedRect As New Rectangle
         Dim objTrimmedBitmap As Bitmap = Nothing
+        Dim objReplacedImage As Image = Nothing
         Dim intErrNumber As Integer
         Dim strErrDescription As String
 
@@ -199,7 +200,9 @@ On Error GoTo ErrorHandler
                 objImage = objTrimmedBitmap
             End Using
 
+            objReplacedImage = objPicturebox.Image
             objPicturebox.Image = objImage
+            objReplacedImage.Dispose()
 
             Call UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
 
@@ -225,6 +228,10 @@ On Error Resume Next
                 mobjPreviewViewerForm = Nothing
             End If
             mobjPreviewViewerPictureBox = Nothing
+        End If
+
+        If Not (objTempBitmap Is Nothing) Then
+            objTempBitmap.Dispose()
         End If
 
         objImage = Nothing
