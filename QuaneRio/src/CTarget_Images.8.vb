@@ -75,21 +75,21 @@ Partial Public Class CTarget_Images
                     0, 0, mobjImageViewerPicturebox.Image.Width, mobjImageViewerPicturebox.Image.Height, GraphicsUnit.Pixel)
                     ' This replaces the bitmap set a few lines above. After this step the current
                     ' image holds a clone of what is displayed, not the redrawn copy.
+                    mobjCurrentImageInViewer.Image.Dispose()
                     mobjCurrentImageInViewer.Image = CType(mobjImageViewerPicturebox.Image.Clone(), Image)
                     mobjImageViewerPicturebox.Image.Dispose()
                 End Using
                 mobjImageViewerPicturebox.Image = objResizedOriginal
 
-                ' The first restore point only enables Undo. On later edits, if Redo was enabled,
-                ' the redo history is cleared and Redo is disabled. Replaying redo entries after a
+                ' Each restore point enables Undo. If Redo was enabled, the redo history is
+                ' cleared and Redo is disabled. Replaying redo entries after a
                 ' new edit would skip that edit.
                 If mobjMenu_EditUndo.Enabled = False Then
                     mobjMenu_EditUndo.Enabled = True
-                Else
-                    If mobjMenu_EditRedo.Enabled = True Then
-                        mobjRedoImages.Clear()
-                        mobjMenu_EditRedo.Enabled = False
-                    End If
+                End If
+                If mobjMenu_EditRedo.Enabled = True Then
+                    mobjRedoImages.Clear()
+                    mobjMenu_EditRedo.Enabled = False
                 End If
             End If
 
@@ -520,6 +520,7 @@ ErrorHandlers:
             ' This replaces the bitmap set on the line above, so the box ends up showing the
             ' popped entry's own bitmap.
             mobjImageViewerPicturebox.Image = objUndoImage.Image
+            objOriginal.Dispose()
             If mobjUndoImages.Count = 0 Then
                 mobjMenu_EditUndo.Enabled = False
             End If
