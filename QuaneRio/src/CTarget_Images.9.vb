@@ -167,16 +167,19 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         Dim strReturnErr As String = ""
 
-        ' Blank path arguments are passed, and any error text is ignored, as in the rotate
-        ' handler.
+        ' Blank path arguments are passed, and any error text is shown as a warning.
         SaveImage(genmTargetImageType.enmImageViewer, "", "", strReturnErr)
+        If Len(strReturnErr) > 0 Then
+            MsgBox(strReturnErr, MsgBoxStyle.Exclamation, "Warning")
+        End If
 
         On Error Resume Next
         Exit Sub
 ErrorHandler:
         Dim lngErrNumber As Int32 = Err.Number
         Dim strErrorDescription As String = Err.Description
-        Resume Next
+        MsgBox(strErrorDescription, MsgBoxStyle.Exclamation, "Warning")
+        Exit Sub
     End Sub
     Private Sub mnuFileSaveAs_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         On Error GoTo ErrorHandler
