@@ -201,6 +201,11 @@ Partial Public Class CTarget_Images
             mobjMenu_EditRotateLeft270 = Nothing
             mobjMenu_EditTrim = Nothing
 
+            If blnDisposing Then
+                If mobjPreviewViewerForm IsNot Nothing Then mobjPreviewViewerForm.Dispose()
+                If mobjImageViewerForm IsNot Nothing Then mobjImageViewerForm.Dispose()
+            End If
+
             mobjPreviewViewerPictureBox = Nothing
             mobjPreviewViewerPanel = Nothing
             mobjPreviewViewerForm = Nothing
@@ -351,7 +356,7 @@ ErrorHandler:
             ' the interior, so only the margin keeps it. Where the source has transparent pixels
             ' the border colour shows through them, because DrawImage blends onto this fill.
             g.Clear(objColor)
-            Dim wrapMode As New System.Drawing.Imaging.ImageAttributes
+            Using wrapMode As New System.Drawing.Imaging.ImageAttributes
             ' TileFlipXY mirrors the source at its edges during sampling, so high-quality
             ' interpolation does not blend edge pixels with transparent pixels from outside the
             ' source rectangle.
@@ -361,6 +366,7 @@ ErrorHandler:
             ' The source rectangle is the full source and the destination is the same size, so the
             ' image is copied 1:1 at the border offset without scaling.
             g.DrawImage(obmpCurrentImage, orectDest, 0, 0, obmpCurrentImage.Width, obmpCurrentImage.Height, GraphicsUnit.Pixel, wrapMode)
+            End Using
         End Using
 
 
@@ -469,7 +475,9 @@ ErrorHandler:
                 If blnPromptForDirtySave = True Then
                     msgResults = MsgBox("Do you want to save changes to the open image?", MsgBoxStyle.OkCancel Or MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Exclamation Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.Exclamation, "Foxtrot")
                     If msgResults = MsgBoxResult.Yes Then
-                        SaveImage(genmTargetImageType.Viewer, "", "", "")
+                        If SaveImage(genmTargetImageType.Viewer, "", "", "") = False Then
+                            GoTo CleanExit
+                        End If
                     End If
                     ' Cancel leaves the image, the dirty flag and the viewer untouched and returns
                     ' False. No falls through and closes without saving.
@@ -523,10 +531,13 @@ ErrorHandler:
 
         End If
 
-        ' When the viewer is closed, only the references are dropped because the form was closed
-        ' above. Otherwise the panel and form stay for reuse, and a new picture box must be
+        ' When the viewer is closed, the form is closed here if it is still open and the
+        ' references are dropped. Otherwise the panel and form stay for reuse, and a new picture box must be
         ' created before the next image is shown.
         If blnCloseImageViewer Then
+            If mobjImageViewerForm IsNot Nothing AndAlso Not mobjImageViewerForm.IsDisposed Then
+                mobjImageViewerForm.Close()
+            End If
             mobjImageViewerPicturebox = Nothing
             mobjImageViewerPanel = Nothing
             mobjImageViewerForm = Nothing
