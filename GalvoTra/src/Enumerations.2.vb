@@ -1403,7 +1403,7 @@ Public Enum genmNegFormat
   NegPostfix = 1
   NegParen = 2
   NegField = 3
-  _maxAccessType = 2
+  _maxAccessType = 3
 End Enum
 
 Public Enum genmNextDay
@@ -1694,8 +1694,8 @@ Public Enum genmPDFPDDomFontStyle
   PDDOM_FONTATTR_SMALLCAP = 2
   PDDOM_FONTATTR_ALLCAP = 4
   PDDOM_FONTATTR_SCRIPT = 8
-  PDDOM_FONTATTR_BOLD = 10
-  PDDOM_FONTATTR_LIGHT = 20
+  PDDOM_FONTATTR_BOLD = &H10
+  PDDOM_FONTATTR_LIGHT = &H20
 End Enum
 
 ''' <summary>
@@ -1709,10 +1709,10 @@ Public Enum genmPDFPDSaveFlag As Short
   PDSaveCopy = 2   '  Save copy of the original document
   PDSaveLinearized = 4   '  Linearize the saved file
   PDSaveWithPSHeader = 8   '  Add PDF Header to the saved file
-  PDSaveBinaryOK = 10   '  Binary encoding allowed - avoid ANSI conversion
-  PDSaveCollectGarbage = 20   ' remove unreferenced objects
-  PDSaveForceIncremental = 40  ' do not remove unreferenced objects
-  PDSaveKeepModDate = 80
+  PDSaveBinaryOK = &H10   '  Binary encoding allowed - avoid ANSI conversion
+  PDSaveCollectGarbage = &H20   ' remove unreferenced objects
+  PDSaveForceIncremental = &H40  ' do not remove unreferenced objects
+  PDSaveKeepModDate = &H80
 End Enum
 
 Public Enum genmPackageActionTypes
