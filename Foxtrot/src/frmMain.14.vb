@@ -625,8 +625,8 @@ Partial Public Class frmMain
         ' into ErrorHandler.
         On Error Resume Next
 
-        If objObject IsNot Nothing Then objObject.Dispose() : objObject = Nothing
-        If objSearchResultTemp IsNot Nothing Then objSearchResultTemp.Dispose() : objSearchResultTemp = Nothing
+        If objObject IsNot Nothing Then objObject = Nothing
+        If objSearchResultTemp IsNot Nothing Then objSearchResultTemp = Nothing
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         ' TRACE
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
