@@ -108,7 +108,7 @@ Partial Public Class frmMain
 										For lngTaskIndex = 1 To objTaskGroup.Tasks.Count
 											objTask = objTaskGroup.Tasks(lngTaskIndex)
 											If (objTask.TaskType <> genmTaskType.MouseSequence) Then
-												For lngActionLoopIndex = 1 To objTask.ActionCount - 1
+												For lngActionLoopIndex = 1 To objTask.ActionCount
 													objAction = objTask.Action(lngActionLoopIndex)
 													If (objAction.ActionType = genmActionType.MouseSequence) Then
 														If (CStr(objAction.ExtProp.Value("SEQGUID")) = objSearchTask.TaskGUID) Then
@@ -575,6 +575,8 @@ LH:
 		strErrorMsg = Err.Description
 
 		MyPrintErr(Reflection.MethodBase.GetCurrentMethod(), lngErrorCode, strErrorMsg)
+
+		blnInProcess = False
 
 		' Errors still go to LX so the bar is refreshed whatever happened.
 		GoTo LX
