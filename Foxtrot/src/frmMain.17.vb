@@ -220,9 +220,9 @@ Partial Public Class frmMain
                         strCmdPortNumber = strCmdPortNumber.Remove(0, 6)
                     End If
 
-                    ' An index of 0 counts as no /PORT switch. Text that does not parse as an
+                    ' Empty port text counts as no /PORT switch. Text that does not parse as an
                     ' integer also falls back to the listener's default port.
-                    If lngCmdLnlength <> 0 Then
+                    If strCmdPortNumber <> String.Empty Then
                         If Not Integer.TryParse(strCmdPortNumber, mintBotPort) Then
                             mobjBotListener = New CBotListener(mobjDiag)
                         Else
@@ -255,7 +255,7 @@ Partial Public Class frmMain
 
                         intBotPort = InStr(1, servername, "/")
                         If intBotPort > 0 Then
-                            servername = servername.Substring(0, intBotPort - lngSvrPos)
+                            servername = servername.Substring(0, intBotPort - 1).TrimEnd()
 
                         End If
 
