@@ -36,7 +36,7 @@ Partial Public Class frmMain
 
             UcUnpublishedBar1.ShowUnPublished("WARNING_LIGHT", mobjSession.Lang("UNPUBLISHBAR_UNPUBLISHED"), mobjSession.Lang("UNPUBLISHBAR_PUBLISH"))
 
-            pnlProject.SetBounds(0, tbrMain.Top + ucNotificationBar1.Bottom, pnlMain.Width, pnlMain.Height - ucNotificationBar1.Bottom)
+            pnlProject.SetBounds(0, tbrMain.Top + tbrMain.Height + ucNotificationBar1.Height, pnlMain.Width, pnlMain.Height - ucNotificationBar1.Bottom)
 
             ucNotificationBar1.ShowNotification(mvenmProductVersionUpdate, mstrNotificationBarIconKey, mstrNotificationBarText, mstrNotificationBarLinkText)
         Else
