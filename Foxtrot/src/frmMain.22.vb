@@ -366,6 +366,7 @@ ErrorHandler:
 				.AddTraceHeaderLine(strName & " " & StrDup(15 - strName.Length, ".") & " :  " & strValue)
 				strName = "PC Info"
 				Dim strPCInfo As String = String.Empty
+				strValue = String.Empty
 				If mobjSession.FTWin32Helper.GetSystemManagementInfo(strPCInfo, genmSystemManagementInfo.NoOfCores) Then
 					' A count other than 1 gets a plural suffix, for example "(4 cores) (1
 					' processor) (2 monitors)". strPCInfo is reused for each query and overwritten
@@ -437,6 +438,7 @@ ErrorHandler:
 
 				strName = "PC Info"
 				Dim strPCInfo As String = String.Empty
+				strValue = String.Empty
 				If objWin32Helper.GetSystemManagementInfo(strPCInfo, genmSystemManagementInfo.NoOfCores) Then
 					strValue = "(" & strPCInfo & " core" & IIf(CInt(strPCInfo) = 1, "", "s").ToString & ") "
 				End If
