@@ -647,6 +647,7 @@ PROC_EXIT:
     On Error Resume Next
     If Not frm Is Nothing Then
       frm.Close()
+      frm.Dispose()
       frm = Nothing
     End If
     Exit Sub
