@@ -379,7 +379,7 @@ ErrorHandler:
 
 		On Error Resume Next
 
-		If objOfflineForm IsNot Nothing Then
+		If objOfflineForm IsNot Nothing AndAlso objOfflineForm.Parent Is Nothing Then
 			objOfflineForm.Dispose()
 			objOfflineForm = Nothing
 		End If
