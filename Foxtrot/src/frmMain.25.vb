@@ -269,6 +269,8 @@ EH:
         ' removes whichever was open before.
         If Not mobjSwitchUserLoginPanel Is Nothing Then
             Controls.Remove(mobjSwitchUserLoginPanel)
+            mobjSwitchUserLoginPanel.Controls.Remove(mobjStartupMsg_Login)
+            mobjSwitchUserLoginPanel.Dispose()
             mobjSwitchUserLoginPanel = Nothing
         End If
 
@@ -331,6 +333,8 @@ EH:
 
         If Not mobjSwitchUserLoginPanel Is Nothing Then
             Controls.Remove(mobjSwitchUserLoginPanel)
+            mobjSwitchUserLoginPanel.Controls.Remove(mobjStartupMsg_Login)
+            mobjSwitchUserLoginPanel.Dispose()
             mobjSwitchUserLoginPanel = Nothing
         End If
 
@@ -390,6 +394,7 @@ EH:
         On Error Resume Next
         If Not Obj Is Nothing Then
             Obj.Close()
+            Obj.Dispose()
             Obj = Nothing
         End If
 
@@ -473,7 +478,6 @@ EH:
 
         On Error Resume Next
         If Not Obj Is Nothing Then
-            Obj.Dispose()
             Obj = Nothing
         End If
 
