@@ -373,7 +373,7 @@ PROC_ERR:
             If mobjSession.CurrentUser.UserAccessLevel = genmUserAccessLevel.Guest Then
                 If Not mblnBotMode Then .MenuItem(mstrMENUKEY_PROJECT_SAVEAS).Enabled = False
             Else
-                If Not mblnBotMode Then .MenuItem(mstrMENUKEY_PROJECT_SAVEAS).Enabled = True
+                If Not mblnBotMode Then .MenuItem(mstrMENUKEY_PROJECT_SAVEAS).Enabled = blnProjectOpened
             End If
 
             If .MenuItem(mstrMENUKEY_DATA_OPENDATA) IsNot Nothing Then .MenuItem(mstrMENUKEY_DATA_OPENDATA).Enabled = blnProjectOpened
