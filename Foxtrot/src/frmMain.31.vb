@@ -290,6 +290,7 @@ ErrorHandler:
 
         If Not frmLogViewer Is Nothing Then
             Call frmLogViewer.Close()
+            Call frmLogViewer.Dispose()
             frmLogViewer = Nothing
         End If
 
