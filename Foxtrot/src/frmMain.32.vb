@@ -417,6 +417,12 @@ PROC_ERR:
     Private Sub mobjSession_CloseRPABot() Handles mobjSession.CloseRPABot
         Try
             'Prevent to close the BotMode if a botflow is up running
+            ' On the UI thread the wait moves to a worker thread, so the window stays responsive
+            ' while the run finishes.
+            If Not Me.InvokeRequired AndAlso Run.RunState = 3 Then
+                Threading.Tasks.Task.Run(Sub() mobjSession_CloseRPABot())
+                Exit Sub
+            End If
             While Run.RunState = 3
                 Threading.Thread.Sleep(1000)
             End While
