@@ -62,7 +62,7 @@ Partial Public Class frmMain
             .Controls.Add(objMessage)
             ' Horizontal centring. Example: panel 400 wide, label 120 wide gives Left = (400 -
             ' 120) / 2 = 140.
-            .Controls.Item(0).Left = CInt((pnlActivationMessages.Width - objErrorMessage.Width) / 2)
+            .Controls.Item(0).Left = CInt((pnlActivationMessages.Width - objMessage.Width) / 2)
         End With
 
         ' Show the step in this screen to tell user to wait when doing the glow up or login
