@@ -203,13 +203,19 @@ ErrHandler:  'Continue here
 
       blnHotKeyFound = tbrMain.HandleHotkeys(keyData)
 
-    ElseIf tbrSearch.Visible AndAlso
+    End If
+
+    If Not blnHotKeyFound AndAlso
+           tbrSearch.Visible AndAlso
            tbrSearch.Enabled AndAlso
            Not tbrSearch.BlackedOut Then
 
       blnHotKeyFound = tbrSearch.HandleHotkeys(keyData)
 
-    ElseIf tbrDiag.Visible AndAlso
+    End If
+
+    If Not blnHotKeyFound AndAlso
+           tbrDiag.Visible AndAlso
            tbrDiag.Enabled AndAlso
            Not tbrDiag.BlackedOut Then
 
