@@ -462,6 +462,7 @@ ExitRoutine:
         Dim strUniqueFolderName As String
         Dim strUserProfileFolder As String
         Dim strNewFoxSharedFilePath As String
+        Dim blnProjectRead As Boolean
 
         ' Captured once so the trace lines from this call are tagged with the calling thread.
         Dim intThreadID As Integer = Threading.Thread.CurrentThread.ManagedThreadId
@@ -528,7 +529,8 @@ ExitRoutine:
                     ' SUCCESS: File.Copy()
 
                     ' Now we MUST read the project 
-                    If mobjSession.Project.ReadProject(strNewFoxSharedFilePath, False, False, True, True, True, True, True, True, True, True, True, True, True, True, True, True, genmProjectReadType.ProjectDefaultBot, True, True, True) Then
+                    blnProjectRead = mobjSession.Project.ReadProject(strNewFoxSharedFilePath, False, False, True, True, True, True, True, True, True, True, True, True, True, True, True, True, genmProjectReadType.ProjectDefaultBot, True, True, True)
+                    If blnProjectRead Then
                         CopyProjectFromMgrShare = True
                         If mobjDiag IsNot Nothing Then
                             If mobjDiag.IsTraceOn Then mobjDiag.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "Call Succeeded to -> mobjSession.Project.ReadProject(" & strNewFoxSharedFilePath & ")", 0, 0, False, genmTraceLineColor.Black, True, False, intThreadID)
