@@ -1612,17 +1612,17 @@ ErrorHandler:
                             .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "GetSHDocVwBrowserFromHandle() -> FAILED to get a reference to the ShDocVw.InternetExplorer object for -> 'Internet Explorer_Server' Window (" & Hex(hwndIEServer.ToInt32).ToString & ")", 1)
                         Else
                             .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "mobjIE Is NOT Nothing", 1)
-                            .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "GetSHDocVwBrowserFromHandle() -> SUCCESSFULLY returned ShDocVw.InternetExplorer object for -> 'Internet Explorer_Server' Window (" & Hex(hwndIEServer) & ") -> mobjIE.LocationURL='" & Me.mobjIE.LocationURL & "'", 1)
+                            .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "GetSHDocVwBrowserFromHandle() -> SUCCESSFULLY returned ShDocVw.InternetExplorer object for -> 'Internet Explorer_Server' Window (" & Hex(hwndIEServer.ToInt32) & ") -> mobjIE.LocationURL='" & Me.mobjIE.LocationURL & "'", 1)
                             .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "mobjIE.hwnd = " & Hex(Me.mobjIE.HWND) & " -> ClassName(" & Hex(Me.mobjIE.HWND) & ") = '" & Me.mobjFTWin32.GetWndClassName(New IntPtr(Me.mobjIE.HWND)) & "'")
 
                         End If
 
                         If Me.mobjWebBrowserV1 Is Nothing Then
                             .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "mobjWebBrowserV1 Is Nothing", 1)
-                            .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "GetSHDocVwBrowserFromHandle() -> FAILED to get a reference to the ShDocVw.WebBrowser_V1 object for -> 'Internet Explorer_Server' Window (" & Hex(hwndIEServer) & ")", 1)
+                            .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "GetSHDocVwBrowserFromHandle() -> FAILED to get a reference to the ShDocVw.WebBrowser_V1 object for -> 'Internet Explorer_Server' Window (" & Hex(hwndIEServer.ToInt32) & ")", 1)
                         Else
                             .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "mobjWebBrowserV1 Is NOT Nothing", 1)
-                            .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "GetSHDocVwBrowserFromHandle() -> SUCCESSFULLY returned ShDocVw.WebBrowser_V1 object for -> 'Internet Explorer_Server' Window (" & Hex(hwndIEServer) & ") -> mobjWebBrowserV1.LocationURL='" & Me.mobjWebBrowserV1.LocationURL & "'", 1)
+                            .AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "GetSHDocVwBrowserFromHandle() -> SUCCESSFULLY returned ShDocVw.WebBrowser_V1 object for -> 'Internet Explorer_Server' Window (" & Hex(hwndIEServer.ToInt32) & ") -> mobjWebBrowserV1.LocationURL='" & Me.mobjWebBrowserV1.LocationURL & "'", 1)
                         End If
 
                     End With
@@ -3299,6 +3299,15 @@ ErrorHandler:
     Public Sub InitializeWebBrowserEventHandlers()
 
         On Error GoTo ErrorHandler
+
+        RemoveHandler mobjWebBrowserEventHandler.BeforeNavigate2, AddressOf HandleBeforeNavigate2
+        RemoveHandler mobjWebBrowserEventHandler.DocumentComplete, AddressOf HandleDocumentComplete
+        RemoveHandler mobjWebBrowserEventHandler.DownloadBegin, AddressOf HandleDownloadBegin
+        RemoveHandler mobjWebBrowserEventHandler.DownloadComplete, AddressOf HandleDownloadComplete
+        RemoveHandler mobjWebBrowserEventHandler.FileDownload, AddressOf HandleFileDownload
+        RemoveHandler mobjWebBrowserEventHandler.NavigateComplete2, AddressOf HandleNavigateComplete2
+        RemoveHandler mobjWebBrowserEventHandler.NewWindow2, AddressOf HandleNewWindow2
+        RemoveHandler mobjWebBrowserEventHandler.ProgressChange, AddressOf HandleProgressChange
 
         AddHandler mobjWebBrowserEventHandler.BeforeNavigate2, AddressOf HandleBeforeNavigate2
         AddHandler mobjWebBrowserEventHandler.DocumentComplete, AddressOf HandleDocumentComplete
