@@ -253,10 +253,10 @@ ErrorHandler:
 
         For Each objBrowser As CBrowser In Me
             For Each objDoc As CHTMLDoc In objBrowser.HTMLDocs
-                ' A document matches by reference or by sharing the same firstChild. Or does not
-                ' short-circuit, so both sides are always evaluated. Only the first match is
-                ' refreshed.
-                If objDoc.HTMLDoc Is objHTMLDoc Or objDoc.HTMLDoc.firstChild Is objHTMLDoc.firstChild Then
+                ' A document matches by reference or by sharing the same firstChild. The firstChild
+                ' side is only evaluated when both documents and their firstChild exist. Only the
+                ' first match is refreshed.
+                If objDoc.HTMLDoc IsNot Nothing AndAlso (objDoc.HTMLDoc Is objHTMLDoc OrElse (objHTMLDoc IsNot Nothing AndAlso objDoc.HTMLDoc.firstChild IsNot Nothing AndAlso objDoc.HTMLDoc.firstChild Is objHTMLDoc.firstChild)) Then
                     objDoc.Tables.RefreshTables(objDoc.HTMLDoc)
                     ' Leaves both loops at once. The remaining Browsers are not searched.
                     GoTo ExitSub
@@ -335,9 +335,11 @@ ErrorHandler:
                     mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod, "FOUND Browser with MISSING Docs -> objBrowser: HwndIEFrameTab(" & Hex(objBrowser.HwndIEFrameTab.ToInt32).ToString & "), HwndMainIEFrame(" & Hex(objBrowser.HwndMainIEFrame.ToInt32).ToString & "), HwndIEServer(" & Hex(objBrowser.HwndIEServer.ToInt32).ToString & "), HwndTopParentWindow(" & Hex(objBrowser.HwndTopParentWindow.ToInt32).ToString & ") -> Call -> CBrowser.RefreshDocuments", 0, 0, False, GalvoTra.genmTraceLineColor.Black, True, False)
                 End If
 
-                ' The message box is modal, so each missing Browser blocks the refresh until the
-                ' user clicks OK.
+                ' In debug builds the message box is modal, so each missing Browser blocks the
+                ' refresh until the user clicks OK.
+#If DEBUG Then
                 MsgBox("Found Browser With Missing Doc -> HwndIEFrameTab(" & Hex(objBrowser.HwndIEFrameTab.ToInt32).ToString & ") -> RefreshDocuments", MsgBoxStyle.OkOnly, MethodBase.GetCurrentMethod.ToString)
+#End If
 
                 objBrowser.RefreshDocuments()
             End If
