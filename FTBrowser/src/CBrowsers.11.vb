@@ -525,7 +525,7 @@ ErrorHandler:
             ' The key is passed as the string argument and the handle as zero, since Kookie
             ' removal looks up the key only. Because the key is not numeric, RemoveBrowser traces
             ' it as text.
-            RemoveBrowser(genmRemoveBrowserBy.Kookie, strKey, IntPtr.Zero)
+            RemoveByCookie = RemoveBrowser(genmRemoveBrowserBy.Kookie, strKey, IntPtr.Zero)
         Else
             If mobjDiagnostics IsNot Nothing Then
                 If mobjDiagnostics.IsTraceOn Then
