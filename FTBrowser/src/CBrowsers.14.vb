@@ -175,7 +175,10 @@ Error_Renamed:
 					' The match loop below compares against objNewBrowser.WebBrowser, so this call
 					' has to come before it. On failure nothing is added and no handles are set.
 					blnSuccess = .SetIEControlFromEmbeddedBrowserHandle(hwndIEServer)
-					If blnSuccess = False Then GoTo Leave_Function
+					If blnSuccess = False Then
+						objNewBrowser.Dispose()
+						GoTo Leave_Function
+					End If
 					'2015-09-16: Due to Foxtrot12.exe (SCORM Browser) existing with 2 CBrowser objects (hwndIEFrameTab1 -> hwndIEFrameTab2),
 					' and IE10 and newer implements a new Frame Window above the Main IEFrame Window (hwndGrandma), we need to add an additional
 					' check to see if the current hwndGrandMa WebBrowser Document URL matches a Tab already in the collection, and if matched
