@@ -206,6 +206,7 @@ Partial Public Class CBrowsers
 
         ' Adds the browser with the key set above.
         MyBase.Add(objNewBrowser, objNewBrowser.Key)
+        AddBrowser_Shell = True
 
         If mobjDiagnostics IsNot Nothing Then
             If mobjDiagnostics.IsTraceOn Then
