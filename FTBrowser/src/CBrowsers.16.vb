@@ -178,7 +178,7 @@ Partial Public Class CBrowsers
                 ' the removed entry's index, so the next pass resumes the scan there instead
                 ' of at 1. Further entries with the same top-level window can then be removed
                 ' too.
-                While lngIndex < Count
+                While lngIndex <= Count
 
                     ' The start value is the current lngIndex, not 1, so entries already
                     ' checked on an earlier pass are not checked again.
@@ -359,7 +359,6 @@ ErrHandler:
         If ((hwndIEServer = IntPtr.Zero) Or (hwndIEFrameTab = IntPtr.Zero) Or (hwndMainIEFrame = IntPtr.Zero)) Then 'One or more invalid incoming ByVal parameters
             If mobjDiagnostics IsNot Nothing Then
                 If mobjDiagnostics.IsTraceOn Then
-                    mobjDiagnostics.AddTraceEnter(MethodBase.GetCurrentMethod(), 0, genmTraceLineColor.entTraceLineColor_Black)
                     mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Invalid Param: hwndIEFrameTab=" & Hex(hwndIEFrameTab.ToInt32()) & " -> hwndIEServer=" & Hex(hwndIEServer.ToInt32()) & " -> hwndMainIEFrame=" & Hex(hwndMainIEFrame.ToInt32()) & ")", 0, 0, False, genmTraceLineColor.entTraceLineColor_Black, True, False)
                 End If
             End If
