@@ -55,7 +55,7 @@ Partial Public Class CBrowsers
             strErrDescription = Err.Description
 
             If Not mobjDiagnostics Is Nothing AndAlso
-               mobjDiagnostics.IsTraceOn And mobjDiagnostics.IncludeWaitUntilBrowserIsReadyTrace Then
+               mobjDiagnostics.IsTraceOn AndAlso mobjDiagnostics.IncludeWaitUntilBrowserIsReadyTrace Then
                ' Numeric keys are traced in hex and string keys are traced as they are. The same
                ' split is repeated in every trace below.
                If IsNumeric(objBrowser.Key) Then
@@ -77,6 +77,8 @@ Partial Public Class CBrowsers
             On Error GoTo ErrorHandler
 
          Else
+            On Error GoTo ErrorHandler
+
             If blnBrowserBusy Then
                If Not mobjDiagnostics Is Nothing AndAlso
                   mobjDiagnostics.IsTraceOn And mobjDiagnostics.IncludeWaitUntilBrowserIsReadyTrace Then
