@@ -433,8 +433,10 @@ ErrorHandler:
                 With objTheHTMLDoc
                     ' A document matches when it is the same object as the element's document, or
                     ' when both documents' firstChild are the same object.
-                    If (CType(objElem.document, HTMLDocument) Is .HTMLDoc) Or _
-                        (CType(objElem.document, HTMLDocument).firstChild Is .HTMLDoc.firstChild) Then
+                    Dim blnIsMatch As Boolean = False
+                    blnIsMatch = (CType(objElem.document, HTMLDocument) Is .HTMLDoc) OrElse _
+                        (CType(objElem.document, HTMLDocument).firstChild Is .HTMLDoc.firstChild)
+                    If blnIsMatch Then
 
                         FindElementsParentDoc = objTheHTMLDoc
                         'Leave
