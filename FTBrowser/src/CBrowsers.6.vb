@@ -417,9 +417,11 @@ ProcedureError:
             Call mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), intErrNumber, strErrDescription, 0, genmTraceLineColor.Red)
         End If
 
-        ' The error is traced and execution continues. The search can still go on to the next
-        ' frame or return whatever has been found so far.
-        Resume Next
+        ' The error is traced and the search ends. False is returned with both tab handles reset.
+        GetTopMostIEFrameAndFrameTab = False
+        hwndFrameTab = IntPtr.Zero
+        hwndIEServer = IntPtr.Zero
+        Resume CleanExit
     End Function
 
     ''' <summary>
