@@ -26,6 +26,7 @@ Partial Public Class CBrowsers
         Dim blnDoc2Accessible As Boolean
         Dim blnDoc1IsNothing As Boolean
         Dim blnDoc2IsNothing As Boolean
+        Dim blnFirstChildSame As Boolean
 
         Dim lngErrNum As Integer
         Dim strErrDesc As String
@@ -382,7 +383,8 @@ Partial Public Class CBrowsers
                                                                     End If
 
                                                                     '----- NOW test the firstchild
-                                                                    If CType(.Document, mshtml.HTMLDocument).firstChild Is CType(objWebBrowser.Document, mshtml.HTMLDocument).firstChild Then
+                                                                    blnFirstChildSame = (CType(.Document, mshtml.HTMLDocument).firstChild Is CType(objWebBrowser.Document, mshtml.HTMLDocument).firstChild)
+                                                                    If blnFirstChildSame Then
                                                                         If mobjDiagnostics IsNot Nothing Then
                                                                             If mobjDiagnostics.IsTraceOn Then _
                                                                                 mobjDiagnostics.AddTraceItem(
