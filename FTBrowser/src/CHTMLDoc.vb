@@ -443,7 +443,7 @@ Err_Handler:
                             ' RemoveEventHandler's second argument. Every other event type,
                             ' and mouse move in any other state, passes True.
                             If mobjSessionSettings IsNot Nothing AndAlso
-                               Not mobjSessionSettings.Targeting And _
+                               Not mobjSessionSettings.Targeting AndAlso _
                                mobjSessionSettings.FoundTargetElem Then
                                 ' Targeting has finished and found its element
                                 mobjHTMLDocEventHandler.RemoveEventHandler(genmHTMLEventType.heOnMouseMove, False)
@@ -498,6 +498,17 @@ Err_Handler:
                 mobjHTMLDoc = objHTMLDoc
                 ' Pass the new document to the event handler class
                 mobjHTMLDocEventHandler.HTMLDoc = CType(objHTMLDoc, IHTMLDocument2)
+                ' Keep the current flags so they can be applied again after the kill block
+                Dim blnOnClick As Boolean = mblnHandleOnClick
+                Dim blnOnFocusIn As Boolean = mblnHandleOnFocusIn
+                Dim blnOnFocusOut As Boolean = mblnHandleOnFocusOut
+                Dim blnOnKeyDown As Boolean = mblnHandleOnKeyDown
+                Dim blnOnKeyPress As Boolean = mblnHandleOnKeyPress
+                Dim blnOnKeyUp As Boolean = mblnHandleOnKeyUp
+                Dim blnOnMouseDown As Boolean = mblnHandleOnMouseDown
+                Dim blnOnMouseMove As Boolean = mblnHandleOnMouseMove
+                Dim blnOnMouseOver As Boolean = mblnHandleOnMouseOver
+                Dim blnOnMouseUp As Boolean = mblnHandleOnMouseUp
                 ' Kill event handlers for HTML
                 Me.HandleHTMLDocEvent(genmHTMLEventType.heOnClick) = False
                 Me.HandleHTMLDocEvent(genmHTMLEventType.heOnFocusIn) = False
@@ -510,16 +521,16 @@ Err_Handler:
                 Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseOver) = False
                 Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseUp) = False
                 ' Fire up event handlers for HTML
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnClick) = mblnHandleOnClick
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnFocusIn) = mblnHandleOnFocusIn
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnFocusOut) = mblnHandleOnFocusOut
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnKeyDown) = mblnHandleOnKeyDown
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnKeyPress) = mblnHandleOnKeyPress
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnKeyUp) = mblnHandleOnKeyUp
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseDown) = mblnHandleOnMouseDown
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseMove) = mblnHandleOnMouseMove
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseOver) = mblnHandleOnMouseOver
-                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseUp) = mblnHandleOnMouseUp
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnClick) = blnOnClick
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnFocusIn) = blnOnFocusIn
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnFocusOut) = blnOnFocusOut
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnKeyDown) = blnOnKeyDown
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnKeyPress) = blnOnKeyPress
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnKeyUp) = blnOnKeyUp
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseDown) = blnOnMouseDown
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseMove) = blnOnMouseMove
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseOver) = blnOnMouseOver
+                Me.HandleHTMLDocEvent(genmHTMLEventType.heOnMouseUp) = blnOnMouseUp
             End If
         End Set
     End Property
