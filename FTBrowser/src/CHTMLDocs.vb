@@ -826,13 +826,14 @@ ErrHandler:
         If blnDisposeChildObjects Then
 			' Removing from the last position keeps the positions of the remaining documents
 			' unchanged during the loop. Positions are 1-based.
-			Do While Me.Count > 0
-				Call Me.RemoveByIndex(Me.Count)
-			Loop
+			Dim intIndex As Integer
+			For intIndex = Me.Count To 1 Step -1
+				Call Me.RemoveByIndex(intIndex)
+			Next
 		End If
 		
-		' After the disposing loop this finds nothing left. It matters only when
-		' blnDisposeChildObjects is False.
+		' After the disposing loop this finds only documents whose removal failed. Otherwise it
+		' matters only when blnDisposeChildObjects is False.
 		MyBase.Clear()
 		
 ExitMethod:
