@@ -912,6 +912,7 @@ ErrLabel:
         Me.ElemHref = objSourceAction.ElemHref
         Me.ElemAlt = objSourceAction.ElemAlt
         Me.ElemSrc = objSourceAction.ElemSrc
+        Me.ElemClassName = objSourceAction.ElemClassName
 
 
         Me.ElemSrcIndex = objSourceAction.ElemSrcIndex
