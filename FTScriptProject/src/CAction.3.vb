@@ -76,7 +76,7 @@ Partial Public Class CAction
 					' BEHAVIOR is read only when MULTISELECT exists; otherwise a fixed select
 					' wording is used.
 					If Not .PropertyExists("MULTISELECT") Then
-						strBehavior = "Select the"
+						strBehavior = "Select"
 					Else
 						Select Case CType(.Value("BEHAVIOR"), genmSelectItemBehavior)
 							Case genmSelectItemBehavior.genmSelectItemBehaviorSelect : strBehavior = "Select" 'multi-select only
