@@ -602,9 +602,9 @@ Partial Public Class CAction
                             With mobjExtendedProperties
                                 If CBool(.Value("SAVECHANGES")) Then
                                     If CBool(.Value("SAVEAS")) Then
-                                        strTemp = strTemp & "save the changes."
+                                        strTemp = strTemp & "save the changes as:  " & CStr(.Value("NEWFILEPATH"))
                                     Else
-                                        strTemp = strTemp & "save the changes as:  " & CObj(.Value("SAVEAS")).ToString
+                                        strTemp = strTemp & "save the changes."
                                     End If
                                 Else
                                     strTemp = strTemp & "discard the changes."
@@ -1898,8 +1898,8 @@ Partial Public Class CAction
                             With mobjExtendedProperties
                                 Select Case CType(.Value("MOVETYPE"), genmMoveCursorMoveType)
                                     Case genmMoveCursorMoveType.genmMoveCursorMoveType_EXACT_POS
-                                        strTemp = "Move the cursor to Row: " & CStr(.Value("HLLAPI_ROW")) & ", Col: " & CStr(.Value("HLLAPI_COL")) & ")"
-                                        strTemp = "Move to Row " & CStr(.Value("HLLAPI_ROW")) & ",  Column " & CStr(.Value("HLLAPI_COL")) & ")"
+                                        strTemp = "Move the cursor to Row: " & CStr(.Value("HLLAPI_ROW")) & ", Col: " & CStr(.Value("HLLAPI_COL")) & "."
+                                        strTemp = "Move to Row " & CStr(.Value("HLLAPI_ROW")) & ",  Column " & CStr(.Value("HLLAPI_COL")) & "."
 
                                     Case genmMoveCursorMoveType.genmMoveCursorMoveType_RELATIVE_POS
                                         strTemp = "Move relative to target  "
