@@ -570,6 +570,7 @@ procError:
             SetMenuParentageArySize(intParentMenuIndex)
         End If
         maryParentMenuCaption(intParentMenuIndex) = strCaption
+        If mobjDirty IsNot Nothing Then mobjDirty.Dirty = True
         RaiseEvent ItemChanged()
 
         Exit Sub
@@ -607,6 +608,7 @@ procError:
             SetMenuParentageArySize(intParentMenuIndex)
         End If
         maryParentMenuMatchPosition(intParentMenuIndex) = intMatchPosition
+        If mobjDirty IsNot Nothing Then mobjDirty.Dirty = True
         RaiseEvent ItemChanged()
 
         Exit Sub
