@@ -305,7 +305,7 @@ ERROR_HANDLER:
             End If
 
             If strCaption <> mstrCaption Then
-                mstrCaption = Value
+                mstrCaption = strCaption
                 If mobjDirty IsNot Nothing Then
                     mobjDirty.Dirty = True
                 End If
@@ -974,7 +974,7 @@ ERROR_HANDLER:
 
 
             If strNotes <> mstrNotes Then
-                mstrNotes = Value
+                mstrNotes = strNotes
                 If mobjDirty IsNot Nothing Then
                     mobjDirty.Dirty = True
                 End If
@@ -1008,11 +1008,15 @@ ERROR_HANDLER:
             ' SetParentageArySize and raises ItemChanged. That call also sets the new depth.
             If intParentIndex > mintParentageDepth Then
                 SetParentageArySize(intParentIndex)
+                maryParentPosRect(intParentIndex).Bottom = Value
                 RaiseEvent ItemChanged()
 
             ElseIf intParentIndex > 0 And intParentIndex <= mintParentageDepth Then
                 If maryParentPosRect(intParentIndex).Bottom <> Value Then
                     maryParentPosRect(intParentIndex).Bottom = Value
+                    If mobjDirty IsNot Nothing Then
+                        mobjDirty.Dirty = True
+                    End If
                     RaiseEvent ItemChanged()
                 End If
             End If
