@@ -606,6 +606,7 @@ Public Enum genmAction
     stcEndSequence = 597
     TableLoop = 598
     Variable_ = 599
+    actTandemAltW = 600
     ' Other names the parts use for the members above; each reads back as that member.
     genmActionExcelAddSheets = actAddSheet
     genmActionExcelArrangeWorkbookWindows = actArrangeWorkbooks

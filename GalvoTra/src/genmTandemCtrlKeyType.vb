@@ -225,6 +225,7 @@ Public Enum genmTandemCtrlKeyType
    tckEscape = 6133
    tckShiftEnd = 6134
    tckShiftHome = 6135
+   tckAltCtrlF9 = 6136
    ' Other names the parts use for the members above; each reads back as that member.
    genmTandemHllapiCtrlKeyTypeAlt0 = Alt0
    tckAlt0 = Alt0
