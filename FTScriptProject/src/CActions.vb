@@ -209,16 +209,16 @@ PROC_ERR:
     If TypeOf objEnum Is IDisposable Then
       TryCast(objEnum, IDisposable).Dispose()
     End If
+PROC_EXIT:
     On Error Resume Next
 
     objSource = Nothing
     objTarget = Nothing
     Exit Sub
 
-' After an error, execution resumes at the next statement, so the loop carries on instead of
-' stopping at the first failure.
+' After an error, copying stops at the first failure; the failed action is not added.
 PROC_ERR:
-    Resume Next
+    Resume PROC_EXIT
   End Sub
 
 #End Region
