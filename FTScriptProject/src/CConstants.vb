@@ -471,9 +471,9 @@ Error_Handler:
         ' The debug entry records the error number and description of the failure that reached
         ' this handler.
         PrintDebugMessage(System.Reflection.MethodBase.GetCurrentMethod, Err.Number, Err.Description)
-        ' Resume Next clears the error and continues with the statement after the one that failed,
-        ' not with the exit.
-        Resume Next
+        ' This leaves the function after one report rather than continuing with the statement
+        ' after the one that failed.
+        Exit Function
     End Function
 #End Region
 End Class
