@@ -216,8 +216,9 @@ Partial Public Class CHTMLTable
 
             If Not (Value Is mobjTable) Then
                 ' Only a different table drops the current cell reference. Re-assigning the same
-                ' table keeps the current cell and its highlight. The stored position and saved
-                ' colours are left as they are in either case.
+                ' table keeps the current cell and its highlight. A different table first restores
+                ' the old cell's colours and resets the stored position.
+                ClearCurCell()
                 mobjTable = Value
                 mobjCurCell = Nothing
             End If
@@ -575,10 +576,14 @@ ErrorHandler:
 
                     ' No highlight is applied here. The cell keeps whatever the source left on it,
                     ' and both instances now refer to the same cell.
+                    If Not mobjCurCell Is Nothing AndAlso Not (mobjCurCell Is objSourceTable.CurCell) Then
+                        RestoreOrigCellColors()
+                    End If
                     mobjCurCell = objSourceTable.CurCell
                     mCurCellPos.Row = objSourceTable.CurCellPos.Row
                     mCurCellPos.Col = objSourceTable.CurCellPos.Col
                     mintOrigBkColor = objSourceTable.OrigBkColor
+                    mintOrigBorderColor = objSourceTable.mintOrigBorderColor
 
                 End If
             End If
