@@ -73,7 +73,7 @@ Option Explicit On
             On Error GoTo PROC_ERR
 
             For Each objLoopTracker As CLoopTracker In Me
-                If objLoopTracker.GUID = strGUID And
+                If objLoopTracker.GUID = UCase$(strGUID) And
                    objLoopTracker.StackLevel = intStackLevel Then
                     ItemByGUIDStackLevel = objLoopTracker
                     Exit For
