@@ -291,6 +291,7 @@ PROC_ERR:
     Private Function AddPackageActionDef(strPackageActionName As String, venmPackageActionType As genmPackageActionTypes) As Boolean
         Dim objPackage_ActionDef As CPackage_ActionDef = Nothing
         Dim strActionKey As String = String.Empty
+        Dim blnFailed As Boolean = False
 
         On Error GoTo PROC_ERR
         AddPackageActionDef = False
@@ -306,6 +307,7 @@ PROC_ERR:
         End With
 
         MyBase.Add(objPackage_ActionDef, objPackage_ActionDef.PackageActionKey)
+        AddPackageActionDef = Not blnFailed
 
 PROC_EXIT:
         On Error Resume Next
@@ -314,6 +316,7 @@ PROC_EXIT:
 
 PROC_ERR:
         ' Any failing step is skipped. The caller ignores the Boolean result.
+        blnFailed = True
         Resume Next
 
     End Function ' AddPackageActionDef
