@@ -32,8 +32,8 @@ Public Class CPackage_Actions
     Public Property Diagnostics() As CDiag
         Set(value As CDiag)
             mobjDiagnostics = value
-            ' Only existing items get the new value. Actions added later keep whatever trace
-            ' object they already had.
+            ' Existing items get the new value here. Actions added later receive it when they
+            ' are added.
             For Each objItem As CPackage_Action In Me
                 objItem.Diagnostics = value
             Next
@@ -51,8 +51,8 @@ Public Class CPackage_Actions
         Set(value As CDirty)
             mobjDirty = value
 
-            ' Only existing items get the new value. Actions added later keep their own Dirty
-            ' object.
+            ' Existing items get the new value here. Actions added later receive it when they
+            ' are added.
             For Each objItem As CPackage_Action In Me
                 objItem.Dirty = value
             Next
@@ -188,6 +188,8 @@ PROC_ERR:
                     Next i
                 End If
 
+                If Not mobjDirty Is Nothing Then objPackageAction.Dirty = mobjDirty
+                If Not mobjDiagnostics Is Nothing Then objPackageAction.Diagnostics = mobjDiagnostics
                 AddPackageAction = True
             End If
         End If
@@ -226,6 +228,8 @@ PROC_ERR:
                 'Add Action to Collection
                 If Not Me.ItemExists(strKey) Then
                     MyBase.Add(objPackageAction, strKey)
+                    If Not mobjDirty Is Nothing Then objPackageAction.Dirty = mobjDirty
+                    If Not mobjDiagnostics Is Nothing Then objPackageAction.Diagnostics = mobjDiagnostics
                     AddPackageActionWithKey = True
                 End If
             End If
@@ -288,6 +292,7 @@ PROC_ERR:
         On Error GoTo PROC_ERR
         DeleteAction = False
         Dim blnReorder As Boolean
+        Dim blnFailed As Boolean
         Dim objSavedAction As CPackage_Action
 
         ' Renumbering only happens when the index is below Count, meaning items follow the one
@@ -310,6 +315,8 @@ PROC_ERR:
             Next i
         End If
 
+        DeleteAction = Not blnFailed
+
 PROC_EXIT:
         On Error Resume Next
         objSavedAction = Nothing
@@ -321,6 +328,7 @@ PROC_ERR:
                 mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Error = '" & Err.ToString & "'")
             End If
         End If
+        blnFailed = True
         ' After logging, execution continues at the next statement, so the renumbering may
         ' still run after a failed removal.
         Resume Next
@@ -343,6 +351,7 @@ PROC_ERR:
             ' held by a caller goes stale.
             .Copy(CType(MyBase.ItemByIndex(intItemIndexToMoveDown), CPackage_Action))       'Save copy of selected Action
 
+            If .Order >= Count Then GoTo PROC_EXIT                                         'Already last, nothing to move
             DeleteAction(intItemIndexToMoveDown)                                           'Remove selected Action from the Collection
             ' Delete and then re-add at Order + 1. DeleteAction lowers the Order of the items
             ' that followed, and AddPackageAction raises it again for the items after the new
@@ -379,6 +388,7 @@ PROC_ERR:
         With objTempAction
             .Copy(CType(MyBase.ItemByIndex(intItemIndexToMoveUp), CPackage_Action))         'Save copy of selected Action
 
+            If .Order <= 1 Then GoTo PROC_EXIT                                              'Already first, nothing to move
             DeleteAction(intItemIndexToMoveUp)                                              'Remove selected Action from the Collection
             ' Same delete-and-re-add pattern as MoveDown, placing the action at Order - 1.
             .Order = .Order - 1                                                             'Decrement the Selected Action Order Property
