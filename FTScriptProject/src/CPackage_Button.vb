@@ -636,7 +636,7 @@ Failed:
         If Not mobjDiagnostics Is Nothing Then
             If mobjDiagnostics.IsTraceOn = True Then
                 mobjDiagnostics.AddTraceItem(Reflection.MethodBase.GetCurrentMethod(),
-                    "Error = '" & Err.ToString & "'", 0, 0, False, CType(0, genmTraceLineColor), True, False)
+                    "Error = '" & Err.Number.ToString() & ": " & Err.Description & "'", 0, 0, False, CType(0, genmTraceLineColor), True, False)
             End If
         End If
 
