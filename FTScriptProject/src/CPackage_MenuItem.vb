@@ -194,6 +194,7 @@ HandleError:
         Me.MenuItemType = objSourceMenuItem.MenuItemType
         Me.Visible = objSourceMenuItem.Visible
         Me.VisibleDefault = objSourceMenuItem.VisibleDefault
+        Me.ItemCustomIcon = objSourceMenuItem.ItemCustomIcon
         Me.ItemCustomIconHandle = objSourceMenuItem.ItemCustomIconHandle
         Me.ItemHideable = objSourceMenuItem.ItemHideable
         Me.ItemLevel = objSourceMenuItem.ItemLevel
