@@ -90,9 +90,10 @@ Public Class CPackage_MenuItems
             MyBase.Add(objPkgMenuItem)
 
         Catch ex As Exception
-            ' Errors are logged only when diagnostics are set and tracing is on; otherwise they
-            ' are dropped.
+            ' Errors are logged only when diagnostics are set and tracing is on; either way they
+            ' are passed on to the caller.
             If (mobjDiagnostics IsNot Nothing) AndAlso (mobjDiagnostics.IsTraceOn = True) Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Error = '" & ex.ToString & "'")
+            Throw
         End Try
 
     End Sub
@@ -105,6 +106,7 @@ Public Class CPackage_MenuItems
 
         Catch ex As Exception
             If (mobjDiagnostics IsNot Nothing) AndAlso (mobjDiagnostics.IsTraceOn = True) Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod, "Error = '" & ex.ToString & "'")
+            Throw
         End Try
 
     End Sub
