@@ -56,7 +56,7 @@ Partial Public Class CScriptProject
         ' First pass marks every member of a selected If, Loop or mouse-button group by matching
         ' group GUIDs, so selecting only part of a block copies the whole block. Example:
         ' selecting only the EndIf at row 7 of an If at 3 and Else at 5 marks rows 3, 5 and 7.
-        For intPropIndex As Integer = 1 To CurrentTask.ActionCount + 1
+        For intPropIndex As Integer = 1 To CurrentTask.ActionCount
             With CurrentTask(intPropIndex)
                 If .Selected Then
                     If blnSynchSelectedIfActionComponents Then
