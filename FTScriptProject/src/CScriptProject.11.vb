@@ -398,7 +398,7 @@ Err:
                                 End If
                             End With
 
-                        ElseIf (atnCurrent.ActionType = genmAction.genmActMouseButtonCalibration) Then
+                        ElseIf (atnCurrent.ActionType = genmAction.genmActionMOUSEDOWN) Then
                             With objClipboard.StartupTask
                                 If (.GetMouseButtonActionPositionIndices(lngCBActPtr, intMouseDownStartPos, intMouseDownEndPos) = True) Then
                                     strBtnGUID = mobjFTWin32.GenerateGUID(True, False)
