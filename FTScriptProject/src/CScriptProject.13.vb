@@ -590,9 +590,9 @@ ProcError:
                 With recPkgBtnInfo
                     '   Chk if there is no data in the recordset.
                     If mobjAccessDatabaseHelper.IsEmptyRecordset(recPkgBtnInfo) Then
-                        ' With no button rows this jumps past the True result, so the call returns
-                        ' False even though mobjIntegrationPkg has already been replaced by a new
-                        ' package without buttons.
+                        ' With no button rows the new package without buttons is kept and the call
+                        ' returns True.
+                        ReadIntegrationPkg = True
                         GoTo ExitProc
                     Else
                         .MoveFirst()
