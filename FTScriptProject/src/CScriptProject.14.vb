@@ -83,7 +83,7 @@ Partial Public Class CScriptProject
         If (Trim(UCase(System.IO.Path.GetExtension(strDbasePath))) <> ".FSP") Then
             MsgBox("This version of Foxtrot does not recognize the project file " & strDbasePath.ToString &
                    ".  Please open a '.fsp' file.", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Foxtrot")
-            GoTo UnlockExit
+            Exit Function
         End If
 
         'Add the Trace if it is ON
@@ -98,7 +98,7 @@ Partial Public Class CScriptProject
         'Lock the Dirty Flag so that the Recordsets, Controls, Forms, etc can be reset without causing a false Dirty Flag Event
         'Do NOT Raise the DirtyChangeEvents at this time, they will be raised when the Flag is unlocked
         mobjDirty.LockDirtyFlag = True
-        ' Every exit path, including the file-type check above, passes UnlockExit, where both
+        ' Every exit path after this point passes UnlockExit, where both
         ' settings are restored.
         mobjDirty.RaiseDirtyChangedEventOn = False
 
@@ -495,7 +495,7 @@ CleanExit:
 
 UnlockExit:
         ' Errors are ignored from here so the unlock steps below always run, including after an
-        ' error or the early file-type exit.
+        ' error.
         On Error Resume Next
 
         'Do NOT change the order of this PropertyItem within the sub
@@ -503,7 +503,7 @@ UnlockExit:
         'before applying any potential Dirty Changed events to the running project somehwere in the IDE
         mobjDirty.LockDirtyFlag = False
         ' Change events are switched back on before Dirty is cleared. Subscribers therefore see a
-        ' clean project after every exit, failed reads included.
+        ' clean project after every exit past the file-type check, failed reads included.
         mobjDirty.RaiseDirtyChangedEventOn = True
         mobjDirty.Dirty = False
 
