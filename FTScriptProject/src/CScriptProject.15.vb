@@ -171,8 +171,10 @@ Partial Public Class CScriptProject
 
         End If
 
-        RenameTask = True
-        mobjDirty.Dirty = True
+        If blnResult Then
+            RenameTask = True
+            mobjDirty.Dirty = True
+        End If
 
         ' AfterRenameTask receives the resolved original name, even when the caller passed none
         ' and the Current Task was used.
@@ -1205,7 +1207,7 @@ ErrorHandler:
 
                                             ElseIf Me.CurrentTask.Action(lngInnerIdx).ActionType = GalvoTra.genmAction.genmActionMouseButtonDown Then
 
-                                                If Me.CurrentTask.GetLoopActionPositionIndices(lngInnerIdx, lngStartLoopIdx, lngEndLoopIdx) Then
+                                                If Me.CurrentTask.GetMouseButtonActionPositionIndices(lngInnerIdx, lngStartLoopIdx, lngEndLoopIdx) Then
 
                                                     lngInnerIdx = lngEndLoopIdx
 
@@ -1345,7 +1347,7 @@ ErrorHandler:
 
                                     Case GalvoTra.genmAction.genmActionMouseButtonUp
 
-                                        If Me.CurrentTask.GetLoopActionPositionIndices( _
+                                        If Me.CurrentTask.GetMouseButtonActionPositionIndices( _
                                           lngActionIdx, _
                                           lngInnerStartLoopIdx, _
                                           lngInnerEndLoopIdx) Then
