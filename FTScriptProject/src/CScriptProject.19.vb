@@ -557,11 +557,12 @@ ErrorHandler:
 		strSQL = "SELECT * FROM Object_Property_Str WHERE PROPERTY_NAME = 'PKG_BTN_PARENT_GUID' AND VALUE = '" & Me.mobjFTWin32.FormatForSQL(strIntegrationPkgGUID) & "'"
 		WorkingRecordset1 = WorkingDatabase.OpenRecordset(strSQL, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
-		' With no button rows the method returns False here. By then the package's properties are
-		' already deleted, and its Objects row is left in place.
+		' With no button rows the walk below is skipped and only the package's Objects row remains
+		' to be deleted.
 		If Me.mobjAccessDatabaseHelper.IsEmptyRecordset(WorkingRecordset1) Then
 			WorkingRecordset1.Close()
-			GoTo ExitProcedure
+			WorkingRecordset1 = Nothing
+			GoTo DeletePackageObject
 		End If
 
 		'***(1)***
@@ -597,16 +598,18 @@ ErrorHandler:
 							.MoveNext()
 						Loop
 					End With
+					WorkingRecordset2.Close()
 				End If
 				WorkingRecordset1.Delete()
 				WorkingRecordset1.MoveNext()
 			Loop
 		End With
 
+DeletePackageObject:
 		'***(3)***
 		Me.mobjAccessDatabaseHelper.DeleteFromObjectTable(Me.mstrFullScriptProjectPath, strIntegrationPkgGUID) 'delete package object from database DAO file
 
-		' Reached only after every button row has been walked.
+		' Reached after every button row, if any, has been walked.
 		DeleteIntegrationPkgFromFile = True
 
 ExitProcedure:
