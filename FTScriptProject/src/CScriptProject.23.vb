@@ -271,21 +271,23 @@ GenericErrorHandler:
 
                                                 .MoveNext()
                                             Loop
-                                            .Close()
                                         End If
                                     End If
+                                    .Close()
                                 End With
+                                objLookupListColValsRS = Nothing
 
                                 ' The inner With has already ended, so this advances the column
                                 ' recordset, not the value recordset.
                                 .MoveNext()
                             Loop
-                            .Close()
                             ' Reset only after a list's columns are read, so the next list sizes
                             ' its own grid. A list with no columns never set the flag.
                             blnRecordsetInitialized = False
                         End If
+                        .Close()
                     End With
+                    objLookupListsRS = Nothing
 
                     mobjLookupLists.AddLookupListByObject(objLookupList)
                     objLookupList = Nothing
@@ -309,6 +311,15 @@ GenericErrorExit:
         ' From here on, errors are ignored, so a failed cleanup cannot stop the load-complete
         ' event from being raised.
         On Error Resume Next
+
+        If objLookupListColValsRS Is Nothing = False Then
+            objLookupListColValsRS.Close()
+            objLookupListColValsRS = Nothing
+        End If
+        If objLookupListsRS Is Nothing = False Then
+            objLookupListsRS.Close()
+            objLookupListsRS = Nothing
+        End If
 
         objLookupListCol = Nothing
         objLookupList = Nothing
