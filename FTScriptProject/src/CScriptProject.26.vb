@@ -88,12 +88,6 @@ On Error GoTo EH
             If enmAction = genmAction.GENM_ACTION_COMPARE_PROPERTY_VALUE_V15_1 Then
                 enmAction = genmAction.GENM_ACTION_COMPARE_PROPERTY_VALUE_V15_2
             End If
-            If enmAction = genmAction.GENM_ACTION_CALL_JAVA_SCRIPT_FUNCTION Then
-                enmAction = genmAction.GENM_ACTION_CALL_ACTIVEX_CONTROL_METHOD
-            End If
-            If enmAction = genmAction.GENM_ACTION_COMMENT Then
-                enmAction = genmAction.GENM_ACTION_TRY_ACTION
-            End If
             If enmAction = genmAction.GENM_ACTION_CLOSE_PDF_FILE Then
                 enmAction = genmAction.GENM_ACTION_CLOSE_PDF_FILE_V15_2
             End If
