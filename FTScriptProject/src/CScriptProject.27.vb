@@ -423,13 +423,21 @@ ErrorHandler:
 		rsFileTemplates = objScriptProjectDB.OpenRecordset(strSQL, DAO.RecordsetTypeEnum.dbOpenDynaset)
 		rsFileTemplateDetails = objScriptProjectDB.OpenRecordset("TemplateDetails", DAO.RecordsetTypeEnum.dbOpenDynaset)
 		With rsFileTemplates
-			' A new Templates row is always added here. The matching rows selected by name are
-			' never edited.
-			.AddNew()
+			' A new Templates row is added when no row matches the name; otherwise the first
+			' matching row is edited and its old detail rows are removed.
+			If mobjAccessDatabaseHelper.IsEmptyRecordset(rsFileTemplates) Then
+				.AddNew()
+			Else
+				With objScriptProjectDB.CreateQueryDef("", "DELETE FROM TemplateDetails WHERE TEMPLATE_ID = [prmTemplateID]")
+					.Parameters("prmTemplateID").Value = rsFileTemplates.Fields("TEMPLATE_ID").Value
+					.Execute()
+				End With
+				.Edit()
+			End If
 			.Fields("TEMPLATE_NAME").Value = objFileTemplate.Name
 			.Fields("TEMPLATE_TYPE").Value = "FILE"
 				' The details are written before .Update, so TEMPLATE_ID is read from the pending
-				' new row. ADDCUSTOMMESSAGE is stored as the text "-1" or "0".
+				' row. ADDCUSTOMMESSAGE is stored as the text "-1" or "0".
 				WriteFileTemplateDetails(rsFileTemplateDetails, .Fields("TEMPLATE_ID").Value, "ADDCUSTOMMESSAGE", IIf(objFileTemplate.AddCustomMessage, "-1", "0"))
 				WriteFileTemplateDetails(rsFileTemplateDetails, .Fields("TEMPLATE_ID").Value, "DELIMITER", objFileTemplate.Delimiter)
 				WriteFileTemplateDetails(rsFileTemplateDetails, .Fields("TEMPLATE_ID").Value, "DESCRIPTION", mobjAccessDatabaseHelper.FormatForSQL(objFileTemplate.Description))
