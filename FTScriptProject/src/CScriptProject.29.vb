@@ -131,7 +131,7 @@ Partial Public Class CScriptProject
 			.Fields("VAR_NOTE").Value = strVariableNote
 			
 			lngLen = Len(strVariableValue)
-            ' An empty value leaves VALUE unassigned.
+            ' An empty value sets VALUE to Null.
             If lngLen > 0 Then
                 If lngLen <= 255 Then
                     blnExceedRestrictedLength = False
@@ -150,6 +150,8 @@ Partial Public Class CScriptProject
                     ' recursive call below.
                     .Fields("VALUE").Value = Left$(strVariableValue, 255)
                 End If
+            Else
+                .Fields("VALUE").Value = System.DBNull.Value
             End If
 			
             ' VAR_LOCK is reset to False on every write, for every chunk row.
