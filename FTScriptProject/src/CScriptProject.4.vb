@@ -364,9 +364,9 @@ Partial Public Class CScriptProject
         Set(ByVal Value As LansaVik.CTarget_Hllapi)
             mobjTargetHllapi = Value
             If Not mobjTargetHllapi Is Nothing Then
-                ' The field is assigned directly, so the Dirty wiring in the EmulatorConnections
-                ' setter does not run for this collection.
-                mobjEmulatorConnections = mobjTargetHllapi.EmulatorConnections
+                ' Assigned through the EmulatorConnections setter so the Dirty wiring runs for
+                ' this collection.
+                EmulatorConnections = mobjTargetHllapi.EmulatorConnections
             End If
         End Set
     End Property
@@ -614,6 +614,11 @@ ErrorHandler:
                 Exit Function
             End If
             objTaskGroup = mobjTaskGroups.TaskGroup(strTaskGroupName)
+        End If
+
+        ' This is Nothing when no system task group has been set yet.
+        If objTaskGroup Is Nothing Then
+            Exit Function
         End If
 
         If objTask.TaskName = "" Then
