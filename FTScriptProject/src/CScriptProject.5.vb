@@ -217,7 +217,7 @@ DisallowMeassageDisplayed:
 ErrorHandler:
         If mobjDiagnostics IsNot Nothing AndAlso _
            mobjDiagnostics.IsTraceOn Then
-            Call mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "Error = '" & Err.ToString & "'", 0, 0, False, genmTraceLineColor.genmTraceLineColorDefault, True, False)
+            Call mobjDiagnostics.AddTraceItem(System.Reflection.MethodBase.GetCurrentMethod(), "Error = '" & Err.Number & " - " & Err.Description & "'", 0, 0, False, genmTraceLineColor.genmTraceLineColorDefault, True, False)
         End If
 
         ' Resume Next logs the error and continues with the following statement. The remaining
