@@ -301,8 +301,8 @@ ErrorHandler:
                             End If
                         End If
                     Next
+                    CopyTask = True
                 End If
-                CopyTask = True
             End If
         End If
 
@@ -314,15 +314,14 @@ CleanUp:
         objNewSeqTask = Nothing
         Exit Function
 
-' Resume Next skips the failing line and carries on, so a traced error does not by itself make
-' CopyTask return False.
+' Any error is traced and jumps to CleanUp, so CopyTask returns False; items already added stay.
 ErrorHandler:
         lngErrNumber = Err.Number
         strErrDescription = Err.Description
         If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
             mobjDiagnostics.AddTraceErr(System.Reflection.MethodBase.GetCurrentMethod(), lngErrNumber, strErrDescription, 0, genmTraceLineColor.ftTraceRed)
         End If
-        Resume Next
+        Resume CleanUp
     End Function
 
     Public Function CreateNewScriptProject(ByVal hwndOwnerWindow As Integer, ByVal blnSaveAsMode As Boolean, ByVal blnPromptForDirtySave As Boolean, ByVal blnAutoSave As Boolean) As Boolean
@@ -377,7 +376,7 @@ ErrorHandler:
             ' actually be written.
             If mobjFTWin32.FileExists(strFileName, True, False) Then
                 intResponse = MsgBox(strFileName & " already exists." & vbCrLf & "Would you like to overwrite it?", MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation, "Replace")
-                If intResponse <> MsgBoxResult.Yes Then Exit Function
+                If intResponse <> MsgBoxResult.Yes Then GoTo CleanUp
             End If
 
             ' The current project is closed only after the dialog and the overwrite prompt have
@@ -434,6 +433,7 @@ ErrorHandler:
 CleanUp:
         On Error Resume Next
         Cursor.Current = Cursors.Default
+        objSaveFileDialog.Dispose()
         objSaveFileDialog = Nothing
         Exit Function
 
