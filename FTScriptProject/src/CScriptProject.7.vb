@@ -61,6 +61,7 @@ Partial Public Class CScriptProject
             If TaskExists(strTaskName) = False Then
                 Exit Function
             End If
+            If Not CurrentTask Is Nothing AndAlso Trim(UCase(CurrentTask.TaskName)) = Trim(UCase(strTaskName)) Then blnCurrentTaskSelected = True
         End If
 
         ' The names are trimmed and compared case-insensitively, so the startup task can never be
@@ -150,7 +151,7 @@ DELETE_TASK:
                                 'Look for the Nested Task within the current Task Group
                                 For Each objTaskLoop In objTaskGroupNested.Tasks
                                     'Looks for the Nested Task
-                                    If (objTaskLoop.TaskGUID = objActionEndSequence.ExtProp.Value("SEQGUID").ToString()) Then
+                                    If (objTaskLoop.TaskGUID = CStr(objActionEndSequence.ExtProp.Value("SEQGUID") & "")) Then
                                         'Deletes the Nested Task
                                         DeleteTask(objTaskLoop.TaskName, False, False)
                                         ' Leaves both search loops at the first task whose GUID
@@ -211,9 +212,9 @@ PROC_ERR:
             End If
         End If
 
-        ' Execution resumes at the statement after the one that failed, so the remaining steps
-        ' still run and the function can still return True.
-        Resume Next
+        ' Execution continues at PROC_EXIT, so a failed deletion returns False.
+        DeleteTask = False
+        Resume PROC_EXIT
 
     End Function
 
