@@ -68,7 +68,7 @@ Partial Public Class CScriptProject
 			.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod, "Project Properties:", 1)
 			' Numbering is 1-based, so the first property is shown as "Property (1)".
 			Dim intIdx As Integer : intIdx = 0
-			For Each objNextprop As CProperty In mobjProjectProperties
+			For Each objNextprop As CProperty In objScriptProject.mobjProjectProperties
 				intIdx = intIdx + 1
 				.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod, "Property (" & intIdx & ") -> [" & objNextprop.Name & "] = '" & CStr(objNextprop.Value) & "'", 2)
 			Next
