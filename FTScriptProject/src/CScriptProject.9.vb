@@ -62,7 +62,7 @@ Partial Public Class CScriptProject
             .AddTraceItem(MethodBase.GetCurrentMethod, "Version = " & objAction.Version, intIndentModifier + 6)
             .AddTraceItem(MethodBase.GetCurrentMethod, "VersionMinor = " & objAction.VersionMinor, intIndentModifier + 6)
             .AddTraceItem(MethodBase.GetCurrentMethod, "VersionRevision = " & objAction.VersionRevision, intIndentModifier + 6)
-            .AddTraceItem(MethodBase.GetCurrentMethod, "Extended Properties:" & objAction.VersionRevision, intIndentModifier + 6)
+            .AddTraceItem(MethodBase.GetCurrentMethod, "Extended Properties:", intIndentModifier + 6)
             'Extended Props
             Dim pintPropertyCount As Integer
             pintPropertyCount = 0
