@@ -523,6 +523,10 @@ Partial Public Class CScriptProject
          objActionDetailsStrRst.Close()
          objActionDetailsStrRst = Nothing
       End If
+      If Not objActionDetailsImgRst Is Nothing Then
+         objActionDetailsImgRst.Close()
+         objActionDetailsImgRst = Nothing
+      End If
       On Error Resume Next
    
       Exit Function
