@@ -132,9 +132,9 @@ Err_Handler:
             End If
         Else
             ' Reached for an empty task, or for a pointer outside 1..Count. The action is appended
-            ' and the pointer set to 1, which is the new action only when the task was empty.
+            ' and the pointer moved to it, the last row.
             Call MyBase.Add(objAction)
-            mintActionPointer = 1  'should point to first item in the collection when inserting into an empty collection 
+            mintActionPointer = MyBase.Count  'should point to first item in the collection when inserting into an empty collection 
         End If
         ' Assigned before the events and the dirty flag, so an error raised by an event handler
         ' still leaves the return value at -1.
@@ -809,13 +809,13 @@ Err_Handler:
 
     'Gets the first non selected action after the passed in starting action ptr
     Public Function GetFirstNonSelectedAction(blnOverrideActionLock As Boolean, Optional ByVal intStartingActionPtr As Integer = -1) As Integer
-        ' Scans forward from intStartingActionPtr; when it is omitted, the scan starts at the last
-        ' action, so only that row is examined. Returns 0 when no stopping row is found or the
+        ' Scans forward from intStartingActionPtr; when it is omitted, the scan starts at the first
+        ' action. Returns 0 when no stopping row is found or the
         ' start is outside 1..Count.
         On Error GoTo Err_Handler
         GetFirstNonSelectedAction = 0
         Dim intActionCtr As Integer
-        If intStartingActionPtr = -1 Then intStartingActionPtr = MyBase.Count
+        If intStartingActionPtr = -1 Then intStartingActionPtr = 1
         If intStartingActionPtr >= 1 And intStartingActionPtr <= MyBase.Count Then
             For intActionCtr = intStartingActionPtr To MyBase.Count
                 'Exit if action is NOT selected
