@@ -378,7 +378,7 @@ ErrorHandler:
 			End If
 
 			' An unknown name leaves the current group unchanged and raises no events.
-			mstrCurTaskGroupName = strTaskGroupName
+			mstrCurTaskGroupName = Trim(strTaskGroupName)
 
 			If bRaiseEvents Then
 				RaiseEvent AfterSetCurrentTaskGroup(TaskGroup(mstrCurTaskGroupName))
@@ -415,7 +415,7 @@ ErrorHandler:
 				RaiseEvent BeforeSetSystemTaskGroup(TaskGroup(mstrSystemTaskGroupName))
 			End If
 
-			mstrSystemTaskGroupName = strTaskGroupName
+			mstrSystemTaskGroupName = Trim(strTaskGroupName)
 
 			If bRaiseEvents Then
 				RaiseEvent AfterSetSystemTaskGroup(TaskGroup(mstrSystemTaskGroupName))
