@@ -265,9 +265,9 @@ Error_Handler:
             .TaskName = strTaskName
             .TaskType = venmTaskType
             .TaskDescription = strTaskDescription
-            ' The new task takes the caller's objDirty, not this collection's mobjDirty.
-            ' AddTaskObj does the opposite.
-            .Dirty = objDirty
+            ' The new task takes the caller's objDirty, or this collection's mobjDirty when none
+            ' is passed. AddTaskObj always uses mobjDirty.
+            .Dirty = If(objDirty, mobjDirty)
         End With
 
         '-- Add the default 506 Comment action to the task.
@@ -291,7 +291,7 @@ Error_Handler:
 
         '-- Set all necessary flags.
         '---------------------------
-        objDirty.Dirty = True
+        objCTask.Dirty.Dirty = True
 
         ' -- Raise "After AddTask" event.
         ' ----------------------------------
@@ -884,6 +884,13 @@ Error_Handler:
             Exit Function
         End If
 
+        '-- Does another task already have the new name?
+        '------------------------------------------------
+        If Task(strNewTaskName) IsNot Nothing AndAlso Task(strNewTaskName) IsNot Task(strOrigTaskName) Then
+            RaiseEvent FTError("A Task with the specified Task Name, '" & strNewTaskName & "', already exists. Please specify a unique name for the Task Name and try again.", "Rename Task", 0, 0)
+            Exit Function
+        End If
+
         ' -- Raise "Before RenameTask" event.
         ' ------------------------------------
         If bRaiseEvents Then
@@ -1016,6 +1023,7 @@ Error_Handler:
 
                 '-- Ok, set the specified task as the Error Task.
                 '-------------------------------------------------
+                If Task(mstrErrorTaskName) IsNot Nothing Then Task(mstrErrorTaskName).IsErrorTask = False
                 mstrErrorTaskName = strTaskName
 
             Else
@@ -1098,6 +1106,11 @@ Error_Handler:
 
             ' -- Ok, go ahead and set the Startup task!
             ' -----------------------------------------------
+            If Task(mstrStartupTaskName) IsNot Nothing Then
+                If Task(mstrStartupTaskName).TaskType <> GalvoTra.genmTaskType.TASK_MSE_SEQ Then
+                    Task(mstrStartupTaskName).TaskType = GalvoTra.genmTaskType.TASK_RUNNABLE
+                End If
+            End If
             mstrStartupTaskName = strTaskName
 
             '-- We need to set the Task Type to "Startup" for
