@@ -172,6 +172,7 @@ Partial Public Class CScriptProject
                 Loop
 
                 .Close()
+                rsRecordset = Nothing
 
                 ReadTasks = True
 
@@ -188,12 +189,15 @@ hExit:
         End If
 
         objNewTask = Nothing
+        GoTo hFinish
 
 hNoErrorTaskField:
 
         On Error Resume Next
         blnErrorTaskValue = False
         Resume Next
+
+hFinish:
         On Error Resume Next
         If Not objTaskGroup.Tasks.StartupTask Is Nothing Then
             objTaskGroup.Tasks.StartupTask.MoveFirst(True, True, genmActionSelection.None)
