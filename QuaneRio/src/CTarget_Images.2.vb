@@ -585,7 +585,7 @@ HandleErr:
                     ' result is SaveImage's return. In viewer mode the on-screen image is changed
                     ' and nothing is written.
                     If venmTargetImageType = genmTargetImageType.PreviewImage Then
-                        CropImage = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse, "")
+                        CropImage = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse, strReturnErr)
                     Else
                         CropImage = True
                     End If
@@ -717,7 +717,7 @@ HandleErr:
 
         If venmTargetImageType = genmTargetImageType.PreviewImage Then
             '   Save the image in the boxes
-            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnReturn = True
         End If
@@ -859,7 +859,7 @@ HandleErr:
 
         If venmTargetImageType = genmTargetImageType.PreviewImage Then
             '   Save the image in the boxes
-            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnReturn = True
         End If
@@ -999,7 +999,7 @@ HandleErr:
 
         If venmTargetImageType = genmTargetImageType.PreviewImage Then
             '   Save the image in the boxes
-            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnReturn = True
         End If
