@@ -230,9 +230,7 @@ Partial Public Class CTarget_Images
         End If
 
         If venmTargetImageType = genmTargetImageType.ImageFile Then
-            ' An empty string literal is passed for SaveImage's error text, so save failures
-            ' are not copied into this method's strReturnErr.
-            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnResult = True
         End If
@@ -430,7 +428,7 @@ ErrorHandler:
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
 
         If venmTargetImageType = genmTargetImageType.ImageFile Then
-            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnResult = True
         End If
