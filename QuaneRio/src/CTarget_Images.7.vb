@@ -209,7 +209,7 @@ On Error GoTo ErrorHandler
             ' Only file mode writes to disk, and the result then depends on SaveImage. In
             ' viewer mode the trimmed image stays in memory and counts as success.
             If venmTargetImageType = GalvoTra.genmTargetImageType.genmTargetImageTypeFile Then
-                blnTrimmed = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+                blnTrimmed = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
             Else
                 blnTrimmed = True
             End If
