@@ -387,7 +387,7 @@ ErrorHandler:
         If venmTargetImageType = genmTargetImageType.File Then
             ' In file mode the result is whatever SaveImage returns, so a failed save makes
             ' bordering fail.
-            BorderImage = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse, "")
+            BorderImage = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse, strReturnErr)
         Else
             BorderImage = True
         End If
