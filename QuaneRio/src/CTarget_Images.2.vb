@@ -709,7 +709,9 @@ HandleErr:
         End Select
 
         '   Save the image in the boxes
+        Dim objFlippedFrom As System.Drawing.Image = objPictureBox.Image
         objPictureBox.Image = objImage
+        objFlippedFrom.Dispose()
 
         '   Update the UI
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
