@@ -96,6 +96,7 @@ Partial Public Class CTarget_Images
             ' transparent area outside the source, which would leave a faint border.
             ia.SetWrapMode(WrapMode.TileFlipXY)
             g.DrawImage(objFTImage, recDrawTo, 0, 0, intWidth, intHeight, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
 
         End Using
         ' Assigning the image again makes the PictureBox repaint with the converted pixels.
@@ -436,6 +437,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -468,6 +470,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -499,6 +502,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -529,6 +533,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -560,9 +565,11 @@ ErrorHandler:
             ' The strip is drawn at its own size with no scaling, so its placement rectangle
             ' decides the layout.
             g.DrawImage(objImage2Resized, objImage3DrawTo, 0, 0, objImage2Resized.Width, objImage2Resized.Height, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
         End Using
         ' The joined result replaces the image the PictureBox held.
         objPictureBox.Image = objImage3
+        objImage1.Dispose()
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
         If venmTargetImageType = genmTargetImageType.FileNameProvided Then
             JoinImages = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse, strReturnErr)
@@ -671,7 +678,9 @@ ErrorHandler:
         If Not mobjFTWin32.DrawLabel(objImage, strLabel, strReturnErr, 8, "Verdana", False, False, False, False) Then
             If (Not mobjDiagnostics Is Nothing) Then If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "The label [" & strLabel & "] failed to be written to the image.  Return Err ->(" & strReturnErr & ").", 0, 0, False, genmTraceLineColor.Exceptional, True, False)
         Else
+            Dim objUnlabelled As Image = objPictureBox.Image
             objPictureBox.Image = objImage
+            objUnlabelled.Dispose()
         End If
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
         If venmTargetImageType = genmTargetImageType.FileNameProvided Then
