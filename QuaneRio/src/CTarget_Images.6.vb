@@ -197,6 +197,7 @@ Partial Public Class CTarget_Images
                     objImageAttributes.SetWrapMode(WrapMode.TileFlipXY)
                     objGraphics.PixelOffsetMode = PixelOffsetMode.HighQuality
                     objGraphics.DrawImage(objImage, rectDestination, 0, 0, intSourceWidth, intSourceHeight, GraphicsUnit.Pixel, objImageAttributes)
+                    objImageAttributes.Dispose()
                 End Using
 
             ' An unknown resize type returns False and leaves strReturnErr unchanged.
@@ -218,6 +219,7 @@ Partial Public Class CTarget_Images
                 objImageAttributes.SetWrapMode(WrapMode.TileFlipXY)
                 objGraphics.PixelOffsetMode = PixelOffsetMode.HighQuality
                 objGraphics.DrawImage(objImage, rectDestination, 0, 0, intSourceWidth, intSourceHeight, GraphicsUnit.Pixel, objImageAttributes)
+                objImageAttributes.Dispose()
             End Using
         End If
 
@@ -421,6 +423,8 @@ ErrorHandler:
                 ReDim Preserve arrPoints(2)
                 objGraphics.DrawImage(objImage, arrPoints)
                 objGraphics.Dispose()
+                objPictureBox.Image = objRotatedBitmap
+                objImage.Dispose()
                 objImage = objRotatedBitmap
         End Select
 
