@@ -380,6 +380,7 @@ ErrorHandler:
         End If
 
         opctPicturebox.Image = obmpNewImage
+        obmpCurrentImage.Dispose()
 
         'Update the preview picturebox in the viewer if necessary:
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
