@@ -103,6 +103,15 @@ Public Class CTarget_ImagesTests
     End Sub
 
     <Fact>
+    Public Sub ViewerLeftByAFailedOpenClosesWithCloseImage()
+        Dim strErr As String = ""
+        Assert.True(mobjImages.OpenImage(NewSource("first.png"), 0, strErr), strErr)
+        Assert.False(mobjImages.OpenImage(Path.Combine(mstrFolder, "missing.png"), 0, strErr))
+        Assert.True(mobjImages.CloseImage(False, False, strErr, True))
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) f.Text.StartsWith("Image Viewer"))
+    End Sub
+
+    <Fact>
     Public Sub FileEditsThatFailSayWhy()
         Dim strSource As String = NewSource("edit.png")
         ' .txt is no image format, so each save fails and its reason comes back.
