@@ -100,6 +100,26 @@ Public Class CBrowsersTests
     End Sub
 
     <Fact>
+    Public Sub ElementOfAPageNavigatedAwayFromHasNoParentDocument()
+        Dim objIE As SHDocVw.InternetExplorer = OpenBrowser(WritePage("old.html", "<html><head><title>Old</title></head><body><p id='txtOld'>o</p></body></html>"))
+        Dim objBrowsers As CBrowsers = NewBrowsers()
+        Try
+            objBrowsers.RefreshBrowserCollection()
+            Dim objOld As mshtml.IHTMLElement = CType(objIE.Document, Object).getElementById("txtOld")
+            Assert.Equal("Old", objBrowsers.FindElementsParentDoc(objOld).HTMLDoc.title)
+
+            objIE.Navigate2(WritePage("new.html", "<html><head><title>New</title></head><body>n</body></html>"))
+            Pump(300)
+
+            ' The old page's element belongs to no listed document, not to the new page.
+            Assert.Null(objBrowsers.FindElementsParentDoc(objOld))
+        Finally
+            objBrowsers.Dispose()
+            objIE.Quit()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ListsFramesAndTablesAndReadsHeaderCaptions()
         Dim strFrame As String = WritePage("frame.html",
             "<html><head><title>Inner</title></head><body><table id='tblStock'>" &
