@@ -46,6 +46,8 @@ Public Class SessionTests
             Assert.False(objDiag.IsTraceOn)
             Assert.True(blnSaved)
             Assert.Contains("an item of the test", File.ReadAllText(strLog))
+            ' The header's PC Info line holds the counts, not the PC Name line's value.
+            Assert.Matches("PC Info \.+ :  \(", File.ReadAllText(strLog))
         End Using
     End Sub
 
