@@ -560,7 +560,7 @@ PROC_ERR:
 		' Walks backwards so a removal does not shift positions not yet visited.
 		For intIndex = intIndex To 1 Step - 1
 			objLoopTracker = Me.Item(intIndex)
-			If objLoopTracker.GUID = strLoopGUIDToDelete Then
+			If objLoopTracker.GUID = UCase$(strLoopGUIDToDelete) Then
 				Me.Remove(objLoopTracker)
                 RaiseEvent RemoveEvent(strLoopGUIDToDelete)
 			End If
@@ -621,7 +621,7 @@ PROC_ERR:
         ' Backwards for the same reason: removal shifts later positions down.
         For intIndex = Me.Count To 1 Step - 1
             objLoopTracker = Me.LoopTracker(intIndex)
-            If objLoopTracker.GUID = strLoopGUID Then
+            If objLoopTracker.GUID = UCase$(strLoopGUID) Then
                 Me.Remove(objLoopTracker)
             End If
         Next
