@@ -47,4 +47,12 @@ Public Class EditorTests
         Assert.Equal({genmAction.actIf, genmAction.actElse, genmAction.actEndIf, genmAction.actWaitForFile, genmAction.actNote, genmAction.actEndTask}, Types(objTask))
     End Sub
 
+    <Fact>
+    Public Sub CloseWorkbookLine_NamesTheSaveAsFileOnlyWhenSavingAs()
+        Dim objAction As CAction = NewAction(genmAction.actCloseWorkbook, "SAVECHANGES", True, "SAVEAS", True, "NEWFILEPATH", "Q1.xlsx")
+        Assert.Equal("Close the target workbook and save the changes as:  Q1.xlsx", objAction.GetDetailLineCaption(1))
+        objAction.ExtProp.SetValue("SAVEAS", False)
+        Assert.Equal("Close the target workbook and save the changes.", objAction.GetDetailLineCaption(1))
+    End Sub
+
 End Class
