@@ -55,4 +55,33 @@ Public Class EditorTests
         Assert.Equal("Close the target workbook and save the changes.", objAction.GetDetailLineCaption(1))
     End Sub
 
+    <Fact>
+    Public Sub CopyAndPasteOfAMouseButtonBlock_GivesThePastedPairItsOwnGuid()
+        Dim objProject As CScriptProject = ProjectWithMain(NewAction(genmAction.actMouseDown, "MOUSEBUTTONGUID", "MB1"),
+                                                           NewAction(genmAction.actMouseUp, "MOUSEBUTTONGUID", "MB1"))
+        Dim objTask As CTask = objProject.CurrentTask
+        objTask.MoveTo(1, False)
+        objTask.Action(1).Selected = True
+        objProject.DoCopy_MultiSelect(True, False, True, True, True, False, True)
+
+        objTask.MoveTo(2, False)
+        objProject.DoPaste_MultiSelect(False, False, False, True)
+        Assert.Equal({genmAction.actMouseDown, genmAction.actMouseUp, genmAction.actMouseDown, genmAction.actMouseUp, genmAction.actEndTask}, Types(objTask))
+        Dim strGuid As String = CStr(objTask.Action(3).ExtProp.Value("MOUSEBUTTONGUID"))
+        Assert.NotEqual("MB1", strGuid)
+        Assert.Equal(strGuid, CStr(objTask.Action(4).ExtProp.Value("MOUSEBUTTONGUID")))
+    End Sub
+
+    <Fact>
+    Public Sub DeletingTheCurrentTaskByName_MakesTheStartupTaskCurrent()
+        Dim objProject As CScriptProject = ProjectWithMain()
+        objProject.LiveStack = objProject.Stack
+        objProject.AddTask("Second", genmTaskType.Secondary, "", "General", "", False, True)
+        Assert.Equal("Second", objProject.CurrentTask.TaskName)
+
+        Assert.True(objProject.DeleteTask("Second"))
+        Assert.False(objProject.TaskExists("Second"))
+        Assert.Equal("Main", objProject.CurrentTask.TaskName)
+    End Sub
+
 End Class
