@@ -73,11 +73,14 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub DeletingTheCurrentTaskByName_MakesTheStartupTaskCurrent()
+    Public Sub RenamingOntoAnotherTasksName_KeepsBoth_DeletingTheCurrentTask_MakesTheStartupTaskCurrent()
         Dim objProject As CScriptProject = ProjectWithMain()
         objProject.LiveStack = objProject.Stack
         objProject.AddTask("Second", genmTaskType.Secondary, "", "General", "", False, True)
         Assert.Equal("Second", objProject.CurrentTask.TaskName)
+        objProject.RenameTask("Second", "Main")
+        Assert.NotNull(objProject.Task("Main"))
+        Assert.NotNull(objProject.Task("Second"))
 
         Assert.True(objProject.DeleteTask("Second"))
         Assert.False(objProject.TaskExists("Second"))
