@@ -96,6 +96,7 @@ Partial Public Class CTarget_Images
             ' transparent area outside the source, which would leave a faint border.
             ia.SetWrapMode(WrapMode.TileFlipXY)
             g.DrawImage(objFTImage, recDrawTo, 0, 0, intWidth, intHeight, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
 
         End Using
         ' Assigning the image again makes the PictureBox repaint with the converted pixels.
@@ -125,6 +126,7 @@ ExitMethod:
         End If
 
         recDrawTo = Nothing
+        If Not objFTImage Is Nothing Then objFTImage.Dispose()
         objFTImage = Nothing
         objPictureBox = Nothing
         objImageToGrayscale = Nothing
@@ -435,6 +437,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -467,6 +470,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -498,6 +502,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -528,6 +533,7 @@ ErrorHandler:
                         Dim ia As Imaging.ImageAttributes = New ImageAttributes
                         ia.SetWrapMode(WrapMode.TileFlipXY)
                         g.DrawImage(objImage2, objImage2ResizedDraw, 0, 0, intImage1Width, intImage1Height, GraphicsUnit.Pixel, ia)
+                        ia.Dispose()
 
                     End Using
                 Else
@@ -559,12 +565,14 @@ ErrorHandler:
             ' The strip is drawn at its own size with no scaling, so its placement rectangle
             ' decides the layout.
             g.DrawImage(objImage2Resized, objImage3DrawTo, 0, 0, objImage2Resized.Width, objImage2Resized.Height, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
         End Using
         ' The joined result replaces the image the PictureBox held.
         objPictureBox.Image = objImage3
+        objImage1.Dispose()
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
         If venmTargetImageType = genmTargetImageType.FileNameProvided Then
-            JoinImages = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse)
+            JoinImages = SaveImage(venmTargetImageType, strSourceFile, strdestinationFilse, strReturnErr)
         Else
             JoinImages = True
         End If
@@ -584,6 +592,7 @@ ExitMethod:
         objImage1 = Nothing
         objPictureBox = Nothing
         objImage2 = Nothing
+        If Not objImage2Resized Is Nothing Then objImage2Resized.Dispose()
         objImage2Resized = Nothing
         objImage3 = Nothing
         objImage2ResizedDraw = Nothing
@@ -613,10 +622,8 @@ ErrorHandler:
         Dim intErrNumber As Integer = Err.Number
         Dim strErrDescription As String = Err.Description
         If (Not mobjDiagnostics Is Nothing) Then If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod(), intErrNumber, strErrDescription, 0, genmTraceLineColor.Exceptional)
-        ' Unlike the other actions, this handler resumes at the statement after the one that
-        ' failed, so the remaining steps still run after a logged error. The result stays False
-        ' unless a later step sets it.
-        Resume Next
+        ' Errors are traced and then take the normal exit path, so the result stays False.
+        GoTo ExitMethod
     End Function
 
     ''' <summary>
@@ -671,11 +678,13 @@ ErrorHandler:
         If Not mobjFTWin32.DrawLabel(objImage, strLabel, strReturnErr, 8, "Verdana", False, False, False, False) Then
             If (Not mobjDiagnostics Is Nothing) Then If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "The label [" & strLabel & "] failed to be written to the image.  Return Err ->(" & strReturnErr & ").", 0, 0, False, genmTraceLineColor.Exceptional, True, False)
         Else
+            Dim objUnlabelled As Image = objPictureBox.Image
             objPictureBox.Image = objImage
+            objUnlabelled.Dispose()
         End If
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
         If venmTargetImageType = genmTargetImageType.FileNameProvided Then
-            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile)
+            blnReturn = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnReturn = True
         End If

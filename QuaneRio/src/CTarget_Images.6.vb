@@ -197,6 +197,7 @@ Partial Public Class CTarget_Images
                     objImageAttributes.SetWrapMode(WrapMode.TileFlipXY)
                     objGraphics.PixelOffsetMode = PixelOffsetMode.HighQuality
                     objGraphics.DrawImage(objImage, rectDestination, 0, 0, intSourceWidth, intSourceHeight, GraphicsUnit.Pixel, objImageAttributes)
+                    objImageAttributes.Dispose()
                 End Using
 
             ' An unknown resize type returns False and leaves strReturnErr unchanged.
@@ -218,6 +219,7 @@ Partial Public Class CTarget_Images
                 objImageAttributes.SetWrapMode(WrapMode.TileFlipXY)
                 objGraphics.PixelOffsetMode = PixelOffsetMode.HighQuality
                 objGraphics.DrawImage(objImage, rectDestination, 0, 0, intSourceWidth, intSourceHeight, GraphicsUnit.Pixel, objImageAttributes)
+                objImageAttributes.Dispose()
             End Using
         End If
 
@@ -225,11 +227,12 @@ Partial Public Class CTarget_Images
         ' image reaches the file only when objPictureBox is that same picture box.
         objPictureBox.Image = objNewImage
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
+        If objImage IsNot Nothing AndAlso objImage IsNot objNewImage Then
+            objImage.Dispose()
+        End If
 
         If venmTargetImageType = genmTargetImageType.ImageFile Then
-            ' An empty string literal is passed for SaveImage's error text, so save failures
-            ' are not copied into this method's strReturnErr.
-            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnResult = True
         End If
@@ -383,8 +386,8 @@ ErrorHandler:
                     sngY = arrPoints(intIndex).Y
                     ' Standard 2D rotation of each corner by intAngle. Both results are
                     ' rounded to whole pixels before the bounding box is measured.
-                    arrPoints(intIndex).X = CInt(sngX * sngCos + sngY * sngSin)
-                    arrPoints(intIndex).Y = CInt(-sngX * sngSin + sngY * sngCos)
+                    arrPoints(intIndex).X = CInt(sngX * sngCos - sngY * sngSin)
+                    arrPoints(intIndex).Y = CInt(sngX * sngSin + sngY * sngCos)
                 Next
 
                 Dim sngMinX As Single = arrPoints(0).X
@@ -419,6 +422,9 @@ ErrorHandler:
                 ' and the fourth corner follows from the other three.
                 ReDim Preserve arrPoints(2)
                 objGraphics.DrawImage(objImage, arrPoints)
+                objGraphics.Dispose()
+                objPictureBox.Image = objRotatedBitmap
+                objImage.Dispose()
                 objImage = objRotatedBitmap
         End Select
 
@@ -426,7 +432,7 @@ ErrorHandler:
         UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
 
         If venmTargetImageType = genmTargetImageType.ImageFile Then
-            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+            blnResult = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
         Else
             blnResult = True
         End If
@@ -668,10 +674,14 @@ CleanUp:
 
         Exit Sub
 
-' Errors here are swallowed without any trace entry.
+' Errors here are recorded as a trace entry when tracing is on.
 ErrorHandler:
         intErrNum = Err.Number
         strErrDesc = Err.Description
+
+        If mobjDiagnostics IsNot Nothing AndAlso mobjDiagnostics.IsTraceOn Then
+            mobjDiagnostics.AddTraceErr(Reflection.MethodBase.GetCurrentMethod(), intErrNum, strErrDesc, 0, genmTraceLineColor.Red)
+        End If
 
         GoTo CleanUp
     End Sub

@@ -27,6 +27,7 @@ Partial Public Class CTarget_Images
         Dim lngRightTrime As Integer = 0
         Dim objTrimmedRect As New Rectangle
         Dim objTrimmedBitmap As Bitmap = Nothing
+        Dim objReplacedImage As Image = Nothing
         Dim intErrNumber As Integer
         Dim strErrDescription As String
 
@@ -199,14 +200,16 @@ On Error GoTo ErrorHandler
                 objImage = objTrimmedBitmap
             End Using
 
+            objReplacedImage = objPicturebox.Image
             objPicturebox.Image = objImage
+            objReplacedImage.Dispose()
 
             Call UpdatePreviewImage(venmTargetImageType, venmImagePreviewSpeed, False)
 
             ' Only file mode writes to disk, and the result then depends on SaveImage. In
             ' viewer mode the trimmed image stays in memory and counts as success.
             If venmTargetImageType = GalvoTra.genmTargetImageType.genmTargetImageTypeFile Then
-                blnTrimmed = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, "")
+                blnTrimmed = SaveImage(venmTargetImageType, strSourceFile, strDestinationFile, strReturnErr)
             Else
                 blnTrimmed = True
             End If
@@ -225,6 +228,10 @@ On Error Resume Next
                 mobjPreviewViewerForm = Nothing
             End If
             mobjPreviewViewerPictureBox = Nothing
+        End If
+
+        If Not (objTempBitmap Is Nothing) Then
+            objTempBitmap.Dispose()
         End If
 
         objImage = Nothing
