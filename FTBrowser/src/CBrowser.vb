@@ -641,20 +641,13 @@ ErrorHandler:
 
             If mobjWebBrowserEventHandler IsNot Nothing Then
                 ' The handler object is disposed first, then this object's delegates are removed.
-                ' The RemoveHandler list must mirror the AddHandler list in
+                ' RemoveWebBrowserEventHandlers must mirror the AddHandler list in
                 ' InitializeWebBrowserEventHandlers. Otherwise the handler object keeps references
                 ' to this CBrowser's methods and its handler count does not drop.
                 mobjWebBrowserEventHandler.Dispose()
 
                 ' Fix for BUG: 0000258: Defect: Diagnostic WebBrowser Event Handler Count must be 1 at the end of a Run (DATE: 13 FEB 2012)
-                RemoveHandler mobjWebBrowserEventHandler.BeforeNavigate2, AddressOf HandleBeforeNavigate2
-                RemoveHandler mobjWebBrowserEventHandler.DocumentComplete, AddressOf HandleDocumentComplete
-                RemoveHandler mobjWebBrowserEventHandler.DownloadBegin, AddressOf HandleDownloadBegin
-                RemoveHandler mobjWebBrowserEventHandler.DownloadComplete, AddressOf HandleDownloadComplete
-                RemoveHandler mobjWebBrowserEventHandler.FileDownload, AddressOf HandleFileDownload
-                RemoveHandler mobjWebBrowserEventHandler.NavigateComplete2, AddressOf HandleNavigateComplete2
-                RemoveHandler mobjWebBrowserEventHandler.NewWindow2, AddressOf HandleNewWindow2
-                RemoveHandler mobjWebBrowserEventHandler.ProgressChange, AddressOf HandleProgressChange
+                Call RemoveWebBrowserEventHandlers()
 
                 ' After this, Cookie, Diagnostics and InitializeWebBrowserEventHandlers use a
                 ' Nothing handler object, so none of them may be used after Dispose.
@@ -3292,14 +3285,9 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' Subscribes the eight handlers, then registers each event type with
-    ''' mobjWebBrowserEventHandler. The set must match the RemoveHandler list in Dispose. It runs
-    ''' again on every non-Nothing WebBrowser assignment.
+    ''' Unsubscribes the eight handlers that InitializeWebBrowserEventHandlers subscribes.
     ''' </summary>
-    Public Sub InitializeWebBrowserEventHandlers()
-
-        On Error GoTo ErrorHandler
-
+    Private Sub RemoveWebBrowserEventHandlers()
         RemoveHandler mobjWebBrowserEventHandler.BeforeNavigate2, AddressOf HandleBeforeNavigate2
         RemoveHandler mobjWebBrowserEventHandler.DocumentComplete, AddressOf HandleDocumentComplete
         RemoveHandler mobjWebBrowserEventHandler.DownloadBegin, AddressOf HandleDownloadBegin
@@ -3308,6 +3296,18 @@ ErrorHandler:
         RemoveHandler mobjWebBrowserEventHandler.NavigateComplete2, AddressOf HandleNavigateComplete2
         RemoveHandler mobjWebBrowserEventHandler.NewWindow2, AddressOf HandleNewWindow2
         RemoveHandler mobjWebBrowserEventHandler.ProgressChange, AddressOf HandleProgressChange
+    End Sub
+
+    ''' <summary>
+    ''' Subscribes the eight handlers, then registers each event type with
+    ''' mobjWebBrowserEventHandler. The set must match RemoveWebBrowserEventHandlers, which Dispose
+    ''' also calls. It runs again on every non-Nothing WebBrowser assignment.
+    ''' </summary>
+    Public Sub InitializeWebBrowserEventHandlers()
+
+        On Error GoTo ErrorHandler
+
+        Call RemoveWebBrowserEventHandlers()
 
         AddHandler mobjWebBrowserEventHandler.BeforeNavigate2, AddressOf HandleBeforeNavigate2
         AddHandler mobjWebBrowserEventHandler.DocumentComplete, AddressOf HandleDocumentComplete
