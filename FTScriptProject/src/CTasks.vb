@@ -1023,7 +1023,7 @@ Error_Handler:
 
                 '-- Ok, set the specified task as the Error Task.
                 '-------------------------------------------------
-                If Task(mstrErrorTaskName) IsNot Nothing Then Task(mstrErrorTaskName).IsErrorTask = False
+                If Task(mstrErrorTaskName) IsNot Nothing Then ClearErrorTask()
                 mstrErrorTaskName = strTaskName
 
             Else
@@ -1106,11 +1106,7 @@ Error_Handler:
 
             ' -- Ok, go ahead and set the Startup task!
             ' -----------------------------------------------
-            If Task(mstrStartupTaskName) IsNot Nothing Then
-                If Task(mstrStartupTaskName).TaskType <> GalvoTra.genmTaskType.TASK_MSE_SEQ Then
-                    Task(mstrStartupTaskName).TaskType = GalvoTra.genmTaskType.TASK_RUNNABLE
-                End If
-            End If
+            If Task(mstrStartupTaskName) IsNot Nothing Then ClearStartupTask()
             mstrStartupTaskName = strTaskName
 
             '-- We need to set the Task Type to "Startup" for
