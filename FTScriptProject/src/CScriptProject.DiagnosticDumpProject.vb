@@ -641,11 +641,11 @@ Partial Public Class CScriptProject
 				End If
 				objDiagnostics.WriteDiagnosticTrace(strFullSavePath, True, True, True, True)
 
-				' TFS 36641: Need to allow a keepfile path to pass in a just a file name, or just a path
+				' Need to allow a keepfile path to pass in a just a file name, or just a path
 				' to the original location where the workspace was opened.
 			ElseIf ((strFullSavePath = "") OrElse (Not mobjFTWin32.IsValidFullPath(strFullSavePath))) Then
 
-				' TFS 36641: If given a path and/or file name, first see if the path is
+				' If given a path and/or file name, first see if the path is
 				' a full path to a destination folder.
 				If mobjFTWin32.DirectoryExists(strFullSavePath) Then
 

@@ -4,7 +4,7 @@ Option Explicit On
 Imports GalvoTra
 
 ''' <summary>
-''' Members the main program (016, as FOXProject.CProject) and its bot mode call on the project:
+''' Members the main program (Foxtrot, as FOXProject.CProject) and its bot mode call on the project:
 ''' the two-argument selection request, the botflow publishing state, taking in a project
 ''' received from a bot's manager, and the paste checks for block parts on the clipboard.
 ''' </summary>

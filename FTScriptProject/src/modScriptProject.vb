@@ -2,8 +2,8 @@ Option Strict Off
 Option Explicit On
 
 ''' <summary>
-''' Constants of the project model that the classes of this part use bare (CScriptProject.2 imports
-''' this module by name).
+''' Constants of the project model that the classes of this part use bare
+''' (CScriptProject.EditAndProjectEvents.vb imports this module by name).
 ''' </summary>
 Public Module modScriptProject
 
