@@ -167,8 +167,8 @@ Failed:
 
     ''' <summary>
     ''' The key is built from the count before the add. For example, with 2 buttons already stored,
-    ''' the new one gets "BUTTON3", or the next number a button still holds none of (after a delete). Passing True for blnUpdateDirtyFlag requires Dirty to have been
-    ''' set first.
+    ''' the new one gets "BUTTON3", or, when a delete has left that key in use, the next number no
+    ''' button holds. Passing True for blnUpdateDirtyFlag requires Dirty to have been set first.
     ''' </summary>
     Public Function AddButton(ByRef objPackageButton As CPackage_Button,
                               Optional blnUpdateDirtyFlag As Boolean = False) As String

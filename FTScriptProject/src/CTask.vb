@@ -134,7 +134,7 @@ Err_Handler:
             ' Reached for an empty task, or for a pointer outside 1..Count. The action is appended
             ' and the pointer moved to it, the last row.
             Call MyBase.Add(objAction)
-            mintActionPointer = MyBase.Count  'should point to first item in the collection when inserting into an empty collection 
+            mintActionPointer = MyBase.Count
         End If
         ' Assigned before the events and the dirty flag, so an error raised by an event handler
         ' still leaves the return value at -1.
