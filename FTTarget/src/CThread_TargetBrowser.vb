@@ -22,7 +22,7 @@ Partial Public Class CThread_TargetBrowser
         End Set
         Get
 
-            Return CType(mobjDiagnostics, EvlaRo.CDiag)
+            Return mobjDiagnostics
 
         End Get
     End Property
@@ -96,14 +96,14 @@ Partial Public Class CThread_TargetBrowser
         If Not mblnDisposedValue Then
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
+                If mobjDiagnostics.IsTraceOn Then
 
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), 0)
+                    mobjDiagnostics.AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), 0)
 
                     If blnDisposing Then
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "blnDisposing = True -> Explicitly called programmatically")
+                        mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "blnDisposing = True -> Explicitly called programmatically")
                     Else
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "blnDisposing = False -> Called by Garbage Collection via Finalize() method")
+                        mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "blnDisposing = False -> Called by Garbage Collection via Finalize() method")
                     End If
 
                 End If
@@ -124,7 +124,7 @@ Partial Public Class CThread_TargetBrowser
             mobjLockObject = Nothing
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceExit(System.Reflection.MethodInfo.GetCurrentMethod(), 0)
+                If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceExit(System.Reflection.MethodInfo.GetCurrentMethod(), 0)
             End If
             ' Diagnostics is cleared last, so the exit trace above can still be written.
             mobjDiagnostics = Nothing
@@ -143,7 +143,7 @@ ErrorHandler:
         Dim ErrDesc As String = Err.Description
 
         If Not mobjDiagnostics Is Nothing Then
-            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod(), Errnum, ErrDesc, 0)
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod(), Errnum, ErrDesc, 0)
         End If
 
         ' Resume Next continues with the statement after the one that failed, so the remaining
@@ -178,7 +178,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         If Not mobjDiagnostics Is Nothing Then
-            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), 0)
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceEnter(System.Reflection.MethodInfo.GetCurrentMethod(), 0)
         End If
 
         ' The flag is cleared before a new thread starts, so that a stop request left over from an
@@ -189,7 +189,7 @@ ErrorHandler:
         mobjLockObject = New Object
 
         If Not mobjDiagnostics Is Nothing Then
-            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Before Calling -> mobjThread_TargetBrowser = New Thread(AddressOf CreateTargetBrowser)")
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Before Calling -> mobjThread_TargetBrowser = New Thread(AddressOf CreateTargetBrowser)")
         End If
 
         'CREATE A NEW THREAD
@@ -197,10 +197,10 @@ ErrorHandler:
 
         If Not mobjThread_TargetBrowser Is Nothing Then
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "NEW Thread SUCCESSFULLY CREATED")
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
+                If mobjDiagnostics.IsTraceOn Then
+                    mobjDiagnostics.AddTraceDivider("*", , 100)
+                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "NEW Thread SUCCESSFULLY CREATED")
+                    mobjDiagnostics.AddTraceDivider("*", , 100)
                 End If
             End If
         End If
@@ -213,21 +213,21 @@ ErrorHandler:
 
         'START THREAD
         If Not mobjDiagnostics Is Nothing Then
-            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Before Calling -> mobjThread_TargetBrowser = mobjThread_TargetBrowser.Start()")
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Before Calling -> mobjThread_TargetBrowser = mobjThread_TargetBrowser.Start()")
         End If
         ' Once started, the worker may already be running before the trace lines below are
         ' written.
         mobjThread_TargetBrowser.Start()
         If Not mobjDiagnostics Is Nothing Then
-            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "After Calling -> mobjThread_TargetBrowser = mobjThread_TargetBrowser.Start()")
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "After Calling -> mobjThread_TargetBrowser = mobjThread_TargetBrowser.Start()")
         End If
 
         If Not mobjDiagnostics Is Nothing Then
-            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("<<<<----", 2, 100)
-                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "mobjThread_TargetBrowser.ApartmentState = " & mobjThread_TargetBrowser.GetApartmentState.ToString)
-                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Leaving Function!")
-                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("<<<<----", 2, 100)
+            If mobjDiagnostics.IsTraceOn Then
+                mobjDiagnostics.AddTraceDivider("<<<<----", 2, 100)
+                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "mobjThread_TargetBrowser.ApartmentState = " & mobjThread_TargetBrowser.GetApartmentState.ToString)
+                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Leaving Function!")
+                mobjDiagnostics.AddTraceDivider("<<<<----", 2, 100)
             End If
         End If
 
@@ -242,7 +242,7 @@ ErrorHandler:
         Dim ErrDesc As String = Err.Description
 
         If Not mobjDiagnostics Is Nothing Then
-            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod(), Errnum, ErrDesc, 0)
+            If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceErr(System.Reflection.MethodInfo.GetCurrentMethod(), Errnum, ErrDesc, 0)
         End If
 
         ' Resume Next continues with the statement after the one that failed, so the later steps
@@ -273,11 +273,11 @@ ErrorHandler:
                 Threading.ThreadState.Aborted Or Threading.ThreadState.Stopped)) <> 0)) Then
 
                 If Not mobjDiagnostics Is Nothing Then
-                    If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
+                    If mobjDiagnostics.IsTraceOn Then
                         If Not mobjThread_TargetBrowser Is Nothing Then
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "mobjThread_TargetBrowser.ThreadState = " & mobjThread_TargetBrowser.ThreadState.ToString & " -> Thread is ALREADY STOPPED! -> Exit Function")
+                            mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "mobjThread_TargetBrowser.ThreadState = " & mobjThread_TargetBrowser.ThreadState.ToString & " -> Thread is ALREADY STOPPED! -> Exit Function")
                         Else
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "NO Thread to STOP! -> mobjThread_TargetBrowser Is NOTHING -> Exit Function")
+                            mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "NO Thread to STOP! -> mobjThread_TargetBrowser Is NOTHING -> Exit Function")
                         End If
 
                     End If
@@ -291,7 +291,7 @@ ErrorHandler:
                 mblnStopThread = True
 
                 If Not mobjDiagnostics Is Nothing Then
-                    If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "PULSE Lock Object and trigger CreateTargetBrowser() to DISPOSE of mobjTargetBrowser and STOP the Thread!")
+                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "PULSE Lock Object and trigger CreateTargetBrowser() to DISPOSE of mobjTargetBrowser and STOP the Thread!")
                 End If
                 Try
 
@@ -306,19 +306,19 @@ ErrorHandler:
                 Catch ex As Exception
 
                     If Not mobjDiagnostics Is Nothing Then
-                        If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & ex.ToString & "'")
+                        If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & ex.ToString & "'")
                     End If
 
                 End Try
                 If Not mobjDiagnostics Is Nothing Then
-                    If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "After Call to -> System.Threading.Monitor.Pulse(mobjLockObject) -> To DISPOSE of mobjTargetBrowser and STOP the Thread")
+                    If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "After Call to -> System.Threading.Monitor.Pulse(mobjLockObject) -> To DISPOSE of mobjTargetBrowser and STOP the Thread")
                 End If
 
                 If Not mobjDiagnostics Is Nothing Then
-                    If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Start WAITING for mobjThread_TargetBrowser to STOP!")
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
+                    If mobjDiagnostics.IsTraceOn Then
+                        mobjDiagnostics.AddTraceDivider("*", , 100)
+                        mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Start WAITING for mobjThread_TargetBrowser to STOP!")
+                        mobjDiagnostics.AddTraceDivider("*", , 100)
                     End If
                 End If
 
@@ -342,10 +342,10 @@ ErrorHandler:
                 If (mobjThread_TargetBrowser.ThreadState And (Threading.ThreadState.Stopped Or Threading.ThreadState.Aborted)) = 0 Then
 
                     If Not mobjDiagnostics Is Nothing Then
-                        If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Timer EXPIRED (after Waiting for " & intTimeOut & " ms) -> Thread is STILL RUNNING -> FORCE the Thread to STOP -> Call mobjThread_TargetBrowser.Abort()")
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
+                        If mobjDiagnostics.IsTraceOn Then
+                            mobjDiagnostics.AddTraceDivider("*", , 100)
+                            mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Timer EXPIRED (after Waiting for " & intTimeOut & " ms) -> Thread is STILL RUNNING -> FORCE the Thread to STOP -> Call mobjThread_TargetBrowser.Abort()")
+                            mobjDiagnostics.AddTraceDivider("*", , 100)
                         End If
                     End If
                     ' Abort raises a ThreadAbortException inside the worker. The worker's Catch
@@ -368,16 +368,16 @@ ErrorHandler:
                     Loop
                     If (mobjThread_TargetBrowser.ThreadState And (Threading.ThreadState.Stopped Or Threading.ThreadState.Aborted)) <> 0 Then
                         If Not mobjDiagnostics Is Nothing Then
-                            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "THREAD STOPPED")
+                            If mobjDiagnostics.IsTraceOn Then
+                                mobjDiagnostics.AddTraceDivider("*", , 100)
+                                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "THREAD STOPPED")
                             End If
                         End If
                     Else
                         If Not mobjDiagnostics Is Nothing Then
-                            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", , 100)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "TIMEOUT has been reached (" & intTimeOut & "ms) but it is EXPECTED to be ABORTED")
+                            If mobjDiagnostics.IsTraceOn Then
+                                mobjDiagnostics.AddTraceDivider("*", , 100)
+                                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "TIMEOUT has been reached (" & intTimeOut & "ms) but it is EXPECTED to be ABORTED")
                             End If
                         End If
                     End If
@@ -385,10 +385,10 @@ ErrorHandler:
                 Else
 
                     If Not mobjDiagnostics Is Nothing Then
-                        If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("<>", , 100)
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Thread has been SUCCESSFULLY STOPPED!")
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("<>", , 100)
+                        If mobjDiagnostics.IsTraceOn Then
+                            mobjDiagnostics.AddTraceDivider("<>", , 100)
+                            mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Thread has been SUCCESSFULLY STOPPED!")
+                            mobjDiagnostics.AddTraceDivider("<>", , 100)
                         End If
                     End If
 
@@ -399,7 +399,7 @@ ErrorHandler:
         Catch ex As Exception
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & ex.ToString & "'")
+                If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & ex.ToString & "'")
             End If
 
         Finally
@@ -429,10 +429,10 @@ ErrorHandler:
         Try
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", 1, 100)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Enter Thread Worker Function -> Bef -> New FTTarget.CTarget_Browser", 1)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", 1, 100)
+                If mobjDiagnostics.IsTraceOn Then
+                    mobjDiagnostics.AddTraceDivider("*", 1, 100)
+                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Enter Thread Worker Function -> Bef -> New FTTarget.CTarget_Browser", 1)
+                    mobjDiagnostics.AddTraceDivider("*", 1, 100)
                 End If
             End If
 
@@ -440,22 +440,22 @@ ErrorHandler:
             ' straight away.
             If mobjTargetBrowser Is Nothing Then
                 mobjTargetBrowser = New FTTarget.CTarget_Browser
-                mobjTargetBrowser.Diagnostics = CType(mobjDiagnostics, EvlaRo.CDiag)
+                mobjTargetBrowser.Diagnostics = mobjDiagnostics
             End If
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", 1, 100)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Aft -> New FTTarget.CTarget_Browser", 1)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("*", 1, 100)
+                If mobjDiagnostics.IsTraceOn Then
+                    mobjDiagnostics.AddTraceDivider("*", 1, 100)
+                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Aft -> New FTTarget.CTarget_Browser", 1)
+                    mobjDiagnostics.AddTraceDivider("*", 1, 100)
                 End If
             End If
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(Nothing, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 2)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Enter WAIT state", 2)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(Nothing, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 2)
+                If mobjDiagnostics.IsTraceOn Then
+                    mobjDiagnostics.AddTraceItem(Nothing, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 2)
+                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Enter WAIT state", 2)
+                    mobjDiagnostics.AddTraceItem(Nothing, "<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-<-", 2)
                 End If
             End If
 
@@ -469,18 +469,18 @@ ErrorHandler:
                     If mblnStopThread = True Then
 
                         If Not mobjDiagnostics Is Nothing Then
-                            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "WAITING Thread has been PULSED .. DISPOSE of mobjTargetBrowser, STOP the Thread and Exit Gracefully!", 3)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
+                            If mobjDiagnostics.IsTraceOn Then
+                                mobjDiagnostics.AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
+                                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "WAITING Thread has been PULSED .. DISPOSE of mobjTargetBrowser, STOP the Thread and Exit Gracefully!", 3)
+                                mobjDiagnostics.AddTraceItem(Nothing, "[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]--[]", 3)
                             End If
                         End If
 
                         If Not mobjDiagnostics Is Nothing Then
-                            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("+", 1, 100)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Bef -> Call mobjTargetBrowser.Dispose", 1)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("+", 1, 100)
+                            If mobjDiagnostics.IsTraceOn Then
+                                mobjDiagnostics.AddTraceDivider("+", 1, 100)
+                                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Bef -> Call mobjTargetBrowser.Dispose", 1)
+                                mobjDiagnostics.AddTraceDivider("+", 1, 100)
                             End If
                         End If
                         ' The browser is disposed here on the worker thread, the same STA thread
@@ -492,10 +492,10 @@ ErrorHandler:
                         End If
 
                         If Not mobjDiagnostics Is Nothing Then
-                            If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("+", 1, 100)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Aft -> Call mobjTargetBrowser.Dispose", 1)
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("+", 1, 100)
+                            If mobjDiagnostics.IsTraceOn Then
+                                mobjDiagnostics.AddTraceDivider("+", 1, 100)
+                                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Aft -> Call mobjTargetBrowser.Dispose", 1)
+                                mobjDiagnostics.AddTraceDivider("+", 1, 100)
                             End If
                         End If
 
@@ -506,10 +506,10 @@ ErrorHandler:
             End SyncLock
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("<>", , 100)
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Exiting Thread Function and STOPPING the Thread!")
-                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceDivider("<>", , 100)
+                If mobjDiagnostics.IsTraceOn Then
+                    mobjDiagnostics.AddTraceDivider("<>", , 100)
+                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Exiting Thread Function and STOPPING the Thread!")
+                    mobjDiagnostics.AddTraceDivider("<>", , 100)
                 End If
             End If
 
@@ -519,25 +519,25 @@ ErrorHandler:
         Catch ex As Exception
 
             If Not mobjDiagnostics Is Nothing Then
-                If CType(mobjDiagnostics, EvlaRo.CDiag).IsTraceOn Then
+                If mobjDiagnostics.IsTraceOn Then
                     Dim strError As String = ex.ToString
                     ' The error text is traced in pieces of 200 characters. For example, a
                     ' 650-character text gives four entries: 1 to 200, 201 to 400, 401 to 600, and
                     ' 601 to 650. Anything beyond 800 characters goes into one last entry.
                     If strError.Length > 200 Then
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 1, 200) & "'", 1)
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 201, 200) & "'", 1)
+                        mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 1, 200) & "'", 1)
+                        mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 201, 200) & "'", 1)
                         If strError.Length > 400 Then
-                            CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 401, 200) & "'", 1)
+                            mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 401, 200) & "'", 1)
                             If strError.Length > 600 Then
-                                CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 601, 200) & "'", 1)
+                                mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 601, 200) & "'", 1)
                                 If strError.Length > 800 Then
-                                    CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 801) & "'", 1)
+                                    mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & Mid(strError, 801) & "'", 1)
                                 End If
                             End If
                         End If
                     Else
-                        CType(mobjDiagnostics, EvlaRo.CDiag).AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & strError & "'", 1)
+                        mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "Error = '" & strError & "'", 1)
                     End If
                 End If
             End If
