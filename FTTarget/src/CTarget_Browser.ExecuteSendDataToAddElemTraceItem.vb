@@ -144,7 +144,7 @@ Partial Public Class CTarget_Browser
                     objHTMLElement, strTextToSend, blnEncrypted, _
                     DirectCast(.Value("TRIM"), genmTrim), DirectCast(.Value("CAPITALIZE"), genmCaseAdjustment), DirectCast(.Value("BEHAVIOR"), genmSendBehavior), _
                     DirectCast(.Value("KEYBOARDOVERRIDE"), genmSendKeyboardOverride), DirectCast(.Value("KEYBOARD"), genmSendKeyboard), True, _
-                    CBool(If(.PropertyExists("TAB_OUT_AFTER_SEND"), CBool(.Value("TAB_OUT_AFTER_SEND")), False)), objAction)
+                    If(.PropertyExists("TAB_OUT_AFTER_SEND"), CBool(.Value("TAB_OUT_AFTER_SEND")), False), objAction)
 
                 ' A False result from the send is reported as a failure here, and the method then
                 ' exits through cleanup.

@@ -288,7 +288,7 @@ HandleError:
             blnDuplicateExpectedValue = False
 
             ' Blank entries are skipped like duplicates. For example, "Yes,,No" gives two buttons.
-            If CStr(strAnswer) = "" Then
+            If strAnswer = "" Then
                 blnDuplicateExpectedValue = True
             ElseIf Not arrayAnswers Is Nothing Then
                 '-------------------------------------------------------------------
@@ -297,7 +297,7 @@ HandleError:
                 For i = 0 To arrayAnswers.GetUpperBound(0)
                     ' The comparison is exact and case-sensitive, so "Yes" and "yes" both get
                     ' buttons.
-                    If CStr(strAnswer) = arrayAnswers(i).Trim Then
+                    If strAnswer = arrayAnswers(i).Trim Then
                         blnDuplicateExpectedValue = True
                         Exit For
                     End If
