@@ -417,7 +417,7 @@ ErrorHandler:
 
                     Case genmTiming.tmgIndefinite
                         ' INDEFINITEE WAIT
-                        dblStartSeconds = CDbl(System.Math.Floor(CDbl(dblElapsedMilliseconds) / 1000))
+                        dblStartSeconds = System.Math.Floor(dblElapsedMilliseconds / 1000)
                         If dblStartSeconds >= 1 Then
                             strStatus = strStatus & dblStartSeconds & " second" & IIf(dblStartSeconds <> 1, "s", "") & " elapsed"
                         Else

@@ -140,7 +140,7 @@ Partial Public Class CTarget_Browser
                     ' in step.
                     objElemCandidate = GetSearchCandidate_Elem(objElemCandidates.Item(intIndex))
 
-                    strElemName = mobjTargetBrowserHelper.GetElemAttribute(CType(objElemCandidate, IHTMLElement), _
+                    strElemName = mobjTargetBrowserHelper.GetElemAttribute(objElemCandidate, _
                                                                            genmElemAttribute.giELEMATT_NAME)
                     ' The candidate name goes through the same AdjustDynamicNameOrID as the target
                     ' name, so the dynamic parts of both are normalised the same way before the
