@@ -5,9 +5,10 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
 #Region " Bot listener "
-    ' The bot listener (mobjBotListener, frmMain.17) raises the manager's and the hub's requests on
-    ' its connection's thread. Each is carried out on this form's thread through the delegates of
-    ' frmMain.35, and the listener answers with the result.
+    ' The bot listener (mobjBotListener, made in Init_App_DuringSplashScreen_InstantiateObjects_VerifyLicense)
+    ' raises the manager's and the hub's requests on its connection's thread. Each is carried out on
+    ' this form's thread through frmMain's private delegates (RunSoloJobDelegate ...), and the
+    ' listener answers with the result.
 
     Private Sub mobjBotListener_ReceiveProject(ByRef objRemotableProjectCore As CRemotableProjectCore, ByVal strProjectID As String, ByRef intErrorCode As Integer, ByRef strErrorDescription As String, ByVal strProjectName As String, ByRef blnResult As Boolean) Handles mobjBotListener.ReceiveProject
         ' Without a session (the licence was refused) there is nothing to take the project in.

@@ -4,7 +4,7 @@ Namespace Global.FOXSession
 
     ''' <summary>
     ''' The session's target (FOXTarget.CTarget = FTTarget.CTarget) with its Slack slot typed:
-    ''' FTTarget lies below the Slack classes (FOXTechSlack lives in 016), so it keeps the slot As
+    ''' FTTarget lies below the Slack classes (FOXTechSlack lives in Foxtrot), so it keeps the slot As
     ''' Object; the main form reads it with Option Strict On (.Target_Slack.SlackConnections).
     ''' </summary>
     Public Class CSessionTarget
