@@ -419,11 +419,11 @@ PROC_ERR:
             'Prevent to close the BotMode if a botflow is up running
             ' On the UI thread the wait moves to a worker thread, so the window stays responsive
             ' while the run finishes.
-            If Not Me.InvokeRequired AndAlso Run.RunState = 3 Then
+            If Not Me.InvokeRequired AndAlso Run.RunState = genmRunState.Running Then
                 Threading.Tasks.Task.Run(Sub() mobjSession_CloseRPABot())
                 Exit Sub
             End If
-            While Run.RunState = 3
+            While Run.RunState = genmRunState.Running
                 Threading.Thread.Sleep(1000)
             End While
 
