@@ -127,8 +127,7 @@ Namespace Global.FOXControls
         End Function
 
         Private Sub btnImport_Click(sender As Object, e As EventArgs) Handles btnImport.Click
-            Dim intCount As Integer = ImportChecked()
-            MsgBox(CStr(intCount) & " item(s) imported.", MsgBoxStyle.Information, Me.Text)
+            MsgBox(CStr(ImportChecked()) & " item(s) imported.", MsgBoxStyle.Information, Me.Text)
             Me.DialogResult = DialogResult.OK
         End Sub
 

@@ -1213,8 +1213,7 @@ Namespace Global.FOXControls
 
         ''' <summary>A kind of item this program holds no model for: said so, nothing changes.</summary>
         Private Sub NotHeld(ByVal strKind As String)
-            Dim strTitle As String = "Foxtrot"
-            RaiseEvent SessionError(strKind & " are not available in this version of Foxtrot.", strTitle, 0, 0)
+            RaiseEvent SessionError(strKind & " are not available in this version of Foxtrot.", "Foxtrot", 0, 0)
         End Sub
 
         ''' <summary>Edits the selected item of the view shown.</summary>

@@ -113,8 +113,7 @@ Namespace Global.FOXControls
         ''' <summary>Play: runs the botflow (resumes a paused run). Returns when the run finished, paused or stopped.</summary>
         Public Sub ExecuteScript()
             If mobjRun Is Nothing OrElse mobjRun.IsRunning Then Exit Sub
-            Dim blnResume As Boolean = IsHalted()
-            If blnResume Then
+            If IsHalted() Then
                 RaiseEvent BotResumed()
             Else
                 RaiseEvent ResetInfoPanelStats()

@@ -595,8 +595,7 @@ Namespace Global.FOXSession
 
         ''' <summary>Moves the top level's pointer to a line of its task.</summary>
         Private Sub JumpTo(ByVal intLine As Integer)
-            Dim objTop As FTScriptProject.CStackItem = mobjStack.GetTopStackItem()
-            objTop.ActionPointer = intLine
+            mobjStack.GetTopStackItem().ActionPointer = intLine
         End Sub
 
         ''' <summary>Hands one action to the code that carries it out. False with strError when it failed.</summary>
@@ -848,8 +847,7 @@ Namespace Global.FOXSession
         Private Function EnclosingLoopStart(ByVal objTask As FTScriptProject.CTask, ByVal intLine As Integer) As Integer
             For intIndex As Integer = intLine - 1 To 1 Step -1
                 If objTask.Action(intIndex).ActionType = FOXEnum.genmAction.actLoop Then
-                    Dim intEnd As Integer = LoopEndLine(objTask, intIndex)
-                    If intEnd > intLine Then Return intIndex
+                    If LoopEndLine(objTask, intIndex) > intLine Then Return intIndex
                 End If
             Next
             Return 0
