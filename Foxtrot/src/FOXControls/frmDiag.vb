@@ -249,7 +249,7 @@ Namespace Global.FOXControls
                             objRows.Add(New String() {.GetFileName(True), Hex(.AVPageViewHwnd.ToInt64)})
                         End With
                     Else
-                        objRows.Add(New String() {CStr(objItem?.ToString()), String.Empty})
+                        objRows.Add(New String() {objItem?.ToString(), String.Empty})
                     End If
                 Next
             End If
@@ -403,7 +403,7 @@ Namespace Global.FOXControls
             Dim objKeys As Object = Session.CurrentUser.FTOPrefs.LE_EmulatorKeys
             If TypeOf objKeys Is IEnumerable Then
                 For Each objKey As Object In DirectCast(objKeys, IEnumerable)
-                    objRows.Add(New String() {CStr(objKey?.ToString()), String.Empty})
+                    objRows.Add(New String() {objKey?.ToString(), String.Empty})
                 Next
             End If
             Return objRows
