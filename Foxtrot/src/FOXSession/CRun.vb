@@ -794,7 +794,7 @@ Namespace Global.FOXSession
                 If PropText(objAction, "IFGUID") = strGUID AndAlso strGUID <> "" Then
                     Select Case objAction.ActionType
                         Case FOXEnum.genmAction.ElseIf_
-                            Return intIndex + 0 ' the ElseIf tests its own condition
+                            Return intIndex ' the ElseIf tests its own condition
                         Case FOXEnum.genmAction.actElse, FOXEnum.genmAction.actEndIf
                             Return intIndex + 1
                     End Select
