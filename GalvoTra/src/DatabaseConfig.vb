@@ -17,9 +17,8 @@ Public Enum genmRowVerticalAlignment
     Unknown = 0
     Top = 1
     Center = 2
-    ' Meanings the parts name that the members above did not hold.
     genmRowVerticalAlignment_Bottom = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmRowVerticalAlignment_Middle = Center
     genmRowVerticalAlignment_Null = Unknown
 End Enum

@@ -118,7 +118,6 @@ Public Enum genmHtmlElemType
   XML = 109
   Example = 110
   _maxAccessType = 110
-  ' Meanings the parts name that the members above did not hold.
   Button = 111
   ELEMTYPE_ANCHOR_BUTTON_EllipsisDlg = 112
   ELEMTYPE_ITIDynamicCombobox_ButtonEllipsis = 113
@@ -145,7 +144,7 @@ Public Enum genmHtmlElemType
   TextBox_Search = 136
   TextList_ListItemsAndTermNameDesc = 137
   TextNode = 138
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmHTMLE_ACRONYM = Acronym
   genmHTMLE_ADDRESS = Address
   genmHTMLE_A = Anchor
@@ -332,10 +331,9 @@ End Enum
 Public Enum genmIPAddressTypes
   IPv4 = 0
   IPv6 = 1
-  ' Meanings the parts name that the members above did not hold.
   gintIPAddressType_Local = 2
   gintIPAT_Private = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   ceIPv4 = IPv4
 End Enum
 
@@ -351,7 +349,7 @@ Public Enum genmITIDynamicComboBoxElemType
   ''' </summary>
   EllipsisButton = 3   'MUST MATCH AnchorLabel
   SelectComboBox = 4
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   CMBXELEMTYPE_ButtonEllipsis = EllipsisButton
   CMBXELEMTYPE_NonEditableTextBox = NonEditableTextbox
   gintITI_DYNAMIC_CB_ELEMTYPE_NONEDITABLE_TEXTBOX = NonEditableTextbox
@@ -365,7 +363,7 @@ Public Enum genmITIDynamicTextboxElemType
   EditableTextbox = 2
   EllipsisButton = 3
   SelectComboBox = 4
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   TXTBOXELEMTYPE_EditableTextBox = EditableTextbox
   TXTBOXELEMTYPE_ButtonEllipsis = EllipsisButton
   TXTBOXELEMTYPE_NonEditableTextBox = NonEditableTextbox
@@ -381,10 +379,9 @@ Public Enum genmImagePreviewSpeed
   Medium = 4
   Slow = 5
   VerySlow = 6
-  ' Meanings the parts name that the members above did not hold.
   enmImagePreviewSpeed_Slower = 7
   Instant = 8
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   enmImagePreviewSpeed_Fast = Fast
   img_ImagePreviewSpeedFast = Fast
   enmImagePreviewSpeed_Fastest = Instant
@@ -451,7 +448,6 @@ Public Enum genmItemsToSearch
   Emulators = 9
   FTPConnections = 10
   PDFConnections = 11
-  ' Meanings the parts name that the members above did not hold.
   genmItemsToSearch_Button = 12
   genmItemsToSearch_ControlProperties = 13
   genmItemsToSearch_ControlsMsgBoxesPromptsInputsOutputs = 14
@@ -479,7 +475,7 @@ Public Enum genmItemsToSearch
   Passwords = 36
   Slack = 39
   Sqls = 40
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   menmAllItems = AllItems
   excel = ExcelWorkbooks
   FTP = FTPConnections
@@ -501,9 +497,8 @@ Public Enum genmJoinImagesType
   JoinToLeftSide = 2
   JoinToRightSide = 3
   JoinToTop = 4
-  ' Meanings the parts name that the members above did not hold.
   btyCopy = 6
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   ' QuaneRio's JoinImages: Append puts the joined image below, PrependHorizontal on the left,
   ' PrependVertical on the right, Prepend on top.
   Append = JoinToBottom
@@ -553,11 +548,10 @@ Public Enum genmKnownFolder
   MyMusic = 104
   MyPictures = 105
   MyVideos = 106
-  ' Meanings the parts name that the members above did not hold.
   genmKnownFolder_ApplicationData = 107
   genmKnownFolder_Documents = 108
   genmKnownFolder_Fonts = 109
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmKnownFolder_LocalAppData = LocalAppData
   genmKnownFolder_Music = MyMusic
   Music = MyMusic
@@ -691,7 +685,6 @@ Public Enum genmLE
   Send_One_Email = 9006
   Show_Msgs = 9007
 
-  ' Meanings the parts name that the members above did not hold.
   meADD_NEXT_SCRIPT = 9008
   meNone = 9009
   mePrnt_Screen_Font_Bold = 9010
@@ -792,7 +785,7 @@ Public Enum genmLE
   pleWindowTop = 9105
   pleWindowWidth = 9106
   pleWorkingPath = 9107
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   meADD_CHK_SCREEN = Add_Chk_Screen
   meADD_POS_CURSOR = Add_Pos_Cursor
   meAUTOLOAD_VARS = AutoLoad_Vars
@@ -895,11 +888,10 @@ Public Enum genmLicenseType
   FTXLicense = 2
   FoxBotLicense = 3
   FoxBotSiteLicense = 4
-  ' Meanings the parts name that the members above did not hold.
   enmLicenseTypeEnterprise = 5
   enmLicenseTypeLoggedIn = 6
   enmLicenseTypeSingle = 7
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   enmLicenseTypeNone = NoLicense
 End Enum
 
@@ -913,9 +905,8 @@ Public Enum genmListType
   CSVFile = 2
   FixedWidthFile = 3
   TextFile = 4
-  ' Meanings the parts name that the members above did not hold.
   genmListType_OrderList = 5
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   CSVFileList = CSVFile
   genmListType_CSV = CSVFile
   gintLIST_STATIC = Custom
@@ -933,7 +924,6 @@ Public Enum genmLocalBrowserStatus
   DocumentComplete = 2
   FinalProgressChange = 3
   Handled = 4
-  ' Meanings the parts name that the members above did not hold.
   Idle = 5
 End Enum
 
@@ -942,9 +932,8 @@ Public Enum genmLockType
 
   StopScript = 1
   ContinueRunningScript = 2
-  ' Meanings the parts name that the members above did not hold.
   genmLockTypeLock = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmLockType_CONTINUE_TASK = ContinueRunningScript
   genmLockType_STOP_TASK = StopScript
 End Enum
@@ -966,7 +955,7 @@ Public Enum genmLoopEndAt
   ''' </summary>
   Ending = 1
   Specified = 2
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   leaLastRecord = Ending
   genmLoopEndAtValue = Specified
 End Enum
@@ -980,7 +969,7 @@ Public Enum genmLoopGoToType
   JumpForward = 5
   JumpBack = 6
   Specific = 7
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmLoopGoToType_GO_TO_FIRST_LOOP = First
   genmLoopGoToType_GO_BACK = JumpBack
   genmLoopGoToType_GO_AHEAD = JumpForward
@@ -993,7 +982,7 @@ End Enum
 Public Enum genmLoopStartAt
   Beginning = 1
   Specified = 2
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   lsaFirstRecord = Beginning
   genmLoopStartAtValue = Specified
 End Enum
@@ -1004,9 +993,8 @@ Public Enum genmLoopType
   Specified = 1
   Unlimited = 2
   List = 3
-  ' Meanings the parts name that the members above did not hold.
   lptRecords = 4
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   ftLoopList = List
   genmLoopType_FILEFOLDERLIST = List
   genmLoopTypeList = List
@@ -1032,13 +1020,12 @@ Public Enum genmMatchComparisonMethod
   BestStringMatch = 1
   BestMatchingFrontChars = 2
   BestMatchingTrailingChars = 3
-  ' Meanings the parts name that the members above did not hold.
   CONTAINS = 4
   Exact = 5
   gintMatchBestSubString = 6
   gMCMStartsWith = 7
   PartialMatch = 8
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   enmMatchComparisonMethod_LeadingChars = BestMatchingFrontChars
   MatchingFrontChars = BestMatchingFrontChars
   enmMatchComparisonMethod_TrailingChars = BestMatchingTrailingChars
@@ -1056,9 +1043,8 @@ Public Enum genmMenuType
   SystemMenuBar = 2  '(ICON, CAPTION, MINIMIZE, MAXIMIZE, RESTORE, CLOSE))
   MenuBar = 3      '(TOP-LEVEL MENUITEMS, ALL SUBMENUITEMS FOR ANY EXPANDED MENUITEMS)
   PopupMenu = 4
-  ' Meanings the parts name that the members above did not hold.
   Paste_ = 5
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMenuTypeDefault = FullMenu
   Popup = PopupMenu
 End Enum
@@ -1077,7 +1063,6 @@ Public Enum genmMonthTotal
   PreviousMonthFullWeeks = 10
   PreviousMonthWeekDays = 11
   PreviousMonthWeekendDays = 12
-  ' Meanings the parts name that the members above did not hold.
   genmMonthTotal_MondaysCurrentMonth = 13
   genmMonthTotal_MondaysNextMonth = 14
   genmMonthTotal_MondaysPreviousMonth = 15
@@ -1090,7 +1075,7 @@ Public Enum genmMonthTotal
   genmMonthTotal_ThursdaysCurrentMonth = 22
   genmMonthTotal_ThursdaysNextMonth = 23
   genmMonthTotal_ThursdaysPreviousMonth = 24
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMonthTotalCurrentWholeWeeks = FullWeeks
   genmMonthTotalNextWholeWeeks = NextMonthFullWeeks
   genmMonthTotalNextWeekDays = NextMonthWeekDays
@@ -1110,7 +1095,7 @@ Public Enum genmMouseButton
   LeftButton = 1
   RightButton = 2
   MiddleButton = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMouseButton_LEFT = LeftButton
   mbuLeft = LeftButton
   MouseButtonLeft = LeftButton
@@ -1128,7 +1113,7 @@ Public Enum genmMoveCursorHorizontalChange
   MoveLeft = 2
   MoveToFirstCol = 3
   MoveToLastCol = 4
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   Decrease = MoveLeft
   genmMoveCursorHorizontalChange_LEFT = MoveLeft
   genmMoveCursorHorizontalChange_RIGHT = MoveRight
@@ -1143,7 +1128,7 @@ End Enum
 Public Enum genmMoveCursorMoveType
   MoveToTarget = 1
   MoveRelativeToTarget = 2
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMoveCursorMoveType_RELATIVE_POS = MoveRelativeToTarget
   RelativePosition = MoveRelativeToTarget
   genmMoveCursorMoveType_EXACT_POS = MoveToTarget
@@ -1164,7 +1149,7 @@ Public Enum genmMoveCursorVerticalChange
   MoveUp = 2
   MoveToFirstRow = 3
   MoveToLastRow = 4
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMoveCursorVerticalChange_DOWN = MoveDown
   Increase = MoveDown
   genmMoveCursorVerticalChange_FIRST_ROW = MoveToFirstRow
@@ -1183,7 +1168,7 @@ Public Enum genmMoveHighlight
   Down = 4
   Left = 5
   Right = 6
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMoveHighlightDown = Down
   gintMOVEHIGHLIGHT_DOWN = Down
   mhlDown = Down
@@ -1213,7 +1198,7 @@ Public Enum genmMoveMouseType
   MoveToTarget = 1
   MoveToScreenPos = 2
   MoveRelativeToCurrentPos = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMoveMouseType_RELATIVE_POS = MoveRelativeToCurrentPos
   genmMoveMouseType_AT_POS = MoveToScreenPos
   genmMoveMouseType_AT_TARGET = MoveToTarget
@@ -1234,9 +1219,8 @@ Public Enum genmMoveWindowLocation
   CenteredTop = 11
   CenteredBottom = 12
   SpecificLocation = 13
-  ' Meanings the parts name that the members above did not hold.
   mwlLeft = 14
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMoveWindowLocation_BOTTOMLEFTCORNER = BottomLeft
   genmMoveWindowLocation_BOTTOMMIDDLE = BottomMiddle
   genmMoveWindowLocation_BOTTOMRIGHTCORNER = BottomRight
@@ -1265,7 +1249,7 @@ Public Enum genmMsgBoxResult
   Ignore = 5
   Yes = 6
   No = 7
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   mmrCancel = Cancel
   mmrOK = OK
   genmMsgBoxResultYes = Yes
@@ -1288,7 +1272,7 @@ Public Enum genmMultiSelectAction
   ApplyEmulatorConnection = 13
   ApplyFtpConnection = 14
   ApplyPdfConnection = 15
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMultiSelectActionSetEmulatorConnectionID = ApplyEmulatorConnection
   genmMultiSelectActionSetFtpConnectionID = ApplyFtpConnection
   genmMultiSelectActionSetPdfConnectionID = ApplyPdfConnection
@@ -1363,7 +1347,7 @@ Public Enum genmMuteUnmuteType
   Unmute = 1
   ToggleMute = 2
   _maxValue = 2
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmMuteUnmuteType_MUTE = Mute
   MuteSound = Mute
   genmMuteUnmuteType_TOGGLE = ToggleMute
@@ -1382,9 +1366,8 @@ Public Enum genmNavigateWebType
   [Next] = 3
   Refresh = 4
   _maxValue = 4
-  ' Meanings the parts name that the members above did not hold.
   NavigateDocExisting = 5
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmNavigateWebType_HOME = Home
   gintNAVIGATEWEB_HOMEPAGE = Home
   genmNavigateWebType_NEXT = [Next]
@@ -1417,7 +1400,6 @@ Public Enum genmNextDay
   DayAbbreviation = 7
   DayName = 8
   DayDate = 9
-  ' Meanings the parts name that the members above did not hold.
   genmNextDay_Friday = 10
   genmNextDay_Monday = 11
   genmNextDay_NextSundayFromTomorrow = 12
@@ -1425,7 +1407,7 @@ Public Enum genmNextDay
   genmNextDay_Thursday = 14
   genmNextDay_Tuesday = 15
   genmNextDay_Wednesday = 16
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   NextDayAbbreviation = DayAbbreviation
   NextDayDate = DayDate
   NextDayName = DayName
@@ -1452,7 +1434,7 @@ Public Enum genmObjectType
   Pkg_Action = 5
   ' A credential the main window's project keeps (FOXProject.CProject.Credentials).
   Credential = 6
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmObjectTypeIntegrationPackage = IntegrationPackage
   IntegrationPkg = IntegrationPackage
   genmObjectTypePackageAction = Pkg_Action
@@ -1468,7 +1450,7 @@ Public Enum genmObject_Property_Table
   Str = 4
   [Date] = 5
   Img = 6
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   ' (020 reads with these the rows CScriptProject.17 writes: captions and class names, button
   ' texts to Str; positions, sizes and types to Lng; anchors and visibility to Bln.)
   gco_Action = Str
@@ -1492,7 +1474,6 @@ Public Enum genmOpMode
   Interactive = 0
   DDE = 1
   Silent = 2
-  ' Meanings the parts name that the members above did not hold.
   AutomationStudio = 3
   ceExact = 4
   Edit = 5
@@ -1501,7 +1482,7 @@ Public Enum genmOpMode
   menmUserMode = 8
   None = 9
   RunOnly = 10
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   eOM_DDE = DDE
   eOM_Default = Interactive
   NORMAL = Interactive
@@ -1557,14 +1538,13 @@ Public Enum genmOperatingSystem
   UnknownVistaOrLater = 17  'Win32NT (Vista or Win7 or Win8...)
   UnknownWin32NT = 18      'Win32NT
   WinCE = 19
-  ' Meanings the parts name that the members above did not hold.
   Win10 = 20
   Win32S = 21
   Win8_1 = 22
   Win9x = 23
   WinNT = 24
   WINXP_or_LATER = 25
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   Mac = MacOSX
   UNDEFINED = Unknown
   gOS_VistaX64 = Vista
@@ -1583,7 +1563,7 @@ Public Enum genmOperatingSystemBitness
   Unknown = 0
   Bit32 = 1
   Bit64 = 2
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   enum32BIt = Bit32
   genmWindowsBitness_32 = Bit32
   giSYSBITNESS_32Bit = Bit32
@@ -1604,7 +1584,7 @@ Public Enum genmPDFDocState
   DocState_Protected = 1
   DocState_Empty = 2
   DocState_Unavailable = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   Unknown = INVALID
 End Enum
 
@@ -1632,7 +1612,6 @@ Public Enum genmPDFDomNodeType
   CPDDomNode_Other = 20
   CPDDomNode_LineSeg = 21
   CPDDomNode_WordSeg = 22
-  ' Meanings the parts name that the members above did not hold.
   genmPDFDomNodeType_Button = 23
   genmPDFDomNodeType_Checkbox = 24
   genmPDFDomNodeType_ComboBox = 25
@@ -1660,7 +1639,7 @@ Public Enum genmPDFDomNodeType
   genmPDFDomNodeTypeTextField = 47
   genmPDFDomNodeTypeTextMultiline = 48
   genmPDFDomNodeTypeTextRun = 49
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmPDFDomNodeTypeTable = genmPDFDomNodeType_Table
   genmPDFDomNodeType_Signature = genmPDFDomNodeTypeSignature
   genmPDFDomNodeType_TextField = genmPDFDomNodeTypeTextField
@@ -1720,9 +1699,8 @@ Public Enum genmPackageActionTypes
   RunTask = 1
   LaunchApplication = 2
   LaunchURL = 3
-  ' Meanings the parts name that the members above did not hold.
   genmPackageActionType_Submodule = 4
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   enmLaunchApplication = LaunchApplication
   PackageActType_RunApp = LaunchApplication
   paLaunchApp = LaunchApplication
@@ -1742,7 +1720,7 @@ Public Enum genmPackageButtonLocation
   ClientArea = 2
   MenuBar = 3
   StatusBar = 4
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmPackageButtonLocation_empty = Unknown
 End Enum
 
@@ -1751,9 +1729,8 @@ Public Enum genmPackageButtonStyle
 
   Standard = 1
   Custom = 2
-  ' Meanings the parts name that the members above did not hold.
   BtnStyle_IconAndText = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmPackageButtonStyle_empty = Unknown
 End Enum 'genmPackageButtonStyle
 
@@ -1762,7 +1739,7 @@ Public Enum genmPackageButtonType
 
   HotButton = 1
   MenuButton = 2
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   btButtonAction = HotButton
   BtnType_HotButton = HotButton
   btMenu = MenuButton
@@ -1776,7 +1753,7 @@ Public Enum genmPackageMenuItemType
   Action = 1
   Divider = 2
   Parent = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   MenuItemType_MenuItem = Action
   RegularMenuItem = Action
   MenuItemType_Separator = Divider
@@ -1852,9 +1829,8 @@ Public Enum genmPackagePresetIcons
   Tile = 61
   Warning = 62
   Windows = 63
-  ' Meanings the parts name that the members above did not hold.
   genmPackagePresetIcon_FTLogo = 64
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmPackagePresetIcons_Empty = Unknown
   Icon_0 = Unknown
   None = Unknown
@@ -1886,9 +1862,8 @@ Public Enum genmPadImageType
   PadTopBottomRight = 113
   PadAllSides = 114
   PadTopBottomLeftRight = 115
-  ' Meanings the parts name that the members above did not hold.
   NinetyDegrees = 121
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   ' QuaneRio's PadImage names its cases by what it pads: TopBottom pads bottom and left, TopRight
   ' bottom and right, TopTop top and right, Width left and right, Height top and bottom,
   ' WidthLeft top, bottom and left, WidthRight left, right and bottom, HeightLeft left, right and
@@ -1937,7 +1912,7 @@ Public Enum genmParameterType
   ''' Value 4 is unused, so a stored 4 converts to no named member.
   ''' </summary>
   Variable = 5
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   BooleanParameter = [Boolean]
   genmParameterTypeBool = [Boolean]
   intPARAM_BOOLEAN = [Boolean]
@@ -1956,7 +1931,7 @@ Public Enum genmPdfApp
   Unknown = 0
   AdobeAcrobat = 1
   AdobeReader = 2
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmPdfApp_Acrobat = AdobeAcrobat
   genmPdfApp_AcroRead32 = AdobeReader
   genmPdfApp_Reader = AdobeReader
@@ -1983,7 +1958,7 @@ Public Enum genmPhoneCarrier
   USCellular = 11
   Verizon = 12
   VirginMobile = 13
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmPhoneCarrier_Alltel = Alltel
   genmPhoneCarrier_ATT = ATT
   genmPhoneCarrier_BoostMobile = BoostMobile
@@ -2004,7 +1979,7 @@ End Enum
 Public Enum genmPhoneCarrierRegion
   Unknown = 0
   USA = 1
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   genmPhoneCarrierRegion_Unknown = Unknown
   genmPhoneCarrierRegion_US = USA
 End Enum
@@ -2021,7 +1996,7 @@ Public Enum genmPixelExistsAnchor
   BottomLeft = 7
   Bottom = 8
   BottomRight = 9
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   canTopLeft = TopLeft
 End Enum
 
@@ -2030,9 +2005,8 @@ Public Enum genmPixelExistsColorType
 
   Color = 1
   BW = 2
-  ' Meanings the parts name that the members above did not hold.
   pctSimilar = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   BlackandWhite = BW
 End Enum
 
@@ -2054,7 +2028,7 @@ Public Enum genmPrefDataType
 
 
   Image = 9
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   [Boolean] = Bln
   genmPrefDataType_Bool = Bln
   pldtBoolean = Bln
@@ -2088,7 +2062,6 @@ Public Enum genmPreviousDay
   DayAbbreviation = 7
   DayName = 8
   DayDate = 9
-  ' Meanings the parts name that the members above did not hold.
   genmPreviousDay_Friday = 10
   genmPreviousDay_Monday = 11
   genmPreviousDay_PreviousSundayFromYesterday = 12
@@ -2096,7 +2069,7 @@ Public Enum genmPreviousDay
   genmPreviousDay_Thursday = 14
   genmPreviousDay_Tuesday = 15
   genmPreviousDay_Wednesday = 16
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   PreviousDayAbbreviation = DayAbbreviation
   PreviousDayDate = DayDate
   PreviousDayName = DayName
@@ -2116,7 +2089,6 @@ Public Enum genmProduct
   FoxtrotExtender = 4
   FoxtrotAT = 5
   FoxBot = 6
-  ' Meanings the parts name that the members above did not hold.
   CRM = 7
   FOXTROTBOTV = 8
   FOXTROTX = 9
@@ -2124,7 +2096,7 @@ Public Enum genmProduct
   ' The base of all products: CUser.InitializePrefs makes every product's preference set for it.
   FTBase = 11
   PTP1828 = 12
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   FTO = Foxtrot
   ProductFTO = Foxtrot
   FTAT = FoxtrotAT
@@ -2142,9 +2114,8 @@ Public Enum genmProductVersionUpdate
   MinorUpdateAvailable = 3
   MajorUpdateAvailable = 4
   UnsupportedVersion = 5
-  ' Meanings the parts name that the members above did not hold.
   gintOpenNewerOfficialVersion = 6
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   None = Unknown
 End Enum
 
@@ -2156,9 +2127,8 @@ Public Enum genmProfileType
   SystemAccount = 0
   StandardProfile = 1
   ActiveDirectoryProfile = 2
-  ' Meanings the parts name that the members above did not hold.
   GroupProfileType = 3
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   App_User_AD = ActiveDirectoryProfile
   App_User = StandardProfile
   enmProfileType_Standard = StandardProfile
@@ -2188,9 +2158,8 @@ Public Enum genmPropertyDataType
   Int = 7
   Sng = 8
   Byt = 9
-  ' Meanings the parts name that the members above did not hold.
   dtypObject = 10
-  ' Other names the parts use for the members above; each reads back as that member.
+  ' Aliases of the members above.
   BOOLEAN_DATA = Bln
   dtypBool = Bln
   enmPropertyDataType_IsBoolean = Bln

@@ -1,9 +1,8 @@
 Public Enum genmFunctionCategory
     MSScriptEngine
     ValreLix
-    ' Meanings the parts name that the members above did not hold.
     Custom = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     ' (CFunctionDefs files a function as Common or Expression; the token engine evaluates the
     ' Special ones itself, every Common one among them, and hands the rest to the script engine.)
     Expression = MSScriptEngine
@@ -19,9 +18,8 @@ Public Enum genmFunctionGroups
     Math
     Text
     Translation
-    ' Meanings the parts name that the members above did not hold.
     StateFunctions = 7
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     ConversionFunctions = Conversion
     DateTimeFunctions = DataTime
     LogicalFunctions = Logic
@@ -34,9 +32,8 @@ Public Enum genmFunctionParamType
     CString
     CFormula
     CFunction
-    ' Meanings the parts name that the members above did not hold.
     fptPropertyFunction = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     fptNativeFunction = CFunction
     fptConstant = CString
     fptUndefined = Unknown
@@ -50,7 +47,7 @@ Public Enum genmFlipImageType
     ''' 3 equals FlipHorizontally Or FlipVertically (1 Or 2).
     ''' </summary>
     FlipHorizontallyAndVertically = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     ' QuaneRio's FlipImage turns the image 180 degrees for both flips.
     RotateImage = FlipHorizontallyAndVertically
     enmFlipImageType_Horizontally = FlipHorizontally
@@ -173,12 +170,11 @@ Public Enum genmHLLAPIReturnCode
     WHLLSYSNOTREADY = &HF003
     WHLLVERNOTSUPPORTED = &HF004
 
-    ' Meanings the parts name that the members above did not hold.
     genmHllapiReturnCodeInvalidLink = 61445
     genmHllapiReturnCodeSessionLocked = 61446
     genmHllapiReturnCodeSystemBusy = 61447
     InvalidAnnounceMode = 61448
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     InputInhibited = WHLLINHIBITED
     gintRETURN_CODE_OIA_NOT_AVAILABLE = WHLLNOTAVAILABLE
     genmHllapiReturnCodeSuccessful = WHLLOK
@@ -196,7 +192,6 @@ Public Enum genmHostType
     UnisysA
     Unisys1100
     Unix
-    ' Meanings the parts name that the members above did not hold.
     genmHostD200 = 7
     genmHostDecVT = 8
     genmHostHP = 9
@@ -205,7 +200,7 @@ Public Enum genmHostType
     Visionware = 12
     vt3270 = 13
     Zephyr = 14
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmHost3270 = IBM3270
     gintHostTypeMainframe = IBM3270
     tn3270 = IBM3270
@@ -240,9 +235,8 @@ Public Enum genmHTMLDocumentClassType
     WithoutOnClick
     WithOnClick
     WithoutClickOrFocus
-    ' Meanings the parts name that the members above did not hold.
     gintHTMLDocumentClass_ScriptTargeting = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     NULL_TYPE = Unknown
 End Enum
 
@@ -258,10 +252,9 @@ Public Enum genmHTMLEventType
     OnMouseMove
     OnMouseOver
     OnMouseUp
-    ' Meanings the parts name that the members above did not hold.
     htmlIHTMLEventObj = 21
     htmlOnreadystatechange = 22
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     hetClick = OnClick
     hetFocusIn = OnFocusIn
     hetFocusOut = OnFocusOut
@@ -360,7 +353,7 @@ Public Enum genmFileFolderItemListType
     ''' nonzero in both cases.
     ''' </summary>
     FilesAndFolders = FilesOnly + FoldersOnly
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     eAllFilesAndFolders = FilesAndFolders
     eFilesOnly = FilesOnly
     genmFileFolderItemListType_Files = FilesOnly
@@ -390,7 +383,7 @@ Public Enum genmFileType
     ZIP
     PowerpointPresentation
     AccessFiles
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmAccessFiles = AccessFiles
     genmAllFiles = AllFiles
     genmAllPictures = AllPictureFiles
@@ -414,7 +407,7 @@ Public Enum genmFrameNameMethod
     BasedOnActionVersion
     DocsFirstChildFrameName
     DocsOwnerFrameName
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     FULL = BasedOnActionVersion
     gFNM_First = BasedOnActionVersion
     nmDefault = BasedOnActionVersion
@@ -437,7 +430,7 @@ Public Enum genmHistoryEventType
     [Error]
     Configuration
     Legacy = 99
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     gintHET_None = Unknown
 End Enum
 
@@ -452,7 +445,7 @@ Public Enum genmHistoryEventCategory
     Project
     Database
     RunStatus
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     gintHEC_None = Unknown
 End Enum
 
@@ -603,12 +596,11 @@ Public Enum genmHistoryEventID
     AdminAccountCorrupt = 9201
     AdminAccountAutoRecovered = 9202
     
-    ' Meanings the parts name that the members above did not hold.
     Error_Database_Failed_To_Open = 9203
     SecurityValidationPassed = 9204
     UserGroupCreated = 9205
     UserGroupDeleted = 9206
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     menmEndingSession_5003 = ApplicationClosed
     System_App_Start = ApplicationStarted
     System_CommandLine = ApplicationStartedWithParams
@@ -646,7 +638,7 @@ Public Enum genmFTX
     Start_With_Windows
     Script_Project_Path
     Script_Project_Update_Path
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     ' (JalriRel's SetupFTXPrefs registers the three FTX prefs as Boolean, String, String under the
     ' fdcfg names; 001 sets them under the enmFTX_ names and frmOptions reads them under the FTX names.)
     fdcfgNotifyUpdates = Start_With_Windows
@@ -665,9 +657,8 @@ Public Enum genmFormMode
     EditMode
     DuplicateMode
     ReadOnlyMode
-    ' Meanings the parts name that the members above did not hold.
     ManageWebsites = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmFormMode_AddNew = AddMode
 End Enum
 
@@ -689,11 +680,10 @@ Public Enum genmFTOPrefCategory
     Timing = 10
     Automatic = 11
     All = 999
-    ' Meanings the parts name that the members above did not hold.
     pfcFTOLogging = 1000
     pfcFTOSupport = 1001
     pfcFTOView = 1002
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     pfcActionDefaults = Actions
     pfcAll = All
     pfcEmail = EmailSettings
@@ -1146,7 +1136,6 @@ Public Enum genmFTO
         
     BorderImageBorderSize = 9251
 
-    ' Meanings the parts name that the members above did not hold.
     DiagnosticsShowFutureFeatures = 9252
     DiagnosticsTestLanguageInline = 9253
     DiagnosticsTestLanguageNumbered = 9254
@@ -1481,7 +1470,7 @@ Public Enum genmFTO
     TestLanguageSetup = 9585
     Theme = 9586
     UserExperienceLevelIDE = 9587
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     fdcfgDefaultClearVariableClearType = ClearVariableClearType
     fdcfgIncludeCopyFilesAttributes = CopyFileAttributes
     fdcfgIncludeCopyFilesSubfolders = CopyFileSubfolders
@@ -1563,7 +1552,7 @@ End Enum
 Public Enum genmGetWindowCaptionMethod
     WM_GETTEXT
     InternalGetWindowText
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     ' CWin32Helper.GetWndCaption reads the text with WM_GETTEXT under gWCap_InternalGetWindowText (its
     ' default) and with InternalGetWindowText only under gWCap_InternalGetWindowTextLength.
     gWCap_InternalGetWindowText = WM_GETTEXT
@@ -1579,7 +1568,6 @@ Public Enum genmGoToRecSkipRecOptions
     ''' </summary>
     SkipRecMarked = 1
     SkipRecUnMarked = 2
-    ' Meanings the parts name that the members above did not hold.
     srtFirst = 3
 End Enum
 
@@ -1592,7 +1580,7 @@ Public Enum genmGoToRecRecord
     NextRec = 3
     LastRec = 4
     SpecificRec = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmGoToRec_FIRST_RECORD = FirstRec
     rrbToBeginning = FirstRec
     genmGoToRec_LAST_RECORD = LastRec
@@ -1604,7 +1592,7 @@ End Enum
 Public Enum genmGoToStart_StartLocation
     StartupTask
     CurrentTask
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmGoToStart_CURRENT_START = CurrentTask
 End Enum
 
@@ -1622,7 +1610,7 @@ Public Enum genmFtpGoToFolderNavType
     SubFolder = 2
     ParentFolder = 3
     RootFolder = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmFtpGoToFolderNavType_ParentByNumOfLevels = ParentFolder
     genmGoTo_UpLevels = ParentFolder
     genmFtpGoToFolderNavType_Root = RootFolder
@@ -1657,7 +1645,7 @@ Public Enum genmFileSizeOperator
     LargerThan = 2
     LargerThanOrEqualTo = 3
     EqualTo = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     fopEqualTo = EqualTo
 End Enum
 
@@ -1765,7 +1753,6 @@ Public Enum genmHllapiType
     EHLLAPI
     IBMHLLAPI
     Tandem
-    ' Meanings the parts name that the members above did not hold.
     genmHllapiType_BlueZone = 5
     genmHllapiType_HostData = 6
     genmHllapiType_PComm4 = 7
@@ -1775,7 +1762,7 @@ Public Enum genmHllapiType
     genmHllapiType_Tandem6530 = 11
     Tandem_IBM2 = 12
     Zephyr = 13
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmRUMBA = genmHllapiType_Rumba
     gintFTHLLAPI_TANDEM = Tandem
     genmHllapiType_Null = Unknown

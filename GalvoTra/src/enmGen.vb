@@ -10,7 +10,7 @@ Public Enum genmReflectionTemplate
     enm5250 = 2
     enmVT = 3
     enmWeb = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmReflectionTemplate_NEW_3270 = enm3270
     genmReflectionTemplate_NEW_5250 = enm5250
     genmReflectionTemplate_NEW_VT = enmVT
@@ -36,7 +36,6 @@ Public Enum genmRunState
     GenError = 8
     seAllMarked = 9
     _maxAccessType = 9
-    ' Meanings the parts name that the members above did not hold.
     genmRunStateErrorSuppressed = 10
     genmRunStateStep = 11
     genRunStateCantRunNoCodeLoaded = 12
@@ -46,7 +45,7 @@ Public Enum genmRunState
     genRunStateHaltedErrTryingToAddBreakpointNoCodeLoaded = 16
     genRunStateHaltedUserClickedSingleStep = 17
     RUNSTATE_DEBUGSTART = 18
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     enmRunState_Paused = Pause
     ePause = Pause
     genmRunState_Pause = Pause
@@ -79,7 +78,7 @@ Public Enum genmRefreshConstants
     enmREFRESH_NORMAL = 0
     enmREFRESH_IFEXPIRED = 1
     enmREFRESH_COMPLETELY = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     REFRESH_COMPLETELY = enmREFRESH_COMPLETELY
 End Enum
 
@@ -88,10 +87,9 @@ Public Enum genmReportType
     ScriptReport = 1
     VariablesReport = 2
     VariableDetailsReport = 3
-    ' Meanings the parts name that the members above did not hold.
     constREPORT_DATA = 4
     rtySilent = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     constREPORT_TASK = ScriptReport
     genmReportType_SCRIPT = ScriptReport
     genmReportType_VARIABLEDETAILS = VariableDetailsReport
@@ -122,7 +120,7 @@ Public Enum genmRunOnce_WhenToRun
     VeryFirstRec = 4
     LastUnmarkedRec = 5
     VeryLastRec = 6
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmRunOnce_FirstUnEncountered = FirstEncounter
     genmRunOnce_FirstUnmarkedRecord = FirstUnmarkedRec
     genmRunOnce_LastUnmarkedRecord = LastUnmarkedRec
@@ -448,7 +446,7 @@ Public Enum genmRestorePointType
     Task_Edit
     '// Multiple restore points
     MultipleConnections_Add
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     geRestorePointType_ActionColor = Action_Color
     geRestorePointType_ActionConnection = Action_Connection
     geRestorePointType_ActionCreate = Action_Create
@@ -511,7 +509,7 @@ Public Enum genmRestorePointClass
     ProjectProperties = 10
     Task = 11
     MultipleConnections = 12
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     geRestorePointType_ActionClass = Action
     geRestorePointType_DeploymentClass = Deployment
     geRestorePointType_EmulatorConnectionClass = EmulatorConnection
@@ -531,7 +529,7 @@ Public Enum genmRestorePointModifier
     Action_MouseSequence = 2
     Action_Loop = 3
     Action_MouseButton = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     geRestorePointModifier_If = Action_If
     geRestorePointModifier_Loop = Action_Loop
     geRestorePointModifier_MouseButton = Action_MouseButton
@@ -550,12 +548,11 @@ Public Enum genmResponseCodes
     Success = -1
     FailPassword = 0
     FailLockedOut = 1
-    ' Meanings the parts name that the members above did not hold.
     rcBlank = 1001
     rcError = 1002
     rcQuery = 1003
     rcRequiresReboot = 1004
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     rcSucceed = Success
 End Enum
 
@@ -566,7 +563,7 @@ Public Enum genmRunRepeatOpt
     Unlimited = 0
     Limit = 1
     PerDatabaseRec = 2
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     menmRunRepeatOpt_Repeat1 = Limit
     genmRunRepeatOpt_Infinite = Unlimited
 End Enum
@@ -649,7 +646,7 @@ Public Enum genmRandomNameGender
     MaleAndFemale = 0
     MaleOnly = 1
     FemaleOnly = 2
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmGender_Female = FemaleOnly
     genmGender_All = MaleAndFemale
     genmGender_Male = MaleOnly
@@ -682,9 +679,8 @@ Public Enum genmResizeWindowSize
     Size80Percent = 14
     Size100Percent = 15
     SpecificSize = 16
-    ' Meanings the parts name that the members above did not hold.
     rswRestoreCurrentSize = 17
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmResizeWindowSize_BOTTOMHALF = BottomHalf
     genmResizeWindowSize_BOTTOMLEFTQUARTER = BottomLeftQuarter
     genmResizeWindowSize_BOTTOMRIGHTQUARTER = BottomRightQuarter
@@ -716,7 +712,7 @@ Public Enum genmResizeImageType
     MaintainAspectPixelPadToFit = 103
     DoNotMaintainAspectPercentage = 104
     DoNotMaintainAspectPixel = 105
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmResizeImageType_DONT_PRESERVE = DoNotMaintainAspectPercentage
     PercentWidthHeight = DoNotMaintainAspectPercentage
     ExactSize = DoNotMaintainAspectPixel
@@ -746,7 +742,7 @@ Public Enum genmRotateImageType
     Left270Degrees = 202
     RightCustom = 300
     LeftCustom = 301
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     enmRotateImageType_RotateCcw180 = Left180Degrees
     genmRotateImageType_Left180 = Left180Degrees
     Rotate180Left = Left180Degrees
@@ -786,9 +782,8 @@ Public Enum genmRemoveBrowserBy
     'Closes the top-most parent browser window based on Hwnd
 
     HwndTopParentWindow = 3
-    ' Meanings the parts name that the members above did not hold.
     hwndWebBrowser = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     entRemoveBrowserBy_Key = CollectionKey
     gdmRemBrByKey = CollectionKey
     Kookie = CollectionKey
@@ -803,9 +798,8 @@ Public Enum genmScreenShotImageTarget
     Unknown = 0
     ImageFile = 1
     ImageViewer = 2
-    ' Meanings the parts name that the members above did not hold.
     genmImageTargetWindowFull = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmScreenShotImageTarget_File = ImageFile
     DefaultImageViewer = ImageViewer
     genmScreenShotImageTarget_FoxtrotImageViewer = ImageViewer

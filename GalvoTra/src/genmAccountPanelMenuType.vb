@@ -1,12 +1,12 @@
 ''' <summary>
-''' The account panel menu type values the parts use. Names that mean the same thing are aliases of
-''' one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmAccountPanelMenuType
     ExperienceLevel = 1
     Languages = 2
     Theme = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmAccountPanelMenuTypeExperienceLevel = ExperienceLevel
     genmAccountPanelMenuTypeLanguage = Languages
     genmAccountPanelMenuTypeTheme = Theme

@@ -607,7 +607,7 @@ Public Enum genmAction
     TableLoop = 598
     Variable_ = 599
     actTandemAltW = 600
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmActionExcelAddSheets = actAddSheet
     genmActionExcelArrangeWorkbookWindows = actArrangeWorkbooks
     genmActionClearAsciiField = actAsciiGoldKey

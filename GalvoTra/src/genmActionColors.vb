@@ -1,6 +1,6 @@
 ''' <summary>
-''' The action colors values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmActionColors
     None = 0
@@ -31,7 +31,7 @@ Public Enum genmActionColors
     genmColorMildTan = 25
     genmColorMildTurquoise = 26
     genmColorMildYellow = 27
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     COLOR_NONE = None
     constCOLOR_NONE = None
     genmColorNone = None

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The action detail type values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmActionDetailType
     [Boolean] = 1
@@ -8,7 +8,7 @@ Public Enum genmActionDetailType
     Image = 3
     [Long] = 4
     [String] = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     enmActionDetailType_IsBoolean = [Boolean]
     enmActionDetailType_IsLong = [Long]
     enmActionDetailType_IsString = [String]

@@ -1,13 +1,13 @@
 ''' <summary>
-''' The action error handling options values the parts use. Names that mean the same thing are
-''' aliases of one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmActionErrorHandlingOptions
     [Stop] = 1
     [Continue] = 2
     Prompt = 3
     genmErrorHandlingFailIfNoDataCollected = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmActionErrorHandlingOptions_Continue = [Continue]
     genmErrHandlingIgnoreSuppressError = [Continue]
     genmActionErrorHandlingOptions_Stop = [Stop]

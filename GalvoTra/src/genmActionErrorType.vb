@@ -1,6 +1,6 @@
 ''' <summary>
-''' The action error type values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmActionErrorType
     ActionNoError = 0
@@ -15,7 +15,7 @@ Public Enum genmActionErrorType
     gintACTION_ERROR_SOFT = 9
     VariableNotExist = 10
     VariableUnidentifiable = 11
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     NoCurrentActionDBRec = DBRecIsNothing
     MissingVariable = VariableNotExist
     ftaErrType_UndefinedVariable = VariableNotExist

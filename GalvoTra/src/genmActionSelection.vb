@@ -1,6 +1,6 @@
 ''' <summary>
-''' The action selection values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmActionSelection
     None = 0
@@ -8,7 +8,7 @@ Public Enum genmActionSelection
     UnSelectAction = 2
     ToggleSelection = 3
     AddToSelection = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmActAddLast = AddToSelection
     gintSELECTION_EXTEND = AddToSelection
     genmActNone = None

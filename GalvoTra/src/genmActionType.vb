@@ -5,7 +5,7 @@
 Public Enum genmActionType
     atSequence = genmAction.actSequence
     MouseSequence = genmAction.actMouseSequence
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     enm_Sequence = atSequence
     genmActionTypeDoMouseSequence = MouseSequence
 End Enum

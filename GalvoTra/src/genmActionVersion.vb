@@ -9,7 +9,7 @@ Public Enum genmActionVersion
     LessThanOrEqualTo = 4
     GreaterThan = 5
     GreaterThanOrEqualTo = 6
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmActionVerGreaterThan = GreaterThan
     ActionVersion_1 = GreaterThanOrEqualTo
     enmActionVersion_IsGreaterThanOrEqualTo = GreaterThanOrEqualTo

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The app themes values the parts use. Names that mean the same thing are aliases of one number,
-''' so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmAppThemes
     Original = 1
@@ -8,7 +8,7 @@ Public Enum genmAppThemes
     Blue = 3
     Dark = 4
     GrayOnGrayMono = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     eAT_Blue = Blue
     aptGrayOnGrayMono = GrayOnGrayMono
     eThemeLight_Foxtrot = Light

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The blockable features values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmBlockableFeatures
     None = 0
@@ -17,7 +17,7 @@ Public Enum genmBlockableFeatures
     PdfTargeting = 11
     ProgrammingTools = 12
     WindowsTargeting = 13
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     compActiveDirectoryAuth = LDAP_Authentication
     LoginLDAP = LDAP_Authentication
     genmBlockableFeatureNone = None

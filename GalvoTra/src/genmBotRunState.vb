@@ -1,6 +1,6 @@
 ''' <summary>
-''' The bot run state values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmBotRunState
     Unknown = 0
@@ -9,7 +9,7 @@ Public Enum genmBotRunState
     Idle = 3
     STARTED = 4
     STOPPED = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     menmBotRunState_BREAK = Break
     eBRS_Unknown = Unknown
 End Enum

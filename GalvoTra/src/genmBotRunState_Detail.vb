@@ -1,6 +1,6 @@
 ''' <summary>
-''' The bot run state detail values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmBotRunState_Detail
     Unknown = 0
@@ -12,6 +12,6 @@ Public Enum genmBotRunState_Detail
     ' The licence checks stop the start with this name; the start reads it as BREAK_Terminating.
     Shutting_Down_ExpiredLicense = BREAK_Terminating
     Waiting_For_MsgBox_Response = 7
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     ebrsd_Unknown = Unknown
 End Enum

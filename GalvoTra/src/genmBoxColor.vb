@@ -1,6 +1,6 @@
 ''' <summary>
-''' The box color values the parts use. Names that mean the same thing are aliases of one number, so
-''' a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmBoxColor
     BOXCOLOR_BLACK = 1
@@ -19,7 +19,7 @@ Public Enum genmBoxColor
     BOXCOLOR_SILVER = 14
     BOXCOLOR_VIOLET = 15
     BOXCOLOR_YELLOW = 16
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     BOXCOLOR_RED = bclRed
     genmBoxColor_RED = bclRed
     genmBoxColor_AQUA = BOXCOLOR_AQUA

@@ -1,10 +1,10 @@
 ''' <summary>
-''' The box display time type values the parts use. Names that mean the same thing are aliases of
-''' one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmBoxDisplayTimeType
     BOXDISPLAYTIMETYPE_MILLISECONDS = 1
     bdtSeconds = 2
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     BOXDISPLAYTIMETYPE_SECONDS = bdtSeconds
 End Enum

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The bring top most behavior values the parts use. Names that mean the same thing are aliases of
-''' one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmBringTopMostBehavior
     None = 0
@@ -8,6 +8,6 @@ Public Enum genmBringTopMostBehavior
     enmBringTargetAppTopMostBeforeAction = 2
     gintBRINGTOPMOST_FRAMEWINDOW = 3
     MoveOffLinkedMonitor = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     eWin32 = None
 End Enum

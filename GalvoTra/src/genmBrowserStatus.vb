@@ -12,7 +12,7 @@ Public Enum genmBrowserStatus
     Loading = 6
     PreparingToAddIEFrameTabHostedWindow = 7
     Ready = 8
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     Browsing = Busy
     entBrowserStatus_Busy = Busy
     gBrowserStatus_Loading = Loading

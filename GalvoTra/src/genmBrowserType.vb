@@ -12,7 +12,7 @@ Public Enum genmBrowserType
     Parentless = 7
     TridentDlgFrame = 8
     WindowsExplorer = 9
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmEmbeddedBrowser_IESvr = EmbeddedIEServer
     OTHER_SHDOCVW_CONTROL = EmbeddedIEServer
     gBrowserType_IE = IE

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The CSIDL values the parts use. Names that mean the same thing are aliases of one number, so a
-''' value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmCSIDL
     genmCSIDL_FONTS = &H14 ' CSIDL_FONTS, the Win32 number

@@ -8,7 +8,7 @@ Public Enum genmCaseAdjustment
     Down = 2
     InitCap = 3
     Up = 1
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     giCASE_ADJUST_DOWN = Down
     giCASE_ADJUST_INITCAP = InitCap
     CaseCurrent = None

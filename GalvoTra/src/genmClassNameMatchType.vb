@@ -1,11 +1,11 @@
 ''' <summary>
-''' The class name match type values the parts use. Names that mean the same thing are aliases of
-''' one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmClassNameMatchType
     Exact = 1
     StartsWith = 2
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmClassMatchTypeExact = Exact
     genmClassNameMatchType_Exact = Exact
     Matches = Exact

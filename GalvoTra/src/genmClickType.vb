@@ -1,6 +1,6 @@
 ''' <summary>
-''' The click type values the parts use. Names that mean the same thing are aliases of one number,
-''' so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmClickType
     Click = 1
@@ -11,7 +11,7 @@ Public Enum genmClickType
     enmMouseDown = 6
     enmMouseUp = 7
     enmMouseMove = 8
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     enmMouseClick = Click
     SingleClick = Click
 End Enum

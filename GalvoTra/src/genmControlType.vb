@@ -1,6 +1,6 @@
 ''' <summary>
-''' The control type values the parts use. Names that mean the same thing are aliases of one number,
-''' so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmControlType
     ExcelCell = 1
@@ -8,7 +8,7 @@ Public Enum genmControlType
     ExcelRange = 3
     ExcelRow = 4
     ExcelRowCol = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     gencCtrlExcelCell = ExcelCell
     genmControlType_ExcelTargetCell = ExcelCell
     gencCtrlExcelColumn = ExcelColumn

@@ -154,7 +154,7 @@ Public Enum genmCtrlKeyType
     SysReq = 147
     WordLeft = 148
     WordRight = 149
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmHllapiCtrlKeyTypeAltCursor = ctkAltCursor
     genmHllapiCtrlKeyTypeAttention = ctkAttention
     genmHllapiCtrlKeyTypeBackspace = ctkBackspace

@@ -33,7 +33,7 @@ Public Enum genmDataSourceType
     gintEXPORT_FILE = 28
     TextDelim = 29
     TextFixed = 30
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     Access = Access2000
     enmDataSourceTypeMDB = Access2000
     gintACCESS_2000 = Access2000

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The day in month values the parts use. Names that mean the same thing are aliases of one number,
-''' so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmDayInMonth
     DayInMonth = 1
@@ -8,7 +8,7 @@ Public Enum genmDayInMonth
     LastWeekday = 3
     FirstWeekendDay = 4
     LastWeekendDay = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     CompareToStringDate = DayInMonth
     Day_in_month = DayInMonth
     eWeekDay = FirstWeekday

@@ -7,10 +7,10 @@ Public Enum genmDiagToolsMode
     Advanced = 6
     AdminAdvanced = 7
     ErrorCondition = 8
-    ' Other names the parts use for the members above; each reads back as that member. Off is the
-    ' toolbar hidden (the layout leaves its room only when the mode is not Off or Normal), Advanced
-    ' the toolbar with its start and close buttons (the builder bar's and the hot keys' first
-    ' step), AdminAdvanced every tool (Ctrl+Alt+Shift+D, the diagnostics hot key, ShowAll).
+    ' Aliases of the members above. Off is the toolbar hidden (the layout leaves its room only
+    ' when the mode is not Off or Normal), Advanced the toolbar with its start and close buttons
+    ' (the builder bar's and the hot keys' first step), AdminAdvanced every tool (Ctrl+Alt+Shift+D,
+    ' the diagnostics hot key, ShowAll).
     genmDiagToolsModeAdminAdvanced = AdminAdvanced
     constDIAG_TOOLS_ONALTDIAG = AdminAdvanced
     menmDiagToolsModeDialog = AdminAdvanced

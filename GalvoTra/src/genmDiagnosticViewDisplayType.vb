@@ -1,6 +1,6 @@
 ''' <summary>
-''' The diagnostic view display type values the parts use. Names that mean the same thing are
-''' aliases of one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmDiagnosticViewDisplayType
     Browsers = 1
@@ -12,6 +12,6 @@ Public Enum genmDiagnosticViewDisplayType
     ftdvUIA_Inspector = 7
     Pdfs = 8
     Workbooks = 9
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     ftdvBROWSERS = Browsers
 End Enum

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The drop zone mode values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmDropZoneMode
     None = 0
@@ -8,6 +8,6 @@ Public Enum genmDropZoneMode
     genmDropZoneMode_Hllapi = 2
     genmDropZoneMode_PDFAdobeAcrobat = 3
     genmDropZoneMode_PDFAdobeReader = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmDropZoneMode_None = None
 End Enum

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The drop zone sub menu mode values the parts use. Names that mean the same thing are aliases of
-''' one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmDropZoneSubMenuMode
     Cells = 1
@@ -10,7 +10,7 @@ Public Enum genmDropZoneSubMenuMode
     Rows = 5
     Uninitialized = 0
     WebTable = 6
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     DZ_EXCEL_CELLS = Cells
     genmDropZoneSubMenuMode_Cells = Cells
     DZ_EXCEL_COLUMNS = Columns

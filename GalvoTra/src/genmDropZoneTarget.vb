@@ -1,6 +1,6 @@
 ''' <summary>
-''' The drop zone target values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmDropZoneTarget
     None = 0
@@ -32,7 +32,7 @@ Public Enum genmDropZoneTarget
     genmDropZoneTarget_PDF_PDFDocument = 26
     Hllapi_CursorPosition = 27
     Hllapi_ExactPosition = 28
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     DZ_HLLAPI_CURSORPOSITION = Hllapi_CursorPosition
     genmDropZoneTarget_Hllapi_CursorPosition = Hllapi_CursorPosition
     DZ_HLLAPI_EXACTPOSITION = Hllapi_ExactPosition

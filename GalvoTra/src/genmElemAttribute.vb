@@ -18,7 +18,7 @@ Public Enum genmElemAttribute
     File = 14
     innerHTML = 15
     title = 16
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     eAlt = Alt
     ElemAltAttribName = Alt
     ElemAttribute_Alt = Alt

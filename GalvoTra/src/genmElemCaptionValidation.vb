@@ -1,6 +1,6 @@
 ''' <summary>
-''' The elem caption validation values the parts use. Names that mean the same thing are aliases of
-''' one number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmElemCaptionValidation
     NONE = 0
@@ -10,7 +10,7 @@ Public Enum genmElemCaptionValidation
     TrailingCharMatch = 4
     BestMatch = 5
     CUSTOM = 6
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     BestMatch_CompareElemCaption = BestMatch
     celcCompleteMatch = CompleteMatch
     FULL = CompleteMatch

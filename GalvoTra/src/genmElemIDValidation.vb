@@ -1,6 +1,6 @@
 ''' <summary>
-''' The elem ID validation values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmElemIDValidation
     None = 0
@@ -9,7 +9,7 @@ Public Enum genmElemIDValidation
     LeadingCharMatch = 3
     TrailingCharMatch = 4
     BestMatch = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     BestMatch_CompareElemID = BestMatch
     CompleteMatch_CompareElemID = CompleteMatch
     elidCompleteMatch = CompleteMatch

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The elem name validation values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmElemNameValidation
     Ignore = 0
@@ -9,7 +9,7 @@ Public Enum genmElemNameValidation
     TrailingCharMatch = 3
     BestMatch = 4
     TagNameOrID = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     enmElemNameValidation_BestMatch = BestMatch
     enmElemNameValidation_CompleteMatch = CompleteMatch
     eenmElemNameVal_ElemName_DoNOTUse = Ignore

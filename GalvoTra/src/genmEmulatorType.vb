@@ -62,7 +62,7 @@ Public Enum genmEmulatorType
     Reflection = 56
     TANDEM = 57
     TANDEMP = 58
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     emtAll = All
     gcintAnyEmulatorType = All
     genmEmulatorType_ALL = All

@@ -7,7 +7,7 @@ Public Enum genmExperienceLevel
     Novice = 1
     Intermediate = 2
     Expert = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     eelDefault = [Default]
     constEXPERIENCE_EXPERT = Expert
     eelExpert = Expert

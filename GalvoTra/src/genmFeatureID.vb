@@ -38,7 +38,7 @@ Public Enum genmFeatureID
     Slack = 33
     SQL = 34
     Vars = 35
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     constFID_DEBUGGING_BOOKMARK = Bookmarks
     eFeat_Bookmarks = Bookmarks
     constFID_DEBUGGING_BREAKPOINT = Breakpoints

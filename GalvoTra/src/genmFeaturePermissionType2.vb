@@ -1,8 +1,8 @@
 ''' <summary>
-''' The feature permission type 2 values the parts use. Names that mean the same thing are aliases
-''' of one number, so a value set under one part's name reads back under another's. A feature's
-''' value is read both as this type and as genmFeaturePermissionType3: the meanings the two share
-''' (none, enabled, not available, trial only) have the same numbers in both.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another. A feature's value is read both as this type and as
+''' genmFeaturePermissionType3: the meanings the two share (none, enabled, not available, trial
+''' only) have the same numbers in both.
 ''' </summary>
 Public Enum genmFeaturePermissionType2
     None = 0
@@ -13,7 +13,7 @@ Public Enum genmFeaturePermissionType2
     Disabled = 6
     PreviewProd = 7
     [ReadOnly] = 8
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     eType2Enabled = Enabled
     constNotAvailable = NotAvailable
     constTrialOnly = TrialOnly

@@ -1,7 +1,7 @@
 ''' <summary>
-''' The feature permission type 3 values the parts use. Names that mean the same thing are aliases
-''' of one number, so a value set under one part's name reads back under another's. The meanings
-''' it shares with genmFeaturePermissionType2 have the same numbers there.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another. The meanings it shares with genmFeaturePermissionType2 have the same numbers
+''' there.
 ''' </summary>
 Public Enum genmFeaturePermissionType3
     None = 0
@@ -9,7 +9,7 @@ Public Enum genmFeaturePermissionType3
     Limited = 2
     NotAvailable = 3
     TrialOnly = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     eType3Enabled = Enabled
     eType3Limited = Limited
     constNotAvailable = NotAvailable

@@ -1,6 +1,6 @@
 ''' <summary>
-''' The mode values the parts use. Names that mean the same thing are aliases of one number, so a
-''' value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmMode
     Normal = 1
@@ -8,7 +8,7 @@ Public Enum genmMode
     Stopped = 3
     Remote = 4
     Web = 5
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     menmNormal = Normal
     gintMODE_REMOTE = Remote
     RunRemote = Remote

@@ -1,13 +1,13 @@
 ''' <summary>
-''' The nav panel filter values the parts use. Names that mean the same thing are aliases of one
-''' number, so a value set under one part's name reads back under another's.
+''' Names that mean the same thing are aliases of one number, so a value set under one name reads
+''' back under another.
 ''' </summary>
 Public Enum genmNavPanelFilter
     All = 1
     Pending = 2
     Done = 3
     Find = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     constFLTR_ALL = All
     genmNavPanelFilterAll = All
     constFLTR_DONE = Done

@@ -350,12 +350,11 @@ Public Enum genmPropertyType
     JoinImagesJoinImageType = 332
     JoinImagesSpaceSize = 333
     BorderImageBorderSize = 334
-    ' Meanings the parts name that the members above did not hold.
     ENGINE = 335
     General = 336
     genmPropTypeExternal = 337
     giPropertyType_Target = 338
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     gencPropGeneral = General
     ptpNormal = General
     typProperty = General

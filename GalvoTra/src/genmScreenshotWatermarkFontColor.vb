@@ -8,6 +8,6 @@ Public Enum genmScreenshotWatermarkFontColor
    Blue
    Green
    Orange
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    cRed = Red
 End Enum

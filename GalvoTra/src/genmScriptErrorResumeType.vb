@@ -10,7 +10,7 @@ Public Enum genmScriptErrorResumeType
    GoToStart
    GoToLabel
    JumpToLabel
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmScriptErrGoToLabel = GoToLabel
    genmScriptErrGoToStart = GoToStart
    genmScriptErrJumpLabel = JumpToLabel

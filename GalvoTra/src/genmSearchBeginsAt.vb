@@ -4,7 +4,7 @@ Public Enum genmSearchBeginsAt
    ''' </summary>
    FirstItem
    SelectedItem
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    First = FirstItem
    genmSearchBeginsAtTop = FirstItem
    Current = SelectedItem

@@ -6,7 +6,7 @@ Public Enum genmSearchCandidateType
    CHTMLDoc
    CHTMLTable
    IHTMLElement
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    ' (Candidates of cells, of a highlighted row and of element lists are elements; a column
    ' search collects tables. CSearchCandidates adds only documents, tables or elements.)
    CELLINHIGHLIGHTEDROW = IHTMLElement

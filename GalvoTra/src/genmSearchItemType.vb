@@ -13,14 +13,13 @@ Public Enum genmSearchItemType
    Emulator
    FTPConnection
    PDFConnection
-   ' Meanings the parts name that the members above did not hold.
    EmailAccount = 12
    EmulatorSessionSpecObjName = 13
    Log = 14
    NWCConnection = 15
    SlackConnection = 16
    SQLConnection = 17
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    DataTable = Data
    EmulatorConnection = Emulator
    ExcelConnection = ExcelWorkbook

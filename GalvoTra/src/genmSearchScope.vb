@@ -4,6 +4,6 @@ Public Enum genmSearchScope
    ''' </summary>
    AllCols
    SpecificCol
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    CurrentColumn = SpecificCol
 End Enum

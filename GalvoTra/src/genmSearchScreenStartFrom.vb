@@ -6,7 +6,7 @@ Public Enum genmSearchScreenStartFrom
    TopLeftCornerOfScreen
    BottomRightCornerOfScreen
    CursorPosition
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    [End] = BottomRightCornerOfScreen
    Home = TopLeftCornerOfScreen
 End Enum

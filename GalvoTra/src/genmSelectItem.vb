@@ -7,7 +7,7 @@ Public Enum genmSelectItem
    enmNext
    enmPrevious
    enmSpecific
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    First = enmFirst
    genmSelectItemFirst = enmFirst
    genmSelectItemLast = enmLast

@@ -7,7 +7,7 @@ Public Enum genmSelectItemBehavior
    ''' Values are implicit, enmSelect 0 through enmGoToItem 3, so new members go after this one.
    ''' </summary>
    enmGoToItem
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmSelectItemBehaviorDeselect = enmDeselect
    genmSelectItemBehaviorGoTo = enmGoToItem
    genmSelectItemBehaviorSelect = enmSelect

@@ -29,6 +29,5 @@ Public Enum genmSelectorIcon
    Xray
    Yankee
    Zulu
-   ' Meanings the parts name that the members above did not hold.
    sicCrosshair = 27
 End Enum

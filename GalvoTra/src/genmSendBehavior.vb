@@ -6,11 +6,10 @@ Public Enum genmSendBehavior
    Append
    InsertAtBeg
    None
-   ' Meanings the parts name that the members above did not hold.
    CommonSendBehavior_Refresh = 4
    genmSendBehaviorRowInsert = 5
    SendBehaviorOptimized = 6
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmSendBehaviorAppend = Append
    genmSendBehaviorPrepend = InsertAtBeg
    InsertAtBegin = InsertAtBeg

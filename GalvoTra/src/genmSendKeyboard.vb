@@ -8,14 +8,13 @@ Public Enum genmSendKeyboard
    Medium
    Slow
    VerySlow
-   ' Meanings the parts name that the members above did not hold.
    Backspaces = 6
    ControlViaKey = 7
    NoBackspaces = 8
    NotUsed = 9
    SendKeyboard_Simple = 10
    USEnglish = 11
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmSendKeyboardBypass = BypassKeyboard
    genmSendKeyboardFast = Fast
    genmKeyboardDefault = Medium

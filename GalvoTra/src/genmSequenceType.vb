@@ -8,12 +8,11 @@ Public Enum genmSequenceType
    Mouse
    TransferData
    ITISearch
-   ' Meanings the parts name that the members above did not hold.
    eToggleUIFreeze = 6
    genmSeqDesktop = 7
    genmSeqDOS = 8
    genmSeqPocketPC = 9
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    gintSEQUENCETYPE_ITI_SEARCH = ITISearch
    ITI_SEARCH = ITISearch
    ITI_SENDDATA = ITISendData

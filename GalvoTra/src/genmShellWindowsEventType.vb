@@ -5,7 +5,7 @@ Public Enum genmShellWindowsEventType
    Unknown
    WindowRegistered
    WindowRevoked
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    cWINDOWREGISTERED = WindowRegistered
    mcenmWINDOW_REGISTERED = WindowRegistered
    cWINDOWREVOKED = WindowRevoked

@@ -4,8 +4,7 @@ Public Enum genmShowPromptFormat
    ''' </summary>
    Text
    Number
-   ' Meanings the parts name that the members above did not hold.
    TextNumber = 2
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    Numeric = Number
 End Enum

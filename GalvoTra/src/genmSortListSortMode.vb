@@ -5,7 +5,7 @@ Public Enum genmSortListSortMode
    Unknown
    Ascending
    Descending
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmSortListSortMode_Ascending = Ascending
    genmSortListSortMode_Descending = Descending
 End Enum

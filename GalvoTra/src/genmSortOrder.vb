@@ -7,9 +7,8 @@ Public Enum genmSortOrder
    AlphaAscending
    AlphaDescending
    [_maxAccessType] = 2
-   ' Meanings the parts name that the members above did not hold.
    menmRowColSort = 3
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmSortOrder_Ascending = AlphaAscending
    genmSortOrder_Descending = AlphaDescending
    genmSortOrder_None = Natural

@@ -25,9 +25,8 @@ Public Enum genmSounds
    Upbeat
    Warp
    [_maxValue] = 20
-   ' Meanings the parts name that the members above did not hold.
    SndConnected = 21
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmSounds_Alarm = Alarm
    genmSounds_Beep = Beep
    genmSounds_Benchmark = Benchmark

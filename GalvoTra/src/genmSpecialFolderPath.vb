@@ -28,7 +28,6 @@ Public Enum genmSpecialFolderPath
    Startup 'The directory that corresponds to the user's Startup program group.
    System 'The system directory.
    Templates 'The directory that serves as a common repository for document templates.
-   ' Meanings the parts name that the members above did not hold.
    CommonPrograms = 24
    CommonStartMenu = 25
    CommonStartup = 26
@@ -36,7 +35,7 @@ Public Enum genmSpecialFolderPath
    genmSpecialFolderPath_ProgramFilesCommonX86 = 28
    gSFP_ProgramFiles_X86 = 29
    gSFP_UserProfile = 30
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmSpecialFolderPath_ProgramFilesCommon = CommonProgramFiles
    genmSpecialFolderPath_Desktop = Desktop
    genmSpecialFolderPath_InternetCache = InternetCache

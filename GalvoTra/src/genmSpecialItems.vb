@@ -359,7 +359,6 @@ Public Enum genmSpecialItems
    ScriptProjectFolder
    ScriptProjectName
    ScriptProjectFullPath
-   ' Meanings the parts name that the members above did not hold.
    Actionname = 11008
    FTSI_APPCOMPANYDATAPATH = 11015
    FTSI_COL1 = 11016
@@ -489,7 +488,7 @@ Public Enum genmSpecialItems
    Scriptline = 11216
    siReportsPath = 11219
    siSearchText = 11220
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    APPDATA_DIRECTORY = AppData
    APP_DIRECTORY = AppDirectory
    FTSI_APPDIRECTORY = AppDirectory

@@ -17,11 +17,10 @@ Public Enum genmSpecialItemsCategory
    Project
    Special
    Image
-   ' Meanings the parts name that the members above did not hold.
    SPCAT_CURRENT_ITEM = 14
    SPCAT_OS_FOLDER = 15
    SPCAT_SCRIPT = 16
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    SPCAT_APPLICATION = Application
    SPCAT_COMPUTER = Computer
    SPCAT_DATETIME = DateTime

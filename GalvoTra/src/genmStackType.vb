@@ -4,12 +4,11 @@ Public Enum genmStackType
    ''' </summary>
    LiveStack
    TestStack
-   ' Meanings the parts name that the members above did not hold.
    genmNoStackBeingUsed = 2
    genmStackType_MouseSequence = 3
    StartupStack = 4
    stmEmpty = 5
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmStackType_Regular = LiveStack
    Run = LiveStack
    stmTestScript = TestStack

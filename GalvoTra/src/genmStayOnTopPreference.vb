@@ -4,7 +4,7 @@ Public Enum genmStayOnTopPreference
    ''' </summary>
    Off = 1
    [On]
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    sotAlways = [On]
    Yes = [On]
 End Enum

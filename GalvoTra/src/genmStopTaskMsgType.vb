@@ -4,7 +4,7 @@ Public Enum genmStopTaskMsgType '9.9.5
    ''' </summary>
    [Default]
    None
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    stkNotify = [Default]
    genmStopTaskMsgType_HIDE = None
 End Enum

@@ -5,7 +5,6 @@ Public Enum genmStringAction
    NoAction
    AddQuote
    RemoveQuote
-   ' Meanings the parts name that the members above did not hold.
    cStringSplitExpressions = 3
    dStringConcatenateChars = 4
 End Enum

@@ -7,10 +7,9 @@ Public Enum genmSystemManagementInfo
    NumberOfPhysicalProcessors
    NumberOfLogicalCores
    NumberOfPhysicalCores
-   ' Meanings the parts name that the members above did not hold.
    genmSystemManagementInfo_OS_Major_Version = 4
    genmSystemManagementInfo_SerialNumber = 5
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    cNUM_LOGICIAL_PROCESSORS = NumberOfLogicalCores
    cNUM_CORES = NumberOfPhysicalCores
    NoOfCores = NumberOfPhysicalCores

@@ -183,7 +183,6 @@ Public Enum genmTandemCtrlKeyType
    PrintScreen = 6094
    RightArrow = 6019
    UpArrow = 6023
-   ' Meanings the parts name that the members above did not hold.
    AltF = 6095
    genmNonFTClearField = 6096
    tckAltCtrlF1 = 6097
@@ -226,7 +225,7 @@ Public Enum genmTandemCtrlKeyType
    tckShiftEnd = 6134
    tckShiftHome = 6135
    tckAltCtrlF9 = 6136
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmTandemHllapiCtrlKeyTypeAlt0 = Alt0
    tckAlt0 = Alt0
    genmTandemHllapiCtrlKeyTypeAlt1 = Alt1

@@ -5,9 +5,8 @@ Public Enum genmTargetImageType
    Unknown
    OpenImage
    ImageFile
-   ' Meanings the parts name that the members above did not hold.
    itgBig = 7
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    ' The open image in the image viewer (QuaneRio's menus, OpenImage and SaveImage use these).
    enmTargetImageType_FullScreen = OpenImage
    ImageViewer = OpenImage

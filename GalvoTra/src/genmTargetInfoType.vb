@@ -42,7 +42,7 @@ Public Enum genmTargetInfoType
    Table_IsHighlighted
    Table_RowCount
    Table_ColumnCount
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    ActiveSheetName = Excel_ActiveSheetName
    ActiveSheetNumber = Excel_ActiveSheetNumber
    Address = Excel_Address

@@ -9,7 +9,7 @@ Public Enum genmTargetRecord
    AllRecords
    SpecificRecord
    RecordRange
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmTargetRecord_ALL_RECORDS = AllRecords
    First = CurrentRecord
    genmTargetRecord_CURRENT_RECORD = CurrentRecord

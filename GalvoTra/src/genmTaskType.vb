@@ -8,10 +8,9 @@ Public Enum genmTaskType
    Secondary = 1
    MouseSequence = 2
    [MAX_VALID] = 2
-   ' Meanings the parts name that the members above did not hold.
    sttFile = 6
    TemporaryTask = 7
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    ' A task's stored type is 0..2 (CTask.TaskType); reading a project maps Startup..Cursor, and
    ' AddTask accepts Process..Function, so these are the bounds' names.
    Cursor = MouseSequence

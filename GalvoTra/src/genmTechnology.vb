@@ -30,7 +30,6 @@ Public Enum genmTechnology
    AdobeReader = 22
    PDFDocument = 23
    Images = 24
-   ' Meanings the parts name that the members above did not hold.
    Csv = 25
    enmTechnology_JavaAccessBridge = 26
    enmTechnology_MSTSCAPI = 27
@@ -55,7 +54,7 @@ Public Enum genmTechnology
    Technology_SQL = 46
    TechnologyDefault = 47
    WindowsObject = 48
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    enmTechnology_HTML = Browser
    enumTech_BROWSER = Browser
    GENM_TECHNOLOGY_HTML = Browser

@@ -6,9 +6,8 @@ Public Enum genmTiming
    StandardWait
    CustomWait
    WaitIndefinitely
-   ' Meanings the parts name that the members above did not hold.
    menmMSECS = 4
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmTiming_Custom = CustomWait
    genmTimingSpecifiedWait = CustomWait
    tmgCustomWait = CustomWait

@@ -5,9 +5,8 @@ Public Enum genmTipType
    Beginner
    Intermediate
    Advanced
-   ' Meanings the parts name that the members above did not hold.
    enm_GeneraImportant = 3
    enm_GeneraImportant2 = 4
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    enm_General = Beginner
 End Enum

@@ -14,10 +14,9 @@ Public Enum genmTokenType
    EmulatorKeys = 7
    TandemKeys = 8
    [_maxAccessType] = 8
-   ' Meanings the parts name that the members above did not hold.
    gintTOKEN_TYPE_LOOPTRACER = 9
    gintTokenLoop = 10
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    gintTOKEN_CONTROLKEY = EmulatorKeys
    gintTOKEN_TYPE_EMULATOR_KEY = EmulatorKeys
    DBFieldName = Field

@@ -28,7 +28,6 @@ Public Enum genmTraceLineColor
    Ice = 306
    ATeam = 307
    Legacy = 308
-   ' Meanings the parts name that the members above did not hold.
    CallbacksAPI = 309
    Engine_DateTime = 310
    enmTraceLineColor_HotFix = 311
@@ -45,7 +44,7 @@ Public Enum genmTraceLineColor
    Special_Tokens = 322
    TokenFunc = 323
    Tokens = 324
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    cBLACK = Black
    clrBlack = Black
    cstrTraceLineColorBlack = Black

@@ -4,10 +4,9 @@ Public Enum genmTreatAsTableMode
    ''' </summary>
    ControlTableHighlight
    InteractWithHighlight
-   ' Meanings the parts name that the members above did not hold.
    enmTreatAsTableMode_IsUnknown = 2
    None = 3
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    HighlightTableItem = ControlTableHighlight
    HighlightElementInCell = InteractWithHighlight
 End Enum

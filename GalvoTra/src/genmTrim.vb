@@ -7,7 +7,7 @@ Public Enum genmTrim
    RightTrim
    TrimAll
    RemoveAllSpaces
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    giTRIM_LEFT = LeftTrim
    ceNone = NoChange
    CommonTrim_Inline_Off = NoChange

@@ -10,10 +10,9 @@ Public Enum genmTrimImageBasedOnType 'V11.6
    BottomRightPixelColor = 103
    WhitePixels = 104
    BlackPixels = 105
-   ' Meanings the parts name that the members above did not hold.
    enmTrimBasedOnPercentual = 106
    itby100Pct = 107
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    genmTrimImageBasedOnType_BLACK = BlackPixels
    genmTrimImageBasedOnTypeBlack = BlackPixels
    genmTrimImageBasedOnType_BOTTOM_LEFT_PIXEL = BottomLeftPixelColor

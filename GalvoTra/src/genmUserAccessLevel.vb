@@ -8,13 +8,12 @@ Public Enum genmUserAccessLevel
    FoxtrotOperator = 3
    FoxtrotScripter = 4
    'The above correspond to the Enum members in msysUserSecurity in the Foxtrot database.
-   ' Meanings the parts name that the members above did not hold.
    CodeX = 5
    menmBotLicensee = 6
    ' Full access: builds and runs botflows (the default user; the legacy "Admin" level, whose
    ' "Master" level is the administrator account).
    AccessFull = 8
-   ' Other names the parts use for the members above; each reads back as that member.
+   ' Aliases of the members above.
    ' The administrator: manages the accounts (the "admin" account), does not modify botflows.
    AccessAdministrator = FoxtrotAdmin
    Admin = FoxtrotAdmin

@@ -14,6 +14,6 @@ Public Enum genmUserPropertyType
     SystemAccount = 9
     MustChangePW = 10
     CannotChangePW = 11
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     Password_Change_Required = MustChangePW
 End Enum

@@ -12,10 +12,9 @@ Public Enum genmVariableDataType
     Int = 7
     Sng = 8
     Byt = 9
-    ' Meanings the parts name that the members above did not hold.
     genmDataTypeDynamic = 10
     Numeric = 11
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     [Boolean] = Bln
     geVariableBoolean = Bln
     gintDATATYPE_YESNO = Bln

@@ -13,7 +13,6 @@ Public Enum genmViewCenterView
     Emulators = 8
     FTP = 9
     PDF = 10
-    ' Meanings the parts name that the members above did not hold.
     Buttons = 11
     Credentials = 12
     Emails = 13
@@ -32,7 +31,7 @@ Public Enum genmViewCenterView
     System_WorkflowConnection = 26
     Tasks = 27
     Units = 28
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     constViewButtons = Buttons
     genmButton = Buttons
     View_Buttons = Buttons

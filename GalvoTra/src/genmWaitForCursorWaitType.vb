@@ -6,7 +6,7 @@ Public Enum genmWaitForCursorWaitType
     WaitForCursorToArrive = 1
     WaitForCursorToLeave = 2
     WaitForCursorToChange = 3
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmWaitForCursor_WAIT_FOR_CURSOR_ARRIVAL = WaitForCursorToArrive
     wctUntilNormal = WaitForCursorToChange
     genmWaitForCursor_WAIT_FOR_CURSOR_LEAVE = WaitForCursorToLeave

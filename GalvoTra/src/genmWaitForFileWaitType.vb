@@ -5,7 +5,7 @@ Public Enum genmWaitForFileWaitType
     [DEFAULT] = 1
     WaitToAppear = 1
     WaitToDisappear = 2
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmWaitForFileWaitType_WAIT_FOR_FILE_TO_APPEAR = WaitToAppear
     genmWaitForFileWaitType_WAIT_FOR_FILE_TO_DISAPPEAR = WaitToDisappear
 End Enum

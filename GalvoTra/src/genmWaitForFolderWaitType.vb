@@ -5,7 +5,7 @@ Public Enum genmWaitForFolderWaitType
     [DEFAULT] = 1
     WaitToAppear = 1
     WaitToDisappear = 2
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmWaitForFolder_WAIT_FOR_FOLDER_TO_APPEAR = WaitToAppear
     genmWaitForFolder_WAIT_FOR_FOLDER_TO_DISAPPEAR = WaitToDisappear
 End Enum

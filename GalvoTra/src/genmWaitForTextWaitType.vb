@@ -4,7 +4,7 @@
 Public Enum genmWaitForTextWaitType
     WaitForTextToAppear = 1
     WaitForTextToDisappear = 2
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmWaitForTextWaitType_WAIT_FOR_TEXT_TO_APPEAR = WaitForTextToAppear
     genmWaitForTextWaitType_WAIT_FOR_TEXT_TO_DISAPPEAR = WaitForTextToDisappear
 End Enum

@@ -6,7 +6,6 @@ Public Enum genmWindowsTheme
     XPBlue = 2
     XPGreen = 3
     XPSilver = 4
-    ' Meanings the parts name that the members above did not hold.
     NoColor = 5
     WinVistaHomeSteadGreen = 6
     WinVistaMetallicSilver = 7

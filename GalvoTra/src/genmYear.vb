@@ -8,11 +8,10 @@ Public Enum genmYear
     FullWeeks = 3
     CurrentWeek = 4
     Months = 5
-    ' Meanings the parts name that the members above did not hold.
     EmptyStringValue = 6
     genmYear_EndDate = 7
     genmYear_StartDate = 8
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     WeekOfTheYear = CurrentWeek
     DaysInTheYear = Days
     FullWeeksInTheMonths = FullWeeks

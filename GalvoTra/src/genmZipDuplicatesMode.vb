@@ -6,9 +6,8 @@ Public Enum genmZipDuplicatesMode
     Replace = 1
     Skip = 2
     Fail = 3
-    ' Meanings the parts name that the members above did not hold.
     All = 4
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmReportDuplicateFileError = Fail
     ceOverwriteOlderZipItem = Replace
     genmDeleteDuplicates = Replace

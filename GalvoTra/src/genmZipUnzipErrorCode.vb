@@ -11,7 +11,7 @@ Public Enum genmZipUnzipErrorCode
     DuplicatesFail = 5
     UnsupportedCompression = 6
     CorruptedData = 7
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     genmErrorCZipArchive = CorruptedData
     genmFileFormatError = CorruptedData
     genmIncorrectFileFormat = CorruptedData

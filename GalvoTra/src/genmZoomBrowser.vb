@@ -14,9 +14,8 @@ Public Enum genmZoomBrowser
     ExactValue_75 = 8
     ExactValue_50 = 9
     Custom = 10
-    ' Meanings the parts name that the members above did not hold.
     zbrtAuto = 11
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     enm_Custom = Custom
     enm_100percent = ExactValue_100
     enm_125percent = ExactValue_125

@@ -15,6 +15,6 @@ Public Enum genmdomNodeType
     DocumentTypeNode = 10
     DocumentFragmentNode = 11
     NotationNode = 12
-    ' Other names the parts use for the members above; each reads back as that member.
+    ' Aliases of the members above.
     PDDT_ELEMENT = ElementNode
 End Enum
