@@ -102,7 +102,7 @@ Partial Public Class CEngine_Database
 		If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
 			mobjDiagnostics.AddTraceErr(objMethod, lngErrNumber, strErrDescription)
 		End If
-		If blnShowMsg Then RaiseEvent FTError("Error " & lngErrNumber & ": " & strErrDescription, objMethod.ToString, lngErrNumber, 48)
+		If blnShowMsg Then RaiseEvent FTError("Error " & lngErrNumber & ": " & strErrDescription, objMethod.ToString, lngErrNumber, vbExclamation)
 	End Sub
 
 #End Region
