@@ -1,7 +1,3 @@
-''' <summary>
-''' Names that mean the same thing are aliases of one number, so a value set under one name reads
-''' back under another.
-''' </summary>
 Public Enum genmAdjustLoopType
     constRESTARTLOOP = 1
     constPREVIOUSLOOP = 2

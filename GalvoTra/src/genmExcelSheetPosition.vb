@@ -1,7 +1,3 @@
-''' <summary>
-''' Names that mean the same thing are aliases of one number, so a value set under one name reads
-''' back under another.
-''' </summary>
 Public Enum genmExcelSheetPosition
     genmExcelSheetPosition_AFTER_ACTIVE_SHEET = 1
     genmExcelSheetPosition_AT_CHOOSEN_SHEET = 2
