@@ -1,4 +1,4 @@
-' Win32 declarations the browser window searches use (CBrowsers.4-9).
+' Win32 declarations the CBrowsers window searches use.
 Friend Module modInternetExplorer
 
     ''' <summary>
