@@ -385,8 +385,8 @@ ErrHandler:
             ' An entry that already holds all three handles needs no update, so the function
             ' leaves with False.
             If objBrowser.HwndMainIEFrame = hwndMainIEFrame Then
-                If CType(objBrowser.HwndIEFrameTab, IntPtr) = hwndIEFrameTab Then
-                    If CType(objBrowser.HwndIEServer, IntPtr) = hwndIEServer Then
+                If objBrowser.HwndIEFrameTab = hwndIEFrameTab Then
+                    If objBrowser.HwndIEServer = hwndIEServer Then
                         If mobjDiagnostics IsNot Nothing Then
                             If mobjDiagnostics.IsTraceOn Then
                                 mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "CBrowser(" & objBrowser.Key & ") is ALREADY ASSOCIATED with -> hwndIEFrameTab(" & Hex(hwndIEFrameTab.ToInt32()) & ") -> hwndIEServer(" & Hex(hwndIEServer.ToInt32()) & ") -> hwndMainIEFrame(" & Hex(hwndMainIEFrame.ToInt32()) & ") -> LEAVING Function.", 0, 0, False, genmTraceLineColor.entTraceLineColor_Black, True, False)

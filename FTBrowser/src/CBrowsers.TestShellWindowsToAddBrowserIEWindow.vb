@@ -141,7 +141,7 @@ Error_Renamed:
 				' server handles.
 				For Each objBrowser In Me
 					If objBrowser.HwndMainIEFrame = hwndMainIEFrame Then
-						If CType(objBrowser.HwndIEFrameTab, IntPtr) = hwndIEFrameTab Then
+						If objBrowser.HwndIEFrameTab = hwndIEFrameTab Then
 							If objBrowser.HwndIEServer = hwndIEServer Then
 								If Not mobjDiagnostics Is Nothing Then
 									If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(Reflection.MethodBase.GetCurrentMethod(), "CBrowser(" & objBrowser.Key & ") is ALREADY ASSOCIATED with -> hwndIEFrameTab(" & Hex(CType(hwndIEFrameTab, Integer)) & ") -> hwndIEServer(" & Hex(hwndIEServer.ToInt32) & ") -> hwndMainIEFrame(" & Hex(hwndMainIEFrame.ToInt32) & ") -> LEAVING Function.", 0, 0, False, genmTraceLineColor.gTraceLineColor_Black, True, False)
