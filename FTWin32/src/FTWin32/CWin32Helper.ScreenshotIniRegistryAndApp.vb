@@ -212,7 +212,7 @@ ErrorHandler:
         Public Function GetSpecialFolderPath_WinAPI(ByVal intCSIDL As genmCSIDL, Optional ByVal hOwnerWnd As Integer = 100) As String
             On Error GoTo ErrorHandler
 
-            GetSpecialFolderPath_WinAPI = System.Environment.GetFolderPath(CType(CInt(intCSIDL), System.Environment.SpecialFolder))
+            GetSpecialFolderPath_WinAPI = System.Environment.GetFolderPath(CType(intCSIDL, System.Environment.SpecialFolder))
             Exit Function
 
 ErrorHandler:
