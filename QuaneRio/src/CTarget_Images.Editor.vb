@@ -4,8 +4,8 @@ Imports System.Windows.Forms
 Imports GalvoTra
 
 ''' <summary>
-''' What the main window (016) hands the image target: the picture boxes of its image editor,
-''' image preview and photo editor forms. The forms live in 016, above this part, so their
+''' What the main window (Foxtrot) hands the image target: the picture boxes of its image editor,
+''' image preview and photo editor forms. The forms live in the Foxtrot project, above this part, so their
 ''' helpers are held As Object; the photo editor's picture box is a plain PictureBox.
 ''' </summary>
 Partial Public Class CTarget_Images
