@@ -78,7 +78,7 @@ Public Class CHighPerformanceTimer
 End Class
 
 ''' <summary>
-''' CTimer is CHighPerformanceTimer under its other name (005 holds its pause timer as a CTimer).
+''' CTimer is CHighPerformanceTimer under its other name (FTTarget holds its pause timer as a CTimer).
 ''' </summary>
 Public Class CTimer
    Inherits CHighPerformanceTimer

@@ -4,7 +4,7 @@ Option Explicit On
 Imports GalvoTra
 
 ''' <summary>
-''' What the main window (016, FOXDiag.CDiag) asks of the trace: the diagnostic tools' mode, the
+''' What the main window (Foxtrot's frmMain, as FOXDiag.CDiag) asks of the trace: the diagnostic tools' mode, the
 ''' diagnostic settings it keeps, header lines, and a stop that hands the log to a viewer.
 ''' </summary>
 Partial Public Class CDiag

@@ -1,5 +1,5 @@
 // Stand-in for mshtml's HTMLBody (the BODY element's coclass interface): the element members
-// plus the body's margin attributes, which 017's CHTMLDoc traces.
+// plus the body's margin attributes, which FTBrowser's CHTMLDoc traces.
 namespace mshtml
 {
     public interface HTMLBody : IHTMLElement, IHTMLElement2

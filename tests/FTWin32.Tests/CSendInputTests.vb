@@ -7,7 +7,7 @@ Imports Xunit
 
 ''' <summary>
 ''' A keyboard send through SendInput (the native stand-in, XTEST) into a Form of the test's own,
-''' followed by the key events the HTML document reports, as 017's CHTMLDoc hands them on.
+''' followed by the key events the HTML document reports, as FTBrowser's CHTMLDoc hands them on.
 ''' </summary>
 Public Class CSendInputTests
 
