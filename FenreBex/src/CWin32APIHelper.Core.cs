@@ -65,8 +65,8 @@ namespace FenreBex
         private const uint WM_CLOSE = 0x0010;
 
         // ODBC table list (SQLTables result columns)
-        private const short SQL_TABLES_NAME_COLUMN = 3;
-        private const short SQL_TABLES_TYPE_COLUMN = 4;
+        private const ushort SQL_TABLES_NAME_COLUMN = 3;
+        private const ushort SQL_TABLES_TYPE_COLUMN = 4;
 
         #endregion
 
@@ -304,7 +304,7 @@ namespace FenreBex
             IntPtr handleEnvironment = IntPtr.Zero;
             IntPtr handleConnection = IntPtr.Zero;
             IntPtr handleStatement = IntPtr.Zero;
-            StringBuilder lpszOutConnStr = new StringBuilder((int)DEFAULT_RESULT_SIZE);
+            StringBuilder lpszOutConnStr = new StringBuilder(DEFAULT_RESULT_SIZE);
             short cbOutConnStr = 0;
             string strComboSQLError = "";
             List<string> lstTableNames = new List<string>();
@@ -348,8 +348,8 @@ namespace FenreBex
                     {
                         sbTableName.Length = 0;
                         sbTableType.Length = 0;
-                        SQLGetData(handleStatement, (ushort)SQL_TABLES_NAME_COLUMN, SQL_C_CHAR, sbTableName, (IntPtr)sbTableName.Capacity, out intptrLength);
-                        SQLGetData(handleStatement, (ushort)SQL_TABLES_TYPE_COLUMN, SQL_C_CHAR, sbTableType, (IntPtr)sbTableType.Capacity, out intptrLength);
+                        SQLGetData(handleStatement, SQL_TABLES_NAME_COLUMN, SQL_C_CHAR, sbTableName, (IntPtr)sbTableName.Capacity, out intptrLength);
+                        SQLGetData(handleStatement, SQL_TABLES_TYPE_COLUMN, SQL_C_CHAR, sbTableType, (IntPtr)sbTableType.Capacity, out intptrLength);
 
                         string strType = sbTableType.ToString().ToUpper();
                         if (strType == "TABLE" || strType == "SYSTEM TABLE")
