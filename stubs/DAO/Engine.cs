@@ -26,8 +26,7 @@ namespace DAO
 
         public Workspace CreateWorkspace(string Name, string UserName, string Password = "", object UseType = null)
         {
-            var ws = new Workspace(this, Name, UserName, (WorkspaceTypeEnum)JetSql.Opt(UseType, (int)WorkspaceTypeEnum.dbUseJet));
-            return ws;
+            return new Workspace(this, Name, UserName, (WorkspaceTypeEnum)JetSql.Opt(UseType, (int)WorkspaceTypeEnum.dbUseJet));
         }
 
         public Database OpenDatabase(string Name, object Options = null, object ReadOnly = null, object Connect = null)
