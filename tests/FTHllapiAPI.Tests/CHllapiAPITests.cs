@@ -4,7 +4,7 @@ using FTHllapiAPI;
 using GalvoTra;
 using Xunit;
 
-namespace FenreBex.Tests
+namespace FTHllapiAPI.Tests
 {
     /// <summary>
     /// An emulator's HLLAPI DLL is loaded by name through FenreBex (LoadLibraryEx / GetProcAddress)
