@@ -1451,7 +1451,7 @@ Public Enum genmObject_Property_Table
   [Date] = 5
   Img = 6
   ' Aliases of the members above.
-  ' (020 reads with these the rows CScriptProject.17 writes: captions and class names, button
+  ' (FTScriptProject reads with these the rows CScriptProject writes: captions and class names, button
   ' texts to Str; positions, sizes and types to Lng; anchors and visibility to Bln.)
   gco_Action = Str
   genmMeta_Property_Table = Str

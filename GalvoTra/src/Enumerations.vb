@@ -640,7 +640,7 @@ Public Enum genmFTX
     Script_Project_Update_Path
     ' Aliases of the members above.
     ' (JalriRel's SetupFTXPrefs registers the three FTX prefs as Boolean, String, String under the
-    ' fdcfg names; 001 sets them under the enmFTX_ names and frmOptions reads them under the FTX names.)
+    ' fdcfg names; FoxtrotExtender sets them under the enmFTX_ names and frmOptions reads them under the FTX names.)
     fdcfgNotifyUpdates = Start_With_Windows
     fdcfgCoreMacroPath = Script_Project_Path
     fdcfgControlsPath = Script_Project_Update_Path

@@ -3,7 +3,7 @@
 ''' back under another.
 ''' </summary>
 Public Enum genmCaptionCheckMode
-    ' The numbers a step stores as CaptionCheckMode (CScriptProject.21 reads 0 none, 1 whole,
+    ' The numbers a step stores as CaptionCheckMode (CScriptProject reads 0 none, 1 whole,
     ' 2 leading characters).
     genmCaptionCheckModeIgnoreCaption = 0
     genmCaptionCheckModeRequireCaption = 1

@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports GalvoTra
 
-''' <summary>The preferences the main window (016) reads and writes.</summary>
+''' <summary>The preferences the main window (Foxtrot) reads and writes.</summary>
 Partial Public Class CPrefs
 
     ''' <summary>Writes the preferences that changed.</summary>

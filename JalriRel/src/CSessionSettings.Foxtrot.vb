@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports GalvoTra
 
-''' <summary>The session settings the main window (016) keeps: bot mode, hub, product name, closing state.</summary>
+''' <summary>The session settings the main window (Foxtrot) keeps: bot mode, hub, product name, closing state.</summary>
 Partial Public Class CSessionSettings
 
     Public Property BotMode As Boolean

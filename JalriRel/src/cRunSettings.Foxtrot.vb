@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports GalvoTra
 
-''' <summary>The run settings the main window (016) reads and sets: mode, repeat, main window place while running.</summary>
+''' <summary>The run settings the main window (Foxtrot) reads and sets: mode, repeat, main window place while running.</summary>
 Partial Public Class CRunSettings
 
     Public Property Mode As genmMode

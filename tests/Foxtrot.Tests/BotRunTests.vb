@@ -7,8 +7,8 @@ Imports Xunit
 
 ''' <summary>
 ''' The bot behind the licence check: its listener on a free port as the start makes it for
-''' /BOT /PORT:n (frmMain.17), the manager stand-in hands it a botflow and runs it, and the hub
-''' stand-in pauses and resumes the run.
+''' /BOT /PORT:n (frmMain's Init_App_DuringSplashScreen_InstantiateObjects_VerifyLicense), the
+''' manager stand-in hands it a botflow and runs it, and the hub stand-in pauses and resumes the run.
 ''' </summary>
 Public Class BotRunTests
 
