@@ -1,7 +1,3 @@
-''' <summary>
-''' The excel search cells search operator values the parts use. Names that mean the same thing are
-''' aliases of one number, so a value set under one part's name reads back under another's.
-''' </summary>
 Public Enum genmExcelSearchCellsSearchOperator
     genmExcelSearchCells_BEGINS_WITH = 1
     genmExcelSearchCells_CONTAINS = 2

@@ -1,7 +1,3 @@
-''' <summary>
-''' The excel target sheet type values the parts use. Names that mean the same thing are aliases of
-''' one number, so a value set under one part's name reads back under another's.
-''' </summary>
 Public Enum genmExcelTargetSheetType
     genmExcelTargetSheetType_ACTIVE_SHEET = 1
     genmExcelTargetSheetType_SHEET_NAME = 2

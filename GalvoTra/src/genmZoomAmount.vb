@@ -1,7 +1,3 @@
-''' <summary>
-''' The zoom amount values the parts use. Names that mean the same thing are aliases of one number,
-''' so a value set under one part's name reads back under another's.
-''' </summary>
 Public Enum genmZoomAmount
     genmZoomAmount_400_percent = 1
     genmZoomAmount_200_percent = 2

@@ -32,7 +32,7 @@ Namespace FTWin32
         ''' format. With blnOpenInImageViewer the finished bitmap is also handed back in
         ''' objImageViewerBitmap. An empty rectangle returns False.
         ''' </summary>
-        Public Function SaveScreenshot(ByVal objTargetScreenRect As modAPI_Windows.RECT, ByVal strFullFilePath As String, ByVal venmImageFormat As GalvoTra.genmScreenshotFileFormat, Optional ByVal blnAddNoteSection As Boolean = False, Optional ByVal strNotes As String = "", Optional ByVal intResizeScale As Integer = 100, Optional ByVal blnAddWatermark As Boolean = False, Optional ByVal strWatermarkText As String = "", Optional ByVal venmWatermarkFontColor As GalvoTra.genmScreenshotWatermarkFontColor = GalvoTra.genmScreenshotWatermarkFontColor.Black, Optional ByVal strWatermarkFontName As String = "Verdana", Optional ByVal intWatermarkFontSize As Integer = 26, Optional ByVal intWatermarkVisibility As Integer = 18, Optional ByVal intWatermarkRotation As Integer = -7, Optional ByVal blnConvertToGrayscale As Boolean = False, Optional ByVal intDelayMilliseconds As Integer = 0, Optional ByVal blnOpenInImageViewer As Boolean = False, Optional ByRef objImageViewerBitmap As System.Drawing.Bitmap = Nothing) As Boolean
+        Public Function SaveScreenshot(ByVal objTargetScreenRect As modAPI_Windows.RECT, ByVal strFullFilePath As String, ByVal venmImageFormat As GalvoTra.genmScreenshotFileFormat, Optional ByVal blnAddNoteSection As Boolean = False, Optional ByVal strNotes As String = "", Optional ByVal intResizeScale As Integer = 100, Optional ByVal blnAddWatermark As Boolean = False, Optional ByVal strWatermarkText As String = "", Optional ByVal venmWatermarkFontColor As GalvoTra.genmScreenshotWatermarkFontColor = mvenmDEFAULT_WATERMARK_FONT_COLOR, Optional ByVal strWatermarkFontName As String = mstrDEFAULT_WATERMARK_FONT_NAME, Optional ByVal intWatermarkFontSize As Integer = mintDEFAULT_WATERMARK_FONT_SIZE, Optional ByVal intWatermarkVisibility As Integer = mintDEFAULT_WATERMARK_VISIBILITY, Optional ByVal intWatermarkRotation As Integer = mintDEFAULT_WATERMARK_FONT_ROTATION, Optional ByVal blnConvertToGrayscale As Boolean = False, Optional ByVal intDelayMilliseconds As Integer = 0, Optional ByVal blnOpenInImageViewer As Boolean = False, Optional ByRef objImageViewerBitmap As System.Drawing.Bitmap = Nothing) As Boolean
             Dim blnResult As Boolean = False
             Dim intWidth As Integer = objTargetScreenRect.Right - objTargetScreenRect.Left
             Dim intHeight As Integer = objTargetScreenRect.Bottom - objTargetScreenRect.Top
@@ -212,7 +212,7 @@ ErrorHandler:
         Public Function GetSpecialFolderPath_WinAPI(ByVal intCSIDL As genmCSIDL, Optional ByVal hOwnerWnd As Integer = 100) As String
             On Error GoTo ErrorHandler
 
-            GetSpecialFolderPath_WinAPI = System.Environment.GetFolderPath(CType(CInt(intCSIDL), System.Environment.SpecialFolder))
+            GetSpecialFolderPath_WinAPI = System.Environment.GetFolderPath(CType(intCSIDL, System.Environment.SpecialFolder))
             Exit Function
 
 ErrorHandler:
