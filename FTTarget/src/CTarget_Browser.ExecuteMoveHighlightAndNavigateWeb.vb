@@ -386,7 +386,7 @@ PROC_ERR:
 
             'WAIT - if we are performing a navigation on which we should WAIT
             If blnWaitForLoadStatus Then
-                If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "<<<<----- Wait for mobjRunSettings.BrowserStatus = Loading OR Loading_ShellWindows_WindowRegistered ----->>>>", 1)
+                If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "<<<<----- Wait for mobjRunSettings.BrowserStatus = Loading OR Loading_ShellWindows_WindowRegistered ----->>>>", 1)
 
                 ' BrowserStatus is changed outside this method, so the loop only polls it. Each
                 ' pass pauses 10 before checking, which gives at most about 400 checks in the 4000
@@ -397,14 +397,14 @@ PROC_ERR:
                 Do While objTimerNavigation_Start.CalculateElapsedTime() < 4000
                     Call objTimerNavigation_Stall.Pause(10, 0)
                     If (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING_SHELLWINDOWS_WINDOWREGISTERED) Then
-                        If mobjDiagnostics.IsTraceOn Then
+                        If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                             Call mobjDiagnostics.AddTraceDivider("<<++", 1, 100)
                             Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Detected -> mobjRunSettings.BrowserStatus = Loading_ShellWindows_WindowRegistered -> STOP Waiting and call -> WaitUntilBrowserIsReady", 1)
                             Call mobjDiagnostics.AddTraceDivider("<<++", 1, 100)
                         End If
                         Exit Do
                     ElseIf (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING) Then
-                        If mobjDiagnostics.IsTraceOn Then
+                        If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                             Call mobjDiagnostics.AddTraceDivider("<<--", 1, 100)
                             Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Detected -> mobjRunSettings.BrowserStatus = Loading -> STOP Waiting and call -> WaitUntilBrowserIsReady", 1)
                             Call mobjDiagnostics.AddTraceDivider("<<--", 1, 100)
@@ -417,7 +417,7 @@ PROC_ERR:
                 ' the ready wait below.
                 If Not (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING) And _
                    Not (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING_SHELLWINDOWS_WINDOWREGISTERED) Then
-                    If mobjDiagnostics.IsTraceOn Then
+                    If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                         Call mobjDiagnostics.AddTraceDivider("<<--Warning-->>", 1, 100)
                         Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "FAILED to detect Events -> ShellWindows_WindowRegistered, BeforeNavigate2, or FileDownload -> Timeout value reached -> mobjRunSettings.BrowserStatus = " & mobjRunSettings.BrowserStatus.ToString, 1)
                         Call mobjDiagnostics.AddTraceDivider("<<--Warning-->>", 1, 100)

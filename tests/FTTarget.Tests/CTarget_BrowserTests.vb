@@ -127,6 +127,18 @@ Public Class CTarget_BrowserTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PageAtAURLIsOpenedWithoutStoppingTheRun()
+        Open("<p>First</p>")
+        Dim strNext As String = WritePage("next.html", "<html><head><title>Next</title></head><body><p>Next</p></body></html>")
+        Dim objAction As CAction = NewAction(genmAction.actNavigateWeb, "TYPE", CInt(genmNavigateWebType.SpecificURL), "URL", strNext,
+            "ERRORHANDLING", CInt(genmActionErrorHandlingOptions.Stop))
+
+        Call mobjTarget.Target_Browser.Execute_NavigateWeb(AsCurrentAction(mobjTarget, objAction))
+        Assert.False(mobjTarget.Abort.Aborted)
+        Assert.Contains("next.html", mobjIE.LocationURL)
+    End Sub
+
     <Theory>
     <InlineData(genmZoomBrowser.ZoomIn)>
     <InlineData(genmZoomBrowser.ZoomOut)>
