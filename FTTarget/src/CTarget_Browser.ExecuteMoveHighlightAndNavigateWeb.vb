@@ -148,8 +148,8 @@ Partial Public Class CTarget_Browser
                         End If
                         blnRetval = objHTMLTable.MoveDown(intX_Direction_Rows)
                 End Select
-                ' Column moves overwrite blnRetval, so when both axes move, the column result is
-                ' the one returned. NOCHANGE here keeps the row result.
+                ' Column moves are And-ed into blnRetval, so when both axes move, both must
+                ' succeed. NOCHANGE here keeps the row result.
                 Select Case DirectCast(.Value("COLTYPE"), GenmMoveHighlight)
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_NOCHANGE
                         If Not mobjDiagnostics Is Nothing Then
@@ -159,12 +159,12 @@ Partial Public Class CTarget_Browser
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move To First Column")
                         End If
-                        blnRetval = objHTMLTable.MoveToFirstCol
+                        blnRetval = blnRetval And objHTMLTable.MoveToFirstCol
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_LAST
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move To Last Column")
                         End If
-                        blnRetval = objHTMLTable.MoveToLastCol
+                        blnRetval = blnRetval And objHTMLTable.MoveToLastCol
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_LEFT
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move LEFT " & CStr(.Value("COLNUM")))
@@ -173,7 +173,7 @@ Partial Public Class CTarget_Browser
                         If Not TranslateHighlightProperties(objAction, objHTMLTable, intX_Direction_Rows, intY_Direction_Cols, strWinText, strClassName, False) Then
                             GoTo PROC_EXIT
                         End If
-                        blnRetval = objHTMLTable.MoveLeft(intY_Direction_Cols)
+                        blnRetval = blnRetval And objHTMLTable.MoveLeft(intY_Direction_Cols)
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_RIGHT
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move RIGHT " & CStr(.Value("COLNUM")))
@@ -181,7 +181,7 @@ Partial Public Class CTarget_Browser
                         If Not TranslateHighlightProperties(objAction, objHTMLTable, intX_Direction_Rows, intY_Direction_Cols, strWinText, strClassName, False) Then
                             GoTo PROC_EXIT
                         End If
-                        blnRetval = objHTMLTable.MoveRight(intY_Direction_Cols)
+                        blnRetval = blnRetval And objHTMLTable.MoveRight(intY_Direction_Cols)
                 End Select
             End With
             If Not mobjDiagnostics Is Nothing Then

@@ -113,6 +113,20 @@ Public Class CTarget_BrowserTests
     End Sub
 
     <Fact>
+    Public Sub HighlightMoveFailsWhenTheRowMoveFailsThoughTheColumnMoveSucceeds()
+        Open("<table id='tblPeople'><tr><th colspan='2'>People</th></tr><tr><td>Ann</td><td>Oslo</td></tr><tr><td>Bob</td><td>Rome</td></tr></table>")
+        Dim objTable As CHTMLTable = mobjTarget.Target_Browser.Browsers(1).HTMLDocs(1).Tables(1)
+        Dim objHighlight As CAction = RecordedTable(mobjTarget, RecordedAction(genmAction.actStartHighlight, "TABLE", "tblPeople", "",
+            "ROWPOS", "3", "COLPOS", "2"), objTable)
+        ' The first row has one cell, so moving the second column's highlight to it fails.
+        Dim objMove As CAction = RecordedTable(mobjTarget, RecordedAction(genmAction.actMoveHighlight, "TABLE", "tblPeople", "",
+            "ROWTYPE", CInt(genmMoveHighlight.First), "COLTYPE", CInt(genmMoveHighlight.First)), objTable)
+        Assert.True(mobjTarget.Target_Browser.Execute_StartHighlight(AsCurrentAction(mobjTarget, objHighlight)))
+
+        Assert.False(mobjTarget.Target_Browser.Execute_MoveHighlight(AsCurrentAction(mobjTarget, objMove)))
+    End Sub
+
+    <Fact>
     Public Sub ScreenshotOfAnElementIsSavedToTheFile()
         Open("<p>Text</p><input type='button' id='btnSave' name='btnSave' value='Save'>")
         Dim strShot As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "ftA_" & Guid.NewGuid().ToString("N") & ".png")
