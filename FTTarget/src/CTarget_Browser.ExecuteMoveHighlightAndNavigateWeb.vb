@@ -430,6 +430,7 @@ PROC_ERR:
             ' This is the second ready wait, after the navigation and the stall, with the same
             ' flag and timeout as the first.
             mobjRunSettings.RaiseEvent_WaitUntilBrowserIsReady(blnWaitUntilBrowserReady, intWaitUntilBrowserReadyTimeout)
+            blnRetval = True
         Else
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "RetryGetTopmostIETabsCBrowserObj() RETURNED -> objWebBrowser = NOTHING! -> ABORT Script!")

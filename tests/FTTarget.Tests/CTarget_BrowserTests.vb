@@ -153,6 +153,15 @@ Public Class CTarget_BrowserTests
         Assert.Contains("next.html", mobjIE.LocationURL)
     End Sub
 
+    <Fact>
+    Public Sub RefreshOfThePageSucceeds()
+        Open("<p>First</p>")
+        Dim objAction As CAction = NewAction(genmAction.actNavigateWeb, "TYPE", CInt(genmNavigateWebType.Refresh),
+            "ERRORHANDLING", CInt(genmActionErrorHandlingOptions.Stop))
+
+        Assert.True(mobjTarget.Target_Browser.Execute_NavigateWeb(AsCurrentAction(mobjTarget, objAction)))
+    End Sub
+
     <Theory>
     <InlineData(genmZoomBrowser.ZoomIn)>
     <InlineData(genmZoomBrowser.ZoomOut)>
