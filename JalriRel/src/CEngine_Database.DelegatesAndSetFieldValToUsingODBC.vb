@@ -122,10 +122,13 @@ Partial Public Class CEngine_Database
                  DAO.DataTypeEnum.dbNumeric, _
                  DAO.DataTypeEnum.dbDecimal, _
                  DAO.DataTypeEnum.dbFloat, _
-                 DAO.DataTypeEnum.dbBinary
+                 DAO.DataTypeEnum.dbBinary, _
+                 DAO.DataTypeEnum.dbMemo, _
+                 DAO.DataTypeEnum.dbLongBinary, _
+                 DAO.DataTypeEnum.dbGUID
 
-                    ' Numeric and binary values are assigned as given. A value the engine cannot
-                    ' convert lands in the error handler.
+                    ' Numeric, binary, memo and GUID values are assigned as given. A value the
+                    ' engine cannot convert lands in the error handler.
                     .Fields(strFieldName).Value = vntValue
 
                 Case DAO.DataTypeEnum.dbDate, DAO.DataTypeEnum.dbTime, DAO.DataTypeEnum.dbTimeStamp

@@ -169,6 +169,32 @@ Public Class DataTests
         objEngine.CloseDatabase()
     End Sub
 
+    Private Function OpenWithField(strName As String, enmType As DAO.DataTypeEnum, objValue As Object) As CEngine_Database
+        Dim strPath As String = Path.Combine(mstrFolder, "notes.mdb")
+        Dim objHelper As New CGeneric_AccessDatabase
+        Dim objDb As DAO.Database = objHelper.OpenAccessDatabase(strPath, True)
+        objHelper.CreateField(objHelper.CreateTable(objDb, "Notes", "ID"), strName, enmType)
+        Dim objRs As DAO.Recordset = objDb.OpenRecordset("Notes", DAO.RecordsetTypeEnum.dbOpenTable)
+        objRs.AddNew()
+        objRs.Fields(strName).Value = objValue
+        objRs.Update()
+        objRs.Close()
+        objDb.Close()
+        Dim objEngine As New CEngine_Database
+        objEngine.SessionSettings = New CSessionSettings With {.DemoMode = True}
+        objEngine.GetDatabase(strPath.Replace("/", "\") & "!Notes", genmDataSourceType.gintACCESS_2000)
+        objEngine.MoveFirst()
+        Return objEngine
+    End Function
+
+    <Fact>
+    Public Sub DatabaseEngine_SetFieldVal_WritesAMemoField()
+        Dim objEngine As CEngine_Database = OpenWithField("Remark", DAO.DataTypeEnum.dbMemo, "old")
+        Assert.True(objEngine.SetFieldVal("Remark", "new remark"))
+        Assert.Equal("new remark", CStr(objEngine.FieldVal("Remark")))
+        objEngine.CloseDatabase()
+    End Sub
+
     <Fact>
     Public Sub AccessDatabase_UpdatesADoubleField_UnderACommaCulture()
         Dim strPath As String = Path.Combine(mstrFolder, "prices.mdb")
