@@ -132,10 +132,10 @@ Partial Public Class CEngine_Database
                     .Fields(strFieldName).Value = vntValue
 
                 Case DAO.DataTypeEnum.dbDate, DAO.DataTypeEnum.dbTime, DAO.DataTypeEnum.dbTimeStamp
-                    ' Only Date or String values are written, and DateValue keeps only the date
-                    ' part. Any other type leaves the field unchanged, but Update still runs.
+                    ' Only Date or String values are written, with their time of day. Any other
+                    ' type leaves the field unchanged, but Update still runs.
                     If VarType(vntValue) = vbDate Or VarType(vntValue) = vbString Then
-                        .Fields(strFieldName).Value = DateValue(CStr(vntValue))
+                        .Fields(strFieldName).Value = CDate(vntValue)
                     End If
             End Select
             .Update(DAO.UpdateTypeEnum.dbUpdateRegular, False)

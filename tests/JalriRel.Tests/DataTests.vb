@@ -196,6 +196,15 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub DatabaseEngine_SetFieldVal_KeepsTheTimeOfATimestamp()
+        Dim datWhen As New Date(2024, 3, 20, 14, 35, 0)
+        Dim objEngine As CEngine_Database = OpenWithField("Stamp", DAO.DataTypeEnum.dbTimeStamp, datWhen.Date)
+        Assert.True(objEngine.SetFieldVal("Stamp", datWhen))
+        Assert.Equal(datWhen, CDate(objEngine.FieldVal("Stamp")))
+        objEngine.CloseDatabase()
+    End Sub
+
+    <Fact>
     Public Sub AccessDatabase_UpdatesADoubleField_UnderACommaCulture()
         Dim strPath As String = Path.Combine(mstrFolder, "prices.mdb")
         Dim objHelper As New CGeneric_AccessDatabase
