@@ -852,6 +852,7 @@ Partial Public Class CEngine_Database
                                  genmDataSourceType.gintACCESS_2000
 
                                 dbTempInput.TableDefs("TEMP").Name = strFileName
+                                dbTempInput.Close()
 
                             Case Else
                                 If Not dbTempInput Is Nothing Then
