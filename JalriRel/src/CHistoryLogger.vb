@@ -345,8 +345,8 @@ ErrorHandler:
             vblnUseMaxDate = True
         Else
             vblnUseMaxDate = False
-            ' The cutoff is later read back with CType, which parses it in the current culture.
-            vstrPurgeDateString = Format(DateAdd(Microsoft.VisualBasic.DateInterval.Day, -intDaysToKeep, Now()), "MM/dd/yyyy")
+            ' The cutoff is written year first, which CType reads back the same in any culture.
+            vstrPurgeDateString = Format(DateAdd(Microsoft.VisualBasic.DateInterval.Day, -intDaysToKeep, Now()), "yyyy-MM-dd")
         End If
 
         If blnShowPrompt Then

@@ -163,4 +163,40 @@ Public Class CoreTests
         objLogger.StopSessionHistoryRecord()
     End Sub
 
+    <Fact>
+    Public Sub History_PurgeByAge_UnderADayFirstCulture_DeletesOnlyOlderEvents()
+        ' A cutoff on the 20th, which a day-first culture cannot read as a month.
+        Dim datCutoff As Date = New Date(Today.Year, Today.Month, 20).AddMonths(-2)
+        Dim strPath As String = Path.Combine(mobjFx.Folder, "purge.mdb")
+        File.Copy(mobjFx.SystemPath, strPath, True)
+        Dim objDb As DAO.Database = New CGeneric_AccessDatabase().OpenAccessDatabase(strPath)
+        Dim objRs As DAO.Recordset = objDb.OpenRecordset("History", DAO.RecordsetTypeEnum.dbOpenTable)
+        For Each objRow In {Tuple.Create("older", -5), Tuple.Create("newer", 5)}
+            objRs.AddNew()
+            objRs.Fields("SessionHistoryID").Value = 0
+            objRs.Fields("Timestamp").Value = datCutoff.AddDays(objRow.Item2)
+            objRs.Fields("EventDescription").Value = objRow.Item1
+            objRs.Update()
+        Next
+        objRs.Close()
+        objDb.Close()
+
+        Dim objLogger As New CHistoryLogger With {.HistoryLogPath = strPath}
+        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+            Assert.True(objLogger.PurgeHistory((Today - datCutoff).Days, False, False))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
+
+        objDb = New CGeneric_AccessDatabase().OpenAccessDatabase(strPath)
+        objRs = objDb.OpenRecordset("SELECT EventDescription FROM History WHERE EventDescription IN ('older', 'newer')")
+        Assert.Equal("newer", CStr(objRs.Fields("EventDescription").Value))
+        objRs.MoveNext()
+        Assert.True(objRs.EOF)
+        objRs.Close()
+        objDb.Close()
+    End Sub
+
 End Class
