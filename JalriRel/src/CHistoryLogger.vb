@@ -376,7 +376,7 @@ ErrorHandler:
                 ' Events logged with no session (ID 0) are removed as well.
                 vstrSQL = "DELETE FROM History WHERE History.SessionHistoryID = 0"
                 Call .Execute(vstrSQL)
-                vstrSQL = "DELETE FROM SessionHistory WHERE SessionHistory.SessionHistoryID NOT IN (SELECT SessionHistoryID FROM Sessions WHERE SessionHistoryID <> '') AND SessionHistoryID <> " & mintSessionHistoryID
+                vstrSQL = "DELETE FROM SessionHistory WHERE SessionHistory.SessionHistoryID NOT IN (SELECT SessionHistoryID FROM Sessions WHERE SessionHistoryID <> 0) AND SessionHistoryID <> " & mintSessionHistoryID
                 Call .Execute(vstrSQL)
 
                 ' Logged after the deletes, into the current session that was excluded, so this
