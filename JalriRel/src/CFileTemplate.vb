@@ -439,7 +439,7 @@ Error_Handler:
         If Me.AddCustomMessage = True Then
 
             'add the type and custom message info
-            strRetVal = mobjFTWin32.QuoteWrap(strMessageType, True) & Me.Delimiter & strRetVal & Me.Delimiter & mobjFTWin32.QuoteWrap(strCustomMessage, True)
+            strRetVal = mobjFTWin32.QuoteWrap(Replace(strMessageType, Chr(34), Chr(34) & Chr(34)), True) & Me.Delimiter & strRetVal & Me.Delimiter & mobjFTWin32.QuoteWrap(Replace(strCustomMessage, Chr(34), Chr(34) & Chr(34)), True)
 
         End If
 
