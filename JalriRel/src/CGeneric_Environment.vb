@@ -20,11 +20,13 @@ Public Class CGeneric_Environment
         On Error GoTo ErrHandler
         Dim strReturnValue As String
         Dim strTemp As String = String.Empty
+        ' TickCount turns negative after 24.9 days of uptime; read as unsigned it counts on to 49.7 days.
+        Dim lngTicks As Long = Environment.TickCount And &HFFFFFFFFL
 
-        strTemp &= CStr(Math.Round(Environment.TickCount / 86400000)) & ":"
-        strTemp &= CStr(Math.Round((Environment.TickCount / 3600000) Mod 24)) & ":"
-        strTemp &= CStr(Math.Round((Environment.TickCount / 60000) Mod 60)) & ":"
-        strTemp &= (Math.Round((Environment.TickCount / 1000) Mod 60).ToString)
+        strTemp &= CStr(Math.Round(lngTicks / 86400000)) & ":"
+        strTemp &= CStr(Math.Round((lngTicks / 3600000) Mod 24)) & ":"
+        strTemp &= CStr(Math.Round((lngTicks / 60000) Mod 60)) & ":"
+        strTemp &= (Math.Round((lngTicks / 1000) Mod 60).ToString)
         strReturnValue = strTemp
 
         Return strReturnValue
