@@ -23,10 +23,10 @@ Public Class CGeneric_Environment
         ' TickCount turns negative after 24.9 days of uptime; read as unsigned it counts on to 49.7 days.
         Dim lngTicks As Long = Environment.TickCount And &HFFFFFFFFL
 
-        strTemp &= CStr(Math.Round(lngTicks / 86400000)) & ":"
-        strTemp &= CStr(Math.Round((lngTicks / 3600000) Mod 24)) & ":"
-        strTemp &= CStr(Math.Round((lngTicks / 60000) Mod 60)) & ":"
-        strTemp &= (Math.Round((lngTicks / 1000) Mod 60).ToString)
+        strTemp &= CStr(Math.Floor(lngTicks / 86400000)) & ":"
+        strTemp &= CStr(Math.Floor((lngTicks / 3600000) Mod 24)) & ":"
+        strTemp &= CStr(Math.Floor((lngTicks / 60000) Mod 60)) & ":"
+        strTemp &= (Math.Floor((lngTicks / 1000) Mod 60).ToString)
         strReturnValue = strTemp
 
         Return strReturnValue

@@ -199,4 +199,17 @@ Public Class CoreTests
         objDb.Close()
     End Sub
 
+    <Fact>
+    Public Sub ComputerUpTime_PastTheHalfOfASecond_CountsOnlyWholeUnits()
+        ' Wait for a moment between .6 and .9 of a second, where rounding would add a second.
+        Dim lngTicks As Long
+        Do
+            Threading.Thread.Sleep(10)
+            lngTicks = Environment.TickCount And &HFFFFFFFFL
+        Loop Until lngTicks Mod 1000 >= 600 AndAlso lngTicks Mod 1000 < 900
+        Dim strUpTime As String = New CGeneric_Environment().GetComputerUpTime()
+
+        Assert.Equal(String.Join(":", lngTicks \ 86400000, (lngTicks \ 3600000) Mod 24, (lngTicks \ 60000) Mod 60, (lngTicks \ 1000) Mod 60), strUpTime)
+    End Sub
+
 End Class
