@@ -802,8 +802,8 @@ ErrorHandler:
             End If
         End With
 
-        'a new letter that already belongs to another connection is not taken...
-        If MyBase.ItemExists(strNewLetter) AndAlso Me.PdfConnection(strNewLetter) IsNot objPdfConnection Then
+        'an empty letter, or a new letter that already belongs to another connection, is not taken...
+        If strNewLetter = "" OrElse (MyBase.ItemExists(strNewLetter) AndAlso Me.PdfConnection(strNewLetter) IsNot objPdfConnection) Then
             GoTo UpdatePDFConnectionCleanup
         End If
 
