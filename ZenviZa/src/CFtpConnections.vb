@@ -751,8 +751,8 @@ ErrorHandler:
             End If
         End With
 
-        ' A new letter that already belongs to another connection is not taken.
-        If MyBase.ItemExists(strNewLetter) AndAlso FtpConnection(strNewLetter) IsNot objFtpConnection Then
+        ' An empty letter, or a new letter that already belongs to another connection, is not taken.
+        If strNewLetter = "" OrElse (MyBase.ItemExists(strNewLetter) AndAlso FtpConnection(strNewLetter) IsNot objFtpConnection) Then
             GoTo ExitRoutine
         End If
 
