@@ -27,7 +27,7 @@ Public Class CNewWindowQueueThread
         End Get
         Set(ByVal value As EvlaRo.CDiag)
             ' The same diagnostics object is handed to the helpers and the queue, so all their
-            ' trace output goes to one log. The queue must already exist when this is set.
+            ' trace output goes to one log. Both constructors create the queue.
             mobjDiagnostics = value
             mobjPackageHelper.Diagnostics = value
             mobjNewWindows.Diagnostics = value
@@ -71,7 +71,7 @@ Public Class CNewWindowQueueThread
     End Property
 
     ''' <summary>
-    ''' This constructor sets up only the helpers and flags. The queue, the lock object and the
+    ''' This constructor sets up only the helpers, the queue and the flags. The lock object and the
     ''' worker thread are created only by the constructor that takes diagnostics and a project.
     ''' </summary>
     Public Sub New()
@@ -80,6 +80,7 @@ Public Class CNewWindowQueueThread
 
             mobjFTWin32 = New FTWin32.CWin32Helper
             mobjPackageHelper = New FTScriptProject.CPackage_Helper
+            mobjNewWindows = New CNewWindows
 
             mblnProcessWindowHandles = True
             mblnWorkerEnteredWaitState = False

@@ -154,6 +154,14 @@ Public Class ExtenderTests
     End Sub
 
     <Fact>
+    Public Sub NewWindowQueueMadeWithoutArgumentsTakesDiagnostics()
+        Dim objDiag As New EvlaRo.CDiag
+        Dim objQueue As New FoxtrotExtender.CNewWindowQueueThread()
+        objQueue.Diagnostics = objDiag
+        Assert.Same(objDiag, objQueue.Diagnostics)
+    End Sub
+
+    <Fact>
     Public Sub PanelMenuItemInASubmenuRunsItsAction()
         Dim strOut As String = Path.Combine(mstrFolder, "app.txt")
         Dim objAction As New CPackage_Action With {.PackageActionType = genmPackageActionTypes.PackageActType_RunApp, .Order = 1}
