@@ -203,7 +203,8 @@ Failed:
             End If
         End If
 
-        Resume Next
+        ' A failed add ends here with no key, so the caller is not told a button was added.
+        AddButton = String.Empty
 
     End Function
 

@@ -124,4 +124,11 @@ Public Class ProjectFileTests
         Assert.Equal({"Two", "Three"}, objButtons.Cast(Of CPackage_Button)().Select(Function(b) b.ButtonText))
     End Sub
 
+    <Fact>
+    Public Sub ButtonThatCannotBeAdded_GetsNoKey()
+        Dim objButtons As New CPackage_Buttons
+        Assert.Equal("", objButtons.AddButton(Nothing))
+        Assert.Equal(0, objButtons.Count)
+    End Sub
+
 End Class
