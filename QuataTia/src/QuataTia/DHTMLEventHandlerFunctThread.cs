@@ -33,7 +33,7 @@ namespace QuataTia
         private CSessionSettings mobjSessionSettings; //Used for Targeting session
         /// <summary>
         /// True from just before the worker starts until the worker's finally block or a wait
-        /// timeout clears it. Call and WaitToFinishWork both poll it.
+        /// timeout clears it. WaitToFinishWork polls it; Call waits for its own worker thread.
         /// </summary>
         private bool mblnProcessing;
         private genmHTMLEventType mvenmHTMLEventType;
@@ -193,7 +193,7 @@ namespace QuataTia
                 }
 
                 mobjEvent = mobjDoc.parentWindow.@event;
-                // Set before Start so the wait loop cannot see false before the worker has begun.
+                // Set before Start so WaitToFinishWork cannot see false before the worker has begun.
                 mblnProcessing = true;
                 // The handler runs on its own STA thread, so a slow handler does not block the
                 // browser thread's message handling beyond the wait below.
@@ -201,7 +201,10 @@ namespace QuataTia
                 mobjThread.SetApartmentState(ApartmentState.STA);
                 // The thread is never joined. After a timeout it may still be running when this
                 // method returns.
-                mobjThread.Start();
+                // The worker gets this event itself: an event dispatched during the wait below
+                // runs a nested Call that overwrites mobjEvent, mobjThread and mblnProcessing.
+                mobjThread.Start(mobjEvent);
+                Thread objThread = mobjThread;
 
                 if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn)
                     mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Start WAITING for ThreadWorker to Complete handling the Event!", 0, 0, false, venmTraceLineColor);
@@ -217,7 +220,7 @@ namespace QuataTia
                 objWhilePauseTimer.StartTimer();
                 // DoEvents keeps pumping UI messages, so the form stays responsive and further
                 // HTML events can be dispatched while waiting.
-                while (mblnProcessing)
+                while (objThread.IsAlive)
                 {
                     // Exits after more than 3000 ms even if the handler is still running.
                     if (objWhilePauseTimer.CalculateElapsedTime(false, ref strTrash) > intMaxWaitTime)
@@ -376,7 +379,7 @@ namespace QuataTia
         /// Runs on the STA thread created in Call. The finally block always clears mblnProcessing,
         /// including when the handler throws or Handler is null.
         /// </summary>
-        private void ThreadWorker()
+        private void ThreadWorker(object objEvent)
         {
             genmTraceLineColor venmTraceLineColor = default;
 
@@ -389,7 +392,7 @@ namespace QuataTia
                 
                 // The handler's bool result is discarded. Exceptions are traced, not rethrown to
                 // Call.
-                Handler.Invoke(mobjEvent);
+                Handler.Invoke((IHTMLEventObj)objEvent);
 
                 return;
             }
@@ -403,7 +406,7 @@ namespace QuataTia
                 if (mobjDiagnostics != null && mobjDiagnostics.IsTraceOn)
                     mobjDiagnostics.AddTraceExit(MethodBase.GetCurrentMethod(), 1, venmTraceLineColor);
 
-                // This is what ends the wait loops in Call and WaitToFinishWork.
+                // This is what ends the wait loop in WaitToFinishWork.
                 mblnProcessing = false;
             }
 
