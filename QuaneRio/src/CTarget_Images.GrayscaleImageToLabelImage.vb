@@ -672,11 +672,12 @@ ErrorHandler:
         End If
 
         ' The label is drawn on a copy, and the PictureBox takes the copy only when DrawLabel
-        ' succeeds. A failed label is only traced. The unlabelled image is still previewed and, in
-        ' file mode, saved, and the result then comes from SaveImage alone.
+        ' succeeds. A failed label is traced and ends the edit with a False result and DrawLabel's
+        ' reason in strReturnErr; nothing is saved.
         Dim objImage As New Bitmap(objPictureBox.Image)
         If Not mobjFTWin32.DrawLabel(objImage, strLabel, strReturnErr, 8, "Verdana", False, False, False, False) Then
             If (Not mobjDiagnostics Is Nothing) Then If mobjDiagnostics.IsTraceOn Then mobjDiagnostics.AddTraceItem(System.Reflection.MethodInfo.GetCurrentMethod(), "The label [" & strLabel & "] failed to be written to the image.  Return Err ->(" & strReturnErr & ").", 0, 0, False, genmTraceLineColor.Exceptional, True, False)
+            GoTo ExitMethod
         Else
             Dim objUnlabelled As Image = objPictureBox.Image
             objPictureBox.Image = objImage

@@ -135,6 +135,12 @@ Public Class CTarget_ImagesTests
         Dim strSaved As String = Path.Combine(mstrFolder, "out.png")
         Assert.False(mobjImages.PadImage(enmFile, enmSpeed, genmPadImageType.PadBottom, 300, 0, 0, 0, 0, 0, 5, 0, strSource, strSaved, strErr))
         Assert.False(mobjImages.JoinImages(enmFile, enmSpeed, genmJoinImagesType.JoinToBottom, 2, 300, 0, 0, 0, strSource, strSource, strSaved, strErr))
+
+        ' A blank label draws nothing, so the label fails and the edit says so instead of saving
+        ' the image unlabelled.
+        strErr = ""
+        Assert.False(mobjImages.LabelImage(enmFile, enmSpeed, 0, " ", strSource, strSaved, strErr))
+        Assert.NotEqual("", strErr)
     End Sub
 
 End Class
