@@ -82,6 +82,22 @@ Public Class CWin32HelperTests
     End Sub
 
     <Fact>
+    Public Sub OnlyAFramedOrCaptionedWindowHasATitleBar()
+        Dim objWin32 As New CWin32Helper
+        Using frm As New Form
+            Dim pnl As New Panel
+            pnl.Bounds = New Rectangle(10, 10, 50, 50)
+            frm.Controls.Add(pnl)
+            frm.Show()
+            Pump(500)
+            ' The form is a captioned top-level window; the panel is a child with no caption,
+            ' border or frame.
+            Assert.True(objWin32.IsWindowWithTitleBar(frm.Handle))
+            Assert.False(objWin32.IsWindowWithTitleBar(pnl.Handle))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WritesThenReadsIniValue()
         Dim objWin32 As New CWin32Helper
         Dim strIni As String = Path.Combine(NewTempFolder(), "session.ini")

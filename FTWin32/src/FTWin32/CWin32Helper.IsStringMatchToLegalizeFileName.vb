@@ -772,11 +772,12 @@ ErrorHandler:
 
                 'This window is has a parent, and is clipped by it.
                 'Check if it's a dialog.
+                ' WS_OVERLAPPED is 0, so it is tested as neither WS_POPUP nor WS_CHILD set.
 
                 If (lngWindowStyle And &H800000) = &H800000 Or _
                    (lngWindowStyle And &HC00000) = &HC00000 Or _
                    (lngWindowStyle And &H400000) = &H400000 Or _
-                   (lngWindowStyle And 0) = 0 Or _
+                   (lngWindowStyle And (WS_POPUP Or WS_CHILD)) = 0 Or _
                    (lngWindowStyle And &H80000) = &H80000 Or _
                    (lngWindowStyle And &H40000) = &H40000 Then
 
