@@ -67,9 +67,7 @@ Namespace Global.FOXSession
                              FOXEnum.genmAction.actSuperClick
                             blnOk = .Execute_Click(objAction, FOXEnum.genmBringTopMostBehavior.enmBringTargetAppTopMostBeforeAction, IntPtr.Zero)
                         Case FOXEnum.genmAction.actNavigateWeb
-                            ' Navigate answers nothing: it reports a browser it could not find through SetSLI only.
-                            Call .Execute_NavigateWeb(objAction)
-                            blnOk = True
+                            blnOk = .Execute_NavigateWeb(objAction)
                         Case FOXEnum.genmAction.actSendData
                             blnOk = .Execute_SendData(objAction)
                         Case FOXEnum.genmAction.actCopyData
