@@ -148,8 +148,8 @@ Partial Public Class CTarget_Browser
                         End If
                         blnRetval = objHTMLTable.MoveDown(intX_Direction_Rows)
                 End Select
-                ' Column moves overwrite blnRetval, so when both axes move, the column result is
-                ' the one returned. NOCHANGE here keeps the row result.
+                ' Column moves are And-ed into blnRetval, so when both axes move, both must
+                ' succeed. NOCHANGE here keeps the row result.
                 Select Case DirectCast(.Value("COLTYPE"), GenmMoveHighlight)
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_NOCHANGE
                         If Not mobjDiagnostics Is Nothing Then
@@ -159,12 +159,12 @@ Partial Public Class CTarget_Browser
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move To First Column")
                         End If
-                        blnRetval = objHTMLTable.MoveToFirstCol
+                        blnRetval = blnRetval And objHTMLTable.MoveToFirstCol
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_LAST
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move To Last Column")
                         End If
-                        blnRetval = objHTMLTable.MoveToLastCol
+                        blnRetval = blnRetval And objHTMLTable.MoveToLastCol
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_LEFT
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move LEFT " & CStr(.Value("COLNUM")))
@@ -173,7 +173,7 @@ Partial Public Class CTarget_Browser
                         If Not TranslateHighlightProperties(objAction, objHTMLTable, intX_Direction_Rows, intY_Direction_Cols, strWinText, strClassName, False) Then
                             GoTo PROC_EXIT
                         End If
-                        blnRetval = objHTMLTable.MoveLeft(intY_Direction_Cols)
+                        blnRetval = blnRetval And objHTMLTable.MoveLeft(intY_Direction_Cols)
                     Case GenmMoveHighlight.gintMOVEHIGHLIGHT_RIGHT
                         If Not mobjDiagnostics Is Nothing Then
                             If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Move the COLUMN HIGHLIGHT -> Move RIGHT " & CStr(.Value("COLNUM")))
@@ -181,7 +181,7 @@ Partial Public Class CTarget_Browser
                         If Not TranslateHighlightProperties(objAction, objHTMLTable, intX_Direction_Rows, intY_Direction_Cols, strWinText, strClassName, False) Then
                             GoTo PROC_EXIT
                         End If
-                        blnRetval = objHTMLTable.MoveRight(intY_Direction_Cols)
+                        blnRetval = blnRetval And objHTMLTable.MoveRight(intY_Direction_Cols)
                 End Select
             End With
             If Not mobjDiagnostics Is Nothing Then
@@ -386,7 +386,7 @@ PROC_ERR:
 
             'WAIT - if we are performing a navigation on which we should WAIT
             If blnWaitForLoadStatus Then
-                If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "<<<<----- Wait for mobjRunSettings.BrowserStatus = Loading OR Loading_ShellWindows_WindowRegistered ----->>>>", 1)
+                If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "<<<<----- Wait for mobjRunSettings.BrowserStatus = Loading OR Loading_ShellWindows_WindowRegistered ----->>>>", 1)
 
                 ' BrowserStatus is changed outside this method, so the loop only polls it. Each
                 ' pass pauses 10 before checking, which gives at most about 400 checks in the 4000
@@ -397,14 +397,14 @@ PROC_ERR:
                 Do While objTimerNavigation_Start.CalculateElapsedTime() < 4000
                     Call objTimerNavigation_Stall.Pause(10, 0)
                     If (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING_SHELLWINDOWS_WINDOWREGISTERED) Then
-                        If mobjDiagnostics.IsTraceOn Then
+                        If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                             Call mobjDiagnostics.AddTraceDivider("<<++", 1, 100)
                             Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Detected -> mobjRunSettings.BrowserStatus = Loading_ShellWindows_WindowRegistered -> STOP Waiting and call -> WaitUntilBrowserIsReady", 1)
                             Call mobjDiagnostics.AddTraceDivider("<<++", 1, 100)
                         End If
                         Exit Do
                     ElseIf (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING) Then
-                        If mobjDiagnostics.IsTraceOn Then
+                        If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                             Call mobjDiagnostics.AddTraceDivider("<<--", 1, 100)
                             Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "Detected -> mobjRunSettings.BrowserStatus = Loading -> STOP Waiting and call -> WaitUntilBrowserIsReady", 1)
                             Call mobjDiagnostics.AddTraceDivider("<<--", 1, 100)
@@ -417,7 +417,7 @@ PROC_ERR:
                 ' the ready wait below.
                 If Not (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING) And _
                    Not (mobjRunSettings.BrowserStatus = GenmBrowserStatus.gintBROWSER_LOADING_SHELLWINDOWS_WINDOWREGISTERED) Then
-                    If mobjDiagnostics.IsTraceOn Then
+                    If Not mobjDiagnostics Is Nothing AndAlso mobjDiagnostics.IsTraceOn Then
                         Call mobjDiagnostics.AddTraceDivider("<<--Warning-->>", 1, 100)
                         Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "FAILED to detect Events -> ShellWindows_WindowRegistered, BeforeNavigate2, or FileDownload -> Timeout value reached -> mobjRunSettings.BrowserStatus = " & mobjRunSettings.BrowserStatus.ToString, 1)
                         Call mobjDiagnostics.AddTraceDivider("<<--Warning-->>", 1, 100)
@@ -430,6 +430,7 @@ PROC_ERR:
             ' This is the second ready wait, after the navigation and the stall, with the same
             ' flag and timeout as the first.
             mobjRunSettings.RaiseEvent_WaitUntilBrowserIsReady(blnWaitUntilBrowserReady, intWaitUntilBrowserReadyTimeout)
+            blnRetval = True
         Else
             If Not mobjDiagnostics Is Nothing Then
                 If mobjDiagnostics.IsTraceOn Then Call mobjDiagnostics.AddTraceItem(MethodBase.GetCurrentMethod(), "RetryGetTopmostIETabsCBrowserObj() RETURNED -> objWebBrowser = NOTHING! -> ABORT Script!")

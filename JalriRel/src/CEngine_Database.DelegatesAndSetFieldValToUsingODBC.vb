@@ -122,17 +122,20 @@ Partial Public Class CEngine_Database
                  DAO.DataTypeEnum.dbNumeric, _
                  DAO.DataTypeEnum.dbDecimal, _
                  DAO.DataTypeEnum.dbFloat, _
-                 DAO.DataTypeEnum.dbBinary
+                 DAO.DataTypeEnum.dbBinary, _
+                 DAO.DataTypeEnum.dbMemo, _
+                 DAO.DataTypeEnum.dbLongBinary, _
+                 DAO.DataTypeEnum.dbGUID
 
-                    ' Numeric and binary values are assigned as given. A value the engine cannot
-                    ' convert lands in the error handler.
+                    ' Numeric, binary, memo and GUID values are assigned as given. A value the
+                    ' engine cannot convert lands in the error handler.
                     .Fields(strFieldName).Value = vntValue
 
                 Case DAO.DataTypeEnum.dbDate, DAO.DataTypeEnum.dbTime, DAO.DataTypeEnum.dbTimeStamp
-                    ' Only Date or String values are written, and DateValue keeps only the date
-                    ' part. Any other type leaves the field unchanged, but Update still runs.
+                    ' Only Date or String values are written, with their time of day. Any other
+                    ' type leaves the field unchanged, but Update still runs.
                     If VarType(vntValue) = vbDate Or VarType(vntValue) = vbString Then
-                        .Fields(strFieldName).Value = DateValue(CStr(vntValue))
+                        .Fields(strFieldName).Value = CDate(vntValue)
                     End If
             End Select
             .Update(DAO.UpdateTypeEnum.dbUpdateRegular, False)

@@ -345,8 +345,8 @@ ErrorHandler:
             vblnUseMaxDate = True
         Else
             vblnUseMaxDate = False
-            ' The cutoff is later read back with CType, which parses it in the current culture.
-            vstrPurgeDateString = Format(DateAdd(Microsoft.VisualBasic.DateInterval.Day, -intDaysToKeep, Now()), "MM/dd/yyyy")
+            ' The cutoff is written year first, which CType reads back the same in any culture.
+            vstrPurgeDateString = Format(DateAdd(Microsoft.VisualBasic.DateInterval.Day, -intDaysToKeep, Now()), "yyyy-MM-dd")
         End If
 
         If blnShowPrompt Then
@@ -376,7 +376,7 @@ ErrorHandler:
                 ' Events logged with no session (ID 0) are removed as well.
                 vstrSQL = "DELETE FROM History WHERE History.SessionHistoryID = 0"
                 Call .Execute(vstrSQL)
-                vstrSQL = "DELETE FROM SessionHistory WHERE SessionHistory.SessionHistoryID NOT IN (SELECT SessionHistoryID FROM Sessions WHERE SessionHistoryID <> '') AND SessionHistoryID <> " & mintSessionHistoryID
+                vstrSQL = "DELETE FROM SessionHistory WHERE SessionHistory.SessionHistoryID NOT IN (SELECT SessionHistoryID FROM Sessions WHERE SessionHistoryID <> 0) AND SessionHistoryID <> " & mintSessionHistoryID
                 Call .Execute(vstrSQL)
 
                 ' Logged after the deletes, into the current session that was excluded, so this

@@ -163,4 +163,53 @@ Public Class CoreTests
         objLogger.StopSessionHistoryRecord()
     End Sub
 
+    <Fact>
+    Public Sub History_PurgeByAge_UnderADayFirstCulture_DeletesOnlyOlderEvents()
+        ' A cutoff on the 20th, which a day-first culture cannot read as a month.
+        Dim datCutoff As Date = New Date(Today.Year, Today.Month, 20).AddMonths(-2)
+        Dim strPath As String = Path.Combine(mobjFx.Folder, "purge.mdb")
+        File.Copy(mobjFx.SystemPath, strPath, True)
+        Dim objDb As DAO.Database = New CGeneric_AccessDatabase().OpenAccessDatabase(strPath)
+        Dim objRs As DAO.Recordset = objDb.OpenRecordset("History", DAO.RecordsetTypeEnum.dbOpenTable)
+        For Each objRow In {Tuple.Create("older", -5), Tuple.Create("newer", 5)}
+            objRs.AddNew()
+            objRs.Fields("SessionHistoryID").Value = 0
+            objRs.Fields("Timestamp").Value = datCutoff.AddDays(objRow.Item2)
+            objRs.Fields("EventDescription").Value = objRow.Item1
+            objRs.Update()
+        Next
+        objRs.Close()
+        objDb.Close()
+
+        Dim objLogger As New CHistoryLogger With {.HistoryLogPath = strPath}
+        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+            Assert.True(objLogger.PurgeHistory((Today - datCutoff).Days, False, False))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
+
+        objDb = New CGeneric_AccessDatabase().OpenAccessDatabase(strPath)
+        objRs = objDb.OpenRecordset("SELECT EventDescription FROM History WHERE EventDescription IN ('older', 'newer')")
+        Assert.Equal("newer", CStr(objRs.Fields("EventDescription").Value))
+        objRs.MoveNext()
+        Assert.True(objRs.EOF)
+        objRs.Close()
+        objDb.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ComputerUpTime_PastTheHalfOfASecond_CountsOnlyWholeUnits()
+        ' Wait for a moment between .6 and .9 of a second, where rounding would add a second.
+        Dim lngTicks As Long
+        Do
+            Threading.Thread.Sleep(10)
+            lngTicks = Environment.TickCount And &HFFFFFFFFL
+        Loop Until lngTicks Mod 1000 >= 600 AndAlso lngTicks Mod 1000 < 900
+        Dim strUpTime As String = New CGeneric_Environment().GetComputerUpTime()
+
+        Assert.Equal(String.Join(":", lngTicks \ 86400000, (lngTicks \ 3600000) Mod 24, (lngTicks \ 60000) Mod 60, (lngTicks \ 1000) Mod 60), strUpTime)
+    End Sub
+
 End Class
