@@ -118,6 +118,8 @@ Public Class DataTests
         Dim objTable As DAO.TableDef = objHelper.CreateTable(objDb, "People", "ID")
         objHelper.CreateField(objTable, "Name", DAO.DataTypeEnum.dbText, 50)
         objHelper.CreateField(objTable, "Age", DAO.DataTypeEnum.dbLong)
+        objHelper.CreateField(objTable, "Remark", DAO.DataTypeEnum.dbMemo)
+        objHelper.CreateField(objTable, "Stamp", DAO.DataTypeEnum.dbTimeStamp)
         Dim objRs As DAO.Recordset = objDb.OpenRecordset("People", DAO.RecordsetTypeEnum.dbOpenTable)
         For Each objRow In {Tuple.Create("Ann", 31), Tuple.Create("Ben", 42), Tuple.Create("Cid", 53)}
             objRs.AddNew()
@@ -169,36 +171,17 @@ Public Class DataTests
         objEngine.CloseDatabase()
     End Sub
 
-    Private Function OpenWithField(strName As String, enmType As DAO.DataTypeEnum, objValue As Object) As CEngine_Database
-        Dim strPath As String = Path.Combine(mstrFolder, "notes.mdb")
-        Dim objHelper As New CGeneric_AccessDatabase
-        Dim objDb As DAO.Database = objHelper.OpenAccessDatabase(strPath, True)
-        objHelper.CreateField(objHelper.CreateTable(objDb, "Notes", "ID"), strName, enmType)
-        Dim objRs As DAO.Recordset = objDb.OpenRecordset("Notes", DAO.RecordsetTypeEnum.dbOpenTable)
-        objRs.AddNew()
-        objRs.Fields(strName).Value = objValue
-        objRs.Update()
-        objRs.Close()
-        objDb.Close()
+    <Fact>
+    Public Sub DatabaseEngine_SetFieldVal_WritesAMemoAndATimestampWithItsTime()
         Dim objEngine As New CEngine_Database
         objEngine.SessionSettings = New CSessionSettings With {.DemoMode = True}
-        objEngine.GetDatabase(strPath.Replace("/", "\") & "!Notes", genmDataSourceType.gintACCESS_2000)
+        objEngine.GetDatabase(MakeDataSource() & "!People", genmDataSourceType.gintACCESS_2000)
         objEngine.MoveFirst()
-        Return objEngine
-    End Function
-
-    <Fact>
-    Public Sub DatabaseEngine_SetFieldVal_WritesAMemoField()
-        Dim objEngine As CEngine_Database = OpenWithField("Remark", DAO.DataTypeEnum.dbMemo, "old")
         Assert.True(objEngine.SetFieldVal("Remark", "new remark"))
         Assert.Equal("new remark", CStr(objEngine.FieldVal("Remark")))
-        objEngine.CloseDatabase()
-    End Sub
 
-    <Fact>
-    Public Sub DatabaseEngine_SetFieldVal_KeepsTheTimeOfATimestamp()
+        ' A timestamp keeps its time of day.
         Dim datWhen As New Date(2024, 3, 20, 14, 35, 0)
-        Dim objEngine As CEngine_Database = OpenWithField("Stamp", DAO.DataTypeEnum.dbTimeStamp, datWhen.Date)
         Assert.True(objEngine.SetFieldVal("Stamp", datWhen))
         Assert.Equal(datWhen, CDate(objEngine.FieldVal("Stamp")))
         objEngine.CloseDatabase()
