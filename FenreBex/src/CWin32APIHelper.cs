@@ -6,6 +6,7 @@ using System;
 using System.Drawing.Imaging;
 using System.IO;
 using System.IO.Pipes;
+using System.Linq;
 using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Security.Principal;
@@ -1202,23 +1203,23 @@ namespace FenreBex
             }
         }
         /// <summary>
-        /// The array is sized from accChildCount read before the call; if the count changes in
-        /// between, entries may stay null. The returned count of fetched children is ignored, and a
-        /// null parent leads to a null result.
+        /// The buffer is sized from accChildCount read before the call, so children added in between
+        /// are not fetched. Only the children returned as objects are kept: simple elements (child
+        /// IDs) and unfilled entries are left out. The returned count of fetched children is
+        /// ignored, and a null parent leads to a null result.
         /// </summary>
         public Accessibility.IAccessible[] GetAccessibleChildren(Accessibility.IAccessible parent)
         {
             try
             {
-                // The elements are typed IAccessible, so a child that is a simple element
-                // (returned by the API as a child ID rather than an object) cannot be stored as an
-                // object.
-                Accessibility.IAccessible[] p = new Accessibility.IAccessible[parent.accChildCount];
+                // The buffer is typed object, as a child that is a simple element comes back from
+                // the API as a child ID rather than an object.
+                object[] p = new object[parent.accChildCount];
 
                 int i;
                 AccessibleChildren(parent, 0, parent.accChildCount, p, out i);
 
-                return p;
+                return p.OfType<Accessibility.IAccessible>().ToArray();
             }
             catch (Exception ex)
             {
