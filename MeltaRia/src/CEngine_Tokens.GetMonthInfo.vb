@@ -26,7 +26,8 @@ Partial Public Class CEngine_Tokens
     ''' a date, and every output is then left cleared. Weekday numbers use 1 = Sunday through 7 =
     ''' Saturday. strFirstDayOfMonth, strLastDayOfMonth and strDaysInTheMonth come back as digit
     ''' strings. Slots 1 to 4 of aryFullWeeks get the day numbers of the Sundays that begin a week
-    ''' lying wholly inside the month. Slot 0 is never written, and unused slots stay 0.
+    ''' lying wholly inside the month. Slot 0 is never written, and unused slots stay 0. A step
+    ''' that fails also returns False.
     ''' </summary>
     Public Function GetMonthInfo(ByRef strDate As String, ByRef strMonthDate As String,
                                  ByRef strMonthName As String, ByRef intDayOfMonth As Integer,
@@ -1486,6 +1487,7 @@ Partial Public Class CEngine_Tokens
         End If
         '
         'Error Handling.
+Exit_Function:
         On Error Resume Next
         ' Errors are ignored from the switch above onward, so a failure while writing the exit
         ' trace does not send control back into SubError.
@@ -1503,8 +1505,8 @@ SubError:
         ' belong to the trapped error.
         Dim lErrNumber As Integer = Err.Number
         Dim strErrDescription As String = Err.Description
-        ' The error is only traced when diagnostics exist and tracing is on. Otherwise it passes
-        ' silently, and execution resumes with the next statement.
+        ' The error is only traced when diagnostics exist and tracing is on, and the function then
+        ' ends through the exit trace, returning False.
         If mobjDiagnostics IsNot Nothing Then
             If mobjDiagnostics.IsTraceOn = True Then
                 mobjDiagnostics.AddTraceItem(
@@ -1512,9 +1514,8 @@ SubError:
                     "Error " & lErrNumber & ": '" & strErrDescription, 0, 0, False, , True)
             End If
         End If
-        ' Resume Next continues with the statement after the one that failed. The later outputs
-        ' are still computed, and GetMonthInfo can still be set to True after a trapped error.
-        Resume Next
+        ' GetMonthInfo is set True only after every output, so a trapped error leaves it False.
+        Resume Exit_Function
     End Function
 
 End Class
