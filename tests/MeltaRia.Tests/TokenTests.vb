@@ -122,4 +122,22 @@ Public Class TokenTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MonthInfoThatFailsHalfWayIsNotReportedAsDone()
+        ' In ar-SA's Umm al-Qura calendar, 15 August 2024 falls in the second month of 1446, whose
+        ' 30 days make a last day ("2/30/1446") that cannot be read.
+        Dim objOldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("ar-SA")
+        Try
+            Dim strDate As String = New Date(2024, 8, 15).ToString()
+            Dim strMonth As String = "", strName As String = "", strYear As String = ""
+            Dim strFirstDay As String = "", strLastDay As String = "", strDaysInMonth As String = ""
+            Dim intDay, intWeekday As Integer
+            Dim aryFullWeeks(4) As Integer
+            Assert.False(mobjTokens.GetMonthInfo(strDate, strMonth, strName, intDay, strYear, aryFullWeeks, intWeekday, strFirstDay, strLastDay, strDaysInMonth))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objOldCulture
+        End Try
+    End Sub
+
 End Class
